@@ -1,0 +1,594 @@
+Imports System.Drawing.Imaging
+Imports System.IO
+Namespace ImageEditor
+Partial Public Class CutoutSettingsFile
+    ''' <summary>
+    ''' A bare file name here; Initialize prefixes it with the data folder in place, so Initialize
+    ''' should run only once per instance.
+    ''' </summary>
+    Public FilePath As String = "形状切抜設定4.dat"
+    ''' <summary>
+    ''' The item count written after the footer. It stays 0 until CheckHeader has counted a file, so
+    ''' the first file written fails the count check once and is rewritten.
+    ''' </summary>
+    Dim savedCount As Integer = 0          '保存データ個数カウンタ
+    ''' <summary>
+    ''' CheckHeader compares the file's first item to this text, so any change here makes every
+    ''' existing file fail and reset to defaults. Input stops at a comma, so this text must not
+    ''' contain one.
+    ''' </summary>
+    Dim headerText As String = "＊＊＊＊　　即切抜変更設定 19/11/171 Ver.0.9973（いじった場合の動作は保証されません）　　＊＊＊＊"
+    ''' <summary>
+    ''' CheckHeader counts items until this exact text, so it must stay comma-free and must not
+    ''' occur as any stored value.
+    ''' </summary>
+    Dim footerText As String = "＊＊＊＊　　ＥＮＤ　　＊＊＊＊"
+
+    Dim checkState As Integer          '読み込んだ情報の成否確認フラグ
+    'ユーザローカルデータ
+    Dim appDataFolder As String = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData)
+
+    'ローカルデータ保存場所
+    Dim dataFolder As String
+
+    Dim testValue1 As Integer      'テストパラメータ
+    Dim testValue2 As Integer      'テストパラメータ
+    Dim testValue3 As Integer      'テストパラメータ
+    Dim testValue4 As Integer      'テストパラメータ
+    Dim testText As String
+    Dim testFlag As Boolean
+    Dim imageCount As Integer = 0          '画像数
+    Dim checkFilePath As String
+    Dim checkFileName As String = "切抜チェック.txt"
+    '設定ファイル確認結果
+    Enum CheckResult
+        Valid     'Info保存済み
+        ContentMismatch     'バージョン情報が一致しない
+        CountMismatch     '再セットアップ必要
+    End Enum
+
+    '全設定サービス
+    Public Sub Initialize()
+        'ユーザー毎に設定保存場所作成
+        dataFolder = appDataFolder & "\Galrero\DragDrop"
+        'フォルダの存在を確認する
+        If Not (System.IO.Directory.Exists(dataFolder)) Then
+            '存在しないとき
+            'フォルダを作成する
+            System.IO.Directory.CreateDirectory(dataFolder)
+        End If
+        ' The check file is built from the same folder, so VerifyRoundTrip and this class use one
+        ' location.
+        FilePath = dataFolder & "\" & FilePath
+        checkFilePath = dataFolder & "\" & checkFileName
+
+        Dim exists As Boolean = System.IO.File.Exists(FilePath)
+        ' A new default file is written here, then checked and read below like an existing one.
+        If exists = False Then
+            '設定ファイルが存在しない
+            Settings.IsLoaded = True
+            ResetDefaults()
+            RewriteSettings()
+        End If
+
+        ' Any exception from the check or the read resets everything to defaults and rewrites the
+        ' file. The values are not read back afterwards.
+        Try
+            'Info確認
+            CheckHeader()
+            'Info適用
+            ReadSettings()
+        Catch ex As Exception
+            ResetDefaults()
+            RewriteSettings()
+        End Try
+    End Sub
+
+    '現在の設定値をファイルに書き込む
+    Public Sub RewriteSettings()
+        'Info書込
+        WriteSettings()
+        'Info読込
+        ReadBackSettings()
+        'もう一度書き込み
+        WriteSettings()
+        'もう一度読み込み
+        ReadBackSettings()
+    End Sub
+
+    '保存ファイルへの書き込み（Info書込）
+    Private Sub WriteSettings()
+
+        testValue1 = 10
+        testValue2 = 200
+        testValue3 = 3333
+        testValue4 = 44444
+        testText = "T E S T  D A T A"
+        '
+        Dim fileNo As Integer = FreeFile()
+        ' Output mode truncates, so a failure partway through leaves a short file, which the next
+        ' check rejects.
+        FileOpen(fileNo, FilePath, OpenMode.Output)
+        'セーブファイルヘッダ
+        PrintLine(fileNo, headerText)
+        ' Step is written twice. This first copy is read back only into imageCount. The copy
+        ' before Word sets Step.
+        PrintLine(fileNo, Settings.Step)      '保存データ数
+        'Darw
+        PrintLine(fileNo, Settings.IsDirty)
+        PrintLine(fileNo, Settings.Mode)
+        ' The reader uses LineInput for this and the other free-text fields, so commas inside them
+        ' survive.
+        PrintLine(fileNo, Settings.LastError)      ' 切抜く対象のファイル名
+        PrintLine(fileNo, Settings.FrameWidth)
+        PrintLine(fileNo, Settings.FrameHeight)
+        PrintLine(fileNo, Settings.PreviewWidth)
+        PrintLine(fileNo, Settings.PreviewHeight)
+        PrintLine(fileNo, Settings.IsPreviewing)
+        PrintLine(fileNo, Settings.IsEnabled)
+        PrintLine(fileNo, Settings.Step)
+        ' Word may span several lines. The Step written just above must equal its line count, or
+        ' every later field is read one or more lines off.
+        PrintLine(fileNo, Settings.Word)      ' 保存データの中身
+        PrintLine(fileNo, Settings.Separator)      ' フォント名
+        PrintLine(fileNo, Settings.Quality)     '形状
+        PrintLine(fileNo, Settings.BoxWidth)
+        PrintLine(fileNo, Settings.BoxX)
+        PrintLine(fileNo, Settings.BoxY)
+        PrintLine(fileNo, Settings.BoxHeight)
+        PrintLine(fileNo, Settings.IsSelecting)
+        PrintLine(fileNo, Settings.StepCount)      'セル数
+        PrintLine(fileNo, Settings.ShowGrid)
+        PrintLine(fileNo, Settings.IsDragging)
+        PrintLine(fileNo, Settings.IsDropped)
+        'GazoImage
+        PrintLine(fileNo, Settings.SelectedIndex)
+        PrintLine(fileNo, Settings.IsCancelled)
+        PrintLine(fileNo, Settings.MinWidth)
+        PrintLine(fileNo, Settings.MinHeight)
+        PrintLine(fileNo, Settings.MaxWidth)
+        PrintLine(fileNo, Settings.MaxHeight)
+        'Option sonota
+        PrintLine(fileNo, Settings.FontName)
+        PrintLine(fileNo, Settings.IsLocked)
+        PrintLine(fileNo, Settings.IsHidden)
+        PrintLine(fileNo, Settings.IsSaved)
+        PrintLine(fileNo, Settings.IsMarked)
+        'Color
+        PrintLine(fileNo, Settings.HighlightAlpha)      ' RGB分解計算用
+        PrintLine(fileNo, Settings.HighlightRed)      ' RGB分解計算用
+        PrintLine(fileNo, Settings.HighlightGreen)      ' RGB分解計算用
+        PrintLine(fileNo, Settings.HighlightBlue)      ' RGB分解計算用
+        PrintLine(fileNo, Settings.AlertAlpha)      ' RGB分解計算用
+        PrintLine(fileNo, Settings.AlertRed)      ' RGB分解計算用
+        PrintLine(fileNo, Settings.AlertGreen)      ' RGB分解計算用
+        PrintLine(fileNo, Settings.AlertBlue)      ' RGB分解計算用
+        'Option Text
+        PrintLine(fileNo, Settings.CurrentFolder)
+        'NewOption
+        PrintLine(fileNo, Settings.Index)            '基本幅設定（ピクセル）
+        'アイコン作成
+        PrintLine(fileNo, Settings.GridSize)
+        PrintLine(fileNo, Settings.IsInverted)
+        PrintLine(fileNo, Settings.AutoSave)
+        PrintLine(fileNo, Settings.AutoFit)
+        PrintLine(fileNo, Settings.IsTransparent)
+        PrintLine(fileNo, Settings.ShowOutline)
+        PrintLine(fileNo, Settings.ZoomStep)
+        PrintLine(fileNo, Settings.DefaultZoom)
+        PrintLine(fileNo, Settings.IsPinned)
+        '終端
+        PrintLine(fileNo, footerText)
+        '保存個数
+        PrintLine(fileNo, savedCount)            ' 保存データの保存数
+        '保存時の追記フラグ初期化
+        PrintLine(fileNo, 0)              ' Info番
+
+        Dim [handles](0 To 0) As Integer
+        [handles](0) = fileNo
+        FileClose([handles])
+    End Sub
+
+    '保存ファイルからの読み込み（Info適用）
+    Public Sub ReadSettings()
+        Dim flag As Boolean
+        Dim fileNo As Integer = FreeFile()
+        FileOpen(fileNo, FilePath, OpenMode.Input)
+        Dim buffer As String          '入力データ占有場所
+        ' Every number passes through a Single. Integers above 16,777,216 lose precision, and CInt
+        ' rounds halves to even.
+        Dim value As Single           '数値入力データ占有場所
+        Dim text As String
+        Dim i As Integer
+        Dim [handles]() As Integer
+        Try
+            'ヘッダ
+            Input(fileNo, buffer)
+            Input(fileNo, value)
+            imageCount = CInt(value)
+            'Darw
+            Input(fileNo, flag)
+            Settings.IsDirty = flag
+            Input(fileNo, value)
+            Settings.Mode = CInt(value)
+            buffer = LineInput(fileNo)           '切抜く対象のファイル名
+            Settings.LastError = buffer
+            Input(fileNo, value)
+            Settings.FrameWidth = value
+            Input(fileNo, value)
+            Settings.FrameHeight = value
+            Input(fileNo, value)
+            Settings.PreviewWidth = value
+            Input(fileNo, value)
+            Settings.PreviewHeight = value
+            Input(fileNo, flag)
+            Settings.IsPreviewing = flag
+            Input(fileNo, flag)
+            Settings.IsEnabled = flag
+
+            '保存データの中身
+            Input(fileNo, value)
+            Settings.Step = CInt(value)
+            text = ""
+            ' With Step = 2 and lines "a" and "b", Word becomes "a" & vbCrLf & "b", with no break
+            ' after the last line. With Step = 0 no line is consumed.
+            For i = 1 To CInt(value)
+                buffer = LineInput(fileNo)
+                text = text & buffer
+                If value <> i Then
+                    text = text & vbCrLf
+                End If
+            Next i
+            Settings.Word = text
+            'フォント名
+            buffer = LineInput(fileNo)
+            Settings.Separator = buffer
+
+            '形状
+            Input(fileNo, value)
+            Settings.Quality = CInt(value)
+            Input(fileNo, value)
+            Settings.BoxWidth = value
+            Input(fileNo, value)
+            Settings.BoxX = value
+            Input(fileNo, value)
+            Settings.BoxY = value
+            Input(fileNo, value)
+            Settings.BoxHeight = value
+            Input(fileNo, flag)
+            Settings.IsSelecting = flag
+
+            'セル数取得
+            Input(fileNo, value)
+            Settings.StepCount = CInt(value)
+            Input(fileNo, flag)
+            Settings.ShowGrid = flag
+            Input(fileNo, flag)
+            Settings.IsDragging = flag
+            Input(fileNo, flag)
+            Settings.IsDropped = flag
+
+            'GazoImage
+            Input(fileNo, value)
+            Settings.SelectedIndex = CInt(value)
+            Input(fileNo, flag)
+            Settings.IsCancelled = flag
+            Input(fileNo, value)
+            Settings.MinWidth = value
+            Input(fileNo, value)
+            Settings.MinHeight = value
+            Input(fileNo, value)
+            Settings.MaxWidth = value
+            Input(fileNo, value)
+            Settings.MaxHeight = value
+
+            'Option sonota
+            buffer = LineInput(fileNo)
+            Settings.FontName = buffer
+            Input(fileNo, flag)
+            Settings.IsLocked = flag
+            Input(fileNo, flag)
+            Settings.IsHidden = flag
+            Input(fileNo, flag)
+            Settings.IsSaved = flag
+            Input(fileNo, flag)
+            Settings.IsMarked = flag
+
+            'Color
+            Input(fileNo, value)
+            Settings.HighlightAlpha = CInt(value)
+            Input(fileNo, value)
+            Settings.HighlightRed = CInt(value)
+            Input(fileNo, value)
+            Settings.HighlightGreen = CInt(value)
+            Input(fileNo, value)
+            Settings.HighlightBlue = CInt(value)
+            Input(fileNo, value)
+            Settings.AlertAlpha = CInt(value)
+            Input(fileNo, value)
+            Settings.AlertRed = CInt(value)
+            Input(fileNo, value)
+            Settings.AlertGreen = CInt(value)
+            Input(fileNo, value)
+            Settings.AlertBlue = CInt(value)
+
+            'Option Text
+            buffer = LineInput(fileNo)
+            Settings.CurrentFolder = buffer
+
+            'NewOption
+            Input(fileNo, value) '基本幅設定（ピクセル）
+            Settings.Index = CInt(value)
+
+            'アイコン作成
+            Input(fileNo, value)
+            Settings.GridSize = CInt(value)
+            Input(fileNo, flag)
+            Settings.IsInverted = flag
+            Input(fileNo, flag)
+            Settings.AutoSave = flag
+            Input(fileNo, flag)
+            Settings.AutoFit = flag
+            Input(fileNo, flag)
+            Settings.IsTransparent = flag
+            Input(fileNo, flag)
+            Settings.ShowOutline = flag
+
+            Input(fileNo, value)
+            Settings.ZoomStep = value
+            Input(fileNo, value)
+            Settings.DefaultZoom = value
+            Input(fileNo, flag)
+            Settings.IsPinned = flag
+
+            '最後まで正常読み込みされた場合は終了処理
+            [handles] = New Integer(0) {}
+            [handles](0) = fileNo
+            FileClose([handles])
+        Catch ex As Exception
+            [handles] = New Integer(0) {}
+            [handles](0) = fileNo
+            FileClose([handles])
+            ' Raises a run-time error after closing the file, so Initialize's Catch resets and
+            ' rewrites.
+            Error 1
+        End Try
+    End Sub
+
+
+    '保存ファイルヘッダー確認処理
+    '-保存すべきファイルの存在とバージョンチェック
+    '-保存データ数をカウントしファイル末尾の個数データと照合
+    '必須：保存フォーマット変更の際にアップデート
+    Private Sub CheckHeader()
+        Dim fileNo As Integer
+        Dim count As Integer         '保存データ数カウント用
+        Dim buffer As String          '不要データ占有場所
+        While (True)
+            fileNo = FreeFile()
+            FileOpen(fileNo, FilePath, OpenMode.Input)
+
+            'ヘッダチェック
+            Input(fileNo, buffer)
+            ' On a header mismatch, count is not recounted. The rewrite carries the previous count
+            ' (0 on the first pass) and fails the count check once more before it matches.
+            If buffer <> headerText Then
+                'ファイルバージョンが異なる
+                checkState = CheckResult.ContentMismatch
+            Else
+                'バージョンＯＫの時
+                '保存データ数読込
+                count = 0
+                ' Every Input item is counted, including the footer itself. A comma inside a text
+                ' field adds an item. If the footer is missing, Input fails at end of file and the
+                ' exception reaches Initialize.
+                Do Until buffer = footerText
+                    Input(fileNo, buffer)
+                    '保存された設定数をカウント
+                    count = count + 1
+                    ' The first item after the header is the first Step line.
+                    If count = 1 Then
+                        '画像総数
+                        imageCount = Val(buffer)
+                    End If
+                Loop
+                Input(fileNo, buffer)
+                Dim storedCount As Integer
+                storedCount = Val(buffer)
+
+                ' Counts outside 0 to 199 are rejected before they are compared.
+                If storedCount < 0 Or storedCount >= 200 Then
+                    '保存数がおかしい
+                    checkState = CheckResult.CountMismatch
+                ElseIf storedCount <> count Then
+                    Settings.ShowMessage("保存データの個数が一致しません" & vbCrLf & "xx=" & storedCount & " txg=" & imageCount & " cox=" & count)
+                    checkState = CheckResult.CountMismatch
+                Else
+                    'バージョン情報処理の成否
+                    checkState = CheckResult.Valid
+                End If
+            End If
+            Dim [handles](0 To 0) As Integer
+            [handles](0) = fileNo
+            FileClose([handles])
+            '読み込み＆読み込み情報のチェックが全てＯＫだったときの終了処理
+            If checkState = CheckResult.Valid Then
+                ' Kept so the next WriteSettings writes the same count and the next check passes.
+                savedCount = count
+                Exit Sub
+            End If
+
+            '読み込みエラーだったら設定を初期化してファイルを再生成
+            ResetDefaults()
+            ' The rewritten file stores the count of the rejected file, and the loop checks it
+            ' again. The loop ends only on a valid pass.
+            savedCount = count
+            RewriteSettings()
+        End While
+    End Sub
+
+    '全設定INFO初期化
+    Public Sub ResetDefaults()
+        Settings.OffsetX = 0
+        Settings.OffsetY = 0
+        Settings.ZoomLevel = 0
+        Settings.Brightness = 0
+        Settings.Contrast = 0
+        Settings.Opacity = 0
+        Settings.Threshold = 0
+        Settings.Tolerance = 0
+        Settings.GammaValue = 0
+        Settings.Sharpness = 0
+        Settings.Saturation = 0
+        Settings.Hue = 0
+        Settings.Rotation = 0
+        Settings.Scale = 0
+        Settings.Blur = 0
+        Settings.Feather = 0
+        Settings.Padding = 0
+        Settings.Margin = 0
+        Settings.Spacing = 0
+        Settings.Gain = 0
+        Settings.Bias = 0
+        Settings.Softness = 0
+        Settings.Weight = 0
+        Settings.Radius = 0
+        Settings.Placeholder = 0
+        Settings.Bias = 0
+        Settings.Softness = 0
+        Settings.Weight = 0
+
+        ' These later assignments override the zeros set above. OffsetY, Tolerance, Saturation and
+        ' Spacing end at 1.
+        Settings.OffsetX = 0
+        Settings.OffsetY = 1
+        Settings.ZoomLevel = 0
+        Settings.Opacity = 0
+        Settings.Threshold = 0
+        Settings.Tolerance = 1
+        Settings.Saturation = 1
+        Settings.Hue = 0
+        Settings.Rotation = 0
+        Settings.Spacing = 1
+        Settings.IsDirty = False
+        Settings.StepCount = 1  '基本セル数
+        Settings.FrameWidth = 120
+        Settings.FrameHeight = 90
+        Settings.PreviewWidth = 128
+        Settings.PreviewHeight = 128
+        Settings.Quality = 3
+        Settings.BoxWidth = 256
+        Settings.BoxX = 0
+        Settings.BoxY = 0
+        Settings.BoxHeight = 256
+
+        '色情報初期化
+        Settings.HighlightColor = Color.Yellow
+        Settings.AlertColor = Color.Red
+        ' The file stores colors as separate channel numbers, so the channels are split out of the
+        ' Color values here.
+        Settings.HighlightAlpha = Settings.HighlightColor.A
+        Settings.HighlightRed = Settings.HighlightColor.R
+        Settings.HighlightGreen = Settings.HighlightColor.G
+        Settings.HighlightBlue = Settings.HighlightColor.B
+        Settings.AlertAlpha = Settings.AlertColor.A
+        Settings.AlertRed = Settings.AlertColor.R
+        Settings.AlertGreen = Settings.AlertColor.G
+        Settings.AlertBlue = Settings.AlertColor.B
+        'オリジナル設定
+        Settings.Index = 345
+        Settings.GridSize = 8
+        Settings.MessageFont = Control.DefaultFont
+        Settings.FontName = Settings.MessageFont.Name
+        Settings.MessageTitle = "* メッセージ *"
+        Settings.CurrentFolder = "* メッセージ *"
+        Settings.IsMarked = False
+        'テスト設定
+        Settings.LastError = Application.StartupPath & "\切抜素材\0002.png"
+        Settings.Word = "言葉"
+        ' Word is one line, so Step is 1 to keep the reader aligned.
+        Settings.Step = 1
+        Settings.SelectedIndex = 0
+        Settings.IsPreviewing = False
+        Settings.IsSelecting = False
+        Settings.IsCancelled = False
+        Settings.IsInverted = False
+        Settings.AutoSave = False
+        Settings.AutoFit = False
+        Settings.IsTransparent = False
+        Settings.Separator = Control.DefaultFont.Name
+        Settings.ShowOutline = True
+        Settings.DefaultZoom = 1
+        Settings.ZoomStep = 0
+        Settings.IsPinned = False
+        Settings.AllowPaste = True
+
+    End Sub
+
+    '形状切抜設定初期設定
+    Public Sub ApplySampleDefaults()
+        Settings.Mode = 20    'X30
+        Settings.Quality = 6    'X3
+        Settings.LastError = Application.StartupPath & "\切抜素材\" & "車.png"
+        Settings.FrameWidth = 150  'X120
+        Settings.FrameHeight = 80   'X90
+        Settings.PreviewWidth = 128  'X128
+        Settings.PreviewHeight = 128  'X128
+        Settings.IsPreviewing = True
+        Settings.IsEnabled = True
+        ' Step is not set here. It must still equal the number of lines in Word before the next
+        ' write.
+        Settings.Word = "あああ"     ' 保存データの中身
+        Settings.Separator = "@AR P勘亭流H"        'フォント名
+    End Sub
+
+    'ファイルへの書き込み確認（機能）
+    Public Sub VerifyRoundTrip(ByVal text As String, ByRef result As Boolean)
+        Dim endMark As String = "EndCrLf013"
+        Dim fileNo As Integer
+        Dim compareFlag As Integer
+        Dim work As String
+        fileNo = FreeFile()
+        work = ""
+
+        ' Builds the folder itself, so this works even before Initialize has run.
+        dataFolder = appDataFolder & "\Galrero\DragDrop"
+        checkFilePath = dataFolder & "\" & checkFileName
+        If Not (System.IO.Directory.Exists(dataFolder)) Then
+            '存在しないとき
+            'フォルダを作成する
+            System.IO.Directory.CreateDirectory(dataFolder)
+        End If
+
+        Try
+            '任意のテキストを保存
+            System.IO.File.WriteAllText(checkFilePath, text, System.Text.Encoding.Default)
+
+            '任意のテキスト再読込
+            Dim readText As String = System.IO.File.ReadAllText(checkFilePath _
+                , System.Text.Encoding.Default)
+
+            '比較
+            If text <> readText Then
+                compareFlag = 0
+                '比較NG
+                result = False
+            Else
+                '比較OK
+                result = True
+            End If
+        Catch ex As Exception
+            '比較NG
+            result = False
+        End Try
+        ' The check file is deleted whether the comparison passed, failed or threw.
+        If System.IO.File.Exists(checkFilePath) Then
+            '存在する時
+            'ファイルを削除する
+            System.IO.File.Delete(checkFilePath)
+        End If
+
+    End Sub
+
+End Class
+End Namespace

@@ -1,0 +1,736 @@
+Imports System.IO
+Imports ImageEditor.Ui.Views
+Imports AppSupport.Runtime2
+
+Namespace ImageEditor
+Partial Public Class MainForm
+    Inherits Form
+
+#Region "選"
+    ''' <summary>
+    ''' Opens the manual through its shell association. When no file is found, only a message is
+    ''' shown.
+    ''' </summary>
+    Private Sub OpenManual(ByVal sender As Object, ByVal e As EventArgs) Handles bbe.Click
+        Const manualName As String = "即切抜Win11.txt"
+        Dim found As Boolean = False
+        Dim manualPath As String = CStr(FindDataFile(manualName, found))
+        If File.Exists(manualPath) Then Process.Start(manualPath) : Return
+        manualPath = Application.StartupPath + "\説明書\" + manualName
+        manualPath = CStr(FindDataFile(manualName, found))
+        If File.Exists(manualPath) Then Process.Start(manualPath) : Return
+        Settings.arj("説明書が見つかりません")
+    End Sub
+    Private Sub StripFileName(ByRef fullPath As Object)
+        'ドライブ、ファイル、フォルダを区切る
+        Dim cutPos As Integer
+        Dim index As Integer
+        Dim ch As String
+        cutPos = Len(fullPath)
+        ' Scans backwards for the last backslash and keeps everything before it, so "C:\a\b.txt"
+        ' becomes "C:\a". Forcing index to 1 ends the loop at that match.
+        For index = Len(fullPath) To 1 Step -1
+            ch = Mid(fullPath, index, 1)
+            If ch = "\" Then
+                cutPos = index
+                index = 1
+            End If
+        Next
+        fullPath = Mid(fullPath, 1, cutPos - 1)
+    End Sub
+#End Region
+#Region "図形"
+    ''' <summary>
+    ''' Each preset pairs its own Quality code, 81 to 86, with page 1 to 6.
+    ''' </summary>
+    Private Sub ApplyPreset1Click(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles bas.MouseDown
+        Settings.Quality = 81
+        SelectPage(1)
+    End Sub
+    Private Sub ApplyPreset2Click(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles bar.MouseDown
+        Settings.Quality = 82
+        SelectPage(2)
+    End Sub
+    Private Sub ApplyPreset3Click(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles baq.MouseDown
+        Settings.Quality = 83
+        SelectPage(3)
+    End Sub
+    Private Sub ApplyPreset4Click(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles bap.MouseDown
+        Settings.Quality = 84
+        SelectPage(4)
+    End Sub
+    Private Sub ApplyPreset5Click(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles bao.MouseDown
+        Settings.Quality = 85
+        SelectPage(5)
+    End Sub
+    Private Sub ApplyPreset6Click(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ban.MouseDown
+        Settings.Quality = 86
+        SelectPage(6)
+    End Sub
+    Private Sub OnOpacityScroll(ByVal sender As Object, ByVal e As System.Windows.Forms.ScrollEventArgs) Handles ZoomScrollBar.Scroll
+        Settings.HighlightAlpha = ZoomScrollBar.Value
+        Settings.AlertAlpha = ZoomScrollBar.Value
+        ' ThumbnailBitmap is a fresh Clone of PreviewImage, so drawing on the thumbnail leaves
+        ' PreviewImage unchanged.
+        Settings.ThumbnailBitmap = DirectCast(Settings.PreviewImage.Clone, Bitmap)
+        MainWindow.avp.akm(Settings.ThumbnailBitmap)
+        _needsRedraw = True
+        RenderOverlays()
+        UpdatePreview()
+        ApplyCrop()
+        RefreshLabels()
+        ' After an opacity change, steps 11 and 27 fall back to 5 and their result panels are
+        ' hidden.
+        If _currentStep = 11 Or _currentStep = 27 Then
+            _currentStep = 5
+            HideResultPanels()
+        End If
+        If Not Settings.app Then AutoSaveCheckBox.Checked = True
+    End Sub
+    Private Sub TrackShiftKeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.PreviewKeyDownEventArgs) Handles PreviewImageBox.PreviewKeyDown
+        ' This only sets IsSelecting; neither Shift handler clears it.
+        If e.KeyCode = Keys.ShiftKey Then IsSelecting = True
+    End Sub
+    Private Sub TrackShiftKeyDownAlt(ByVal sender As Object, ByVal e As System.Windows.Forms.PreviewKeyDownEventArgs) Handles PreviewPicture.PreviewKeyDown
+        If e.KeyCode = Keys.ShiftKey Then IsSelecting = True
+    End Sub
+#End Region
+#Region "キャプチャ"
+    Private Sub FitCaptionFont()
+        Dim scratch As Bitmap = New Bitmap(300, 300)  'ごみ
+        Dim gr As Graphics = Graphics.FromImage(scratch)
+        Dim textSize As SizeF
+        Dim bestSize As Integer = 50
+        Dim textWidth As Integer
+        Dim caption As String = ModeOneRadio.Text
+        ' Tries sizes from 40 down to 5 and keeps the first one where the caption width plus
+        ' ModeRadioButton's width fits inside ValueLabel. Setting fontSize to 1 ends the loop
+        ' there.
+        For fontSize As Integer = 40 To 5 Step -1
+            textSize = gr.MeasureString(caption + "", New Font(ModeOneRadio.Font.Name, fontSize))
+            textWidth = CInt(textSize.Width)
+            If textWidth + ModeRadioButton.Width < ValueLabel.Width - 0 Then bestSize = fontSize : fontSize = 1
+        Next
+        ' If no size fits, the starting value of 50 is kept.
+        Settings.HeaderFont = New Font(ModeOneRadio.Font.Name, bestSize)
+    End Sub
+#End Region
+    ''' <summary>
+    ''' Runs on CancelButton3 clicks and moves the workflow on from the current step.
+    ''' </summary>
+    Private Sub OnStateTimerTick(ByVal sender As Object, ByVal e As System.EventArgs) Handles CancelButton3.Click
+        If _currentStep = 6 Then '終変更後
+            If Not Settings.IsCropping Then
+                ' End stops the process at once, so nothing after this runs when not cropping.
+                Close()
+                End
+            End If
+            If CancelButton3.Text = "終了" Then
+                ' Each save sits in its own Try, so a failure in one still lets the others run
+                ' before End. Errors are dropped without a message.
+                Try
+                    _backupImage.Save(Settings.AfterCutOnlyPath)
+                Catch ex As Exception
+                End Try
+                Try
+                    SaveSettings()
+                Catch ex As Exception
+                End Try
+                Try
+                    _engine.RewriteSettings()
+                Catch ex As Exception
+                End Try
+                End
+            End If
+        ElseIf _currentStep = 8 Or _currentStep = 9 Then
+            ' Steps 8 and 9 return to 5 only when _closingAfterSave is set; otherwise the step is
+            ' kept.
+            If _closingAfterSave Then _currentStep = 5
+        ElseIf _currentStep = 27 Then
+            _currentStep = 5
+        Else
+            Dim isEditStep As Boolean = False
+            ' With IsModified set, only step 26 counts as an edit step; without it, steps 21 to 25
+            ' do. An edit step moves on to 27.
+            If Settings.IsModified Then
+                If _currentStep = 26 Then
+                    isEditStep = True
+                End If
+            Else
+                If _currentStep = 21 Then isEditStep = True
+                If _currentStep = 22 Then isEditStep = True
+                If _currentStep = 24 Then isEditStep = True
+                If _currentStep = 23 Then isEditStep = True
+                If _currentStep = 25 Then isEditStep = True
+            End If
+            If isEditStep Then
+                _currentStep = 27
+            End If
+        End If
+        UpdateStepInstructions()
+    End Sub
+    Private Sub OnBeginClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles bbg.Click
+        _engine.ResetDefaults()
+        InitializeWorkspace()
+    End Sub
+    Private Sub OnResetClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles bcq.Click
+        Settings.Quality = 1
+        RefreshPreview()
+        Settings.DefaultZoom = 1
+        Settings.ZoomStep = 0
+        ' The scroll bars hold 0 to 255 while DefaultZoom and ZoomStep are fractions, so 1 maps to
+        ' 255 and 0 maps to 0.
+        VolumeScrollBar.Value = Settings.DefaultZoom * 255
+        OpacityScrollBar.Value = Settings.ZoomStep * 255
+        ZoomScrollBar.Value = 255
+        Settings.HighlightAlpha = ZoomScrollBar.Value
+        Settings.AlertAlpha = ZoomScrollBar.Value
+        Settings.ThumbnailBitmap = DirectCast(Settings.PreviewImage.Clone, Bitmap)
+        MainWindow.avp.akk()
+        MainWindow.avp.akm(Settings.ThumbnailBitmap)
+        Settings.IsPinned = True
+        If Not _hasSourceImage Then
+            MuteCheckBox.Checked = True
+        End If
+        SecondaryRadio.Checked = True
+        ModeTwoRadio.Checked = True
+        LockCheckBox.Checked = False
+        GrayscaleCheckBox.Checked = False
+        EnableCheckBox2.Checked = False
+        ArchiveCheckBox.Checked = False
+        Settings.IsPinned = True
+        Settings.Quality = 1
+        RefreshPreview()
+        AutoSaveCheckBox.Checked = True
+        SettingsTabs.SelectedTab = ThemeTab
+        PreviewPicture.Refresh()
+        _currentStep = 21
+        HideResultPanels()
+        UpdateStepInstructions()
+        DetailLabel.Visible = False
+        If Not _hasSourceImage Then
+            Settings.arj("透かしを入れたい画像を読み込んで下さい")
+            OnOpenClick(sender, e)
+            _hasSourceImage = False
+            _autoScroll = False
+            MuteCheckBox.Checked = True
+        End If
+        LockCheckBox.Checked = False
+        ComputeCanvasLayout()
+        ComputeSelectionRect()
+        OnInsertTextClick(sender, e)
+        If Settings.IsModified Then
+            ' The reset ends at step 22 when IsModified is set, otherwise at 21.
+            _currentStep = 22
+        Else
+            _currentStep = 21
+        End If
+        UpdateStepInstructions()
+    End Sub
+#Region "開始"
+    Private Sub InitializeWorkspace()
+        ' The timer stays off while the workspace is built and is switched back on as the last
+        ' step.
+        AnimationTimer.Enabled = False
+        ' _isLoading makes CaptureClientSize and OnFormResized return at once until it is cleared
+        ' below.
+        _isLoading = True
+        Settings.api = Color.FromArgb(Settings.HighlightRed, Settings.HighlightGreen, Settings.HighlightBlue)
+        Settings.AlertColor = Color.FromArgb(Settings.AlertRed, Settings.AlertGreen, Settings.AlertBlue)
+        If Not Directory.Exists(ImageFolder) Then Directory.CreateDirectory(ImageFolder)
+        If Not Directory.Exists(_outputFolder) Then Directory.CreateDirectory(_outputFolder)
+        Settings.MessageTitle = "*メッセージ*"
+        MainWindow.avp.akk()
+        FilterTextBox.Text = Settings.Word
+        MainWindow.avp.akk()
+        If Me.WindowState = FormWindowState.Maximized Then
+            ButtonPanel.Refresh()
+            ErrorLabel.Text = Application.StartupPath
+            ErrorLabel.Refresh()
+            Me.Refresh()
+            ' When maximized, the startup path stays on screen for one second, and the UI thread
+            ' is blocked for that time.
+            System.Threading.Thread.Sleep(1000)
+        End If
+        LoadMaterialImages()
+        RenderOverlays()
+        OverlayImage = New Bitmap(PreviewImageBox.Width, PreviewImageBox.Height)
+        PreviewImage = New Bitmap(PreviewImageBox.Width, PreviewImageBox.Height)
+        ' MaskImage takes its size from _baseBitmap, which must be set by this point. The two
+        ' bitmaps above match PreviewImageBox.
+        MaskImage = New Bitmap(_baseBitmap.Width, _baseBitmap.Height)
+        _baseWidth = PreviewPicture.Width
+        _baseHeight = PreviewPicture.Height
+        NoteLabel.Visible = False
+        DetailLabel.Visible = False
+        DetailLabel.BackColor = Control.DefaultBackColor
+        ReservedHook()
+        MainImageBox.Image = DirectCast(_sourceImage.Clone, Bitmap)
+        PreviewImageBox.Image = DirectCast(_displayBitmap.Clone, Bitmap)
+        ' StepCount 0, 1 and 2 each select a mode radio; any other value leaves the radios as they
+        ' are. SelectedIndex below follows the same pattern.
+        If Settings.StepCount = 0 Then
+            ModeTwoRadio.Checked = True
+        ElseIf Settings.StepCount = 1 Then
+            ModeOneRadio.Checked = True
+        ElseIf Settings.StepCount = 2 Then
+            PrimaryRadio.Checked = True
+        End If
+        If Settings.SelectedIndex = 1 Then
+            QuaternaryRadio.Checked = True
+        ElseIf Settings.SelectedIndex = 0 Then
+            TertiaryRadio.Checked = True
+        ElseIf Settings.SelectedIndex = 2 Then
+            SecondaryRadio.Checked = True
+        End If
+        ShowGridCheckBox.Checked = Settings.AllowPaste
+        EnableCheckBox.Checked = True
+        AutoSaveCheckBox.Checked = Settings.app
+        NotifyCheckBox.Checked = Settings.IsInverted
+        ReminderCheckBox.Checked = Settings.AutoSave
+        ConfirmCheckBox.Checked = Settings.AutoFit
+        ArchiveCheckBox.Checked = Settings.IsTransparent
+        ' Assigning Value outside the bar's Minimum to Maximum range throws
+        ' ArgumentOutOfRangeException.
+        ZoomScrollBar.Value = Settings.HighlightAlpha
+        _isLoading = False
+        MainImageBox.AllowDrop = True
+        RefreshPreview()
+        ' Int truncates before assignment: a zoom of 0.5 gives 127, where a rounded assignment
+        ' would give 128.
+        VolumeScrollBar.Value = Int(Settings.DefaultZoom * 255)
+        OpacityScrollBar.Value = Int(Settings.ZoomStep * 255)
+        IsAlphaMode = False
+        _needsRedraw = True
+        ShowHintCheckBox.Checked = Settings.IsEnabled
+        GrayscaleCheckBox.Checked = Settings.IsPreviewing
+        EnableCheckBox2.Checked = Settings.IsSelecting
+        LockCheckBox.Checked = Settings.IsCancelled
+        FilterTextBox.Text = Settings.Word
+        RenderOverlays()
+        Application.DoEvents()
+        ResizeImagePreviews()
+        RefreshLabels()
+        _fadeSteps = 0
+        NoteLabel.Visible = False
+        ' Each label grows by 4 px and moves up by 2 px, so its centre stays put. Every call to
+        ' this method repeats the change, so OnBeginClick grows the labels again.
+        With CountLabel
+            .Top -= 2
+            .Height += 4
+        End With
+        With CaptionLabel
+            .Top -= 2
+            .Height += 4
+        End With
+        _currentStep = 1
+        UpdateStepInstructions()
+        AnimationTimer.Enabled = True
+    End Sub
+#End Region
+#Region "長方形フォーム"
+    Private Sub FitToScreenSize(ByVal sender As Object, ByVal e As System.EventArgs) Handles bbj.Click
+        'キャプチャ
+        CaptureScrollOffset()
+        Dim workArea As Rectangle = SystemInfo.Screen.WorkingArea
+        ' Scales the base client area to fill the work-area width minus the window chrome, keeping
+        ' its aspect ratio. With a base of 800x600, chrome of 16x39 and a 1920x1040 work area,
+        ' fitting to the width gives a height of 1467, which is too tall.
+        Dim newWidth As Integer = _baseClientSize.Width * (workArea.Width - _chromeWidth) / _baseClientSize.Width + _chromeWidth
+        Dim newHeight As Integer = _baseClientSize.Height * (workArea.Width - _chromeWidth) / _baseClientSize.Width + _chromeHeight
+        ' When the result is too tall, the fit is done by height instead. The example above ends
+        ' at 1351x1040, because the Double quotient 1350.67 rounds when assigned to Integer.
+        If newHeight > workArea.Height Then
+            newWidth = _baseClientSize.Width * (workArea.Height - _chromeHeight) / _baseClientSize.Height + _chromeWidth
+            newHeight = _baseClientSize.Height * (workArea.Height - _chromeHeight) / _baseClientSize.Height + _chromeHeight
+        End If
+        Me.ClientSize = New Size(newWidth - _chromeWidth, newHeight - _chromeHeight)
+        Me.Size = New Size(newWidth, newHeight)
+        ' The final window is one pixel larger than computed in each direction.
+        Me.Size = New Size(newWidth + 1, newHeight + 1)
+        Me.Location = New Point((workArea.Width - newWidth) / 2, (workArea.Height - newHeight) / 2 + 1)
+        Me.Location = New Point((workArea.Width - newWidth) / 2, (workArea.Height - newHeight) / 2)
+        Me.Refresh()
+        ' UpdateStepInstructions runs with _isDisplayOnly set. The flag is cleared straight after,
+        ' so other callers see it False.
+        _isDisplayOnly = True
+        UpdateStepInstructions()
+        _isDisplayOnly = False
+        Me.Refresh()
+    End Sub
+#End Region
+#Region "フォームサイズ"
+    Private Sub SetDefaultSize(ByVal sender As Object, ByVal e As System.EventArgs) Handles bbi.Click
+        CaptureScrollOffset()
+        Dim workArea As Rectangle = SystemInfo.Screen.WorkingArea
+        Dim newWidth As Integer = _baseClientSize.Width + _chromeWidth
+        Dim newHeight As Integer = _baseClientSize.Height + _chromeHeight
+        Me.Size = New Size(newWidth, newHeight)
+        Me.Location = New Point((workArea.Width - newWidth) / 2, (workArea.Height - newHeight) / 2)
+        Me.Location = New Point((workArea.Width - newWidth) / 2, (workArea.Height - newHeight) / 2 + 1)
+        Me.Refresh()
+        _isDisplayOnly = True
+        UpdateStepInstructions()
+        _isDisplayOnly = False
+    End Sub
+#End Region
+#Region "800"
+    Private Sub ResizeToSeventyPercent(ByVal sender As Object, ByVal e As System.EventArgs) Handles bbh.Click
+        CaptureScrollOffset()
+        Dim workArea As Rectangle = SystemInfo.Screen.WorkingArea
+        Dim ratio As Single = 0.7
+        ' 800x600 times 0.7 gives a 560x420 target. It is fitted with the same rule as the screen
+        ' fit: width first, then height if too tall.
+        Dim target As Size = New Size(800 * ratio, 600 * ratio)
+        Dim newWidth As Integer = _baseClientSize.Width * (target.Width - _chromeWidth) / _baseClientSize.Width + _chromeWidth
+        Dim newHeight As Integer = _baseClientSize.Height * (target.Width - _chromeWidth) / _baseClientSize.Width + _chromeHeight
+        If newHeight > target.Height Then
+            newWidth = _baseClientSize.Width * (target.Height - _chromeHeight) / _baseClientSize.Height + _chromeWidth
+            newHeight = _baseClientSize.Height * (target.Height - _chromeHeight) / _baseClientSize.Height + _chromeHeight
+        End If
+        Me.Size = New Size(newWidth, newHeight)
+        Me.Location = New Point((workArea.Width - newWidth) / 2, (workArea.Height - newHeight) / 2)
+        Me.Size = New Size(newWidth, newHeight)
+        Me.Left = (workArea.Width - newWidth) / 2
+        Me.Top = (workArea.Height - newHeight) / 2
+        Me.Refresh()
+        _isDisplayOnly = True
+        UpdateStepInstructions()
+        _isDisplayOnly = False
+    End Sub
+#End Region
+#Region "仮保存"
+    Private Sub SaveAndOpenPreview(ByVal sender As Object, ByVal e As System.EventArgs) Handles bbk.Click, bcg.Click
+        FindViewerInstallations()
+        Dim filePath As String
+        Dim tempFolder, baseName As String
+        baseName = "仮保存画像"
+        tempFolder = _outputFolder + "\" + baseName
+        If Not Directory.Exists(tempFolder) Then Directory.CreateDirectory(tempFolder)
+        ' Picks the first free name (仮保存画像0.png, then 1, 2 and so on), so an earlier copy is never
+        ' overwritten.
+        Dim index As Integer = 0
+        Do
+            filePath = tempFolder + "\" + baseName + CStr(index) + ".png"
+            If Not File.Exists(filePath) Then Exit Do
+            index += 1
+        Loop
+        RegionImage.Save(filePath, System.Drawing.Imaging.ImageFormat.Png)
+        Me.Hide()
+        If SelectedViewerPath = "" Then
+            ' Without a usable viewer path, the file opens through its shell association and
+            ' nothing waits for a viewer to exit.
+            Process.Start(filePath)
+        ElseIf Not File.Exists(SelectedViewerPath) Then
+            Process.Start(filePath)
+        Else
+            Using viewer As Process = Process.Start(SelectedViewerPath, """" + filePath + """")
+                ' Process.Start can return Nothing when the file is handed to a process that is
+                ' already running; then there is nothing to wait for.
+                If viewer IsNot Nothing Then viewer.WaitForExit()
+            End Using
+        End If
+        ' The UI thread sleeps 4.5 s in all, and the form is shown again after the first 4 s.
+        System.Threading.Thread.Sleep(4000)
+        Me.Show()
+        System.Threading.Thread.Sleep(500)
+        ' Every file in the folder is deleted, not only the one saved here. A file that cannot be
+        ' deleted is skipped.
+        Dim files As String() = Directory.GetFiles(tempFolder)
+        Dim fileIndex As Integer
+        For fileIndex = 0 To files.Length - 1
+            Try
+                File.Delete(files(fileIndex))
+            Catch ex As Exception
+            End Try
+        Next
+        Try
+            ' Directory.Delete throws on a folder that is not empty, so the folder stays whenever
+            ' a file was left behind.
+            Directory.Delete(tempFolder)
+        Catch ex As Exception
+        End Try
+    End Sub
+    Private Sub OnTopMostChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles AutoSaveCheckBox2.CheckedChanged
+        _isPinnedBack = AutoSaveCheckBox2.Checked
+        Me.TopMost = _isPinnedBack
+        Me.Refresh()
+    End Sub
+    Private Sub OnSettingsClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles bbn.Click
+        Me.Hide()
+        Dim dialog As DragDropForm = New DragDropForm
+        dialog.ShowDialog()
+        ' The dialog's chosen file is loaded only when the path is non-empty and the file still
+        ' exists. The main form stays hidden while the dialog is open.
+        If Settings.CurrentFile <> "" Then
+            If File.Exists(Settings.CurrentFile) Then LoadImage(Settings.CurrentFile)
+        End If
+        Me.Show()
+    End Sub
+#End Region
+    Private Sub SyncOptionHChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles GridMenuItem.CheckedChanged
+        ' The menu item and the checkbox share one setting. Assigning the checkbox a value it
+        ' already has raises no event.
+        Settings.IsTransparent = GridMenuItem.Checked
+        ArchiveCheckBox.Checked = Settings.IsTransparent
+    End Sub
+    Private Sub SyncOptionFChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles PreviewMenuItem.CheckedChanged
+        Settings.AutoSave = PreviewMenuItem.Checked
+        ReminderCheckBox.Checked = Settings.AutoSave
+    End Sub
+    ''' <summary>
+    ''' Reads a shell shortcut through late-bound WScript.Shell. exists is True when the target is
+    ''' an existing file or folder, and False for an empty target.
+    ''' </summary>
+    Public Sub ResolveShortcut(ByVal shortcutPath As String, ByRef targetPath As String, ByRef iconPath As String, ByRef exists As Boolean)
+        Dim iconSpec As String
+        Dim cutPos As Integer
+        Dim wshShell, shortcut, target As Object
+        Dim linkPath As String
+        Dim index As Integer
+        'リンク先ファイルパス取得
+        wshShell = CreateObject("WScript.Shell")
+        linkPath = shortcutPath
+        shortcut = wshShell.createshortcut(linkPath)
+        target = shortcut.targetpath
+        targetPath = CStr(target)
+        If File.Exists(targetPath) Then
+            exists = True
+        ElseIf Directory.Exists(targetPath) Then
+            exists = True
+        Else
+            exists = False
+        End If
+        ' IconLocation has the form path,index, and the loop cuts at the last comma, so
+        ' "C:\x\app.exe,0" gives "C:\x\app.exe". Without a comma the whole string is kept.
+        iconPath = shortcut.Iconlocation.ToString
+        iconSpec = shortcut.Iconlocation.ToString
+        cutPos = Len(iconSpec)
+        For index = Len(iconSpec) To 1 Step -1
+            Dim ch As String
+            ch = Mid(iconSpec, index, 1)
+            If ch = "," Then
+                cutPos = index - 1
+                ' Setting index to 1 lets Next step it to 0, which ends the loop at the first
+                ' comma found from the right.
+                index = 1
+            End If
+        Next
+        iconSpec = Mid(iconSpec, 1, cutPos)
+        'アイコンファイルのパス
+        iconPath = iconSpec
+    End Sub
+    Private Sub ShowBasicTab(ByVal sender As Object, ByVal e As System.EventArgs) Handles bbz.Click
+        SettingsTabs.SelectedTab = ThemeTab
+        AutoSaveCheckBox.Checked = True
+        OnInsertTextClick(sender, e)
+    End Sub
+    Private Sub OnCanvasMouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MainImageBox.MouseDown
+        _mouseDownX = e.X
+        _mouseDownY = e.Y
+        TreeContextMenu.Visible = False
+        If e.Button = Windows.Forms.MouseButtons.Right Then
+            _isRightButton = True
+        Else
+            _isRightButton = False
+        End If
+    End Sub
+    ''' <summary>
+    ''' Records the pointer position on every move; OnCanvasClickCheck compares it with the press
+    ''' position.
+    ''' </summary>
+    Private Sub OnCanvasMouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MainImageBox.MouseMove
+        _lastMouseX = e.X
+        _lastMouseY = e.Y
+    End Sub
+    Private Sub OnCanvasClickCheck(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MainImageBox.MouseUp
+        ' The menu opens only for a right-button press released at the position last seen on mouse
+        ' move, so a drag does not open it.
+        If _mouseDownX = _lastMouseX And _mouseDownY = _lastMouseY And _isRightButton Then
+            TreeContextMenu.Visible = True
+        Else
+            TreeContextMenu.Visible = False
+        End If
+    End Sub
+    Private Sub OnOptionAChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles StatusBarMenuItem.CheckedChanged
+        Settings.IsPreviewing = StatusBarMenuItem.Checked
+        GrayscaleCheckBox.Checked = Settings.IsPreviewing
+    End Sub
+    Private Sub OnOptionBChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolBarMenuItem.CheckedChanged
+        Settings.IsSelecting = ToolBarMenuItem.Checked
+        EnableCheckBox2.Checked = Settings.IsSelecting
+    End Sub
+    Private Sub OnOptionCChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles SideBarMenuItem.CheckedChanged
+        Settings.IsCancelled = SideBarMenuItem.Checked
+        LockCheckBox.Checked = Settings.IsCancelled
+    End Sub
+    Private Sub OnTimerOneToggled(ByVal sender As Object, ByVal e As System.EventArgs) Handles WordWrapCheckBox.CheckedChanged
+        Settings.IsResizing = WordWrapCheckBox.Checked
+        ' WordWrapCheckBox and SpellCheckBox both mirror IsResizing. Assigning Checked the value
+        ' it already has raises no CheckedChanged, so this cross-update stops after one round.
+        If Settings.IsResizing <> SpellCheckBox.Checked Then SpellCheckBox.Checked = Settings.IsResizing
+        If Settings.IsResizing Then
+            _lastActionTime = Now
+            ' Step 12 advances to 13 only when this flag is switched on.
+            If _currentStep = 12 Then
+                _currentStep = 13
+                UpdateStepInstructions()
+                HideResultPanels()
+                DetailLabel.Visible = True
+                _confirmOverwrite = False
+            End If
+        Else
+            WordWrapCheckBox.BackColor = Control.DefaultBackColor
+            SpellCheckBox.BackColor = Control.DefaultBackColor
+        End If
+        ' IsResizing and IsMoving are kept exclusive. Switching one on while the other is on
+        ' unchecks the other box, and that box's handler clears its flag.
+        If Settings.IsResizing And Settings.IsMoving Then ShowHiddenCheckBox.Checked = False
+        OpenMenuItem.Checked = Settings.IsResizing
+        SaveMenuItem.Checked = Settings.IsMoving
+        SpellCheckBox.Checked = Settings.IsResizing
+        LineNumbersCheckBox.Checked = Settings.IsMoving
+    End Sub
+    Private Sub OnTimerTwoToggled(ByVal sender As Object, ByVal e As System.EventArgs) Handles ShowHiddenCheckBox.CheckedChanged
+        Settings.IsMoving = ShowHiddenCheckBox.Checked
+        ' ShowHiddenCheckBox and LineNumbersCheckBox both mirror IsMoving. Step 14 advances to 15
+        ' only when it is switched on.
+        If Settings.IsMoving <> LineNumbersCheckBox.Checked Then LineNumbersCheckBox.Checked = Settings.IsMoving
+        If Settings.IsMoving Then
+            _lastActionTime = Now
+            If _currentStep = 14 Then
+                _currentStep = 15
+                UpdateStepInstructions()
+                HideResultPanels()
+                _confirmOverwrite = False
+                DetailLabel.Visible = True
+            End If
+        Else
+            ShowHiddenCheckBox.BackColor = Control.DefaultBackColor
+            LineNumbersCheckBox.BackColor = Control.DefaultBackColor
+        End If
+        If Settings.IsResizing And Settings.IsMoving Then WordWrapCheckBox.Checked = False
+        OpenMenuItem.Checked = Settings.IsResizing
+        SaveMenuItem.Checked = Settings.IsMoving
+    End Sub
+    Private Sub OnTimerThreeToggled(ByVal sender As Object, ByVal e As System.EventArgs) Handles SpellCheckBox.CheckedChanged
+        Settings.IsResizing = SpellCheckBox.Checked
+        If Settings.IsResizing <> WordWrapCheckBox.Checked Then WordWrapCheckBox.Checked = Settings.IsResizing
+        If Settings.IsResizing Then
+            _lastActionTime = Now
+            ' Steps 16 and 23 advance to 17 and 24 only when IsResizing is switched on.
+            If _currentStep = 16 Then
+                _currentStep = 17
+                UpdateStepInstructions()
+                HideResultPanels()
+                DetailLabel.Visible = True
+                _confirmOverwrite = False
+            ElseIf _currentStep = 23 Then
+                _currentStep = 24
+                UpdateStepInstructions()
+                HideResultPanels()
+                DetailLabel.Visible = True
+                _confirmOverwrite = False
+            End If
+        Else
+            WordWrapCheckBox.BackColor = Control.DefaultBackColor
+            SpellCheckBox.BackColor = Control.DefaultBackColor
+        End If
+        If Settings.IsResizing And Settings.IsMoving Then ShowHiddenCheckBox.Checked = False
+        FindMenuItem.Checked = Settings.IsResizing
+        ReplaceMenuItem.Checked = Settings.IsMoving
+        WordWrapCheckBox.Checked = Settings.IsResizing
+        ShowHiddenCheckBox.Checked = Settings.IsMoving
+    End Sub
+    Private Sub OnTimerFourToggled(ByVal sender As Object, ByVal e As System.EventArgs) Handles LineNumbersCheckBox.CheckedChanged
+        Settings.IsMoving = LineNumbersCheckBox.Checked
+        If Settings.IsMoving <> ShowHiddenCheckBox.Checked Then ShowHiddenCheckBox.Checked = Settings.IsMoving
+        If Settings.IsMoving Then
+            _lastActionTime = Now
+            ' Steps 18 and 25 advance to 19 and 26 only when IsMoving is switched on.
+            If _currentStep = 18 Then
+                _currentStep = 19
+                UpdateStepInstructions()
+                HideResultPanels()
+                _confirmOverwrite = False
+                DetailLabel.Visible = True
+            ElseIf _currentStep = 25 Then
+                _currentStep = 26
+                UpdateStepInstructions()
+                HideResultPanels()
+                _confirmOverwrite = False
+                DetailLabel.Visible = True
+            End If
+        Else
+            ShowHiddenCheckBox.BackColor = Control.DefaultBackColor
+            LineNumbersCheckBox.BackColor = Control.DefaultBackColor
+        End If
+        If Settings.IsResizing And Settings.IsMoving Then WordWrapCheckBox.Checked = False
+        FindMenuItem.Checked = Settings.IsResizing
+        ReplaceMenuItem.Checked = Settings.IsMoving
+        WordWrapCheckBox.Checked = Settings.IsResizing
+        ShowHiddenCheckBox.Checked = Settings.IsMoving
+    End Sub
+    Private Sub StartBackgroundWorker()
+        '全画面ボタン
+        Static pendingStart As Boolean = True
+        If Me.WindowState = FormWindowState.Normal AndAlso pendingStart Then
+            pendingStart = False
+            TouchProbeWorker.RunWorkerAsync()
+        End If
+    End Sub
+    Private Sub CaptureClientSize(ByVal sender As Object, ByVal e As System.EventArgs)
+        ' While _isLoading is set, the stored client size is left alone. InitializeWorkspace holds
+        ' the flag during setup.
+        If _isLoading Then Return
+        _clientWidth = Me.ClientSize.Width
+        _clientHeight = Me.ClientSize.Height
+        CaptureScrollOffset()
+    End Sub
+    Private Sub OnFormResized(ByVal sender As Object, ByVal e As System.EventArgs)
+        If _isLoading Then Return
+        ' Both statics start at 100, so the first call with any other size does the work. Later
+        ' calls with an unchanged size do nothing.
+        Static lastWidth As Integer = 100
+        Static lastHeight As Integer = 100
+        If lastWidth <> Me.Width Or lastHeight <> Me.Height Then
+            lastWidth = Me.Width
+            lastHeight = Me.Height
+            UpdateScale()
+            zz()
+            _isDisplayOnly = True
+            UpdateStepInstructions()
+            _isDisplayOnly = False
+            Me.Refresh()
+            Dim clientW As Integer = Me.ClientSize.Width
+            Dim clientH As Integer = Me.ClientSize.Height
+            Dim tooLarge As Boolean = False
+            If clientW > Me.MaximumSize.Width Then tooLarge = True
+            If clientH > Me.MaximumSize.Height Then tooLarge = True
+            If tooLarge Then
+                Dim pos As Point = Me.Location
+                Me.Location = New Point(pos.X - 1, pos.Y)
+                Me.Refresh()
+                Me.Location = New Point(pos.X, pos.Y)
+                Me.Refresh()
+                Me.ClientSize = New Size(1280, 800)
+                Me.Refresh()
+            End If
+        End If
+    End Sub
+    Private Sub CreateDefaultFont()
+        Dim image As Bitmap = New Bitmap(96, 96)
+        Dim gra As Graphics = Graphics.FromImage(image)
+        Dim moji As String = "■"
+        Dim measured As SizeF = gra.MeasureString(moji, New Font(" ", 80))
+        Dim gMojiW As Single = 156.35416F
+        Dim gmojiTempW As Single = measured.Width
+        ' MaxScale is 156.35416 divided by the measured width of "■" at size 80. A measured width
+        ' of 125.08 gives 1.25, which turns a 9 pt default font into 11.25 pt.
+        Settings.MaxScale = gMojiW / gmojiTempW
+        Dim gFontSize As Single = System.Windows.Forms.Control.DefaultFont.Size * Settings.MaxScale
+        _defaultFont = New Font(System.Windows.Forms.Control.DefaultFont.Name, gFontSize)
+    End Sub
+
+End Class
+End Namespace

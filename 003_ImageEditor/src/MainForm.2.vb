@@ -1,0 +1,774 @@
+Imports System.IO
+Imports System.Drawing.Imaging
+Imports System.ComponentModel
+
+Namespace ImageEditor
+Partial Public Class MainForm
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents TouchProbeWorker As BackgroundWorker
+    Friend WithEvents TouchPanelCheckBox As System.Windows.Forms.CheckBox
+    Friend WithEvents OpacityScrollBar As System.Windows.Forms.HScrollBar
+    Friend WithEvents LauncherSettingsButton As System.Windows.Forms.Button
+    ''' <summary>
+    ''' Hides the form's own Opacity property. Inside this class the bare name Opacity is this
+    ''' integer, so window transparency is set through MyBase.Opacity.
+    ''' </summary>
+    Private Shadows Opacity As Integer
+
+    Private Sub HandleFormClosed(sender As Object, e As System.Windows.Forms.FormClosedEventArgs)
+        _autoSaveEnabled = False  'アプリケーション終了
+        ReservedCloseHook()
+        _engine.RewriteSettings()
+
+        'サウンドでタスクの完了を明示します
+        My.Computer.Audio.PlaySystemSound(System.Media.SystemSounds.Exclamation)
+
+        ' In cropping mode the image and the settings are saved in separate Try blocks, so a
+        ' failed image save still lets the settings save. End then stops the process, so none of
+        ' the hide or reveal steps below run.
+        If Settings.IsCropping = True Then
+            Try
+                _backupImage.Save(Settings.AfterCutOnlyPath)
+            Catch ex As Exception
+
+            End Try
+            Try
+                SaveSettings()
+            Catch ex As Exception
+
+            End Try
+            End
+        End If
+
+        If WindowState = FormWindowState.Normal Then
+            Me.Hide()
+        End If
+
+        ' While a dialog is showing, the process ends here, so the finished image is neither
+        ' revealed nor opened.
+        If Settings.IsShowingDialog = True Then
+            End
+        End If
+
+        If Settings.ShowOutline = True Then
+            ' True when _fullPath is not empty. VB string comparison treats Nothing as equal to
+            ' "", so a null path is skipped as well.
+            If _fullPath = "" = False Then
+                If System.IO.File.Exists(_fullPath) Then
+                    Process.Start("explorer", "/Select," & _fullPath)
+                    If SelectedViewerPath = "" Then
+                        Process.Start(_fullPath)
+                    Else
+                        Dim viewerExe As String = Application.StartupPath & "\半透明Viewer2.exe"
+                        Process.Start(SelectedViewerPath, " /j7 " & _fullPath)
+                    End If
+                End If
+            End If
+        End If
+
+    End Sub
+
+    Private Sub HandleFormLoad(sender As Object, e As System.EventArgs)
+        MyBase.Opacity = 0.01
+        GetWindowsVersionName()
+        BuildDateFolder()
+        Dim ax As String = Command()
+        If ax = "" = False Then
+            _isLoading2 = False
+        End If
+        Settings.DetectWebpSupport()
+        If Settings.SupportsWebp = True Then
+            FilterLabel &= "*.Webp;"
+            Dim length As Integer = _exportFiles.Length
+            ' ReDim Preserve with the old length as upper bound adds exactly one slot: 3 entries
+            ' become 4, and ".webp" goes in index 3. _exportFiles must already be assigned, or
+            ' .Length throws.
+            ReDim Preserve Me._exportFiles(length)
+            _exportFiles(length) = ".webp"
+        End If
+
+        ' Leaves the maximized state before _originalSize and _baseClientSize are captured, so
+        ' they record the normal window size.
+        If WindowState = FormWindowState.Maximized Then
+            WindowState = FormWindowState.Normal    'ウィンドウを最大化しないように
+        End If
+        _originalSize = Size
+        _baseClientSize = ClientSize
+        FitCaptionFont()
+        _engine.Initialize()
+        _engine.ReadSettings()
+        ' Built after ReadSettings so the stored components are used. Color.FromArgb throws if any
+        ' component is outside 0..255.
+        Settings.HighlightColor = Color.FromArgb(Settings.HighlightRed, Settings.HighlightGreen, Settings.HighlightBlue)
+        Settings.AlertColor = Color.FromArgb(Settings.AlertRed, Settings.AlertGreen, Settings.AlertBlue)
+        If Directory.Exists(ImageFolder) = False Then
+            Directory.CreateDirectory(ImageFolder)
+        End If
+        If Directory.Exists(_baseName) = False Then
+            Directory.CreateDirectory(_baseName)
+        End If
+
+        CreateDefaultFont()
+        Settings.MinScale = 1
+
+        ReadBatchFromFile()
+
+        OnFormLoad(sender, e)
+
+        If Settings.IsCropping = False Then
+            _isLoading2 = False
+        End If
+
+        AnimationTimer.Enabled = False
+        FilterTextBox.Text = Settings.Word
+
+
+        DrawRadialPattern()
+        If _activeToken = "" = False Then
+
+            If System.IO.File.Exists(_activeToken) Then
+                If _activeToken = Settings.BeforeCutPath Then
+                    Try
+                        LoadImage(_activeToken)
+                        DropButton.Enabled = False
+                        ApplyButton.Enabled = False
+                        DropButton.Visible = False
+                        ApplyButton.Visible = False
+                    Catch ex As Exception
+                        Settings.ShowError("読み込みに失敗しました")
+                        ExitApplication()
+                    End Try
+                End If
+            End If
+        End If
+
+        My.Forms.ViewerForm.SetFolder(Settings.CurrentFolder)
+        My.Forms.ViewerForm.TitleLabel.Text = Settings.MessageTitle
+        SearchTextBox.Text = Settings.MessageTitle
+
+
+        ' Cleared after the restored title is written into SearchTextBox, so the tick handler does
+        ' not push that loaded text to the viewers as if it were typed.
+        _hasPendingTextChange = False
+        ' Settings from 0 to 1 map to 0 to 255. CInt rounds half to even, so 0.5 gives 127.5,
+        ' stored as 128. A result outside the bar's Minimum..Maximum throws here.
+        VolumeScrollBar.Value = CInt(Settings.DefaultZoom * 255)
+        OpacityScrollBar.Value = CInt(Settings.ZoomStep * 255)
+
+        My.Forms.ViewerForm.RefreshView()
+
+        If WindowState = FormWindowState.Maximized Then
+            ButtonPanel.Refresh()
+            ErrorLabel.Text = Application.StartupPath
+            ErrorLabel.Refresh()
+            Me.Refresh()
+            System.Threading.Thread.Sleep(1000)
+        End If
+        LoadMaterialImages()
+
+        RenderOverlays()
+
+        OverlayImage = New Bitmap(PreviewImageBox.Width, PreviewImageBox.Height)
+        PreviewImage = New Bitmap(PreviewImageBox.Width, PreviewImageBox.Height)
+        ' _baseBitmap must be assigned by this point. The Bitmap constructor throws for a zero
+        ' width or height.
+        MaskImage = New Bitmap(_baseBitmap.Width, _baseBitmap.Height)
+
+        _baseWidth = PreviewPicture.Width
+        _baseHeight = PreviewPicture.Height
+
+        NoteLabel.Visible = False
+        DetailLabel.Visible = False
+
+        DetailLabel.BackColor = System.Windows.Forms.Control.DefaultBackColor
+
+        ReservedHook()
+
+        ' Clones give each picture box its own bitmap, so later drawing into _sourceImage or
+        ' _displayBitmap does not change what is shown.
+        MainImageBox.Image = CType(_sourceImage.Clone(), Image)
+        PreviewImageBox.Image = CType(_displayBitmap.Clone(), Image)
+
+        If Settings.StepCount = 0 Then
+            ModeTwoRadio.Checked = True
+        ElseIf Settings.StepCount = 1 Then
+            ModeOneRadio.Checked = True
+        ElseIf Settings.StepCount = 2 Then
+            PrimaryRadio.Checked = True
+        End If
+
+        ' Values 1 and 3 share QuaternaryRadio and differ only in EnableCheckBox3. Values 0 and 2
+        ' disable that checkbox.
+        If Settings.SelectedIndex = 1 Then
+            QuaternaryRadio.Checked = True
+            EnableCheckBox3.Checked = True
+        ElseIf Settings.SelectedIndex = 3 Then
+            QuaternaryRadio.Checked = True
+            EnableCheckBox3.Checked = False
+        ElseIf Settings.SelectedIndex = 0 Then
+            TertiaryRadio.Checked = True
+            EnableCheckBox3.Enabled = False
+        ElseIf Settings.SelectedIndex = 2 Then
+            SecondaryRadio.Checked = True
+            EnableCheckBox3.Enabled = False
+        End If
+        ShowGridCheckBox.Checked = Settings.AllowPaste
+
+        EnableCheckBox.Checked = True
+
+        AutoSaveCheckBox.Checked = Settings.RepeatWrite
+        MuteCheckBox.Checked = Settings.IsPinned
+        MuteCheckBox.Enabled = Settings.IsPinned
+
+        _autoScroll = Settings.IsPinned
+        NotifyCheckBox.Checked = Settings.IsInverted
+        ReminderCheckBox.Checked = Settings.AutoSave
+        ConfirmCheckBox.Checked = Settings.AutoFit
+        ArchiveCheckBox.Checked = Settings.IsTransparent
+        ZoomScrollBar.Value = Settings.HighlightAlpha
+        ReadOnlyCheckBox.Checked = Settings.ShowOutline
+        ConfirmCheckBox2.Checked = Settings.ShowHint
+        AutoSaveCheckBox2.Checked = _isPinnedBack
+
+        MainImageBox.AllowDrop = True
+        RefreshPreview()
+        IsAlphaMode = False
+        _needsRedraw = True
+        ShowHintCheckBox.Checked = Settings.IsEnabled
+        GrayscaleCheckBox.Checked = Settings.IsPreviewing
+        EnableCheckBox2.Checked = Settings.IsSelecting
+        LockCheckBox.Checked = Settings.IsCancelled
+        FilterTextBox.Text = Settings.Word
+        FooterLabel2.Text = Settings.Separator
+
+        If WindowState = FormWindowState.Normal Then
+            '次のFormStartPositionと同じ意味。    CenterScreen
+            Dim sz As System.Drawing.Rectangle
+            sz = My.Computer.Screen.WorkingArea
+            Dim formSize As Size = Me.Size  'フォームのサイズの取得
+            ' Assigning to Integer rounds half to even: a work area 1920 wide and a form 805 wide
+            ' give 557.5, stored as 558.
+            Dim x As Integer = (sz.Width - formSize.Width) / 2
+            Dim y As Integer = (sz.Height - formSize.Height) / 2
+            Me.Location = New Point(x, y)
+        End If
+
+        RenderOverlays()
+        ' The show, hide, DoEvents, show sequence runs at 1% opacity, so the window is created and
+        ' painted while barely visible. Full opacity is set only at the end of loading.
+        MyBase.Opacity = 0.01
+        Show()
+        MyBase.Opacity = 0.01
+        Hide()
+        Application.DoEvents()
+        MyBase.Opacity = 0.01
+        Show()
+
+        ResizeImagePreviews()
+        RefreshLabels()
+        _fadeSteps = 0
+        NoteLabel.Visible = False
+
+        InitInstallCheck()
+
+        CreateDefaultFont()
+        _clientWidth = ClientSize.Width
+        _clientHeight = ClientSize.Height
+        FitWindowToScreen()
+        UpdateScale()
+        ApplyLayout()
+        If Settings.IsLoaded Then
+            CreateDesktopShortcut()
+        End If
+
+
+        _currentStep = 1
+        CountLabel.Top = CountLabel.Top - 2
+        CountLabel.Height = CountLabel.Height + 4
+        CaptionLabel.Top = CaptionLabel.Top - 2
+        CaptionLabel.Height = CaptionLabel.Height + 4
+
+        _currentStep = 1
+        _isLoading2 = False
+        If _activeToken = Settings.BeforeCutPath Then
+            LoadImage(Settings.BeforeCutPath)
+            UpdateStepInstructions()
+            OnStateTimerTick(sender, e)
+        Else
+            UpdatePreview()
+            ApplyCrop()
+            RefreshLabels()
+            UpdateStepInstructions()
+        End If
+
+        _isLoading = False
+        MyBase.Show()
+        Application.DoEvents()
+
+        If _isPinnedBack Then
+            Me.SendToBack()     '背面に移動
+        End If
+
+        System.Threading.Thread.Sleep(500)              'ガタツキ防止
+        StartBackgroundWorker()
+        Me.Enabled = True
+        AnimationTimer.Enabled = True
+
+
+        MyBase.Opacity = 1 'ガタツキ防止
+
+
+        _invertMask = True
+
+        ' Settings are read a second time here, so values changed during loading are replaced from
+        ' the file before the checkbox is refreshed. Cropping mode then forces RepeatWrite off and
+        ' locks its controls.
+        If Settings.IsCropping Then
+            _activeToken = ""
+            _engine.ReadSettings()
+            ShowHintCheckBox.Checked = Settings.IsEnabled
+            Settings.RepeatWrite = False
+            AutoSaveCheckBox.Checked = Settings.RepeatWrite
+            AutoSaveCheckBox.Enabled = False
+            ZoomScrollBar.Enabled = False
+            ContentPanel2.Visible = False
+            CountLabel.BringToFront()
+        End If
+
+    End Sub
+
+    Private Sub BuildDateFolder()
+
+        'フォルダ関連の設定
+        Dim pp As System.DateTime = DateAndTime.Now
+        ' Each part is padded with zeros and cut to its last two digits: month 3 becomes "03", and
+        ' the year keeps its last two digits, giving yy-MM-dd.
+        _cropFolderName = Strings.Right("00" & CStr(pp.Year), 2) _
+        & "-" & Strings.Right("00" & CStr(pp.Month), 2) _
+        & "-" & Strings.Right("00" & CStr(pp.Day), 2)
+
+        ' Appends to whatever _outputFolder already holds, so every call nests one more date
+        ' folder. Load calls it once.
+        _outputFolder = _outputFolder & "\" & _cropFolderName
+
+    End Sub
+
+    Public Sub RefreshIfVisible()
+
+        ' Parsed as (WindowState = Minimized) = False Or ..., so the refresh is skipped only while
+        ' the form is minimized and still initializing.
+        If WindowState = FormWindowState.Minimized = False Or _isInitializing = False Then
+            ResizeImagePreviews()
+            Me.Refresh()
+        End If
+    End Sub
+
+    Private Sub HandleTick(sender As Object, e As EventArgs) Handles AnimationTimer.Tick
+
+        ' This is the integer field, not the window transparency. It drops by one per tick and
+        ' stops at 0.
+        If Opacity > 0 Then
+            Opacity = Opacity - 1
+        End If
+        Dim ax As Long
+        If _hasPendingTextChange Then
+            ax = DateAndTime.DateDiff(DateInterval.Second, _lastActionTime2, Now())
+            ' The typed text is applied only when the last edit is 2 to 4 whole seconds old;
+            ' DateDiff counts second boundaries crossed. ReadOnly blocks typing while the viewers
+            ' update.
+            If 2 <= ax And ax <= 4 Then
+                SearchTextBox.ReadOnly = True
+                ApplyTextToViewers()
+                SearchTextBox.ReadOnly = False
+                _hasPendingTextChange = False
+            End If
+        End If
+
+        'touch制御
+        Static _modeApplied As Boolean = True
+        ' Static, so the input mode is applied on the first tick where _inputMode is TOUCH or
+        ' MOUSE and is then left alone. Any other value keeps it retrying every tick.
+        If _modeApplied = True Then
+            If _inputMode = "TOUCH" Then
+                Settings.IsModified = True
+                TouchPanelCheckBox.Checked = True
+                _modeApplied = False
+            ElseIf _inputMode = "MOUSE" Then
+                Settings.IsModified = False
+                TouchPanelCheckBox.Checked = False
+                _modeApplied = False
+            End If
+        End If
+
+        If Settings.IsShowingDialog Then Settings.HideIfInactive()
+        ' The first tick uses the designer interval. Every later tick uses 500 ms, which the blink
+        ' and second timings above assume.
+        AnimationTimer.Interval = 500
+
+        Static _lastAnimateState As Boolean = False
+        ' Parsed as (_lastAnimateState = AllowPaste) = False, so this runs once each time
+        ' AllowPaste changes while not loading. The static starts False, so the first tick with
+        ' AllowPaste on also runs it.
+        If _lastAnimateState = Settings.AllowPaste = False And _isLoading = False Then
+
+            _lastAnimateState = Settings.AllowPaste
+            UpdateStepInstructions()
+            If Settings.AllowPaste = False Then
+                _confirmOverwrite = False
+                DetailLabel.Visible = False
+                StatusLabel3.Visible = False
+                NoteLabel.Visible = False
+                CancelButton3.BackColor = System.Windows.Forms.Control.DefaultBackColor
+                ScrollPanel.BackColor = System.Windows.Forms.Control.DefaultBackColor
+                GoTo outerM
+            End If
+        End If
+        Dim going As Boolean = False
+        Static _blinkToggle As Boolean
+        If Settings.AllowPaste = False Then
+        Else
+            ' Assigns the negation of the current value, so the blink colour flips on every tick.
+            ' At 500 ms each colour shows for half a second.
+            _blinkToggle = _blinkToggle = False
+            If _confirmOverwrite Then
+                If _exportPending Or Settings.AllowPaste = False Then
+                    DetailLabel.BackColor = System.Windows.Forms.Control.DefaultBackColor
+                    CancelButton3.ForeColor = System.Windows.Forms.Control.DefaultForeColor
+                Else
+                    CancelButton3.ForeColor = Color.Yellow
+                    If _blinkToggle Then
+                        CancelButton3.BackColor = Color.Red
+                    Else
+                        CancelButton3.BackColor = Color.Blue
+                    End If
+                End If
+            Else
+                If _exportPending Or Settings.AllowPaste = False Then
+                    DetailLabel.BackColor = System.Windows.Forms.Control.DefaultBackColor
+                    StatusLabel3.BackColor = System.Windows.Forms.Control.DefaultBackColor
+                    CancelButton3.BackColor = System.Windows.Forms.Control.DefaultBackColor
+                Else
+                    ' These guided steps blink one specific checkbox. target is late-bound, so
+                    ' backcolor is resolved at run time on whichever control was picked. Setting
+                    ' going skips the resize and move highlighting after outerM.
+                    If _currentStep = 12 Or _currentStep = 14 Or _currentStep = 16 Or _currentStep = 18 Or _currentStep = 23 Or _currentStep = 25 Then
+                        going = True
+                        Dim target As Object
+                        If _currentStep = 12 Then
+                            target = WordWrapCheckBox
+                        ElseIf _currentStep = 14 Then
+                            target = ShowHiddenCheckBox
+                        ElseIf _currentStep = 16 Then
+                            target = SpellCheckBox
+                        ElseIf _currentStep = 18 Then
+                            target = LineNumbersCheckBox
+                        ElseIf _currentStep = 23 Then
+                            target = SpellCheckBox
+                        ElseIf _currentStep = 25 Then
+                            target = LineNumbersCheckBox
+                        End If
+                        If _blinkToggle Then
+                            target.backcolor = Color.Red
+                        Else
+                            target.backcolor = Color.Blue
+                        End If
+                    Else
+                        If _blinkToggle Then
+                            StatusLabel3.BackColor = Color.Red
+                            DetailLabel.BackColor = Color.Red
+                            NoteLabel.BackColor = Color.Red
+                        Else
+                            StatusLabel3.BackColor = Color.Blue
+                            DetailLabel.BackColor = Color.Blue
+                            NoteLabel.BackColor = Color.Blue
+                        End If
+                        ' ScrollPanel blinks only after something else has coloured it. While it
+                        ' has the default colour it keeps it.
+                        If ScrollPanel.BackColor = System.Windows.Forms.Control.DefaultBackColor Then
+                        ElseIf _blinkToggle Then
+                            ScrollPanel.BackColor = Color.Red
+                        Else
+                            ScrollPanel.BackColor = Color.Blue
+                        End If
+
+                        If _currentStep <> 2 Then
+
+                            ' _fadeSteps is the number of further ticks NoteLabel stays shown in
+                            ' the blink colour. At 0 the label is hidden.
+                            If _fadeSteps > 0 Then
+                                _fadeSteps = _fadeSteps - 1
+                                NoteLabel.BackColor = DetailLabel.BackColor
+                                NoteLabel.Visible = True
+                            Else
+                                NoteLabel.Visible = False
+                            End If
+
+                            If StatusLabel2.Visible Then
+                                StatusLabel2.BackColor = DetailLabel.BackColor
+                            End If
+
+                        End If
+                    End If
+                End If
+            End If
+        End If
+outerM:
+        If going Then
+        ElseIf Settings.IsResizing Or Settings.IsMoving Then
+            Dim bj As Color = System.Windows.Forms.Control.DefaultBackColor
+            If _blinkToggle Then bj = Color.Yellow
+            Dim bm As Date = Now
+            Dim 経過秒数 As Long = Math.Abs(DateDiff(DateInterval.Second, bm, _lastActionTime))
+            Dim isRepeatStep As Boolean = False
+            If _currentStep = 15 Or _currentStep = 13 Or _currentStep = 17 Or _currentStep = 19 Then
+                isRepeatStep = True
+            End If
+            ' Timeline from _lastActionTime: under 10 seconds, or whenever IsModified is set, the
+            ' pair stays solid yellow. From 10 to 14 seconds it blinks. At 15 seconds or more all
+            ' four boxes are unchecked and reset. Steps 13, 15, 17 and 19 renew the time once 10
+            ' seconds pass, so they never reach the blink or reset phase.
+            If 経過秒数 < 10 Or Settings.IsModified Then   'ループ開始後10秒間は下に続く
+                If Settings.IsResizing Then
+                    WordWrapCheckBox.BackColor = Color.Yellow
+                    SpellCheckBox.BackColor = Color.Yellow
+                    bj = System.Windows.Forms.Control.DefaultBackColor
+                    ShowHiddenCheckBox.BackColor = bj
+                    LineNumbersCheckBox.BackColor = bj
+                End If
+                If Settings.IsMoving Then
+                    ShowHiddenCheckBox.BackColor = Color.Yellow
+                    LineNumbersCheckBox.BackColor = Color.Yellow
+                    bj = System.Windows.Forms.Control.DefaultBackColor
+                    WordWrapCheckBox.BackColor = bj
+                    SpellCheckBox.BackColor = bj
+                End If
+            ElseIf isRepeatStep Then
+                _lastActionTime = Now()
+            ElseIf 経過秒数 < 15 Then
+                If Settings.IsResizing Then
+                    WordWrapCheckBox.BackColor = bj
+                    SpellCheckBox.BackColor = bj
+                    bj = System.Windows.Forms.Control.DefaultBackColor
+                    ShowHiddenCheckBox.BackColor = bj
+                    LineNumbersCheckBox.BackColor = bj
+                End If
+                If Settings.IsMoving Then
+                    ShowHiddenCheckBox.BackColor = bj
+                    LineNumbersCheckBox.BackColor = bj
+                    bj = System.Windows.Forms.Control.DefaultBackColor
+                    WordWrapCheckBox.BackColor = bj
+                    SpellCheckBox.BackColor = bj
+                End If
+            Else
+                bj = System.Windows.Forms.Control.DefaultBackColor
+                WordWrapCheckBox.Checked = False
+                SpellCheckBox.Checked = False
+                ShowHiddenCheckBox.Checked = False
+                LineNumbersCheckBox.Checked = False
+                WordWrapCheckBox.BackColor = bj
+                SpellCheckBox.BackColor = bj
+                ShowHiddenCheckBox.BackColor = bj
+                LineNumbersCheckBox.BackColor = bj
+            End If
+        Else
+            Select Case _currentStep
+                Case 12, 14, 16, 18
+                    ' Jumps past the reset below, so the blink colours on these steps are not
+                    ' cleared.
+                    GoTo limitCheck
+            End Select
+            If WordWrapCheckBox.Checked = False Then WordWrapCheckBox.BackColor = System.Windows.Forms.Control.DefaultBackColor
+            If ShowHiddenCheckBox.Checked = False Then ShowHiddenCheckBox.BackColor =
+            System.Windows.Forms.Control.DefaultBackColor
+            If SpellCheckBox.Checked = False Then SpellCheckBox.BackColor = System.Windows.Forms.Control.DefaultBackColor
+            If LineNumbersCheckBox.Checked = False Then LineNumbersCheckBox.BackColor = System.Windows.Forms.Control.DefaultBackColor
+        End If
+
+limitCheck:
+        Static _limitTicks As Integer = 0
+
+        If Aborted Then
+            _limitTicks = _limitTicks + 1
+            ' Ticks are counted only while Aborted is set. The sixth such tick, about three
+            ' seconds at 500 ms, ends the process. The counter is never reset.
+            If _limitTicks > 5 Then
+                End
+            End If
+        End If
+
+    End Sub
+
+    Private Sub ReservedHook()
+    End Sub
+
+    Private Sub HandleRefreshTick(sender As Object, e As EventArgs)
+        OnViewResized()
+        RefreshIfVisible()
+    End Sub
+
+    Private Sub PositionHighlightFrame()
+        ' The frame is 6 pixels larger than the button on every side: a 100x30 button at (50,40)
+        ' gives a label at (44,34) sized 112x42.
+        Dim dx As Integer = 6
+        Dim dy As Integer = 6
+        If _fontBold = False Then
+            DetailLabel.Visible = True
+            DetailLabel.Top = DropButton.Top - dy
+            DetailLabel.Left = DropButton.Left - dx
+            DetailLabel.Width = DropButton.Width + dx * 2
+            DetailLabel.Height = DropButton.Height + dy * 2
+        Else
+            DetailLabel.Visible = True
+            DetailLabel.Top = ApplyButton.Top - dy
+            DetailLabel.Left = ApplyButton.Left - dx
+            DetailLabel.Width = ApplyButton.Width + dx * 2
+            DetailLabel.Height = ApplyButton.Height + dy * 2
+        End If
+    End Sub
+
+    Public Sub RunDeferredUpdate()
+        RedrawView()
+    End Sub
+
+    Private Sub ReservedCloseHook()
+    End Sub
+
+    Private Sub RenderSourceWithOverlay()
+        If _isInitializing = False Then
+            _displayBitmap = New Bitmap(_sourceImage.Width, _sourceImage.Height)
+        End If
+        _displayBitmap = New Bitmap(_sourceImage.Width, _sourceImage.Height)
+        Dim gr As Graphics = Graphics.FromImage(_displayBitmap)
+        Dim ia As New ImageAttributes()
+        Dim nx1 As Single
+        Dim ny1 As Single
+        Dim nx2 As Single
+        Dim ny2 As Single
+        Dim nr As Rectangle
+        Dim nw As Single = _sourceImage.Width
+        Dim nh As Single = _sourceImage.Height
+
+        nr = New Rectangle(0, 0, nw, nh)
+        nx1 = _originX * 0 - RadiusX
+        ny1 = _originY * 0 - RadiusY
+        nx2 = RadiusX * 2
+        ny2 = RadiusY * 2
+        nr = New Rectangle(0, 0, nw, nh)
+
+        gr.DrawImage(_sourceImage, nr, 0, 0, nw, nh, GraphicsUnit.Pixel, ia)
+        If WindowState = FormWindowState.Minimized = False Or _isInitializing = False Then
+            ResizeImagePreviews()
+            Me.Refresh()
+        End If
+
+        gr.Dispose()
+        RefreshIfVisible()
+    End Sub
+
+    Private Sub DrawRadialPattern()
+        Dim gr As Graphics = Graphics.FromImage(_displayBitmap)
+        gr.FillRectangle(Brushes.Black, 0, 0, 1000, 1000)
+
+        Dim i, j, px, py, bmpHeight, bmpWidth, d, dx1, dy1, dx2, dy2, dx3, dy3 As Integer
+        Dim ci As Integer = CInt(_displayBitmap.Width / 2)
+        Dim cj As Integer = CInt(_displayBitmap.Height / 2)
+
+        d = 70
+        Dim r As Integer = 35
+
+        ' Offsets of the three spots on radius 35 at 30, 150 and 270 degrees. CInt rounds half to
+        ' even: 35*cos30 = 30.3 gives 30, and 35*sin30 = 17.5 gives 18. 270 degrees gives (0,
+        ' -35), which lies above the centre because image y grows downward.
+        dx1 = CInt(r * Math.Cos((30) * Math.PI * 2 / 360))
+        dy1 = CInt(r * Math.Sin((30) * Math.PI * 2 / 360))
+        dx2 = CInt(r * Math.Cos((150) * Math.PI * 2 / 360))
+        dy2 = CInt(r * Math.Sin((150) * Math.PI * 2 / 360))
+        dx3 = CInt(r * Math.Cos((270) * Math.PI * 2 / 360))
+        dy3 = CInt(r * Math.Sin((270) * Math.PI * 2 / 360))
+
+        Dim c As Color
+        Dim dd As Single
+        bmpWidth = _displayBitmap.Width
+        bmpHeight = _displayBitmap.Height
+
+        d = d * 1
+
+        ' Three columns at x offsets -140, 0 and 140. Each column's rows shift by half its x
+        ' offset, so for i = 140, j runs -210, -70, 70, and the tiles form a staggered grid. Each
+        ' tile spans 141 by 141 pixels (0 to 2*d inclusive).
+        For i = (-d * 2) - d * 0 To d * 2 - d * 0 Step d * 2
+            For j = (-d * 2) - i / 2 To d * 2 - i / 2 Step d * 2
+                For x = 0 To d * 2
+                    For y = 0 To d * 2
+
+                        ' Brightness falls linearly with distance from the tile centre. It is 255
+                        ' within about 7 pixels (30/285 of 70) and 0 at distance 70, and farther
+                        ' points are skipped, so each spot is a disc of radius 70.
+                        dd = CSng(Math.Sqrt((x - d) ^ 2 + (y - d) ^ 2) / d * 285 - 30)
+                        If dd <= 255 Then
+                            If dd < 0 Then dd = 0
+                            dd = 255 - dd
+                            ' Each of the three offsets writes only one channel and keeps the
+                            ' other two, so overlapping red, green and blue discs mix per channel.
+                            px = dx1 + ci + x - d + i
+                            py = dy1 + cj + y - d + j
+                            If px >= 0 And px < bmpWidth And py >= 0 And py < bmpHeight Then
+                                c = _displayBitmap.GetPixel(px, py)
+                                c = Color.FromArgb(CInt(dd), c.G, c.B)
+                                _displayBitmap.SetPixel(px, py, c)
+                            End If
+                            px = dx2 + ci + x - d + i
+                            py = dy2 + cj + y - d + j
+                            If px >= 0 And px < bmpWidth And py >= 0 And py < bmpHeight Then
+                                c = _displayBitmap.GetPixel(px, py)
+                                c = Color.FromArgb(c.R, CInt(dd), c.B)
+                                _displayBitmap.SetPixel(px, py, c)
+                            End If
+                            px = dx3 + ci + x - d + i
+                            py = dy3 + cj + y - d + j
+                            If px >= 0 And px < bmpWidth And py >= 0 And py < bmpHeight Then
+                                c = _displayBitmap.GetPixel(px, py)
+                                c = Color.FromArgb(c.R, c.G, CInt(dd))
+                                _displayBitmap.SetPixel(px, py, c)
+                            End If
+
+                        End If
+                    Next
+                Next
+            Next
+        Next
+
+        ' Copies are taken after the pattern is drawn, so later drawing into _displayBitmap leaves
+        ' _sourceImage and _backupBitmap unchanged.
+        _sourceImage = CType(_displayBitmap.Clone, Bitmap)
+        _backupBitmap = CType(_displayBitmap.Clone, Bitmap)
+
+
+
+        _gridBitmap = New Bitmap(_displayBitmap.Width, _displayBitmap.Height)
+        gr = Graphics.FromImage(_gridBitmap)
+        gr.FillRectangle(Brushes.White, 0, 0, _displayBitmap.Width, _displayBitmap.Height)
+
+
+        For i = 0 To _displayBitmap.Width - 1
+            For j = 0 To _displayBitmap.Height - 1
+                px = (i + j) Mod 40
+                ' Adding the width keeps the value at 1 or more, since -i is never below
+                ' -(Width-1). VB Mod keeps the sign of the dividend, so a negative sum would break
+                ' the pattern.
+                py = (_gridBitmap.Width + -i + j) Mod 40
+
+                ' Gray where both diagonal phases fall in the same half gives a 45-degree
+                ' checkerboard with a 40-pixel period. Pixels where either phase is exactly 20
+                ' stay white.
+                If (py > 20 And px > 20) Or (py < 20 And px < 20) Then
+
+                    _gridBitmap.SetPixel(i, j, Color.LightGray)
+
+                End If
+            Next
+        Next
+    End Sub
+End Class
+End Namespace

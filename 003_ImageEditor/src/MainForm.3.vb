@@ -1,0 +1,706 @@
+Namespace ImageEditor
+Partial Public Class MainForm
+    Inherits Form
+
+    '特殊PNG作成操作
+
+    ''' <summary>
+    ''' Draws every mask pattern into its thumbnail box, then saves the boxes as PNGs.
+    ''' _displayBitmap and _sourceImage end up holding the last pattern drawn.
+    ''' </summary>
+    Private Sub DrawPatternImages()
+
+        '素材を作成する
+
+        _baseBitmap = New Bitmap(_canvasWidth, _canvasHeight)
+        Dim bmg As Graphics = Graphics.FromImage(_baseBitmap)
+
+        't1
+        bmg.FillRectangle(Brushes.White, 0, 0, _canvasWidth, _canvasHeight)
+        bmg.FillEllipse(Brushes.Black, 1, 1, _canvasWidth - 2, _canvasHeight - 2)
+        ThumbnailBox1.Image = _baseBitmap.Clone
+
+        'Onion枠用
+        ThumbnailBox7.Image = _baseBitmap.Clone
+
+        'Onion円（ぼかし円）
+        _gradientImage = New Bitmap(_canvasWidth, _canvasHeight)
+        ' Starts from a copy of the base circle, so the rings are drawn over the black ellipse on
+        ' white.
+        _gradientImage = _baseBitmap.Clone
+        ' VB's / is floating division, and assigning to Integer rounds to even. A width of 201
+        ' gives 100.5, which becomes 100.
+        Dim ccx As Integer = _canvasWidth / 2
+        Dim ccy As Integer = _canvasHeight / 2
+        bmg = Graphics.FromImage(_gradientImage)
+        ' The lower bound is 0, so rings run from radius ccx-1 down to 0 in half-pixel steps. With
+        ' ccx=100: i=99 gives shade 249 and i=50 gives -1, clamped to 0. The inner half is solid
+        ' black and the outer half fades to near white. Starting above about ccx would push the
+        ' shade past 255, and Color.FromArgb would throw.
+        For i As Single = ccx - 1 To ccx / 3 * (0) Step -0.5
+            Dim c As Integer = CInt(i * 2 / ccx * 255 - 256)
+            If c < 0 Then c = 0
+            Dim col As Color = Color.FromArgb(255, c, c, c)
+            bmg.DrawEllipse(New Pen(col), ccx - i, ccy - i, i + i, i + i)
+        Next
+        ThumbnailBox2.Image = _gradientImage.Clone
+
+        'Onion四角（ぼかし四角）
+        _cornerArcImage = New Bitmap(_canvasWidth, _canvasHeight)
+        bmg = Graphics.FromImage(_cornerArcImage)
+        bmg.FillRectangle(Brushes.White, 0, 0, _canvasWidth, _canvasHeight)
+        bmg.FillEllipse(Brushes.Black, ccx - 20, ccy - 20, 40, 40)
+        For i As Single = ccx - 1 To ccx / 3 * (0) + 1 Step -0.5
+            Dim c As Integer = CInt(i * 2 / ccx * 255 - 256)
+            If c < 0 Then c = 0
+            Dim col As Color = Color.FromArgb(255, c, c, c)
+            Dim ii, jj As Single
+            ii = ccx - i
+            jj = ccy - i
+            ii = i * 2 / 2
+            jj = i * 2 / 2
+            bmg.DrawRectangle(New Pen(col), ccx - i, ccy - i, i + i, i + i)
+        Next
+
+        ' With ccx=100, each corner block is 50x50. The corners are cleared to white, and the arcs
+        ' below fill them back in.
+        Dim ddx, ddy As Single
+        ddx = ccx / 2
+        ddy = ccy / 2
+        bmg.FillRectangle(Brushes.White, 0, 0, ddx, ddy)
+        bmg.FillRectangle(Brushes.White, ccx + ddx, ccy + ddy, ddx, ddy)
+        bmg.FillRectangle(Brushes.White, 0, ccy + ddy, ddx, ddy)
+        bmg.FillRectangle(Brushes.White, ccx + ddx, 0, ddx, ddy)
+
+        'Onion丸四角（ぼかし丸四角）
+        For i As Single = ccx - 1 To ccx / 3 * (0) + 1 Step -0.5
+            Dim c As Integer = CInt(i * 2 / ccx * 255 - 256)
+            If c < 0 Then c = 0
+            Dim col As Color = Color.FromArgb(255, c, c, c)
+            Dim ii, jj As Single
+            ii = ccx - i
+            jj = ccy - i
+            ii = i * 2 / 2
+            jj = i * 2 / 2
+            bmg.DrawArc(New Pen(col), ccx - i, ccy - i, ii, jj, 180, 90)
+            bmg.DrawArc(New Pen(col), ii + ccx - i, jj + ccy - i, ii, jj, 0, 90)
+            bmg.DrawArc(New Pen(col), ii + ccx - i, ccy - i, ii, jj, 270, 90)
+            bmg.DrawArc(New Pen(col), ccx - i, jj + ccy - i, ii, jj, 90, 90)
+        Next
+        ThumbnailBox3.Image = _cornerArcImage.Clone
+
+        PreviewImageBox.Image = _cornerArcImage.Clone
+
+        'Blur円（白四角ベース）
+        _ringOfDotsImage = New Bitmap(_canvasWidth, _canvasHeight)
+        bmg = Graphics.FromImage(_ringOfDotsImage)
+        bmg.FillRectangle(Brushes.White, 0, 0, _canvasWidth, _canvasHeight)
+        Dim j As Integer
+        '回転
+        For j = 0 To 5
+            Dim cr0 As Integer = ccx / 3 - 8
+            Dim rx As Single = ccx + Math.Cos(j / 6 * Math.PI * 2) * cr0 * 2
+            Dim ry As Single = ccy + Math.Sin(j / 6 * Math.PI * 2) * cr0 * 2
+            bmg.FillEllipse(Brushes.Black, rx - cr0, ry - cr0, cr0 * 2, cr0 * 2)
+            bmg.FillEllipse(Brushes.Black, ccx - cr0, ccy - cr0, cr0 * 2, cr0 * 2)
+        Next
+        ThumbnailBox4.Image = _ringOfDotsImage.Clone
+
+        PreviewImageBox.Image = _ringOfDotsImage.Clone
+
+        'Onion円（白四角ベース）
+        _orbitImage = New Bitmap(_canvasWidth, _canvasHeight)
+        bmg = Graphics.FromImage(_orbitImage)
+        bmg.FillRectangle(Brushes.White, 0, 0, _canvasWidth, _canvasHeight)
+        '回転
+        For j = 0 To 7
+            Dim cr0 As Integer = ccx / 3 * 0.894 - 8
+            Dim cr1 As Integer = cr0 * 1.3
+            Dim cr2 As Integer = cr0 * 1.6
+            Dim rx As Single = ccx + Math.Cos(j / 8 * Math.PI * 2 + Math.PI / 8) * cr1 * 2
+            Dim ry As Single = ccy + Math.Sin(j / 8 * Math.PI * 2 + Math.PI / 8) * cr1 * 2
+            bmg.FillEllipse(Brushes.Black, rx - cr0, ry - cr0, cr0 * 2, cr0 * 2)
+            bmg.FillEllipse(Brushes.Black, ccx - cr2, ccy - cr2, cr2 * 2, cr2 * 2)
+        Next
+        Me.Show()
+        ThumbnailBox5.Image = _orbitImage.Clone
+
+        PreviewImageBox.Image = _orbitImage.Clone
+
+        'Onion中心筋（白四角ベース）
+        _swirlImage = New Bitmap(_canvasWidth, _canvasHeight)
+        bmg = Graphics.FromImage(_swirlImage)
+        bmg.FillRectangle(Brushes.White, 0, 0, _canvasWidth, _canvasHeight)
+        '回転
+        For j = 0 To 4
+            Dim cr0 As Integer
+            Dim cr1, cr2, cr3, cr4 As Integer
+            cr0 = ccx / 2.1 - 8
+            cr1 = cr0 * 1.3
+            cr2 = cr0 * 1.6
+            cr3 = cr0 / 5
+            Dim rx As Single = ccx + Math.Sin(j / 5 * Math.PI * 2) * cr1 * 2
+            Dim ry As Single = ccy - Math.Cos(j / 5 * Math.PI * 2) * cr1 * 2
+            ' The loop variable is Integer, so the bound 0.8*cr1 is rounded. With ccx=100, cr1=52
+            ' and the loop ends at 42.
+            For i As Integer = 1 To cr1 * 0.8
+
+                ' This interpolates linearly from the centre (i=0) toward rx,ry (i=cr1). With
+                ' ccx=100, i=42 lies 84 px out along a 104 px spoke.
+                Dim nx As Integer = (rx * i + (ccx - rx * 0) * (cr1 - i)) / cr1
+                Dim ny As Integer = (ry * i + (ccy - ry * 0) * (cr1 - i)) / cr1
+                ' The width is zero at both ends of the spoke and peaks at 7*cr1/16 where i=cr1/2.
+                ' With cr1=52 the peak radius is 22.75, which gives a tapered blob.
+                Dim w As Single = (-((cr1 / 2 - i) ^ 2) + (cr1 ^ 2) / 4) ^ 2 / (cr1 ^ 3) * 7 + 0
+                bmg.FillEllipse(Brushes.Black, nx - w, ny - w, w + w, w + w)
+            Next
+            ' Punches a white dot of radius cr3 at 85% of the spoke. The centre disk of radius
+            ' 2.5*cr3 is drawn after it, so it covers the spoke roots.
+            Dim ct1 As Integer = cr1 * 0.85
+            Dim nx2 As Integer = (rx * ct1 + (ccx - rx * 0) * (cr1 - ct1)) / cr1
+            Dim ny2 As Integer = (ry * ct1 + (ccy - ry * 0) * (cr1 - ct1)) / cr1
+            cr4 = cr3 * 2.5
+            bmg.FillEllipse(Brushes.White, nx2 - cr3, ny2 - cr3, cr3 * 2, cr3 * 2)
+            bmg.FillEllipse(Brushes.Black, ccx - cr4, ccy - cr4, cr4 * 2, cr4 * 2)
+        Next
+        ThumbnailBox6.Image = _swirlImage.Clone
+
+        PreviewImageBox.Image = _swirlImage.Clone
+
+        'ズレ線（白四角ベース）
+        Dim patternImage As New Bitmap(_canvasWidth, _canvasHeight)
+        bmg = Graphics.FromImage(patternImage)
+        bmg.FillRectangle(Brushes.White, 0, 0, _canvasWidth, _canvasHeight)
+        Dim i0 As Integer
+        ' Fans lines from the top centre to every x on the middle row, inclusive of Width.
+        For i0 = 0 To patternImage.Width
+            bmg.DrawLine(Pens.Black, ccx, 0, i0, ccy)
+        Next
+        Dim l As Integer = ccx / 2
+        ' The black block covers x from ccx/2 to 3*ccx/2, from the middle row down. The height
+        ' past the bottom edge is clipped.
+        bmg.FillRectangle(Brushes.Black, ccx - l, ccy, ccx, ccy * 2)
+        Me.Show()
+        PreviewImageBox.Image = patternImage.Clone
+
+        ThumbnailBox7.Image = patternImage.Clone
+
+        _displayBitmap = patternImage.Clone
+        _sourceImage = patternImage.Clone
+
+        patternImage = New Bitmap(_canvasWidth, _canvasHeight)
+        bmg = Graphics.FromImage(patternImage)
+        bmg.FillRectangle(Brushes.White, 0, 0, _canvasWidth, _canvasHeight)
+        ' Nested triangle outlines, half a pixel apart, fill a solid triangle centred at y =
+        ' ccx/sin(120). With ccx=100 the centre y is 115.47 and the last t0 is 114. The apex lands
+        ' at y=1 and the base corners at (1,172) and (199,172). Vertical placement uses ccx, so
+        ' the layout fits a square canvas.
+        For t0 As Single = 0 To ccx / Math.Sin(2 * Math.PI / 3) - 1 Step 0.5
+
+            Dim i00 As Integer
+            Dim x0, y0 As Integer
+            Dim x1, y1 As Integer
+            Dim x2, y2 As Integer
+
+            i00 = 0
+            x0 = Math.Sin(Math.PI * 2 / 3 * i00) * t0 + ccx
+            y0 = -Math.Cos(Math.PI * 2 / 3 * i00) * t0 + ccx / Math.Sin(2 * Math.PI / 3)
+            i00 = 1
+            x1 = Math.Sin(Math.PI * 2 / 3 * i00) * t0 + ccx
+            y1 = -Math.Cos(Math.PI * 2 / 3 * i00) * t0 + ccx / Math.Sin(2 * Math.PI / 3)
+            i00 = 2
+            x2 = Math.Sin(Math.PI * 2 / 3 * i00) * t0 + ccx
+            y2 = -Math.Cos(Math.PI * 2 / 3 * i00) * t0 + ccx / Math.Sin(2 * Math.PI / 3)
+            bmg.DrawLine(New Pen(Color.Black), x0, y0, x1, y1)
+            bmg.DrawLine(New Pen(Color.Black), x1, y1, x2, y2)
+            bmg.DrawLine(New Pen(Color.Black), x2, y2, x0, y0)
+
+        Next
+        Me.Show()
+        PreviewImageBox.Image = patternImage.Clone
+
+        ThumbnailBox8.Image = patternImage.Clone
+
+        _displayBitmap = patternImage.Clone
+        _sourceImage = patternImage.Clone
+
+        patternImage = New Bitmap(_canvasWidth, _canvasHeight)
+        bmg = Graphics.FromImage(patternImage)
+        bmg.FillRectangle(Brushes.White, 0, 0, _canvasWidth, _canvasHeight)
+        For t0 As Single = 0 To ccx / Math.Sin(2 * Math.PI / 5) - 1 Step 0.5
+
+            Dim x0, y0 As Integer
+            Dim x1, y1 As Integer
+
+            ' Joining vertex k to k+2 draws a five-point star, not a pentagon. With ccx=100 the
+            ' centre y is 105.15, so the top point lands near y=1.
+            For i00 = 0 To 4
+                x0 = Math.Sin(Math.PI * 2 * i00 / 5) * t0 + ccx
+                y0 = -Math.Cos(Math.PI * 2 * i00 / 5) * t0 + ccx / Math.Sin(2 * Math.PI / 5)
+                x1 = Math.Sin(Math.PI * 2 * (i00 + 2) / 5) * t0 + ccx
+                y1 = -Math.Cos(Math.PI * 2 * (i00 + 2) / 5) * t0 + ccx / Math.Sin(2 * Math.PI / 5)
+
+                bmg.DrawLine(New Pen(Color.Black), x0, y0, x1, y1)
+
+            Next
+        Next
+        Me.Show()
+        PreviewImageBox.Image = patternImage.Clone
+
+        ThumbnailBox14.Image = patternImage.Clone
+
+        _displayBitmap = patternImage.Clone
+        _sourceImage = patternImage.Clone
+
+        patternImage = New Bitmap(_canvasWidth, _canvasHeight)
+        bmg = Graphics.FromImage(patternImage)
+        bmg.FillRectangle(Brushes.White, 0, 0, _canvasWidth, _canvasHeight)
+        bmg.FillRectangle(Brushes.Black, 0, 0, _canvasWidth, _canvasHeight)
+
+        For i0 = 0 To _canvasWidth Step 60
+            ' A flat-top hexagon of radius R tiles at 1.5R columns and sqrt(3)*R rows. Here
+            ' R=30*4/3=40, so the grid is 60 by 69.28. j0 is Integer, so the step becomes 69 and
+            ' the odd-column offset becomes -35.
+            For j0 As Integer = 0 - (Int(i0 / 60) Mod 2) * 30 / Math.Sqrt(3) * 2 To _canvasHeight Step (60 / Math.Sqrt(3)) * 2
+                For i2 = 0 To 5
+
+                    Dim i00, i01 As Integer
+                    Dim x0, y0 As Integer
+                    Dim x1, y1 As Integer
+
+                    i00 = i2
+                    i01 = i2 + 1
+
+                    Dim tg As Single = 4 / 3
+                    x0 = i0 + Math.Cos(i00 / 6 * Math.PI * 2) * 30 * tg
+                    y0 = j0 + Math.Sin(i00 / 6 * Math.PI * 2) * 30 * tg
+                    x1 = i0 + Math.Cos(i01 / 6 * Math.PI * 2) * 30 * tg
+                    y1 = j0 + Math.Sin(i01 / 6 * Math.PI * 2) * 30 * tg
+                    bmg.DrawLine(New Pen(Color.White, 6), x0, y0, x1, y1)
+                Next
+            Next
+        Next
+
+        Me.Show()
+        PreviewImageBox.Image = patternImage.Clone
+
+        ThumbnailBox13.Image = patternImage.Clone
+
+        _displayBitmap = patternImage.Clone
+        _sourceImage = patternImage.Clone
+
+        patternImage = New Bitmap(_canvasWidth, _canvasHeight)
+        bmg = Graphics.FromImage(patternImage)
+        bmg.FillRectangle(Brushes.White, 0, 0, _canvasWidth, _canvasHeight)
+
+        '円
+
+        Dim wcx0, wcy0, bwy, wcy As Integer
+        ' Sizes come from the width on both axes. With width 200, 62.5 rounds to 62 and 137.5 to
+        ' 138, so the disk is 76x76 at (62,62).
+        wcx0 = _canvasWidth / 8 * 2.5
+        bwy = _canvasWidth / 8 * 5.5
+        wcy0 = wcx0
+        wcy = bwy
+
+        bmg.FillEllipse(Brushes.Black, wcx0, wcy0, bwy - wcx0, wcy - wcy0)
+        Dim r As Single
+        For r = 0 To 360 Step 0.5
+            Dim r2 As Single = Math.PI / 180
+            Dim r2l As Single = Math.Sqrt((Math.Cos(r2 * r) ^ 2) / 4 + (Math.Sin(r2 * r)) ^ 2) * ccx
+            Dim rx As Single = Math.Cos(Math.PI * 2 * r / 360) / 2 * ccx + ccx
+            Dim ry As Single = Math.Sin(Math.PI * 2 * r / 360) * 1 * ccx + ccx
+            ' With the default step of 1, jf takes 0, 1 and 2. That draws three copies of the
+            ' 0.4-by-1 ellipse, rotated -0.7, 0.3 and 1.3 radians.
+            For jf As Single = 0 To (Math.PI * 2) / 3
+                Dim r2d As Single = -0.7 + jf
+                'ナナメ
+                rx = Math.Cos(Math.PI * 2 * r / 360) * 0.4
+                ry = Math.Sin(Math.PI * 2 * r / 360) * 1
+                Dim nx As Single = Math.Cos(r2d) * rx + Math.Sin(r2d) * ry
+                Dim ny As Single = Math.Sin(r2d) * rx - Math.Cos(r2d) * ry
+                ' The -4 centres the 8 px dot drawn below on the ellipse point.
+                nx = nx * ccx + ccx - 4
+                ny = ny * ccx + ccx - 4
+                Dim nz As Integer = 8
+                bmg.FillEllipse(Brushes.Black, nx, ny, nz, nz)
+            Next
+        Next
+
+        Me.Show()
+        PreviewImageBox.Image = patternImage.Clone
+
+        ThumbnailBox14.Image = patternImage.Clone
+
+        ' These are the last assignments in this method, so this ellipse pattern is what both
+        ' fields hold afterwards.
+        _displayBitmap = patternImage.Clone
+        _sourceImage = patternImage.Clone
+
+        patternImage = New Bitmap(_canvasWidth, _canvasHeight)
+        bmg = Graphics.FromImage(patternImage)
+        bmg.FillRectangle(Brushes.Black, 0, 0, _canvasWidth, _canvasHeight)
+
+        Dim f, f2 As String
+        ' Files are named 000 plus the index, so the names run 0000.png to 0009.png, then
+        ' 00010.png. Bitmap.Save throws if the 1111 folder does not exist, and this method does
+        ' not create it.
+        f = Application.StartupPath & "\1111\000"
+        f2 = ".png"
+
+        '抜
+        patternImage.Save(f & "0" & f2)
+
+        '中円
+        ThumbnailBox1.Image.Save(f & "1" & f2)
+
+        'Onion円
+        ThumbnailBox2.Image.Save(f & "2" & f2)
+
+        'Onion四角
+        ThumbnailBox3.Image.Save(f & "3" & f2)
+
+        'Onion丸四角
+        ThumbnailBox4.Image.Save(f & "4" & f2)
+
+        'Blur円（白四角ベース）
+        ThumbnailBox5.Image.Save(f & "5" & f2)
+
+        'Onion中心筋（白四角ベース）
+        ThumbnailBox6.Image.Save(f & "6" & f2)
+
+        '水平縦横均等８方向線
+        ThumbnailBox7.Image.Save(f & "7" & f2)
+
+        'ズレ線（白四角ベース）
+        ThumbnailBox8.Image.Save(f & "8" & f2)
+
+        ThumbnailBox14.Image.Save(f & "9" & f2)
+
+        ThumbnailBox13.Image.Save(f & "10" & f2)
+
+    End Sub
+
+    ''' <summary>
+    ''' Loads materials in the order Directory.GetFiles returns them, which the framework does not
+    ''' guarantee. Files past the 46th get no box, and a non-image file makes Image.FromFile throw.
+    ''' </summary>
+    Private Sub LoadMaterialImages()
+        Dim s As String
+        Dim e As String
+        s = Application.StartupPath & "\切抜素材"
+        _materialFiles = System.IO.Directory.GetFiles(s)
+
+        Dim i As Integer
+        Dim f As String
+        Dim i2 As Bitmap
+        Dim o2 As Bitmap
+        ' During initialization the boxes are left alone. The selected material and page folder
+        ' are still resolved.
+        If _isInitializing Then GoTo jp1
+
+        For i = 0 To _materialFiles.Length - 1
+            f = _materialFiles(i)
+
+            i2 = Image.FromFile(f)
+            o2 = New Bitmap(ThumbnailBox1.Width, ThumbnailBox1.Height)
+            Dim bmg As Graphics = Graphics.FromImage(o2)
+            bmg.DrawImage(i2, 0, 0, o2.Width, o2.Height)
+
+            Select Case i + 1
+                Case 1
+                    ThumbnailBox1.Image = o2.Clone
+                    _baseBitmap = i2.Clone
+                    ThumbnailBox28.Image = i2.Clone
+                Case 2
+                    ThumbnailBox2.Image = o2.Clone
+                Case 3
+                    ThumbnailBox3.Image = o2.Clone
+                Case 4
+                    ThumbnailBox4.Image = o2.Clone
+                Case 5
+                    ThumbnailBox5.Image = o2.Clone
+                Case 6
+                    ThumbnailBox6.Image = o2.Clone
+                Case 7
+                    ThumbnailBox7.Image = o2.Clone
+                Case 8
+                    ThumbnailBox8.Image = o2.Clone
+                Case 9
+                    ThumbnailBox14.Image = o2.Clone
+                Case 10
+                    ThumbnailBox13.Image = o2.Clone
+                Case 11
+                    ThumbnailBox12.Image = o2.Clone
+                Case 12
+                    ThumbnailBox11.Image = o2.Clone
+                Case 13
+                    ThumbnailBox10.Image = o2.Clone
+                Case 14
+                    ThumbnailBox9.Image = o2.Clone
+                Case 15
+                    ThumbnailBox25.Image = o2.Clone
+                Case 16
+                    ThumbnailBox24.Image = o2.Clone
+                Case 17
+                    ThumbnailBox23.Image = o2.Clone
+                Case 18
+                    ThumbnailBox22.Image = o2.Clone
+                Case 19
+                    ThumbnailBox21.Image = o2.Clone
+                Case 20
+                    ThumbnailBox20.Image = o2.Clone
+                Case 21
+                    ThumbnailBox19.Image = o2.Clone
+                Case 22
+                    ThumbnailBox18.Image = o2.Clone
+                Case 23
+                    ThumbnailBox17.Image = o2.Clone
+                Case 24
+                    ThumbnailBox16.Image = o2.Clone
+                Case 25
+                    ThumbnailBox15.Image = o2.Clone
+                Case 26
+                    ThumbnailBox27.Image = o2.Clone
+                Case 27
+                    SwatchPictureTwo.Image = o2.Clone
+                Case 28
+                    SwatchPictureOne.Image = o2.Clone
+                Case 29
+                    SwatchPictureFive.Image = o2.Clone
+                Case 30
+                    SwatchPictureFour.Image = o2.Clone
+                Case 31
+                    SwatchPictureThree.Image = o2.Clone
+                Case 32
+                    SwatchPictureEight.Image = o2.Clone
+                Case 33
+                    SwatchPictureSeven.Image = o2.Clone
+                Case 34
+                    SwatchPictureSix.Image = o2.Clone
+                Case 35
+                    SwatchPictureEleven.Image = o2.Clone
+                Case 36
+                    SwatchPictureTen.Image = o2.Clone
+                Case 37
+                    SwatchPictureNine.Image = o2.Clone
+                Case 38
+                    ThumbnailPicture.Image = o2.Clone
+                Case 39
+                    EmblemPicture.Image = o2.Clone
+                Case 40
+                    FramePicture.Image = o2.Clone
+                Case 41
+                    CoverPicture.Image = o2.Clone
+                Case 42
+                    BadgePicture.Image = o2.Clone
+                Case 43
+                    AvatarPicture.Image = o2.Clone
+                Case 44
+                    LogoPicture.Image = o2.Clone
+                Case 45
+                    BannerPicture.Image = o2.Clone
+                Case 46
+                    IconPicture.Image = o2.Clone
+            End Select
+        Next
+jp1:
+
+        e = Settings.LastError
+        If Not System.IO.File.Exists(e) Then
+            ' Falls back to the third material, so the folder needs at least three files or this
+            ' index throws.
+            e = _materialFiles(2)
+            Settings.LastError = e
+        End If
+        i2 = Image.FromFile(e)
+        o2 = New Bitmap(ThumbnailBox1.Width, ThumbnailBox1.Height)
+        Dim bmg2 As Graphics = Graphics.FromImage(o2)
+        bmg2.DrawImage(i2, 0, 0, o2.Width, o2.Height)
+        ThumbnailBox28.Image = o2.Clone
+
+        LoadFolderThumbnails()
+
+        RenderTextPreview()
+    End Sub
+
+    Private Sub LoadFolderThumbnails()
+
+        Dim l As String
+
+        Dim pmf As New Bitmap(8, 8)
+        Dim dx As Integer
+        Dim bmg3 As Graphics
+
+        ' On the initializing pass the six slots keep their current images. Otherwise they are
+        ' reset to disabled 56x56 placeholders before the folder is read.
+        If _isInitializing Then GoTo jp1
+
+        pmf = New Bitmap(56, 56)
+        bmg3 = Graphics.FromImage(pmf)
+        bmg3.DrawString("未定義", New Font(" ", 11, FontStyle.Bold), Brushes.Gray, 0, 20)
+        ThumbnailSix.Image = pmf.Clone
+        ThumbnailFive.Image = pmf.Clone
+        ThumbnailFour.Image = pmf.Clone
+        ThumbnailThree.Image = pmf.Clone
+        ThumbnailTwo.Image = pmf.Clone
+        ThumbnailOne.Image = pmf.Clone
+        ThumbnailSix.Enabled = False
+        ThumbnailFive.Enabled = False
+        ThumbnailFour.Enabled = False
+        ThumbnailThree.Enabled = False
+        ThumbnailTwo.Enabled = False
+        ThumbnailOne.Enabled = False
+jp1:
+
+
+        dx = 0
+        ' A missing or empty folder leaves the placeholders in place.
+        If Not System.IO.Directory.Exists(ImageFolder) Then Exit Sub
+
+        Dim files As String()
+        files = System.IO.Directory.GetFiles(ImageFolder)
+        If files.Length = 0 Then
+            Exit Sub
+        End If
+        Dim i As Integer
+        For i = 0 To files.Length - 1
+
+            l = files(i)
+
+            AddPageThumbnail(l, pmf, dx)
+
+        Next
+
+    End Sub
+
+    ''' <summary>
+    ''' dx counts only accepted files, and the slots fill in reverse, so file 1 goes to
+    ''' ThumbnailSix. When _isInitializing is set, paths are recorded without loading images.
+    ''' _pageFilePaths is indexed 1 to 6, so it needs at least seven elements.
+    ''' </summary>
+    Private Sub AddPageThumbnail(ByRef source As String, ByRef thumb As Bitmap, ByRef dx As Integer)
+
+        Dim filePath As String = source
+
+        Dim i2 As Bitmap
+
+        Dim card As String
+
+        ' Only the last four characters are checked, case-insensitively, so .jpeg files are
+        ' skipped.
+        card = Mid(filePath, Len(filePath) - 3, 4).ToLower
+
+        If card <> ".png" And card <> ".jpg" Then
+            Exit Sub
+        End If
+
+        dx += 1
+
+        If _isInitializing Then GoTo jp1
+
+        i2 = Image.FromFile(filePath)
+        thumb = New Bitmap(ThumbnailBox1.Width, ThumbnailBox1.Height)
+        Dim bmg As Graphics = Graphics.FromImage(thumb)
+        bmg.DrawImage(i2, 0, 0, thumb.Width, thumb.Height)
+
+        Select Case dx
+            Case 1
+                ThumbnailSix.Image = thumb.Clone
+                ThumbnailSix.Enabled = True
+            Case 2
+                ThumbnailFive.Image = thumb.Clone
+                ThumbnailFive.Enabled = True
+            Case 3
+                ThumbnailFour.Image = thumb.Clone
+                ThumbnailFour.Enabled = True
+            Case 4
+                ThumbnailThree.Image = thumb.Clone
+                ThumbnailThree.Enabled = True
+            Case 5
+                ThumbnailTwo.Image = thumb.Clone
+                ThumbnailTwo.Enabled = True
+            Case 6
+                ThumbnailOne.Image = thumb.Clone
+                ThumbnailOne.Enabled = True
+
+        End Select
+jp1:
+
+        ' Only the first six accepted files get a path. Later files are still counted and, outside
+        ' initialization, still loaded.
+        If dx > 6 Then Exit Sub
+
+        _pageFilePaths(dx) = filePath
+
+    End Sub
+
+    Private Sub SelectPage(ByVal sender As Object)
+
+        Dim ii As Integer
+        ' sender is converted late-bound to the slot number used by AddPageThumbnail, where 1
+        ' means ThumbnailSix. A value that cannot convert throws.
+        ii = sender
+
+        Dim i3 As Bitmap
+        Dim o3 As Bitmap
+
+        If Not System.IO.File.Exists(_pageFilePaths(ii)) Then
+            Settings.Quality = 2
+            RefreshPreview()
+            Exit Sub
+        End If
+
+        i3 = Image.FromFile(_pageFilePaths(ii))
+        ' Copying into a new 32bpp ARGB bitmap and disposing the source releases the file lock
+        ' that Image.FromFile holds. The explicit size keeps the copy 1:1 instead of scaling by
+        ' DPI.
+        o3 = New Bitmap(i3.Width, i3.Height)
+        Dim o3g As Graphics = Graphics.FromImage(o3)
+        o3g.DrawImage(i3, 0, 0, i3.Width, i3.Height)
+        i3.Dispose()
+
+        ' The mask is replaced even during initialization. Only the redraw steps below are
+        ' skipped.
+        MaskImage = o3.Clone
+
+        If _isInitializing Then GoTo jp1
+        IsAlphaMode = False
+        _needsRedraw = True
+
+        RenderOverlays()
+
+        If Not _isBusy Then PreviewImageBox.Refresh()
+
+
+        UpdatePreview()
+        ApplyCrop()
+        RefreshLabels()
+        ' Selecting a page while on step 2 advances the flow to step 3.
+        If _currentStep = 2 Then
+            _currentStep = 3
+            HideResultPanels()
+        End If
+jp1:
+
+    End Sub
+    Public Sub RedrawView()
+        RenderSourceWithOverlay()
+    End Sub
+    Public Sub OnViewActivated()
+        RedrawView()
+    End Sub
+    Public Sub OnViewResized()
+        RedrawView()
+    End Sub
+    Public Sub OnViewRefreshRequested()
+        RedrawView()
+    End Sub
+    Private Sub HandleThumbnailRightClick(ByVal sender As Object, ByVal e As MouseEventArgs) Handles MenuPictureBox.MouseDown
+        If e.Button = MouseButtons.Right Then
+            OnSettingsClick(sender, e)
+        End If
+    End Sub
+
+End Class
+End Namespace

@@ -1,0 +1,1049 @@
+Imports System.IO
+
+Namespace ImageEditor
+Partial Public Class MainForm
+    Inherits Form
+#Region "変数"
+
+#End Region
+
+    '変数初期化
+    Private Sub ProcessImageBatch()
+
+        ' Each image entry of _fileList is loaded, optionally shrunk, masked with the current
+        ' settings, and saved to _outputPath. Input controls are disabled first.
+        _isBusy = True
+
+        '文字描画中か判定する
+        Settings.AllowPaste = False
+        ShowGridCheckBox.Checked = Settings.AllowPaste
+        DetailLabel.Visible = Settings.AllowPaste   '仮レイヤー上に描き込み中か
+
+
+        StatusLabel2.Visible = True
+
+
+        ModeOneRadio.Enabled = False
+        PrimaryRadio.Enabled = False
+        ModeTwoRadio.Enabled = False
+        FilterTextBox.Enabled = False
+        ClearButton.Enabled = False
+        ExportButton.Enabled = False
+        ResetButton.Enabled = False
+        ApplyButton2.Enabled = False
+        DropButton.Enabled = False
+        ApplyButton.Enabled = False
+        UndoButton.Enabled = False
+        DeleteButton.Enabled = False
+        ShowGridCheckBox.Enabled = False
+        ShowHintCheckBox.Enabled = False
+        EnableCheckBox.Enabled = False
+        LockCheckBox.Enabled = False
+        AutoSaveCheckBox.Enabled = False
+        ValueLabel.Enabled = False
+        MainImageBox.Enabled = False
+        PreviewImageBox.Enabled = False
+        HoverPictureBox.Enabled = False
+        PreviewPicture.Enabled = False
+
+        SettingsTabs.Enabled = False
+        CancelButton3.Enabled = False
+
+
+        LoadMaterialImages()
+
+        '前回サイズに戻す
+        Dim isImage As Boolean
+        Dim fx As Integer
+        Dim fy As Integer
+        Dim ix As Integer
+        Dim iy As Integer
+        ' Box settings are captured once here and written back at the start of every file.
+        fx = Settings.BoxWidth
+        fy = Settings.BoxX
+        ix = Settings.BoxY
+        iy = Settings.BoxHeight
+
+        _isInitializing = True
+
+        Settings.IsEnabled = False
+
+
+        '上下反転。左右反転。回転。
+        If Settings.StepCount = 0 Then
+            ModeTwoRadio.Checked = True
+        ElseIf Settings.StepCount = 1 Then
+            ModeOneRadio.Checked = True
+        ElseIf Settings.StepCount = 2 Then
+            PrimaryRadio.Checked = True
+        End If
+
+        If Settings.SelectedIndex = 1 Then
+            QuaternaryRadio.Checked = True
+        ElseIf Settings.SelectedIndex = 0 Then
+            TertiaryRadio.Checked = True
+        ElseIf Settings.SelectedIndex = 2 Then
+            SecondaryRadio.Checked = True
+        End If
+
+        '8の倍数
+        ShowHintCheckBox.Checked = Settings.IsEnabled
+        GrayscaleCheckBox.Checked = Settings.IsPreviewing
+
+        '重ねる
+        EnableCheckBox2.Checked = Settings.IsSelecting
+        LockCheckBox.Checked = Settings.IsCancelled
+        AutoSaveCheckBox.Checked = Settings.AutoSaveEnabled
+        _previewView.Show()
+
+        Dim c, d As Integer
+
+        c = 0
+        d = 0
+        ' Color.FromArgb throws if a stored component is outside 0 to 255.
+        Settings.HighlightColor = Color.FromArgb(Settings.HighlightRed, Settings.HighlightGreen, Settings.HighlightBlue)
+
+        Settings.AlertColor = Color.FromArgb(Settings.AlertRed, Settings.AlertGreen, Settings.AlertBlue)
+        My.Forms.FolderViewForm.ShowFolder(Settings.CurrentFolder)
+        My.Forms.FolderViewForm.CaptionLabel.Text = Settings.MessageTitle
+        My.Forms.FolderViewForm.RefreshView()
+
+        Dim i As Integer
+        Dim s As String
+        Dim bm1 As Bitmap
+
+        ' Entries 1 through _dragStartX of _fileList are processed; index 0 is not read here.
+        For i = 1 To _dragStartX
+
+
+            ' _isBusy becomes False the first time the window is found not minimized and stays
+            ' False for the rest of the run. Until then, preview resizing here and the refresh in
+            ' RefreshPreview are skipped.
+            If WindowState <> FormWindowState.Minimized Then
+                _isBusy = False
+            End If
+
+
+            ' Restored on every pass so each file starts from the box values captured before the
+            ' loop.
+            Settings.BoxWidth = fx
+            Settings.BoxX = fy
+            Settings.BoxY = ix
+            Settings.BoxHeight = iy
+
+
+            ' Must be set before VerifyRequiredFiles, which ends the program if this path no
+            ' longer exists.
+            _activeToken = _fileList(i)
+            Settings.MaxRetries = i
+            Settings.RetryCount = _dragStartX
+            _previewView.UpdateProgressTitle()
+            VerifyRequiredFiles()
+
+            '不正拡張子を間引く
+            s = Microsoft.VisualBasic.Right(_activeToken, 4)
+            Select Case s.ToLower()
+                Case ".bmp"
+                    isImage = True
+                Case ".jpg"
+                    isImage = True
+
+                Case ".png"
+                    isImage = True
+
+                Case "tiff"
+                    isImage = True
+
+                Case ".tif"
+                    isImage = True
+
+                Case ".gif"
+                    isImage = True
+
+                Case ".jpeg"
+                    isImage = True
+
+                Case ".jpe"
+                    isImage = True
+
+                Case ".jfif"
+                    isImage = True
+
+                Case ".dib"
+                    isImage = True
+
+                Case Else
+                    _isInitializing = False
+                    isImage = False
+                    d = d + 1
+            End Select
+
+            If isImage = True Then
+
+                _isInitializing = True
+                LoadMaterialImages()
+
+                Try
+                    ' A file that cannot be converted is skipped and counted neither as saved nor
+                    ' as rejected.
+                    bm1 = Settings.ConvertToBitmap(_activeToken)
+                Catch ex As Exception
+                    Continue For
+                End Try
+
+                Dim w, h As Integer
+                w = CInt(bm1.Width)
+                h = CInt(bm1.Height)
+
+                If Settings.AutoSave Then
+                    '大きい画像は、800 にする。
+                    Dim r As Single
+                    ' Shrinks the image so its longer side is at most 800, keeping the aspect
+                    ' ratio. Example: 1600x1200 gives r 0.75 and becomes 800x600; 1000x2000 gives
+                    ' r 2 and becomes 400x800. Smaller images keep their size.
+                    r = CSng(CDbl(h) / CDbl(w))
+                    If w >= h Then
+                        If w > 800 Then
+                            w = 800
+                            h = CInt(CSng(w * r))
+                        End If
+                    Else
+                        If h > 800 Then
+                            h = 800
+                            w = CInt(CSng(h / r))
+                        End If
+                    End If
+
+                    _displayBitmap = New Bitmap(w, h)
+                    Dim g3 As Graphics
+                    g3 = Graphics.FromImage(_displayBitmap)
+                    g3.DrawImage(bm1, 0, 0, w, h)
+                    bm1.Dispose()
+                Else
+                    _displayBitmap = New Bitmap(bm1.Width, bm1.Height)
+                    Dim gr As Graphics
+                    gr = Graphics.FromImage(_displayBitmap)
+                    gr.DrawImage(bm1, 0, 0, bm1.Width, bm1.Height)
+                    bm1.Dispose()
+                    gr.Dispose()
+                End If
+
+
+                ' Cloned before ApplyFlip, so the backup does not include what ApplyFlip changes.
+                _backupBitmap = CType(_displayBitmap.Clone, Bitmap)
+
+                ApplyFlip()
+
+
+                HintLabel.Text = "" + _activeToken
+
+                ' Taken after ApplyFlip, unlike _backupBitmap.
+                _sourceImage = CType(_displayBitmap.Clone, Bitmap)
+                ' _isInitializing is True here, so RefreshPreview only rebuilds MaskImage and
+                ' returns before drawing overlays.
+                RefreshPreview()
+                If _isBusy = False Then
+                    ResizeImagePreviews()
+                End If
+                UpdatePreview()
+                ApplyCrop()
+                BuildOutputPath()
+
+                If File.Exists(_outputPath) = True Then
+                    ' An existing output file goes to the Recycle Bin before the new one is saved;
+                    ' only error dialogs are shown.
+                    My.Computer.FileSystem.DeleteFile(_outputPath, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.SendToRecycleBin)
+                End If
+
+
+                RegionImage.Save(_outputPath)
+
+                Dim w2, h2, size As Integer
+                w2 = _displayBitmap.Width
+                h2 = _displayBitmap.Height
+                ' Approximate size in thousands of bytes at 4 bytes per pixel; 800x600 gives 1920.
+                size = CInt(w2 * h2 * 4 / 1000)
+                c = c + 1
+
+                _isInitializing = False
+            End If
+        Next
+
+        ' A beep plays when nothing was saved but some names were rejected by extension.
+        ' Exclamation plays when at least one file was saved. The two sounds never play together.
+        If c = 0 And d > 0 Then
+            My.Computer.Audio.PlaySystemSound(Media.SystemSounds.Beep)
+        End If
+        If c > 0 Then
+            My.Computer.Audio.PlaySystemSound(Media.SystemSounds.Exclamation)
+        End If
+    End Sub
+    'ファイル存在確認
+    Private Sub VerifyRequiredFiles()
+
+        ' Each check sets Aborted, shows a message, and then calls End. End stops the whole
+        ' process at once, without running form closing events.
+        If System.IO.File.Exists(_cgFolder) = True Then
+            Aborted = True
+            Settings.ShowMessage("強制終了します")
+            End
+        End If
+
+        If System.IO.File.Exists(BatchListFile) = False Then
+            Aborted = True
+            Settings.ShowMessage("ファイル一覧を見失ったので強制終了します")
+            End
+        End If
+
+
+        If System.IO.File.Exists(_activeToken) = False Then
+            Aborted = True
+            Settings.ShowMessage("ファイルが消去された形跡があるので強制終了します")
+            End
+        End If
+
+    End Sub
+
+    'ドラッグ
+    Private Sub HandleDragEnter(ByVal s As Object, ByVal by As System.Windows.Forms.DragEventArgs) Handles MainImageBox.DragEnter, DropButton.DragEnter
+        by.Effect = DragDropEffects.Copy
+    End Sub
+    'ドロップ時　ファイル指定
+    Private Sub HandleDragDrop(ByVal s As Object, ByVal by As System.Windows.Forms.DragEventArgs) Handles MainImageBox.DragDrop, DropButton.DragDrop
+
+        Dim isValid As Boolean
+        Dim st As String
+        Dim ss As String
+
+        Dim s1() As String
+        ' Only the first dropped path is used. Appending vbCrLf and then taking Len - 2 characters
+        ' gives the same path back.
+        s1 = CType(by.Data.GetData(DataFormats.FileDrop), String())
+        st = s1(0) + vbCrLf
+        Dim s2 As String
+        s2 = Mid(st, 1, Len(st) - 2)
+        ss = s2
+        isValid = False
+
+        If Directory.Exists(ss) = True Then
+            Settings.ShowMessage("フォルダは指定できません")
+            Exit Sub
+        End If
+
+        Dim strLnkPath As String = Nothing
+        Dim lnkFlag As Boolean = False
+
+        ' A path that is neither a folder nor an existing file leaves isValid False, so the drop
+        ' does nothing and shows no message.
+        If System.IO.File.Exists(ss) = True Then
+
+            Dim ext As String
+            ext = Path.GetExtension(ss)
+            If ext.ToLower = ".lnk" Then
+                ResolveShortcut(s2, ss, strLnkPath, lnkFlag)
+                ' The extension is read again from ss after ResolveShortcut, so the image check
+                ' uses the path as it stands after that call.
+                ext = Path.GetExtension(ss)
+            End If
+
+            If IsImageFile(ext) = True Then
+                isValid = True
+            Else
+                Settings.ShowMessage("このﾌｧｲﾙは画像として認識できませんでした")
+                Exit Sub
+            End If
+        End If
+
+        If isValid = True Then
+
+
+            Dim img_tmp As Bitmap
+            img_tmp = Settings.ConvertToBitmap(ss)
+
+            Dim w, h As Integer
+            w = CInt(img_tmp.Width)
+            h = CInt(img_tmp.Height)
+
+            '640*480（30MB確保）で後固まる可能性（600*500はOK）
+            If Settings.AutoSave = False Then
+                ' The warning appears only when both sides are large and the image will not be
+                ' shrunk. For example, 4000x1500 loads without a prompt.
+                If w > 3000 And h > 2000 Then
+                    Dim ret As Integer
+                    ret = Settings.ShowMessage("画像サイズが大きいので、メモリ不足により固まる可能性があります" + vbCrLf + "それでもこの画像を読み込みますか？", MsgBoxStyle.YesNo)
+                    If ret = MsgBoxResult.No Then
+
+                        img_tmp.Dispose()
+
+                        Exit Sub
+                    End If
+                End If
+            End If
+
+            If Settings.AutoSave Then
+                '大きい画像は、800 にする。
+                Dim r As Single
+                ' Same rule as the batch path: the longer side is capped at 800, so 1600x1200
+                ' becomes 800x600.
+                r = CSng(CDbl(h) / CDbl(w))
+                If w >= h Then
+                    If w > 800 Then
+                        w = 800
+                        h = CInt(CSng(w * r))
+                    End If
+                Else
+                    If h > 800 Then
+                        h = 800
+                        w = CInt(CSng(h / r))
+                    End If
+                End If
+
+                _displayBitmap = New Bitmap(w, h)
+                Dim g3 As Graphics
+                g3 = Graphics.FromImage(_displayBitmap)
+                g3.DrawImage(img_tmp, 0, 0, w, h)
+                img_tmp.Dispose()
+            Else
+                _displayBitmap = New Bitmap(img_tmp.Width, img_tmp.Height)
+                Dim gr As Graphics
+                gr = Graphics.FromImage(_displayBitmap)
+                gr.DrawImage(img_tmp, 0, 0, img_tmp.Width, img_tmp.Height)
+                img_tmp.Dispose()
+                gr.Dispose()
+            End If
+
+            _backupBitmap = CType(_displayBitmap.Clone, Bitmap)
+            ApplyFlip()
+
+            _currentDirectory = System.IO.Path.GetDirectoryName(ss)
+            _currentFilePath = ss
+
+
+            HintLabel.Text = "" + ss
+
+            _sourceImage = CType(_displayBitmap.Clone, Bitmap)
+
+            ResizeImagePreviews()
+
+            _fontBold = True
+
+
+            ' The layout is recomputed here only while IsCancelled is set.
+            If Settings.IsCancelled = True Then
+                ComputeCanvasLayout()
+                ComputeSelectionRect()
+                UpdatePreview()
+                ApplyCrop()
+                CalculateMaskBounds()
+            End If
+
+            ' Net state before RenderOverlays: _needsRedraw True and IsAlphaMode True.
+            _needsRedraw = True
+            IsAlphaMode = True
+            IsAlphaMode = True
+            _needsRedraw = False
+            _needsRedraw = True
+            RenderOverlays()
+
+            ResizeImagePreviews()
+
+
+            UpdatePreview()
+
+            ApplyCrop()
+            RenderOverlays()
+            RefreshLabels()
+            PreviewImageBox.Refresh()
+
+
+            ' Step 2 marks a loaded image; RefreshPreview moves it to 3 on the next mask pick.
+            _currentStep = 2
+            HideResultPanels()
+
+
+        End If
+
+    End Sub
+    'ファイル名から正常チェック
+    Public Function IsImageFile(ByVal s) As Boolean
+
+        '拡張子が入っているか確認し、なければ取り出し
+        If Mid(s, 1, 1) <> "." Then
+            If Mid(s, 2, 2) = ":\" Then
+                s = Path.GetExtension(s)
+            End If
+        End If
+
+        Dim i As Integer
+        ' The loop starts at 1, so _exportFiles(0) is never matched. The comparison ignores case.
+        For i = 1 To _exportFiles.Length - 1
+            If _exportFiles(i).ToLower() = s.tolower() Then
+                Return True
+            End If
+        Next
+        Return False
+    End Function
+    '「背景白」チェックボックスクリック時
+    Private Sub UpdateBackground(ByVal s As System.Object, ByVal by As System.EventArgs) Handles EnableCheckBox.CheckedChanged
+        Dim w As Boolean = EnableCheckBox.Checked
+        ' When checked, each box gets its own clone of the grid. When unchecked, all four boxes
+        ' share one blank 5x5 bitmap.
+        If w = True Then
+            MainImageBox.BackgroundImage = CType(_gridBitmap.Clone, Bitmap)
+            PreviewImageBox.BackgroundImage = CType(_gridBitmap.Clone, Bitmap)
+            HoverPictureBox.BackgroundImage = CType(_gridBitmap.Clone, Bitmap)
+            PreviewPicture.BackgroundImage = CType(_gridBitmap.Clone, Bitmap)
+        Else
+            Dim bm As Bitmap
+            bm = New Bitmap(5, 5)
+            MainImageBox.BackgroundImage = bm
+            PreviewImageBox.BackgroundImage = bm
+            HoverPictureBox.BackgroundImage = bm
+            PreviewPicture.BackgroundImage = bm
+        End If
+    End Sub
+
+#Region "32枚（A2）"
+
+    ''' <summary>
+    ''' Presets 0 to 4 react on MouseDown, and presets 5 and above on MouseUp. Quality n from 1
+    ''' upward loads _materialFiles(n - 1).
+    ''' </summary>
+    Private Sub SelectPreset0(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox28.MouseDown
+
+        Settings.Quality = 0
+        RefreshPreview()
+
+    End Sub
+    Private Sub SelectPreset1(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox1.MouseDown
+        Settings.Quality = 1
+        RefreshPreview()
+
+    End Sub
+    Private Sub SelectPreset2(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox2.MouseDown
+        Settings.Quality = 2
+        RefreshPreview()
+
+    End Sub
+    Private Sub SelectPreset3(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox3.MouseDown
+        Settings.Quality = 3
+        RefreshPreview()
+
+    End Sub
+    Private Sub SelectPreset4(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox4.MouseDown
+        Settings.Quality = 4
+        RefreshPreview()
+
+    End Sub
+    Private Sub SelectPreset5(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox5.MouseUp
+        Settings.Quality = 5
+        RefreshPreview()
+
+    End Sub
+    Private Sub SelectPreset6(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox6.MouseUp
+        Settings.Quality = 6
+        RefreshPreview()
+
+    End Sub
+    Private Sub SelectPreset7(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox7.MouseUp
+        Settings.Quality = 7
+        RefreshPreview()
+
+    End Sub
+    Private Sub SelectPreset8(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox8.MouseUp
+        Settings.Quality = 8
+        RefreshPreview()
+
+    End Sub
+    Private Sub SelectPreset9(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox9.MouseUp
+        Settings.Quality = 9
+        RefreshPreview()
+
+    End Sub
+    Private Sub SelectPreset10(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox10.MouseUp
+        Settings.Quality = 10
+        RefreshPreview()
+
+    End Sub
+    Private Sub SelectPreset11(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox11.MouseUp
+        Settings.Quality = 11
+        RefreshPreview()
+
+    End Sub
+    Private Sub SelectPreset12(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox12.MouseUp
+        Settings.Quality = 12
+        RefreshPreview()
+
+    End Sub
+    Private Sub SelectPreset13(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox13.MouseUp
+        Settings.Quality = 13
+        RefreshPreview()
+
+    End Sub
+    Private Sub SelectPreset14(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox14.MouseUp
+        Settings.Quality = 14
+        RefreshPreview()
+
+    End Sub
+    Private Sub SelectPreset15(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox15.MouseUp
+        Settings.Quality = 15
+        RefreshPreview()
+
+    End Sub
+    Private Sub SelectPreset16(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox16.MouseUp
+        Settings.Quality = 16
+        RefreshPreview()
+
+    End Sub
+    Private Sub SelectPreset17(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox17.MouseUp
+        Settings.Quality = 17
+        RefreshPreview()
+
+    End Sub
+    Private Sub SelectPreset18(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox18.MouseUp
+        Settings.Quality = 18
+        RefreshPreview()
+
+    End Sub
+    Private Sub SelectPreset19(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox19.MouseUp
+        Settings.Quality = 19
+        RefreshPreview()
+
+    End Sub
+    Private Sub SelectPreset20(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox20.MouseUp
+        Settings.Quality = 20
+        RefreshPreview()
+
+    End Sub
+    Private Sub SelectPreset21(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox21.MouseUp
+        Settings.Quality = 21
+        RefreshPreview()
+
+    End Sub
+    Private Sub SelectPreset22(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox22.MouseUp
+        Settings.Quality = 22
+        RefreshPreview()
+
+    End Sub
+    Private Sub SelectPreset23(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox23.MouseUp
+        Settings.Quality = 23
+        RefreshPreview()
+
+    End Sub
+    Private Sub SelectPreset24(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox24.MouseUp
+        Settings.Quality = 24
+        RefreshPreview()
+
+    End Sub
+    Private Sub SelectPreset25(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox25.MouseUp
+        Settings.Quality = 25
+        RefreshPreview()
+
+    End Sub
+    Private Sub SelectPreset26(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox26.MouseUp
+        Settings.Quality = 26
+        RefreshPreview()
+
+    End Sub
+    Private Sub SelectPreset27(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox27.MouseUp
+        Settings.Quality = 27
+        RefreshPreview()
+
+    End Sub
+    Private Sub SelectPreset28(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox28.MouseUp
+        Settings.Quality = 28
+        RefreshPreview()
+
+    End Sub
+    Private Sub SelectPreset29(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox29.MouseUp
+        Settings.Quality = 29
+        RefreshPreview()
+
+    End Sub
+    Private Sub SelectPreset30(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox30.MouseUp
+        Settings.Quality = 30
+        RefreshPreview()
+
+    End Sub
+    Private Sub SelectPreset31(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox31.MouseUp
+        Settings.Quality = 31
+        RefreshPreview()
+
+    End Sub
+    Private Sub SelectPreset32(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox32.MouseUp
+        Settings.Quality = 32
+        RefreshPreview()
+
+    End Sub
+    Private Sub SelectPreset33(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox33.MouseUp
+        Settings.Quality = 33
+        RefreshPreview()
+
+    End Sub
+    Private Sub SelectPreset34(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox34.MouseUp
+        Settings.Quality = 34
+        RefreshPreview()
+
+    End Sub
+    Private Sub SelectPreset35(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox35.MouseUp
+        Settings.Quality = 35
+        RefreshPreview()
+
+    End Sub
+    Private Sub SelectPreset36(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox36.MouseUp
+        Settings.Quality = 36
+        RefreshPreview()
+
+    End Sub
+    Private Sub SelectPreset37(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox37.MouseUp
+        Settings.Quality = 37
+        RefreshPreview()
+
+    End Sub
+    Private Sub SelectPreset38(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox38.MouseUp
+        Settings.Quality = 38
+        RefreshPreview()
+
+    End Sub
+    Private Sub SelectPreset39(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox39.MouseUp
+        Settings.Quality = 39
+        RefreshPreview()
+
+    End Sub
+    Private Sub SelectPreset40(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox40.MouseUp
+        Settings.Quality = 40
+        RefreshPreview()
+
+    End Sub
+    Private Sub SelectPreset41(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox41.MouseUp
+        Settings.Quality = 41
+        RefreshPreview()
+
+    End Sub
+    Private Sub SelectPreset42(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox42.MouseUp
+        Settings.Quality = 42
+        RefreshPreview()
+
+    End Sub
+    Private Sub SelectPreset43(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox43.MouseUp
+        Settings.Quality = 43
+        RefreshPreview()
+
+    End Sub
+    Private Sub SelectPreset44(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox44.MouseUp
+        Settings.Quality = 44
+        RefreshPreview()
+
+    End Sub
+    Private Sub SelectPreset45(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox45.MouseUp
+        Settings.Quality = 45
+        RefreshPreview()
+
+    End Sub
+    Private Sub SelectPreset46(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox46.MouseUp
+        Settings.Quality = 46
+        RefreshPreview()
+
+    End Sub
+    Private Sub ResetToOriginal(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox26.MouseDown
+        _fadeSteps = 0
+        ' 100 makes the ThumbnailBox26 image the mask.
+        Settings.Quality = 100
+        RefreshPreview()
+
+    End Sub
+
+    Private Sub RefreshPreview()
+        ' While IsPinned is set, any chosen preset is replaced by 1.
+        If Settings.IsPinned = True Then
+            Settings.Quality = 1
+        End If
+
+
+        If Settings.Quality = 0 Then
+            If System.IO.File.Exists(Settings.LastError) = True Then
+                Dim bm As Bitmap
+                ' The loaded image is copied into a new bitmap and then disposed, because
+                ' Image.FromFile keeps the file locked until disposal.
+                bm = CType(Image.FromFile(Settings.LastError), Bitmap)
+                MaskImage = New Bitmap(bm.Width, bm.Height)
+                Dim g As Graphics
+                g = Graphics.FromImage(MaskImage)
+                g.DrawImage(bm, 0, 0, bm.Width, bm.Height)
+                bm.Dispose()
+            Else
+
+                ' Fallback mask is a solid black 200x200 square; the 300x300 fill is clipped to
+                ' the bitmap.
+                MaskImage = New Bitmap(200, 200)
+                Dim g As Graphics
+                g = Graphics.FromImage(MaskImage)
+                g.FillRectangle(Brushes.Black, 0, 0, 300, 300)
+            End If
+        ElseIf Settings.Quality >= 81 And Settings.Quality <= 89 Then
+            ' Values 81 to 89 select pages 1 to 9.
+            SelectPage(Settings.Quality - 80)
+        ElseIf Settings.Quality = 100 Then
+
+            MaskImage = CType(ThumbnailBox26.Image.Clone, Bitmap)
+            Dim ax As Integer
+            Dim ay As Integer
+            ax = ThumbnailBox28.Left
+            ay = ThumbnailBox28.Top
+        Else
+            Dim bm As Bitmap
+            bm = CType(Image.FromFile(_materialFiles(Settings.Quality - 1)), Bitmap)
+
+            MaskImage = New Bitmap(bm.Width, bm.Height)
+
+            Dim g As Graphics
+            g = Graphics.FromImage(MaskImage)
+            g.DrawImage(bm, 0, 0, bm.Width, bm.Height)
+            bm.Dispose()
+        End If
+        ' During batch loading only MaskImage is rebuilt; overlay drawing and crop are skipped.
+        If _isInitializing = True Then Exit Sub
+
+        IsAlphaMode = False
+        _needsRedraw = True
+        RenderOverlays()
+        If _isBusy = False Then
+            PreviewImageBox.Refresh()
+        End If
+        UpdatePreview()
+
+        ApplyCrop()
+        RefreshLabels()
+        ' The first mask pick after an image load advances step 2 to 3.
+        If _currentStep = 2 Then
+            _currentStep = 3
+            HideResultPanels()
+        End If
+
+    End Sub
+    Private Sub HandleMouseDrag(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PreviewImageBox.MouseMove
+        _lastMouseX = by.X
+        _lastMouseY = by.Y
+        '偶然中央の場合は無視(Clickイベントが同時Fireする為）
+        If _mouseDownX = _lastMouseX And _mouseDownY = _lastMouseY Then Exit Sub
+
+        ' No dragging while IsCancelled is set.
+        If Settings.IsCancelled Then
+            Exit Sub
+        End If
+
+        If by.Button() = MouseButtons.None Then
+            Exit Sub
+        End If
+
+
+        '右ボタン
+        If by.Button() = MouseButtons.Right Then
+            ' Dragging with the right button switches to resize unless IsModified is set.
+            If Settings.IsModified = False Then    'パレットが上に無いなら
+                _dragMode = 1
+            End If
+        End If
+
+        SkipFontFit = True
+        Dim rt As Single
+        Dim ix, iy As Integer
+        ' Maps control pixels to a space 256 units wide. Example: a 512-pixel-wide box gives rt
+        ' 0.5, so X 300 becomes 150. The Single product is rounded when stored in an Integer.
+        rt = 256 / PreviewImageBox.Width
+        ix = by.X * rt
+        iy = by.Y * rt
+        Select Case _dragMode
+            Case 0
+                Settings.PreviewWidth = ix
+                Settings.PreviewHeight = iy
+
+                If Settings.IsEnabled Then
+                    ' Snaps down to a multiple of 8; for example, 77 becomes 72.
+                    Settings.PreviewWidth = Int(Settings.PreviewWidth / 8) * 8
+                    Settings.PreviewHeight = Int(Settings.PreviewHeight / 8) * 8
+                End If
+            Case 1
+                ' Static locals survive between calls, so this block captures the base size only
+                ' on the first resize drag. After that the base is refreshed only while
+                ' IsSelecting is False.
+                Static _resizeStartPending As Boolean = True
+                Static _baseRadiusX As Single = 0
+                Static _baseRadiusY As Single = 0
+                If _resizeStartPending Then
+
+                    _baseRadiusX = Settings.FrameWidth
+                    _baseRadiusY = Settings.FrameHeight
+                    If _baseRadiusX < 8 Then _baseRadiusX = 8
+                    If _baseRadiusY < 8 Then _baseRadiusY = 8
+
+                    _resizeStartPending = False
+                End If
+                If IsSelecting = False Then
+                    _baseRadiusX = Settings.FrameWidth
+                    _baseRadiusY = Settings.FrameHeight
+                End If
+                Settings.FrameWidth = Math.Abs(Settings.PreviewWidth - ix)
+                Settings.FrameHeight = Math.Abs(Settings.PreviewHeight - iy)
+
+                ' The offset from the center on each axis is multiplied by the square root of 2,
+                ' so an offset of 50 gives about 70.7. Both sides are then held at 8 or more.
+                Settings.FrameWidth = CSng(Settings.FrameWidth * 1.41421356)
+                Settings.FrameHeight = CSng(Settings.FrameHeight * 1.41421356)
+                If Settings.FrameWidth < 8 Then Settings.FrameWidth = 8
+                If Settings.FrameHeight < 8 Then Settings.FrameHeight = 8
+
+                If Settings.IsEnabled Then
+                    Settings.FrameWidth = Int(Settings.FrameWidth / 8) * 8
+                    Settings.FrameHeight = Int(Settings.FrameHeight / 8) * 8
+                End If
+
+                If IsSelecting Then
+
+                    Dim oldDiag, newDiag As Single
+                    '対角線の比率を保ったまま compact化
+                    oldDiag = CSng(Math.Sqrt(Math.Pow(_baseRadiusX, 2) + Math.Pow(_baseRadiusY, 2)))
+                    newDiag = CSng(Math.Sqrt(Math.Pow(Settings.FrameWidth, 2) + Math.Pow(Settings.FrameHeight, 2)))
+                    Settings.FrameWidth = newDiag / oldDiag * _baseRadiusX
+                    Settings.FrameHeight = newDiag / oldDiag * _baseRadiusY
+                    If Settings.FrameWidth < 8 Then Settings.FrameWidth = 8
+                    If Settings.FrameHeight < 8 Then Settings.FrameHeight = 8
+
+                End If
+            Case 2
+                _currentAngle = ComputeAngle(ix, iy, Settings.PreviewWidth, Settings.PreviewHeight)
+                ' Adding 720 keeps the left operand of Mod positive, since Mod keeps the sign of
+                ' the dividend. Example: pointer at 10 degrees with start 350 gives (10 - 350 +
+                ' 720) Mod 360 = 20.
+                Settings.Mode = CInt((_currentAngle - _startAngle + 720) Mod 360)
+
+                If Settings.IsEnabled Then
+                    ' Snaps down to a multiple of 10 degrees; for example, 37 becomes 30.
+                    Settings.Mode = CInt(Int(Settings.Mode / 10) * 10)
+                End If
+
+        End Select
+
+        RenderOverlays()
+        PreviewImageBox.Refresh()
+        RefreshLabels()
+
+    End Sub
+    Private Sub HandleMouseDown(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PreviewImageBox.MouseDown
+        _mouseDownX = by.X
+        _mouseDownY = by.Y
+
+        ListContextMenu.Visible = False
+
+
+        If by.Button() = MouseButtons.Right Then
+            _isRightButton = True
+        Else
+            _isRightButton = False
+        End If
+
+        ' Both prompts apply only to the left button. Answering No leaves every flag as it was and
+        ' starts no drag.
+        If Settings.IsCancelled AndAlso by.Button() = MouseButtons.Left Then
+            Dim st As String
+            st = "完全一致状態を解除しますか"
+            Dim ret As Integer
+            ret = Settings.ShowMessage(st, MsgBoxStyle.YesNo)
+            If ret = MsgBoxResult.Yes Then
+                SettingsTabs.SelectedTab = GeneralTab
+                GeneralTab.Refresh()
+                ' Blocks the UI thread for one second, with the newly selected tab already
+                ' repainted.
+                Threading.Thread.Sleep(1000)
+
+
+                Settings.IsCancelled = False
+                LockCheckBox.Checked = False
+                MuteCheckBox.Checked = False
+                Settings.IsPinned = False
+
+                Exit Sub
+            End If
+        ElseIf Settings.IsPinned AndAlso by.Button() = MouseButtons.Left Then
+            Dim st As String
+            st = "透かし合成状態を解除しますか"
+            Dim ret As Integer
+            ret = Settings.ShowMessage(st, MsgBoxStyle.YesNo)
+            If ret = MsgBoxResult.Yes Then
+                SettingsTabs.SelectedTab = AdvancedTab
+                AdvancedTab.Refresh()
+                Threading.Thread.Sleep(1000)
+
+                MuteCheckBox.Checked = False
+
+                Exit Sub
+            End If
+
+        Else
+
+
+            SkipFontFit = True
+            Dim rt As Single
+            Dim ix, iy As Integer
+            rt = 256 / PreviewImageBox.Width
+            ix = by.X * rt
+            iy = by.Y * rt
+
+            ' GetPixel throws for coordinates outside the bitmap, so clicks outside it return
+            ' before the call.
+            If ix < 0 Then Exit Sub
+            If iy < 0 Then Exit Sub
+            If ix >= OverlayImage.Width Then Exit Sub
+            If iy >= OverlayImage.Height Then Exit Sub
+            '選択されたモードにより動作が異なる
+
+            If Settings.IsResizing Then
+                _dragMode = 2
+                ' Stores pointer angle minus current rotation, so the first move leaves Mode
+                ' unchanged and rotation then follows the pointer. Example: Mode 30 and pointer at
+                ' 100 give start 70; moving to 110 gives Mode 40.
+                _startAngle = CSng(((ComputeAngle(ix, iy, Settings.PreviewWidth, Settings.PreviewHeight) - Settings.Mode + 720) Mod 360))
+            ElseIf Settings.IsMoving Then
+                _dragMode = 1
+            ElseIf Settings.IsModified Then
+                _dragMode = 0
+            Else
+                Dim c As Color
+                ' The overlay colour under the pointer picks the action: red 255 resizes,
+                ' otherwise blue 255 rotates, and anything else moves. Red is tested first, so a
+                ' pixel with both at 255 resizes.
+                c = OverlayImage.GetPixel(ix, iy)
+
+                If c.R = 255 Then
+                    _dragMode = 1
+                ElseIf c.B = 255 Then
+                    _dragMode = 2
+                    _startAngle = CSng(((ComputeAngle(ix, iy, Settings.PreviewWidth, Settings.PreviewHeight) - Settings.Mode + 720) Mod 360))
+                Else
+                    _dragMode = 0
+                End If
+            End If
+
+            _needsRedraw = False
+
+            RenderOverlays()
+            PreviewImageBox.Refresh()
+            Opacity = 1
+            RefreshLabels()
+
+        End If
+
+    End Sub
+
+
+#End Region
+
+
+    Private Sub NoOpHandler(ByVal value1 As System.Object, ByVal value2 As System.Object, ByVal value3 As System.Object, ByVal value4 As System.Object, ByVal value5 As System.Object, ByVal value6 As System.Object, ByVal value7 As System.Object, ByVal value8 As System.Object)
+    End Sub
+
+
+
+
+End Class
+End Namespace

@@ -1,0 +1,945 @@
+Imports System.IO
+
+Namespace ImageEditor
+Partial Public Class MainForm
+    Inherits Form
+
+    Private Sub TrimTransparentBorder()
+
+        Dim y1 As Integer = -10
+        Dim y2 As Integer = 100000
+        Dim x1 As Integer = -10
+        Dim x2 As Integer = 100000
+        Dim col As System.Drawing.Color
+        Dim w As Integer = RegionImage.Width - 1
+        Dim h As Integer = RegionImage.Height - 1
+        ' Only a band of xs + 1 rows or columns is searched at each edge. Example: width 1000
+        ' gives w = 999, and xs = 999 / 256 = 3.9 rounds to 4, so rows 0..4 are checked.
+        Dim xs As Integer = w / 256
+        If xs <= 1 Then xs = 1
+        Dim i As Integer
+        Dim j As Integer
+        Dim k As Integer
+        Dim l As Integer
+
+
+        ' w and h are the last indices, so images narrower or shorter than 6 pixels are left
+        ' unchanged.
+        If w < 5 Or h < 5 Then Exit Sub
+
+        y1 = 0
+        y2 = h
+        x1 = 0
+        x2 = w
+        ' If the whole band is transparent, y1 is left at xs, so the top trim never exceeds xs
+        ' rows. The other three edges behave the same way.
+        For j = 0 To xs
+            y1 = j
+            For i = 0 To w
+                col = RegionImage.GetPixel(i, j)
+                If col.A <> 0 Then
+                    y1 = j
+                    ' Pushing both loop variables past their limits ends both loops at the first
+                    ' opaque pixel.
+                    i = 10000
+                    j = 10000
+                End If
+            Next
+        Next
+        For j = h To h - xs Step -1
+            y2 = j
+            For i = 0 To w
+                col = RegionImage.GetPixel(i, j)
+                If col.A <> 0 Then
+                    y2 = j
+                    i = 10000
+                    j = -1
+                End If
+            Next
+        Next
+
+        For k = 0 To xs
+            x1 = k
+            For l = 0 To h
+                col = RegionImage.GetPixel(k, l)
+                If col.A <> 0 Then
+                    x1 = k
+                    l = 10000
+                    k = 10000
+                End If
+            Next
+        Next
+        For k = w To w - xs Step -1
+            x2 = k
+            For l = 0 To h
+                col = RegionImage.GetPixel(k, l)
+                If col.A <> 0 Then
+                    x2 = k
+                    k = -1
+                    l = 10000
+                End If
+            Next
+        Next
+        ' x2 and y2 are inclusive, hence the + 1.
+        Dim rc As New System.Drawing.Rectangle(x1, y1, x2 - x1 + 1, y2 - y1 + 1)
+        RegionImage = RegionImage.Clone(rc, System.Drawing.Imaging.PixelFormat.Format32bppArgb)
+
+    End Sub
+
+    Private Sub RefreshEditorLayout(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RefreshLayoutButton.Click
+
+        ' _hasError stays True for the whole rebuild and is cleared before the labels are
+        ' refreshed.
+        _hasError = True
+        RenderOverlays()
+
+        ComputeCanvasLayout()
+
+        RefreshPreview()
+
+        RenderOverlays()
+        UpdatePreview()
+
+        ApplyCrop()
+
+        RenderOverlays()
+        UpdatePreview()
+
+        ResizeImagePreviews()
+
+        _hasError = False
+        RefreshLabels()
+
+    End Sub
+
+    ''' <summary>
+    ''' _sourceImage must be loaded, since its Width and Height are divisors below. The factor i
+    ''' makes the longer preview side 128 units whatever the box size.
+    ''' </summary>
+    Public Sub ComputeCanvasLayout()
+
+        Dim i As Single
+
+        i = (256 / PreviewImageBox.Width)
+        Settings.PreviewWidth = (PreviewImageBox.Width / 2) * i
+        Settings.PreviewHeight = (PreviewImageBox.Height / 2) * i
+        Settings.FrameWidth = Settings.PreviewWidth
+        Settings.FrameHeight = Settings.PreviewHeight
+        Settings.Mode = 0
+
+        ' Frame values keep the source aspect, while the shorter Preview side is raised to match
+        ' the longer one. Example: box 512 x 512 and source 800 x 400 give i = 0.5, Frame 128 x 64
+        ' and Preview 128 x 128.
+        If _sourceImage.Width >= _sourceImage.Height Then
+            Settings.PreviewWidth = (PreviewImageBox.Width / 2) * i
+            Settings.PreviewHeight = (PreviewImageBox.Height / 2) * (_sourceImage.Height / _sourceImage.Width) * i
+            Settings.FrameWidth = Settings.PreviewWidth
+            Settings.FrameHeight = Settings.PreviewHeight
+            ' (a - b) / 2 * 2 equals a - b under floating division, so PreviewHeight ends equal to
+            ' PreviewWidth.
+            Settings.PreviewHeight += (Settings.PreviewWidth - Settings.PreviewHeight) / 2 * 2
+        Else
+            Settings.PreviewWidth = (PreviewImageBox.Height / 2) * (_sourceImage.Width / _sourceImage.Height) * i
+            Settings.PreviewHeight = (PreviewImageBox.Width / 2) * i
+            Settings.FrameWidth = Settings.PreviewWidth
+            Settings.FrameHeight = Settings.PreviewHeight
+            Settings.PreviewWidth += (Settings.PreviewHeight - Settings.PreviewWidth) / 2 * 2
+        End If
+    End Sub
+
+    Private Sub OpenMaskImage(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OpenMaskButton.Click
+
+        Dim s As Bitmap
+        Dim tr As Bitmap
+        Dim pr As Boolean
+        Dim iz As String
+        Dim g As Graphics
+
+        SuspendTopMost()
+
+        If System.IO.Directory.Exists(ImageFolder) = False Then
+            System.IO.Directory.CreateDirectory(ImageFolder)
+        End If
+
+        Dim files() = System.IO.Directory.GetFiles(ImageFolder)
+        ' Falls back to My Pictures while the image folder is empty.
+        If files.Length = 0 Then
+            LoadImageDialog.InitialDirectory = System.Environment.GetFolderPath(Environment.SpecialFolder.MyPictures)
+        Else
+            LoadImageDialog.InitialDirectory = ImageFolder
+        End If
+
+        LoadImageDialog.Filter = "イメージ|" & FilterLabel & "|JPEG形式|*.jpg;*.jpeg;*.jpe;*.jfif;|PNG形式|*.png;|BMP形式|*.bmp;*.dib;|TIFF形式|*.tiff;*.tif;|GIF形式|*.gif"
+        If Settings.SupportsWebp = True Then LoadImageDialog.Filter += ";|Webp形式|*.webp"
+
+        If LoadImageDialog.ShowDialog() = DialogResult.Cancel Then
+            RestoreTopMost()
+            Exit Sub
+        End If
+
+        iz = LoadImageDialog.FileName
+
+        pr = False
+        _engine.VerifyRoundTrip(iz, pr)
+        If pr = False Then
+            Settings.ShowMessage("このファイルはマスク画像には使えません")
+            RestoreTopMost()
+            Exit Sub
+        End If
+        Settings.LastError = iz
+
+        ' The mask is drawn stretched to the size of _baseBitmap. The loaded bitmap is then
+        ' disposed, which releases the file that Bitmap.FromFile keeps open.
+        s = CType(Bitmap.FromFile(iz), Bitmap)
+        tr = New Bitmap(_baseBitmap.Width, _baseBitmap.Height)
+        g = System.Drawing.Graphics.FromImage(tr)
+        g.DrawImage(s, 0, 0, tr.Width, tr.Height)
+        ' A clone goes to the picture box, so disposing tr does not affect what it shows.
+        ThumbnailBox28.Image = CType(tr.Clone, Image)
+        s.Dispose()
+        tr.Dispose()
+
+        ' Quality is reset to 0 so that preset 0 is applied for the new mask.
+        Settings.Quality = 0
+        If Settings.Quality = 0 Then SelectPreset0(sender, e)
+
+        RenderOverlays()
+        UpdatePreview()
+
+        ApplyCrop()
+
+        RenderOverlays()
+        UpdatePreview()
+
+        ResizeImagePreviews()
+        RestoreTopMost()
+
+    End Sub
+
+    Private Sub SyncCheckedState(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles GrayscaleCheckBox.CheckedChanged
+
+        Settings.IsPreviewing = GrayscaleCheckBox.Checked
+        ' Mirrored before the initialising check, so the menu item follows the checkbox even
+        ' during start-up.
+        If Settings.IsPreviewing <> StatusBarMenuItem.Checked Then
+            StatusBarMenuItem.Checked = Settings.IsPreviewing
+        End If
+
+        If _isInitializing = True Then Exit Sub
+
+        UpdatePreview()
+
+        ApplyCrop()
+
+        RefreshLabels()
+        RenderOverlays()
+
+        UpdatePreview()
+
+    End Sub
+
+    Private Sub ValidateTextInput(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FilterTextBox.TextChanged
+
+        Dim i As String
+        Dim j As Boolean
+
+        i = FilterTextBox.Text
+
+        j = False
+        _engine.VerifyRoundTrip(i, j)
+        If j = False Then
+            Settings.ShowMessage("この文字は使えません")
+            ' Restoring the last accepted word raises TextChanged again, which validates and
+            ' renders that word.
+            FilterTextBox.Text = Settings.Word
+            Exit Sub
+        End If
+
+        Settings.Word = FilterTextBox.Text
+
+        RenderTextPreview()
+        _fadeSteps = 10
+
+    End Sub
+
+    Private Sub RenderTextPreview()
+
+        Dim tempbmp As Bitmap
+        Dim temp As Integer
+        Dim pic_font As System.Drawing.Font
+        Dim pic_temp As Integer
+        Dim p_temp As Integer
+        Dim tempgfx As System.Drawing.Graphics
+        Dim temp2 As Integer
+        Dim temp3 As Integer
+        Dim temp4 As Integer
+        Dim s2 As String
+        Dim i As Integer
+        Dim temp_font As Integer
+        Dim temp_cr As Integer
+        Dim temp_row As Integer
+        Dim temp_column As Integer
+        Dim temp_a As Integer
+        Dim temp_b As Integer
+
+        ' Skipped only while initialising and busy, unless Quality is 100.
+        If _isInitializing = True Then
+            If _isBusy = True Then
+                If Settings.Quality <> 100 Then Exit Sub
+            End If
+        End If
+
+        s2 = Settings.Word
+        If s2 = "" Then s2 = " "
+
+        temp = 0
+        pic_temp = 0
+        temp2 = 0
+
+        ' A line break is counted on CR only; LF is skipped, so CRLF counts once. temp ends as the
+        ' number of breaks and pic_temp as the longest line length.
+        For i = 1 To Len(s2)
+            If Mid(s2, i, 1) = vbCr Then
+                temp += 1
+                temp2 = 0
+            Else
+                If Mid(s2, i, 1) = vbLf Then
+                Else
+                    temp2 += 1
+                    If temp2 >= pic_temp Then
+                        pic_temp = temp2
+                    End If
+                End If
+            End If
+        Next
+
+        Settings.Step = temp + 1
+
+        temp_font = 1024
+        pic_font = New Font(Settings.Separator, temp_font)
+
+        p_temp = pic_temp + temp + 1
+        ' The font size is 1024 divided by (longest line + line count) once that sum exceeds 6,
+        ' and never below 12. Example: a single 10-character line gives 1024 / 11 = 93.
+        If p_temp > 6 Then temp_font = temp_font / p_temp
+        If temp_font < 12 Then temp_font = 12
+
+        ApplyFontStyle(temp_font, pic_font)
+
+        temp2 = temp_font * pic_temp * 1.7
+        temp3 = temp_font * (temp + 1) * 2 * 0.7
+
+        ' The Integer arguments pass through ByRef Object, so the Single measurements come back
+        ' rounded to whole pixels.
+        Call MeasureTextSize(temp4, temp_b)
+        tempbmp = New Bitmap(temp4 + 2, temp_b + 1)
+        tempgfx = Graphics.FromImage(tempbmp)
+
+        tempgfx.FillRectangle(Brushes.White, 0, 0, tempbmp.Width, tempbmp.Height)
+        tempgfx.DrawString(s2, pic_font, System.Drawing.Brushes.Black, 0, 0)
+        ' A clone goes to ThumbnailBox26, so disposing tempbmp leaves the preview intact.
+        ThumbnailBox26.Image = CType(tempbmp.Clone, Image)
+
+        tempbmp.Dispose()
+
+        If Settings.Quality = 100 Then RefreshPreview()
+
+        temp_cr = ThumbnailBox26.Left
+        temp_row = ThumbnailBox26.Top
+        temp_column = ThumbnailBox26.Width
+        temp_a = ThumbnailBox26.Height
+
+        ' NoteLabel sits 4 pixels outside ThumbnailBox26 on every side, framing it.
+        NoteLabel.Left = temp_cr - 4
+        NoteLabel.Top = temp_row - 4
+        NoteLabel.Width = temp_column + 8
+        NoteLabel.Height = temp_a + 8
+
+        StatusLabel.Refresh()
+
+    End Sub
+
+    ''' <summary>
+    ''' Repeats the sizing rule of RenderTextPreview, but without the floor of 12.
+    ''' </summary>
+    Private Sub MeasureTextSize(ByRef textWidth As Object, ByRef textHeight As Object)
+
+        Dim tempbmp As Bitmap
+        Dim temp As Integer
+        Dim pic_font As System.Drawing.Font
+        Dim pic_temp As Integer
+        Dim p_temp As Integer
+        Dim tempgfx As System.Drawing.Graphics
+        Dim temp2 As Integer
+        Dim s2 As String
+        Dim i As Integer
+
+        Dim siz As SizeF
+
+        s2 = Settings.Word
+        If s2 = "" Then s2 = " "
+
+        temp = 0
+        pic_temp = 0
+        temp2 = 0
+
+
+        For i = 1 To Len(s2)
+            If Mid(s2, i, 1) = vbCr Then
+                temp += 1
+                temp2 = 0
+            Else
+                If Mid(s2, i, 1) = vbLf Then
+                Else
+                    temp2 += 1
+                    If temp2 >= pic_temp Then
+                        pic_temp = temp2
+                    End If
+                End If
+            End If
+        Next
+
+        p_temp = pic_temp + temp + 1
+        temp = 1024
+        If p_temp > 6 Then temp = CType(temp / p_temp, Integer)
+
+        pic_font = New Font(Settings.Separator, temp)
+
+        Call ApplyFontStyle(temp, pic_font)
+
+
+        ' The bitmap only supplies a Graphics for MeasureString; its size does not limit the
+        ' result.
+        tempbmp = New Bitmap(300, 300)
+        tempgfx = Graphics.FromImage(tempbmp)
+
+        siz = tempgfx.MeasureString(Settings.Word, pic_font)
+        textWidth = siz.Width
+        textHeight = siz.Height
+
+    End Sub
+
+    ''' <summary>
+    ''' Finds where the typed text ends on a grid of cells, using the current font at base size 256
+    ''' (never below 12), and returns that point in textWidth and textHeight. Every bitmap drawn
+    ''' here is scratch.
+    ''' </summary>
+    Private Sub BuildMaskTextImage(ByRef textWidth As Object, ByRef textHeight As Object)
+
+        Dim s2 As String
+        Dim i As Integer
+        Dim pic_temp As Integer
+        Dim temp2 As Integer
+        Dim temp3 As Integer
+        Dim pic_font As System.Drawing.Font
+        Dim p_temp As Integer
+        Dim temp As Integer
+        Dim tempbmp As Bitmap
+        Dim tempgfx As System.Drawing.Graphics
+        Dim temp_a As String
+        Dim tempbmp2 As Bitmap
+        Dim tempgfx2 As System.Drawing.Graphics
+        Dim tempbmp3 As Bitmap
+        Dim tempc As Color
+        Dim tempe As Integer
+        Dim tempf As Integer
+        Dim temp_b As String
+        Dim tempg As Integer
+        Dim temph As Integer
+        Dim tempj As Integer
+        Dim tempk As Integer
+        Dim templ As Integer
+        Dim tempm As Integer
+        Dim tempr() As Integer
+        Dim tempt() As Integer
+        Dim tempn() As Object
+        Dim temp_l As Integer
+        Dim temp_k As Integer
+        Dim temp_j As Integer
+        Dim temp_i As Integer
+        Dim temp_h As Integer
+        Dim temp_g As Integer
+        Dim temp_e As Integer
+        Dim temp_d As Integer
+        Dim temp_c As Integer
+
+        s2 = Settings.Word
+        If s2 = "" Then s2 = " "
+
+        pic_temp = 0
+        temp2 = 0
+        temp3 = 0
+
+        For i = 1 To Len(s2)
+            If Mid(s2, i, 1) = vbCr Then
+                pic_temp += 1
+                temp2 = 0
+            Else
+                If Mid(s2, i, 1) = vbLf Then
+                Else
+                    temp2 += 1
+                    If temp2 >= temp3 Then
+                        temp3 = temp2
+                    End If
+                End If
+            End If
+        Next
+
+        Settings.Step = pic_temp + 1
+        p_temp = temp3 + pic_temp + 1
+        temp = 256
+        If p_temp > 6 Then temp = CType(temp / p_temp, Integer)
+        If temp < 12 Then temp = 12
+        pic_font = New Font(Settings.Separator, temp)
+        Call ApplyFontStyle(temp, pic_font)
+
+        temp_g = temp * temp3 * 1.7 + 1
+        temp_h = temp * (pic_temp + 1) * 2 * 0.7
+
+        temp_a = ""
+
+        tempbmp = New Bitmap(temp_g, temp_h)
+        tempbmp2 = New Bitmap(temp * 3, temp * 3)
+        tempgfx2 = Graphics.FromImage(tempbmp2)
+        ' Red fills both cells of both rows. Lime then repaints only the left column, so the scans
+        ' can tell the first cell from the second by colour.
+        tempgfx2.DrawString("■■" & vbNewLine & "■■", pic_font, New SolidBrush(System.Drawing.Color.Red), 0, 0)
+        tempgfx2.DrawString("■  " & vbNewLine & "■  ", pic_font, New SolidBrush(System.Drawing.Color.Lime), 0, 0)
+
+        temph = 0
+        ' Walks the diagonal to the first red pixel. Its index is used as the row for the row scan
+        ' and as the column for the column scan.
+        For tempf = 0 To (temp * 3) - 1
+            tempc = tempbmp2.GetPixel(tempf, tempf)
+            If tempc.R > 100 Then
+                temph = tempf
+                tempf = temp * 3
+            End If
+        Next
+        ' In the row scan, tempj is where lime starts. tempk goes to -1 once lime ends, then takes
+        ' the column where red resumes. The column scan does the same with red only.
+        For tempf = 0 To (temp * 3) - 1
+            tempc = tempbmp2.GetPixel(tempf, temph)
+            If tempj > 0 And tempk = 0 Then
+                If tempc.G = 0 Then
+                    tempk = -1
+                End If
+            End If
+
+            If tempj > 0 And tempk = -1 Then
+                If tempc.R > 100 Then
+                    tempk = tempf
+                End If
+            End If
+
+            If tempj = 0 Then
+                If tempc.G > 100 Then
+                    tempj = tempf
+                End If
+            End If
+
+            tempc = tempbmp2.GetPixel(temph, tempf)
+            If templ > 0 And tempm = 0 Then
+                If tempc.R = 0 Then
+                    tempm = -1
+                End If
+            End If
+
+            If templ > 0 And tempm = -1 Then
+                If tempc.R > 100 Then
+                    tempm = tempf
+                End If
+            End If
+
+            If templ = 0 Then
+                If tempc.R > 100 Then
+                    templ = tempf
+                End If
+            End If
+        Next
+
+        ' temp_l is the horizontal cell pitch and temp_j the line pitch. temp_k and temp_i are the
+        ' left and top offsets of the first cell. Example: lime starting at column 3 and red
+        ' resuming at 35 gives temp_l = 32.
+        temp_l = tempk - tempj
+        temp_k = tempj
+
+        temp_j = tempm - templ
+        temp_i = templ
+
+        temp_g = temp * (temp3 + 1) * 2.5
+        temp_h = temp * (pic_temp + 1) * 2.5
+        tempbmp3 = New Bitmap(temp_g, temp_h)
+        tempgfx = Graphics.FromImage(tempbmp3)
+
+        temp_b = ""
+        ' Each CR gets a marker cell plus another CR, and two marker lines are appended, so the
+        ' red layer always reaches past the last text line.
+        For tempe = 1 To Len(s2)
+            temp_b = Mid(s2, tempe, 1)
+            If temp_b = vbCr Then
+                temp_a = temp_a & temp_b & "■" & vbCr
+            Else
+                temp_a = temp_a & temp_b
+            End If
+        Next
+        temp_a = temp_a & "■" & vbNewLine & "■"
+
+        ' Red markers are drawn first, then the text in blue on top. The probes below read only
+        ' the red channel, so blue glyph pixels count as not red.
+        tempgfx.DrawString(temp_a, pic_font, New SolidBrush(System.Drawing.Color.Red), 0, 0)
+        tempgfx.DrawString(s2, pic_font, New SolidBrush(System.Drawing.Color.Blue), 0, 0)
+
+        ReDim tempr(pic_temp + 1 + 1)
+        ReDim tempt(pic_temp + 1 + 1)
+        ReDim tempn(pic_temp + 1)
+
+        ' tempn(n) records whether the centre of the first cell on line n shows red. The bitmap
+        ' must contain every sample point, or GetPixel throws ArgumentOutOfRangeException.
+        For tempe = 0 To pic_temp + 1
+            tempf = temp_i * 0 + tempe * temp_j + temp_j / 2
+            tempc = tempbmp3.GetPixel(temp_l / 2, tempf)
+
+            If tempc.R > 100.0 Then
+                tempn(tempe) = True
+            Else
+                tempn(tempe) = False
+            End If
+        Next
+        temp_c = pic_temp + 1
+
+        ' temp_c becomes the first index of the run of True entries that ends at the last line. If
+        ' the last line is not red, it stays pic_temp + 1. Example: F, F, T, T gives temp_c = 2,
+        ' so textHeight = temp_i + 2 * temp_j.
+        For tempe = pic_temp + 1 To 1 Step -1
+            If tempn(tempe) = True Then
+                For tempf = tempe To 0 Step -1
+                    If tempn(tempf) = True Then
+                        temp_c = tempf
+                    Else
+                        tempf = 0
+                    End If
+                Next
+            Else
+                tempe = 0
+            End If
+        Next
+        textHeight = temp_i + temp_j * temp_c
+
+        tempgfx.DrawLine(New Pen(System.Drawing.Color.Black, 24), 0, textHeight, temp_l + temp_k, textHeight)
+        For tempe = 0 To pic_temp + 1
+            tempg = 0
+            ' Scans each line leftwards from temp3 * temp_l + temp for the first pixel with no red
+            ' after one with red above 150. GoTo leaves the scan at the first hit. The largest hit
+            ' over all lines becomes textWidth.
+            For tempf = temp3 * temp_l + 1 * temp To 0 Step -1
+                temp_e = tempf
+                temp_d = temp_i + 3 + tempe * temp_j + temp_j / 2 * 0
+                tempc = tempbmp3.GetPixel(temp_e, temp_d)
+                If tempc.R > 150 And tempg = 0 Then
+                    tempg = 1
+                End If
+
+                If tempc.R = 0 And tempg = 1 Then
+                    tempr(tempe) = temp_e
+                    tempf = temp3 + 2
+                    tempgfx.FillRectangle(Brushes.Lime, temp_e, temp_d, temp, temp)
+                    GoTo here1
+                End If
+            Next
+            tempgfx.FillRectangle(Brushes.Gray, tempr(tempe), temp_d, temp, temp)
+here1:
+        Next
+
+        temp_e = 0
+        temp_d = 0
+
+        For tempe = 0 To pic_temp + 1
+            If temp_e < tempr(tempe) Then
+                temp_e = tempr(tempe)
+                temp_d = temp_i + 3 + tempe * temp_j + temp_j / 2 * 0
+            End If
+        Next
+        textWidth = temp_e
+
+        tempgfx.DrawString("#", pic_font, Brushes.Black, temp_e, temp_d)
+
+        tempgfx.FillRectangle(New SolidBrush(System.Drawing.Color.FromArgb(100, 255, 0, 0)), 0, 0, textWidth, textHeight)
+
+        tempbmp = CType(tempbmp3.Clone, Bitmap)
+
+        tempbmp2.Dispose()
+
+        tempbmp3.Dispose()
+
+    End Sub
+
+    ''' <summary>
+    ''' Bold comes from ShowGrid, italic from IsDragging and underline from IsDropped, as ChooseFont
+    ''' stores them; strikeout is never applied. Settings.Separator holds the font family name.
+    ''' </summary>
+    Private Sub ApplyFontStyle(ByVal fontSize As Integer, ByRef targetFont As Font)
+        Dim tempk As Boolean
+        Dim italic As Boolean, tempa As Boolean
+        Dim temps As String
+        Dim fontName As String
+        tempk = Settings.ShowGrid
+        italic = Settings.IsDragging
+        tempa = Settings.IsDropped
+
+        temps = Settings.Separator
+        fontName = temps
+
+        If tempk = True Then
+            If italic = True Then
+                If tempa = True Then
+                    targetFont = New Font(fontName, fontSize, FontStyle.Bold Or FontStyle.Italic Or FontStyle.Underline)
+                Else
+                    targetFont = New Font(fontName, fontSize, FontStyle.Bold Or FontStyle.Italic)
+                End If
+            Else
+                If tempa = True Then
+                    targetFont = New Font(fontName, fontSize, FontStyle.Bold Or FontStyle.Underline)
+                Else
+                    targetFont = New Font(fontName, fontSize, FontStyle.Bold)
+                End If
+            End If
+        Else
+            If italic = True Then
+                If tempa = True Then
+                    targetFont = New Font(fontName, fontSize, FontStyle.Italic Or FontStyle.Underline)
+                Else
+                    targetFont = New Font(fontName, fontSize, FontStyle.Italic)
+                End If
+            Else
+                If tempa = True Then
+                    targetFont = New Font(fontName, fontSize, FontStyle.Underline)
+                Else
+                    targetFont = New Font(fontName, fontSize)
+                End If
+            End If
+        End If
+
+    End Sub
+
+    Private Sub ChooseFont(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FontButton.Click
+
+        Dim temp As Font
+        Dim temp2 As FontStyle
+
+        SuspendTopMost()
+
+        Call ApplyFontStyle(12, temp)
+        FontChooser.Font = temp
+
+        If FontChooser.ShowDialog() = DialogResult.Cancel Then
+            RestoreTopMost()
+            Exit Sub
+        End If
+
+        ' These settings are written before RenderTextPreview, which reads them.
+        Settings.Separator = FontChooser.Font.Name
+        FooterLabel2.Text = Settings.Separator
+        ' Strikeout is cleared for the text box and not kept in Settings, so it never reaches the
+        ' rendered text.
+        temp2 = FontChooser.Font.Style And Not FontStyle.Strikeout
+        FilterTextBox.Font = New Font(Settings.Separator, FilterTextBox.Font.Size, temp2)
+
+        Settings.ShowGrid = FontChooser.Font.Bold
+        Settings.IsDragging = FontChooser.Font.Italic
+        Settings.IsDropped = FontChooser.Font.Underline
+
+        RenderTextPreview()
+        _fadeSteps = 10
+
+        RenderOverlays()
+        UpdatePreview()
+
+        ApplyCrop()
+
+        RenderOverlays()
+        UpdatePreview()
+
+        ResizeImagePreviews()
+
+        RestoreTopMost()
+
+    End Sub
+
+    Private Sub SaveBackup(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BackupButton.Click
+
+        ' _isBackupMode is set only for this refresh. The selection box is reset to the full area
+        ' before the backup copy is taken.
+        _isBackupMode = True
+        ComputeSelectionRect()
+        _backupImage = CType(_sourceImage.Clone, Bitmap)
+
+        UpdatePreview()
+
+        ApplyCrop()
+        RenderOverlays()
+
+        UpdatePreview()
+        ResizeImagePreviews()
+
+
+        RefreshLabels()
+
+        _isBackupMode = False
+
+    End Sub
+
+    ''' <summary>
+    ''' BoxWidth and BoxHeight are the right and bottom edge coordinates, not sizes, and the drag
+    ''' code moves them as edges. Example: a preview 512 wide and a hover box of 512 x 384 give a
+    ''' box from 0,0 to 256,192.
+    ''' </summary>
+    Private Sub ComputeSelectionRect()
+        Dim temp As Single
+
+        temp = (256 / PreviewImageBox.Width)
+        Settings.BoxWidth = HoverPictureBox.Width * temp
+        Settings.BoxX = 0
+        Settings.BoxY = 0
+        Settings.BoxHeight = HoverPictureBox.Height * temp
+    End Sub
+
+    Private Sub OnPreviewShown(ByVal sender As Object, ByVal e As System.EventArgs) Handles HoverPictureBox.MouseEnter
+
+        If _isLoading = True Then Exit Sub
+        RenderOverlays()
+
+        PreviewImageBox.Refresh()
+
+        _isPaintEnabled = True
+        ResizeImagePreviews()
+
+    End Sub
+
+    Private Sub OnPreviewHidden(ByVal sender As Object, ByVal e As System.EventArgs) Handles HoverPictureBox.MouseLeave
+
+        _isPaintEnabled = False
+        ResizeImagePreviews()
+
+    End Sub
+
+    Private Sub OnCanvasMouseMove(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles HoverPictureBox.MouseMove
+
+        Dim pr As Integer
+        Dim k As Single
+        Dim j As Integer
+
+        If Settings.AutoFit = True Then Exit Sub
+
+        ' Recorded before the button checks, so both hover and drag update the last position.
+        _lastMouseX = e.X
+        _lastMouseY = e.Y
+
+        ' With no button down, this only picks the handle under the cursor from its position
+        ' against the box centre. Nothing moves.
+        If e.Button = MouseButtons.None Then
+
+            j = e.X : pr = e.Y
+
+            Dim dirX As Integer
+            Dim dirY As Integer
+            ' Int(x / 8 * 8) is just the floor of x, since / is floating division. dirX is +1
+            ' right of the centre and -1 left of it; dirY is likewise +1 below and -1 above.
+            dirX = -Math.Sign(Int(((Settings.BoxWidth + Settings.BoxX) / 2 - j) / 8 * 8))
+            dirY = -Math.Sign(Int(((Settings.BoxY + Settings.BoxHeight) / 2 - pr) / 8 * 8))
+
+            Dim distX As Integer
+            Dim distY As Integer
+
+            distX = Math.Abs(Int(((Settings.BoxWidth + Settings.BoxX) / 2 - j) / 8 * 8))
+            distY = Math.Abs(Int(((Settings.BoxY + Settings.BoxHeight) / 2 - pr) / 8 * 8))
+
+            ' Within 20 of the centre on either axis, the nearer edge is picked (5 top, 6 bottom,
+            ' 7 left, 8 right). Elsewhere a corner is picked (1 top-left, 2 top-right, 3
+            ' bottom-left, 4 bottom-right), matching the Select Case below.
+            If (dirX = 0) And (dirY = 0) Then
+                _dragMode2 = 0
+            ElseIf (distX < 20) Or (distY < 20) Then
+                If distX > distY Then
+                    If dirX > 0 Then
+                        _dragMode2 = 8
+                    Else
+                        _dragMode2 = 7
+                    End If
+                Else
+                    If dirY > 0 Then
+                        _dragMode2 = 6
+                    Else
+                        _dragMode2 = 5
+                    End If
+                End If
+            ElseIf dirX >= 0 Then
+                If dirY >= 0 Then
+                    _dragMode2 = 4
+                Else
+                    _dragMode2 = 2
+                End If
+            ElseIf dirY >= 0 Then
+                _dragMode2 = 3
+            Else
+                _dragMode2 = 1
+            End If
+
+            HoverPictureBox.Refresh()
+            Exit Sub
+        End If
+
+        If e.Button <> MouseButtons.Left Then Exit Sub
+
+        ' Drag positions are scaled to the 256-unit space and clamped to the box, so x stays in
+        ' 0..256.
+        k = 256 / HoverPictureBox.Width
+
+        j = e.X * k : pr = e.Y * k
+        If j < 0 Then j = 0
+        If j > HoverPictureBox.Width * k Then j = HoverPictureBox.Width * k
+        If pr < 0 Then pr = 0
+        If pr > HoverPictureBox.Height * k Then pr = HoverPictureBox.Height * k
+
+        ClampSelection()
+
+        ' Each edge moves only while about 4 units remain to the opposite edge, so the box cannot
+        ' collapse or turn inside out.
+        Select Case _dragMode2
+            Case 0
+                Exit Sub
+            Case 1
+                If Settings.BoxWidth > j + 4 Then Settings.BoxX = j
+                If Settings.BoxHeight >= pr + 4 Then Settings.BoxY = pr
+            Case 2
+                If Settings.BoxHeight >= pr + 4 Then Settings.BoxY = pr
+                If Settings.BoxX <= j - 4 Then Settings.BoxWidth = j
+            Case 3
+                If Settings.BoxWidth > j + 4 Then Settings.BoxX = j
+                If Settings.BoxY < pr - 4 Then Settings.BoxHeight = pr
+            Case 4
+                If Settings.BoxX <= j - 4 Then Settings.BoxWidth = j
+                If Settings.BoxY < pr - 4 Then Settings.BoxHeight = pr
+            Case 5
+                If Settings.BoxHeight >= pr + 4 Then Settings.BoxY = pr
+            Case 6
+                If Settings.BoxY < pr - 4 Then Settings.BoxHeight = pr
+            Case 7
+                If Settings.BoxWidth > j + 4 Then Settings.BoxX = j
+            Case 8
+                If Settings.BoxX <= j - 4 Then Settings.BoxWidth = j
+        End Select
+
+        ClampSelection()
+
+        ClampSelection()
+
+        RefreshLabels()
+        TitleLabel2.Refresh()
+
+        HoverPictureBox.Refresh()
+
+    End Sub
+
+End Class
+End Namespace

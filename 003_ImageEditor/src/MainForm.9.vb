@@ -1,0 +1,781 @@
+Namespace ImageEditor
+Partial Public Class MainForm
+    Inherits Form
+
+    ''' <summary>
+    ''' Draws the letterboxed image frame, the crop box and the active handle, or only a status
+    ''' caption when a special mode is on.
+    ''' </summary>
+    Private Sub PaintPreview(sender As System.Object, e As System.Windows.Forms.PaintEventArgs) Handles HoverPictureBox.Paint
+        '見切れ等描画
+        Dim zoomscl As Single = 256 / HoverPictureBox.Width
+        If _isPaintEnabled = False Then Exit Sub
+        If Settings.IsCancelled Or Settings.AutoFit Or Settings.IsPinned Then
+            Dim fontsize As Single = 16
+            Dim sf As Font = New Font(Control.DefaultFont.Name, fontsize, FontStyle.Bold)
+            Dim drawStr As String = "□ 完全一致"
+            If Settings.AutoFit Then
+                drawStr = "□ 最小切抜"
+            ElseIf Settings.IsPinned Then
+                drawStr = "□ 文字透かし"
+            End If
+            Dim size As SizeF = e.Graphics.MeasureString(drawStr, sf)
+            ' The font is rescaled so the caption spans 80% of PreviewImageBox's width. Example: a
+            ' caption 100 pixels wide at 16 points in a 300-pixel box gives 38.4 points.
+            fontsize = fontsize / size.Width * 0.8 * PreviewImageBox.Width
+            sf = New Font(Control.DefaultFont.Name, fontsize, FontStyle.Bold)
+            size = e.Graphics.MeasureString(drawStr, sf)
+            Dim x As Integer = (PreviewImageBox.Width - size.Width) / 2
+            Dim y As Integer = (PreviewImageBox.Height - size.Height) / 2
+            Dim outer_color As Brush = New SolidBrush(Color.Yellow)
+            Dim bodercolor As Brush = New SolidBrush(Color.Red)
+            If Settings.AutoFit Then
+                bodercolor = New SolidBrush(Color.Blue)
+            ElseIf Settings.IsPinned Then
+                bodercolor = New SolidBrush(Color.DarkBlue)
+            End If
+            ' Eight yellow copies offset by 1 and 2 pixels form an outline under the coloured
+            ' caption, which is drawn last.
+            e.Graphics.DrawString(drawStr, sf, outer_color, x - 1, y - 0)
+            e.Graphics.DrawString(drawStr, sf, outer_color, x + 1, y - 0)
+            e.Graphics.DrawString(drawStr, sf, outer_color, x - 0, y - 1)
+            e.Graphics.DrawString(drawStr, sf, outer_color, x - 0, y + 1)
+            e.Graphics.DrawString(drawStr, sf, outer_color, x - 2, y - 0)
+            e.Graphics.DrawString(drawStr, sf, outer_color, x + 2, y - 0)
+            e.Graphics.DrawString(drawStr, sf, outer_color, x - 0, y - 2)
+            e.Graphics.DrawString(drawStr, sf, outer_color, x - 0, y + 2)
+            e.Graphics.DrawString(drawStr, sf, bodercolor, x, y)
+
+            ' The regular-weight tick is drawn at the same origin over the leading □, so the box
+            ' shows as ticked. Its outline is blue for AutoFit and red otherwise.
+            sf = New Font(Control.DefaultFont.Name, fontsize)
+            outer_color = New SolidBrush(Color.Red)
+            If Settings.AutoFit Then
+                outer_color = New SolidBrush(Color.Blue)
+            End If
+            drawStr = "✔"
+            e.Graphics.DrawString(drawStr, sf, outer_color, x - 1, y - 0)
+            e.Graphics.DrawString(drawStr, sf, outer_color, x + 1, y - 0)
+            e.Graphics.DrawString(drawStr, sf, outer_color, x - 0, y - 1)
+            e.Graphics.DrawString(drawStr, sf, outer_color, x - 0, y + 1)
+            e.Graphics.DrawString(drawStr, sf, Brushes.White, x, y)
+
+            Exit Sub
+        End If
+
+        Dim oW As Integer = _displayBitmap.Width
+        Dim oH As Integer = _displayBitmap.Height
+        Dim PoriX1, PoriY1, drawW, PoriX2, PoriY2 As Integer
+        ' The longer image side fills the base size, and the shorter side is scaled and centred.
+        ' Example: 400 by 200 with a 256 by 256 base gives rows 64 to 191.
+        If oW > oH Then '長方形(横)　縮小時
+            PoriX1 = 0
+            PoriX2 = _baseWidth - 1
+            drawW = oW - oH
+            PoriY1 = (_baseHeight / 2) - ((oH / 2) * _baseHeight / oW)
+            PoriY2 = (_baseHeight / 2) + ((oH / 2) * _baseHeight / oW) - 1
+        ElseIf oW < oH Then
+            PoriX1 = (_baseWidth / 2) - ((oW / 2) * _baseWidth / oH)
+            PoriX2 = (_baseWidth / 2) + ((oW / 2) * _baseWidth / oH) - 1
+            drawW = oW - oH
+            PoriY1 = 0
+            PoriY2 = _baseHeight - 1
+        ElseIf oW = oH Then
+            PoriX1 = 0
+            PoriX2 = _baseWidth - 1
+            PoriY1 = 0
+            PoriY2 = _baseHeight - 1
+        End If
+        PoriX1 = PoriX1 / zoomscl
+        PoriX2 = PoriX2 / zoomscl
+        PoriY1 = PoriY1 / zoomscl
+        PoriY2 = PoriY2 / zoomscl
+        e.Graphics.DrawRectangle(Pens.Black, PoriX1, PoriY1, PoriX2 - PoriX1, PoriY2 - PoriY1)
+
+        Dim x1, x2, y1, y2 As Integer
+        x2 = Settings.BoxWidth / zoomscl
+        x1 = Settings.BoxX / zoomscl
+        y1 = Settings.BoxY / zoomscl
+        y2 = Settings.BoxHeight / zoomscl
+        If x2 >= HoverPictureBox.Width Then x2 = HoverPictureBox.Width
+        If x1 <= 0 Then x1 = 0
+        If y1 <= 0 Then y1 = 0
+        If y2 >= HoverPictureBox.Height Then y2 = HoverPictureBox.Height
+        ' The black frame is drawn one pixel inside and the white one one pixel outside, so at
+        ' least one shows on any background.
+        e.Graphics.DrawRectangle(Pens.Black, x1, y1, x2 - x1 - 1, y2 - y1 - 1)
+        e.Graphics.DrawRectangle(Pens.White, x1 - 1, y1 - 1, x2 - x1 + 2 - 1, y2 - y1 + 2 - 1)
+
+        Dim dx, dy As Integer
+        If _dragMode2 <> 0 Then
+            Dim cx As Integer = (x2 + x1) / 2
+            Dim cy As Integer = (y1 + y2) / 2
+            ' These handle numbers match HandlePreviewMouseDown: 1 top-left, 2 top-right, 3
+            ' bottom-left, 4 bottom-right, 5 top, 6 bottom, 7 left, 8 right.
+            Select Case _dragMode2
+                Case 5
+                    dx = cx
+                    dy = y1
+                Case 6
+                    dx = cx
+                    dy = y2
+                Case 7
+                    dx = x1
+                    dy = cy
+                Case 8
+                    dx = x2
+                    dy = cy
+                Case 1
+                    dx = x1
+                    dy = y1
+                Case 3
+                    dx = x1
+                    dy = y2
+                Case 2
+                    dx = x2
+                    dy = y1
+                Case 4
+                    dx = x2
+                    dy = y2
+            End Select
+            ' A 3-pixel white ring under a 1-pixel black ring keeps the handle dot visible on both
+            ' dark and light images.
+            e.Graphics.DrawEllipse(New Pen(Color.White, 3), dx - 3, dy - 3, 6, 6)
+            e.Graphics.DrawEllipse(New Pen(Color.Black), dx - 3, dy - 3, 6, 6)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' A left press in a special mode offers to release that mode. Any other press is recorded and
+    ''' picks the handle for a drag.
+    ''' </summary>
+    Private Sub HandlePreviewMouseDown(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles HoverPictureBox.MouseDown
+        ' A left press in any special mode never starts a drag, whether or not the user agrees to
+        ' release the mode.
+        If Settings.IsCancelled AndAlso e.Button = Windows.Forms.MouseButtons.Left Then
+            '完全一致中なら解除
+            Dim stringDialog As String = "完全一致状態を解除しますか"
+            If Settings.AskYesNo(stringDialog, MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
+                SettingsTabs.SelectedTab = GeneralTab
+                ' Refresh paints the tab at once, so the tab is on screen during the one-second
+                ' Sleep, which blocks the UI thread.
+                GeneralTab.Refresh()
+                Threading.Thread.Sleep(1000)
+                Settings.IsCancelled = False
+                LockCheckBox.Checked = False
+                MuteCheckBox.Checked = False
+                Exit Sub
+            End If
+        ElseIf Settings.AutoFit AndAlso e.Button = Windows.Forms.MouseButtons.Left Then
+            '最小切抜中なら確認
+            Dim stringDialog As String = "_最小切抜状態を解除しますか"
+            If Settings.AskYesNo(stringDialog, MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
+                SettingsTabs.SelectedTab = AdvancedTab
+                AdvancedTab.Refresh()
+                Threading.Thread.Sleep(1000)
+
+                Settings.AutoFit = False
+                ConfirmCheckBox.Checked = False
+                MuteCheckBox.Checked = False
+                Exit Sub
+            End If
+        ElseIf Settings.IsPinned AndAlso e.Button = Windows.Forms.MouseButtons.Left Then
+            Dim stringDialog As String = "透かし合成状態を解除しますか"
+            If Settings.AskYesNo(stringDialog, MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
+                SettingsTabs.SelectedTab = AdvancedTab
+                AdvancedTab.Refresh()
+                Threading.Thread.Sleep(1000)
+                MuteCheckBox.Checked = False
+                Settings.IsPinned = False
+                Exit Sub
+            End If
+        Else
+
+            SkipFontFit = True
+            ' On release, the press point is compared with _lastMouseX/_lastMouseY, which only
+            ' HandleSourceMouseMove records.
+            _mouseDownX = e.X
+            _mouseDownY = e.Y
+            EditContextMenu.Visible = False
+
+            ' A right press chooses no handle, and _dragMode2 keeps its previous value.
+            If e.Button = Windows.Forms.MouseButtons.Right Then
+                _isRightButton = True
+                Exit Sub
+            Else
+                _isRightButton = False
+            End If
+
+            Dim zoomscl As Single = 256 / HoverPictureBox.Width
+            Dim mx As Integer = e.X * zoomscl
+            Dim my As Integer = e.Y * zoomscl
+            ' posi_x1 and posi_y1 give the side of the box centre the press is on (+1 right or
+            ' below, -1 left or above, 0 on the centre). posi_x2 and posi_y2 give the distance
+            ' from the centre in 256-space units. BoxWidth and BoxHeight are averaged with BoxX
+            ' and BoxY, so the code treats them as the right and bottom edges.
+            Dim posi_x1 As Integer = 0 - Math.Sign(Int(((Settings.BoxWidth + Settings.BoxX) / 2 - mx) / 8 * 8))
+            Dim posi_y1 As Integer = 0 - Math.Sign(Int(((Settings.BoxY + Settings.BoxHeight) / 2 - my) / 8 * 8))
+            Dim posi_x2 As Integer = Math.Abs(Int(((Settings.BoxWidth + Settings.BoxX) / 2 - mx) / 8 * 8))
+            Dim posi_y2 As Integer = Math.Abs(Int(((Settings.BoxY + Settings.BoxHeight) / 2 - my) / 8 * 8))
+            ' A press on the exact centre picks no handle, and mode 0 also hides the handle dot in
+            ' PaintPreview.
+            If posi_x1 = 0 And posi_y1 = 0 Then
+                _dragMode2 = 0
+            ElseIf posi_x2 < 20 Or posi_y2 < 20 Then
+                If posi_x2 > posi_y2 Then
+                    If posi_x1 > 0 Then
+                        _dragMode2 = 8
+                    Else
+                        _dragMode2 = 7
+                    End If
+                Else
+                    If posi_y1 > 0 Then
+                        _dragMode2 = 6
+                    Else
+                        _dragMode2 = 5
+                    End If
+                End If
+            Else
+                If posi_x1 >= 0 Then
+                    If posi_y1 >= 0 Then
+                        _dragMode2 = 4
+                    Else
+                        _dragMode2 = 2
+                    End If
+                Else
+                    If posi_y1 >= 0 Then
+                        _dragMode2 = 3
+                    Else
+                        _dragMode2 = 1
+                    End If
+                End If
+            End If
+
+        End If
+    End Sub
+
+    Private Sub HandlePreviewMouseUp(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles HoverPictureBox.MouseUp
+        ' In AutoFit mode a release does nothing, including leaving SkipFontFit as it is.
+        If Settings.AutoFit Then Exit Sub
+        SkipFontFit = False
+
+        ' A right click without movement opens the context menu and skips applying the crop.
+        If _mouseDownX = _lastMouseX And _mouseDownY = _lastMouseY And _isRightButton = True Then
+            EditContextMenu.Visible = True
+            Exit Sub
+        Else
+            EditContextMenu.Visible = False
+        End If
+
+        ApplyCrop()
+        RefreshLabels()
+        HoverPictureBox.Refresh()
+        RenderOverlays()
+
+        ' Cropping suppresses the message, so the step logic below takes the second branch.
+        If Settings.IsCropping Then
+            Settings.ShowMessage = False
+        End If
+
+        If Settings.ShowMessage Then
+            If AutoSaveCheckBox.Checked = False Then
+                _currentStep = 8
+            Else
+                _currentStep = 9
+            End If
+        Else
+            ' Only step 4 advances here: to 6 while cropping and to 5 otherwise. Other steps stay
+            ' as they are.
+            If _currentStep = 4 Then
+                _currentStep = 5
+                If Settings.IsCropping Then
+                    _currentStep = 6
+                End If
+            End If
+        End If
+        HideResultPanels()
+    End Sub
+
+    Private Sub HandleOverlayCheckedChanged(sender As System.Object, e As System.EventArgs) Handles ShowHintCheckBox.CheckedChanged
+        Settings.IsEnabled = ShowHintCheckBox.Checked
+        ShowRulerMenuItem.Checked = Settings.IsEnabled
+        ClearMenuItem.Checked = Settings.IsEnabled
+        ReloadMenuItem.Checked = Settings.IsEnabled
+        ' No prompt is shown while loading.
+        If _isLoading = False Then
+            If Settings.IsEnabled Then
+                If Settings.AutoFit = True Then
+                    ' Answering No leaves both IsEnabled and AutoFit on.
+                    If Settings.AskYesNo("動きが粗くなるので" & Chr(13) & Chr(10) & "最小切抜を解除しますか" _
+                            , MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
+                        ConfirmCheckBox.Checked = False
+                    End If
+                End If
+            End If
+        End If
+        RenderOverlays()
+        UpdatePreview()
+        ApplyCrop()
+        RenderOverlays()
+        UpdatePreview()
+    End Sub
+
+    Private Sub HandleActiveCheckedChanged(sender As System.Object, e As System.EventArgs) Handles ConfirmCheckBox2.CheckedChanged
+        Settings.ShowHint = ConfirmCheckBox2.Checked
+        HelpToolTip.Active = Settings.ShowHint
+    End Sub
+
+    Private Sub HandlePlaceholderEvent(sender As System.Object, e As System.EventArgs) Handles ShowRulerMenuItem.CheckedChanged
+
+    End Sub
+
+    Private Sub HandleMinCropCheckedChanged(sender As System.Object, e As System.EventArgs) Handles ShowToolbarMenuItem.CheckedChanged
+        Settings.AutoFit = ShowToolbarMenuItem.Checked
+        ConfirmCheckBox.Checked = Settings.AutoFit
+    End Sub
+
+    Private Sub HandleSettingCheckedChanged(sender As Object, e As EventArgs) Handles ReadOnlyCheckBox.CheckedChanged
+        Settings.ShowOutline = ReadOnlyCheckBox.Checked
+
+    End Sub
+
+    Private Sub HandleUnusedEvent(sender As System.Object, e As System.EventArgs) Handles ExtraButton.Click
+    End Sub
+
+    Private Sub HandleSmoothCheckedChanged(sender As System.Object, e As System.EventArgs) Handles EnableCheckBox2.CheckedChanged
+        Settings.IsSelecting = EnableCheckBox2.Checked
+        If Settings.IsSelecting <> ToolBarMenuItem.Checked Then
+            ToolBarMenuItem.Checked = Settings.IsSelecting
+        End If
+        ' During initialization the setting is stored, but nothing is re-rendered.
+        If _isInitializing Then
+            Exit Sub
+        End If
+
+        RenderOverlays()
+        UpdatePreview()
+        ApplyCrop()
+        ' While _isBusy is set, the second render pass and ResizeImagePreviews are skipped.
+        If _isBusy = False Then
+            RenderOverlays()
+            UpdatePreview()
+            ResizeImagePreviews()
+        End If
+    End Sub
+
+    Private Sub HandleModeDetailChanged(sender As System.Object, e As System.EventArgs) Handles EnableCheckBox3.CheckedChanged
+        ' HandleModeOneChanged enables this box only while QuaternaryRadio is checked, so the
+        ' index changes only in that mode: checked gives 1, unchecked gives 3.
+        If EnableCheckBox3.Enabled = True Then
+            If EnableCheckBox3.Checked = True Then
+                Settings.SelectedIndex = 1
+            Else
+                Settings.SelectedIndex = 3
+            End If
+            If _isInitializing Then
+                Exit Sub
+            End If
+            RenderOverlays()
+            UpdatePreview()
+            ApplyCrop()
+            If _isBusy = False Then
+                RenderOverlays()
+                UpdatePreview()
+                ResizeImagePreviews()
+            End If
+        End If
+
+    End Sub
+
+    Private Sub HandleModeOneChanged(sender As System.Object, e As System.EventArgs) Handles QuaternaryRadio.CheckedChanged
+        ' This also runs when the radio is unchecked, so 1 is written then too. Each mode handler
+        ' overwrites SelectedIndex.
+        Settings.SelectedIndex = 1
+        If QuaternaryRadio.Checked = True Then
+            If EnableCheckBox3.Checked = True Then
+                Settings.SelectedIndex = 1
+            Else
+                Settings.SelectedIndex = 3
+            End If
+            OpacityScrollBar.Enabled = True
+        End If
+        EnableCheckBox3.Enabled = QuaternaryRadio.Checked
+        If _isInitializing Then
+            Exit Sub
+        End If
+
+        RenderOverlays()
+        UpdatePreview()
+        ApplyCrop()
+        If _isBusy = False Then
+            RenderOverlays()
+            UpdatePreview()
+            ResizeImagePreviews()
+        End If
+
+    End Sub
+
+    Private Sub HandleModeTwoChanged(sender As System.Object, e As System.EventArgs) Handles SecondaryRadio.CheckedChanged
+        ' The index is written before the checks, so unchecking this radio also stores 2.
+        Settings.SelectedIndex = 2
+        If _isInitializing Then
+            Exit Sub
+        End If
+        If SecondaryRadio.Checked = False Then
+            Exit Sub
+        End If
+        ' The opacity scroll bar is disabled only in mode 2.
+        OpacityScrollBar.Enabled = False
+        RenderOverlays()
+        UpdatePreview()
+        ApplyCrop()
+        If _isBusy = False Then
+            RenderOverlays()
+            UpdatePreview()
+            ResizeImagePreviews()
+        End If
+    End Sub
+
+    Private Sub HandleModeZeroChanged(sender As System.Object, e As System.EventArgs) Handles TertiaryRadio.CheckedChanged
+        Settings.SelectedIndex = 0
+        If _isInitializing Then
+            Exit Sub
+        End If
+        If TertiaryRadio.Checked = False Then
+            Exit Sub
+        End If
+        OpacityScrollBar.Enabled = True
+        RenderOverlays()
+        UpdatePreview()
+        ApplyCrop()
+        If _isBusy = False Then
+            RenderOverlays()
+            UpdatePreview()
+            ResizeImagePreviews()
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Picks the drag mode for the source preview: place the point, size, or rotate.
+    ''' </summary>
+    Private Sub HandleSourceMouseDown(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles PreviewPicture.MouseDown
+
+        If Settings.IsSourceEnabled = False Then Exit Sub
+
+        If Settings.IsCancelled AndAlso e.Button = Windows.Forms.MouseButtons.Left Then
+            '完全一致中なら解除
+            Dim stringDialog As String = "完全一致状態を解除しますか"
+            If Settings.AskYesNo(stringDialog, MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
+                SettingsTabs.SelectedTab = GeneralTab
+                GeneralTab.Refresh()
+                Threading.Thread.Sleep(1000)
+                Settings.IsCancelled = False
+                LockCheckBox.Checked = False
+                Exit Sub
+            End If
+        Else
+
+            SkipFontFit = True
+            _mouseDownX = e.X
+            _mouseDownY = e.Y
+            ToolsContextMenu.Visible = False
+            If e.Button = Windows.Forms.MouseButtons.Right Then
+                _isRightButton = True
+            Else
+                _isRightButton = False
+            End If
+
+            Dim zoomscl As Single = 256 / PreviewPicture.Width
+            Dim mx As Integer = e.X * zoomscl
+            Dim my As Integer = e.Y * zoomscl
+            ' A press outside OverlayImage in 256-space sets no new drag mode, but SkipFontFit and
+            ' the button state are already recorded.
+            If mx < 0 Then Exit Sub
+            If my < 0 Then Exit Sub
+
+
+            If mx >= OverlayImage.Width Then Exit Sub
+            If my >= OverlayImage.Height Then Exit Sub
+
+            Dim bm As Color
+            ' The flags take priority over the hit test. Only when none is set is OverlayImage
+            ' redrawn and sampled: red 255 means size (mode 1), otherwise blue 255 means rotate
+            ' (mode 2), and anything else places the point (mode 0).
+            If Settings.IsResizing Then
+                _dragMode3 = 2
+                ' The grab offset is stored so the rotation carries on from the current Index
+                ' without a jump. Example: Index 30 grabbed at 100 degrees stores 70, and moving
+                ' to 130 degrees then gives Index 60. Adding 720 keeps the dividend positive,
+                ' since VB's Mod takes the sign of the dividend.
+                _startAngle = (ComputeAngle(mx, my, Settings.MinWidth, Settings.MinHeight) - Settings.Index + 720) Mod 360
+            ElseIf Settings.IsMoving Then
+                _dragMode3 = 1
+            ElseIf Settings.IsModified Then
+                _dragMode3 = 0
+            Else
+                RenderRotation()
+                bm = OverlayImage.GetPixel(mx, my)
+                If bm.R = 255 Then
+                    _dragMode3 = 1
+                ElseIf bm.B = 255 Then
+                    _dragMode3 = 2
+                    _startAngle = (ComputeAngle(mx, my, Settings.MinWidth, Settings.MinHeight) - Settings.Index + 720) Mod 360
+                Else
+                    _dragMode3 = 0
+                End If
+            End If
+            ' Any positive Opacity makes PaintSource draw the preview at alpha 140 of 255.
+            _needsRedraw = False
+            RenderRotation()
+            PreviewPicture.Refresh()
+            Opacity = 1
+            RefreshLabels()
+        End If
+
+    End Sub
+
+    ''' <summary>
+    ''' While a button is held, updates the point, size or rotation in 256-space.
+    ''' </summary>
+    Private Sub HandleSourceMouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles PreviewPicture.MouseMove
+
+        ' The position is recorded before the enabled check, so the click test in
+        ' HandlePreviewMouseUp still sees the last position.
+        _lastMouseX = e.X
+        _lastMouseY = e.Y
+
+        If Settings.IsSourceEnabled = False Then Exit Sub
+        If e.Button = Windows.Forms.MouseButtons.None Then
+            Exit Sub
+        ElseIf e.Button = Windows.Forms.MouseButtons.Right Then
+            ' Right-dragging always sizes the box unless IsModified is set.
+            If Settings.IsModified = False Then _dragMode3 = 1
+        End If
+        Dim zoomscl As Single = 256 / PreviewPicture.Width
+        Dim mousex As Integer = e.X * zoomscl
+        Dim mousey As Integer = e.Y * zoomscl
+        If _dragMode3 = 0 Then
+            Settings.MinWidth = mousex
+            Settings.MinHeight = mousey
+
+            If Settings.IsEnabled Then
+                ' Int floors, so 131 snaps to 128.
+                Settings.MinWidth = Int(Settings.MinWidth / 8) * 8
+                Settings.MinHeight = Int(Settings.MinHeight / 8) * 8
+            End If
+        ElseIf _dragMode3 = 1 Then
+            '範囲指定
+            Dim srx, stry As Single
+            ' Static locals keep their values across calls and across drags. _resetSizeOnNextDrag
+            ' is never set back to True, so the 8-unit floor on the reference size is applied on
+            ' the first size drag only.
+            Static _resetSizeOnNextDrag As Boolean = True
+            Static _previousWidth As Single = 0
+            Static _previousHeight As Single = 0
+            If _resetSizeOnNextDrag Then
+                _previousWidth = Settings.MaxWidth
+                _previousHeight = Settings.MaxHeight
+                If _previousWidth < 8 Then _previousWidth = 8
+                If _previousHeight < 8 Then _previousHeight = 8
+                _resetSizeOnNextDrag = False
+            End If
+            ' Unless IsSelecting is set, the reference size follows the box on every move.
+            ' HandleSourceMouseEnter clears IsSelecting.
+            If IsSelecting = False Then
+                _previousWidth = Settings.MaxWidth
+                _previousHeight = Settings.MaxHeight
+            End If
+            ' The pointer's offset from the point in MinWidth/MinHeight, times √2, becomes the
+            ' size. Example: 50 right and 30 below gives 70.7 by 42.4, which snaps to 64 by 40.
+            Settings.MaxWidth = Math.Abs(Settings.MinWidth - mousex)
+            Settings.MaxHeight = Math.Abs(Settings.MinHeight - mousey)
+            Settings.MaxWidth = Settings.MaxWidth * 1.41421356
+            Settings.MaxHeight = Settings.MaxHeight * 1.41421356
+            ' The floor of 8 is applied before snapping, and Int(8 / 8) * 8 stays 8, so the size
+            ' never drops below 8.
+            If Settings.MaxWidth < 8 Then Settings.MaxWidth = 8
+            If Settings.MaxHeight < 8 Then Settings.MaxHeight = 8
+            If Settings.IsEnabled Then
+                Settings.MaxWidth = Int(Settings.MaxWidth / 8) * 8
+                Settings.MaxHeight = Int(Settings.MaxHeight / 8) * 8
+            End If
+            ' This keeps the reference aspect ratio by scaling the reference size by the ratio of
+            ' the two diagonals. Example: reference 80 by 40 (diagonal 89.4) and new 64 by 64
+            ' (diagonal 90.5) give about 81 by 40.5. The result is not snapped to 8 again.
+            If IsSelecting Then
+                srx = Math.Sqrt((_previousWidth ^ 2) + (_previousHeight ^ 2))
+                stry = Math.Sqrt((Settings.MaxWidth ^ 2) + (Settings.MaxHeight ^ 2))
+                Settings.MaxWidth = (stry / srx) * _previousWidth
+                Settings.MaxHeight = (stry / srx) * _previousHeight
+                If Settings.MaxWidth < 8 Then Settings.MaxWidth = 8
+                If Settings.MaxHeight < 8 Then Settings.MaxHeight = 8
+            End If
+        ElseIf _dragMode3 = 2 Then
+            _currentAngle = ComputeAngle(mousex, mousey, Settings.MinWidth, Settings.MinHeight)
+            ' This wraps into the range 0 to under 360, the same way as the start angle.
+            Settings.Index = (_currentAngle - _startAngle + 720) Mod 360
+            If Settings.IsEnabled Then
+                ' Int floors, so 57 degrees snaps to 50.
+                Settings.Index = Int(Settings.Index / 10) * 10
+            End If
+        End If
+        RenderRotation()
+        PreviewPicture.Refresh()
+        RefreshLabels()
+    End Sub
+
+    ''' <summary>
+    ''' Draws the frame and, while the pointer is over the control, the translucent preview.
+    ''' </summary>
+    Private Sub PaintSource(sender As Object, e As System.Windows.Forms.PaintEventArgs) Handles PreviewPicture.Paint
+        '切抜き描画
+
+        If _isPreviewActive = False Then Exit Sub
+
+        Dim zoomscl As Single = 256 / PreviewPicture.Width
+        Dim unzoomscl As Single = PreviewPicture.Width / 256
+
+        Dim PoriX1, PoriY1, drawW, PoriX2, PoriY2 As Integer
+
+        ' Only IsCancelled gets a caption here, while PaintPreview also shows one for AutoFit and
+        ' IsPinned.
+        If Settings.IsCancelled Then
+            Dim fontsize As Single = 16
+            Dim sf As Font = New Font(Control.DefaultFont.Name, fontsize, FontStyle.Bold)
+            Dim drawStr As String = "□ 完全一致"
+            Dim size As SizeF = e.Graphics.MeasureString(drawStr, sf)
+            fontsize = fontsize / size.Width * 0.8 * PreviewImageBox.Width
+            sf = New Font(Control.DefaultFont.Name, fontsize, FontStyle.Bold)
+            size = e.Graphics.MeasureString(drawStr, sf)
+            Dim x As Integer = (PreviewImageBox.Width - size.Width) / 2
+            Dim y As Integer = (PreviewImageBox.Height - size.Height) / 2
+            Dim outer_color As Brush = New SolidBrush(Color.Yellow)
+            Dim bodercolor As Brush = New SolidBrush(Color.Red)
+            e.Graphics.DrawString(drawStr, sf, outer_color, x - 1, y - 0)
+            e.Graphics.DrawString(drawStr, sf, outer_color, x + 1, y - 0)
+            e.Graphics.DrawString(drawStr, sf, outer_color, x - 0, y - 1)
+            e.Graphics.DrawString(drawStr, sf, outer_color, x - 0, y + 1)
+            e.Graphics.DrawString(drawStr, sf, outer_color, x - 2, y - 0)
+            e.Graphics.DrawString(drawStr, sf, outer_color, x + 2, y - 0)
+            e.Graphics.DrawString(drawStr, sf, outer_color, x - 0, y - 2)
+            e.Graphics.DrawString(drawStr, sf, outer_color, x - 0, y + 2)
+            e.Graphics.DrawString(drawStr, sf, bodercolor, x, y)
+
+            sf = New Font(Control.DefaultFont.Name, fontsize)
+            outer_color = New SolidBrush(Color.Red)
+            drawStr = "✔"
+            e.Graphics.DrawString(drawStr, sf, outer_color, x - 1, y - 0)
+            e.Graphics.DrawString(drawStr, sf, outer_color, x + 1, y - 0)
+            e.Graphics.DrawString(drawStr, sf, outer_color, x - 0, y - 1)
+            e.Graphics.DrawString(drawStr, sf, outer_color, x - 0, y + 1)
+            e.Graphics.DrawString(drawStr, sf, Brushes.White, x, y)
+
+            Exit Sub
+        End If
+
+        Dim iW As Integer = RegionImage.Width
+        Dim iH As Integer = RegionImage.Height
+        If iW > iH Then '長方形(横)　縮小時
+            PoriX1 = 0
+            PoriX2 = _baseWidth - 1
+            drawW = iW - iH
+            PoriY1 = (_baseHeight / 2) - ((iH / 2) * _baseHeight / iW)
+            PoriY2 = (_baseHeight / 2) + ((iH / 2) * _baseHeight / iW) - 1
+        ElseIf iW < iH Then
+            PoriX1 = (_baseWidth / 2) - ((iW / 2) * _baseWidth / iH)
+            PoriX2 = (_baseWidth / 2) + ((iW / 2) * _baseWidth / iH) - 1
+            drawW = iW - iH
+            PoriY1 = 0
+            PoriY2 = _baseHeight - 1
+        ElseIf iW = iH Then
+            PoriX1 = 0
+            PoriX2 = _baseWidth - 1
+            PoriY1 = 0
+            PoriY2 = _baseHeight - 1
+        End If
+        PoriX1 = PoriX1 / zoomscl
+        PoriX2 = PoriX2 / zoomscl
+        PoriY1 = PoriY1 / zoomscl
+        PoriY2 = PoriY2 / zoomscl
+        e.Graphics.DrawRectangle(Pens.Black, PoriX1, PoriY1, PoriX2 - PoriX1, PoriY2 - PoriY1)
+
+        ' The identity ColorMatrix with Matrix33 set scales only alpha: 140 / 255 is about 0.55.
+        ' Matrix44 is the homogeneous element and stays 1.
+        If _needsRedraw = False And IsAlphaMode = True Then
+            OverlayAlpha = 255
+            If Opacity > 0 Then OverlayAlpha = 140
+            Dim cm As New System.Drawing.Imaging.ColorMatrix()
+            cm.Matrix00 = 1
+            cm.Matrix11 = 1
+            cm.Matrix22 = 1
+            cm.Matrix44 = 1
+            cm.Matrix33 = OverlayAlpha / 255
+            Dim ia As New System.Drawing.Imaging.ImageAttributes()
+            ia.SetColorMatrix(cm)
+
+            'draw
+            Dim ol, ot, ow, oh As Single
+            Dim desc As Rectangle
+            Dim Bw As Single = _sourceImage.Width
+            Dim bw1 As Single
+            Dim Bh As Single = _sourceImage.Height
+            desc = New Rectangle(0, 0, Bw, Bh)
+            ol = _originX * 0 - RadiusX
+            ot = _originY * 0 - RadiusY
+            ow = RadiusX * 2
+            oh = RadiusY * 2
+            desc = New Rectangle(ol, ot, ow, oh)
+            desc = New Rectangle(0, 0, Bw, Bh)
+            Bw = PreviewImage.Width * unzoomscl
+            Bh = PreviewImage.Height * unzoomscl
+            desc = New Rectangle(0, 0, Bw, Bh)
+            bw1 = _sourceImage.Width
+            Dim bh1 As Single = _sourceImage.Height
+            bw1 = PreviewImage.Width
+            bh1 = PreviewImage.Height
+            ' PreviewImage is stretched from 256-space to control pixels. With a 512-pixel box,
+            ' unzoomscl is 2, so 256 becomes 512.
+            e.Graphics.DrawImage(PreviewImage, desc, 0, 0, bw1, bh1, GraphicsUnit.Pixel, ia)
+            desc = New Rectangle(0, 0, Bw, Bh)
+        End If
+    End Sub
+
+    Private Sub HandleSourceMouseEnter(sender As Object, e As EventArgs) Handles PreviewPicture.MouseEnter
+        ' While loading, entering the preview changes no state.
+        If _isLoading Then Exit Sub
+        IsSelecting = False
+        _isPreviewActive = True
+        PreviewPicture.Refresh()
+        PreviewPicture.Focus()
+        Opacity = 100
+        IsAlphaMode = True
+        _needsRedraw = False
+        RenderRotation()
+        PreviewPicture.Refresh()
+        RenderOverlays()
+    End Sub
+
+    Private Sub HandleSourceMouseLeave(sender As Object, e As EventArgs) Handles PreviewPicture.MouseLeave
+        ' _isPreviewActive is cleared before the refresh, so PaintSource exits and the frame
+        ' disappears.
+        _isPreviewActive = False
+        PreviewPicture.Refresh()
+        IsAlphaMode = False
+        _needsRedraw = True
+        RenderOverlays()
+        PreviewImageBox.Refresh()
+    End Sub
+
+    ''' <summary>
+    ''' Hides the result labels, resets their colours and sets _confirmOverwrite.
+    ''' </summary>
+    Private Sub HideResultPanels()
+        _confirmOverwrite = True
+        DetailLabel.Visible = False
+        StatusLabel3.Visible = False
+        NoteLabel.Visible = False
+        CancelButton3.BackColor = Control.DefaultBackColor
+        ScrollPanel.BackColor = Control.DefaultBackColor
+    End Sub
+End Class
+End Namespace

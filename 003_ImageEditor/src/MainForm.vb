@@ -1,0 +1,80 @@
+Imports System.Threading
+Imports Microsoft.Win32
+
+Namespace ImageEditor
+Partial Public Class MainForm
+    Inherits System.Windows.Forms.Form
+
+#Region "UI-Variable"
+    ''' <summary>
+    ''' WithEvents lets handler methods attach through Handles clauses. Assigning a new control to
+    ''' any of these fields detaches those handlers from the old control and attaches them to the
+    ''' new one.
+    ''' </summary>
+    Friend WithEvents MainImageBox As System.Windows.Forms.PictureBox
+    Friend WithEvents PreviewImageBox As System.Windows.Forms.PictureBox
+    Friend WithEvents InfoLabel As System.Windows.Forms.Label
+    Friend WithEvents TitleLabel As System.Windows.Forms.Label
+    Friend WithEvents HelpToolTip As System.Windows.Forms.ToolTip
+    Friend WithEvents AnimationTimer As System.Windows.Forms.Timer
+    Friend WithEvents DropButton As System.Windows.Forms.Button
+    Friend WithEvents ApplyButton As System.Windows.Forms.Button
+    Friend WithEvents OpenImageDialog As System.Windows.Forms.OpenFileDialog
+    Friend WithEvents SaveImageDialog As System.Windows.Forms.SaveFileDialog
+    Friend WithEvents ModeOneRadio As System.Windows.Forms.RadioButton
+    Friend WithEvents ModeTwoRadio As System.Windows.Forms.RadioButton
+    Friend WithEvents CaptionLabel As System.Windows.Forms.Label
+    Friend WithEvents RefreshTimer As System.Windows.Forms.Timer
+    Friend WithEvents EnableCheckBox As System.Windows.Forms.CheckBox
+    Friend WithEvents DetailLabel As System.Windows.Forms.Label
+    ''' <summary>
+    ''' Each thumbnail is its own field, not an item in a collection. A handler shared by several
+    ''' thumbnails has to name each field in its Handles clause.
+    ''' </summary>
+    Friend WithEvents ThumbnailBox1 As System.Windows.Forms.PictureBox
+    Friend WithEvents ThumbnailBox2 As System.Windows.Forms.PictureBox
+    Friend WithEvents ThumbnailBox3 As System.Windows.Forms.PictureBox
+    Friend WithEvents ThumbnailBox4 As System.Windows.Forms.PictureBox
+    Friend WithEvents ThumbnailBox5 As System.Windows.Forms.PictureBox
+    Friend WithEvents ThumbnailBox6 As System.Windows.Forms.PictureBox
+    Friend WithEvents StatusLabel As System.Windows.Forms.Label
+    Friend WithEvents SelectButton As System.Windows.Forms.Button
+    Friend WithEvents HoverPictureBox As System.Windows.Forms.PictureBox
+    ''' <summary>
+    ''' Shadows is needed because Form already has a CancelButton property. Inside this class,
+    ''' CancelButton therefore means this Button, not the form's Escape-key button setting. Code
+    ''' that wants that setting has to go through MyBase.CancelButton.
+    ''' </summary>
+    Friend Shadows WithEvents CancelButton As System.Windows.Forms.Button
+    Friend WithEvents ResetButton As System.Windows.Forms.Button
+    Friend WithEvents ThumbnailBox7 As System.Windows.Forms.PictureBox
+    Friend WithEvents ExportButton As System.Windows.Forms.Button
+    Friend WithEvents LoadImageDialog As System.Windows.Forms.OpenFileDialog
+    Friend WithEvents ThumbnailBox8 As System.Windows.Forms.PictureBox
+    Friend WithEvents ScrollPanel As System.Windows.Forms.Panel
+    Friend WithEvents ThumbnailBox9 As System.Windows.Forms.PictureBox
+    Friend WithEvents ThumbnailBox10 As System.Windows.Forms.PictureBox
+    Friend WithEvents ThumbnailBox11 As System.Windows.Forms.PictureBox
+    Friend WithEvents ThumbnailBox12 As System.Windows.Forms.PictureBox
+    Friend WithEvents ThumbnailBox13 As System.Windows.Forms.PictureBox
+    Friend WithEvents ThumbnailBox14 As System.Windows.Forms.PictureBox
+    Friend WithEvents ThumbnailBox15 As System.Windows.Forms.PictureBox
+    Friend WithEvents ThumbnailBox16 As System.Windows.Forms.PictureBox
+    Friend WithEvents ThumbnailBox17 As System.Windows.Forms.PictureBox
+    Friend WithEvents ThumbnailBox18 As System.Windows.Forms.PictureBox
+    Friend WithEvents ThumbnailBox19 As System.Windows.Forms.PictureBox
+    Friend WithEvents ThumbnailBox20 As System.Windows.Forms.PictureBox
+    Friend WithEvents ThumbnailBox21 As System.Windows.Forms.PictureBox
+    Friend WithEvents ThumbnailBox22 As System.Windows.Forms.PictureBox
+    Friend WithEvents ThumbnailBox23 As System.Windows.Forms.PictureBox
+    Friend WithEvents ThumbnailBox24 As System.Windows.Forms.PictureBox
+    Friend WithEvents ThumbnailBox25 As System.Windows.Forms.PictureBox
+    Friend WithEvents ThumbnailBox26 As System.Windows.Forms.PictureBox
+    Friend WithEvents ThumbnailBox27 As System.Windows.Forms.PictureBox
+    Friend WithEvents GrayscaleCheckBox As System.Windows.Forms.CheckBox
+    Friend WithEvents ThumbnailBox28 As System.Windows.Forms.PictureBox
+    Friend WithEvents FilterTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents ClearButton As System.Windows.Forms.Button
+#End Region
+End Class
+End Namespace
