@@ -109,5 +109,9 @@ Public Class ResetForm
         End
 
     End Sub
+
+    ' Called before the reset and defined nowhere in the files: it does nothing, so the reset runs on.
+    Private Sub act02()
+    End Sub
 End Class
 End Namespace
