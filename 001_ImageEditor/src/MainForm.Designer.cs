@@ -5,7 +5,7 @@ using System.Windows.Forms;
 
 namespace ImageEditor
 {
-    public partial class MainForm : System.Windows.Forms.Form
+    public partial class MaskEditorForm : System.Windows.Forms.Form
     {
         internal virtual System.Windows.Forms.PictureBox ImageBox
         {

@@ -89,11 +89,11 @@ Partial Public Class CutoutSettingsFile
         'Info書込
         WriteSettings()
         'Info読込
-        ReadBackSettings()
+        ReadSettings()
         'もう一度書き込み
         WriteSettings()
         'もう一度読み込み
-        ReadBackSettings()
+        ReadSettings()
     End Sub
 
     '保存ファイルへの書き込み（Info書込）
@@ -153,7 +153,7 @@ Partial Public Class CutoutSettingsFile
         PrintLine(fileNo, Settings.IsLocked)
         PrintLine(fileNo, Settings.IsHidden)
         PrintLine(fileNo, Settings.IsSaved)
-        PrintLine(fileNo, Settings.IsMarked)
+        PrintLine(fileNo, Settings.IsReserved)
         'Color
         PrintLine(fileNo, Settings.HighlightAlpha)      ' RGB分解計算用
         PrintLine(fileNo, Settings.HighlightRed)      ' RGB分解計算用
@@ -292,7 +292,7 @@ Partial Public Class CutoutSettingsFile
             Input(fileNo, flag)
             Settings.IsSaved = flag
             Input(fileNo, flag)
-            Settings.IsMarked = flag
+            Settings.IsReserved = flag
 
             'Color
             Input(fileNo, value)
@@ -401,7 +401,7 @@ Partial Public Class CutoutSettingsFile
                     '保存数がおかしい
                     checkState = CheckResult.CountMismatch
                 ElseIf storedCount <> count Then
-                    Settings.ShowMessage("保存データの個数が一致しません" & vbCrLf & "xx=" & storedCount & " txg=" & imageCount & " cox=" & count)
+                    Settings.ShowDialogMessage("保存データの個数が一致しません" & vbCrLf & "xx=" & storedCount & " txg=" & imageCount & " cox=" & count)
                     checkState = CheckResult.CountMismatch
                 Else
                     'バージョン情報処理の成否
@@ -502,7 +502,7 @@ Partial Public Class CutoutSettingsFile
         Settings.FontName = Settings.MessageFont.Name
         Settings.MessageTitle = "* メッセージ *"
         Settings.CurrentFolder = "* メッセージ *"
-        Settings.IsMarked = False
+        Settings.IsReserved = False
         'テスト設定
         Settings.LastError = Application.StartupPath & "\切抜素材\0002.png"
         Settings.Word = "言葉"

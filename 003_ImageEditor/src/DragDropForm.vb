@@ -81,7 +81,7 @@ Public Class DragDropForm
             Dim iconId As Boolean
             ' fn, ex and fname are replaced with the shortcut target, so the folder and image
             ' checks below apply to the target, not to the .lnk file.
-            My.Forms.MainWindow.ResolveShortcut(dirOrg, fn, fipath, iconId)
+            My.Forms.MainForm.ResolveShortcut(dirOrg, fn, fipath, iconId)
             ex = IO.Path.GetExtension(fn)
             fname = IO.Path.GetFileName(fn)
         End If
@@ -103,7 +103,7 @@ Public Class DragDropForm
             Exit Sub
 
             '決定したファイルが有効なら
-        ElseIf My.Forms.MainWindow.IsImageFile(ex) Then
+        ElseIf My.Forms.MainForm.IsImageFile(ex) Then
 
             '画像の読込
             Dim bmpD As Bitmap

@@ -66,7 +66,7 @@ Partial Public Class MainForm
                     If _dragHintShown = False Then
                         _dragHintShown = True
                         If Settings.IsCancelled = True Then
-                            If Settings.ShowMsg("完全一致を解除しますか", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
+                            If Settings.ShowDialogMessage("完全一致を解除しますか", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                                 LockCheckBox.Checked = False
                             Else
                                 GoTo 8
@@ -102,7 +102,7 @@ Partial Public Class MainForm
                     If _frameHintShown = False Then
                         _frameHintShown = True
                         If Settings.IsCancelled = True Then
-                            If Settings.ShowMsg("完全一致を解除しますか", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
+                            If Settings.ShowDialogMessage("完全一致を解除しますか", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                                 LockCheckBox.Checked = False
                             Else
                                 GoTo 8
@@ -166,7 +166,7 @@ Partial Public Class MainForm
                 Else
                     ' With text insertion on, step 8 continues at label 9 and highlights
                     ' UndoButton instead of AutoSaveCheckBox.
-                    If Settings.UseInsertText = True Then GoTo 9
+                    If Settings.IsReserved = True Then GoTo 9
                 End If
                 With StatusLabel3
                     .Top = AutoSaveCheckBox.Top - margin
@@ -264,7 +264,7 @@ Partial Public Class MainForm
             If _textHintShown = False Then
                 _textHintShown = True
                 If Settings.IsCancelled = True Then
-                    If Settings.ShowMsg("完全一致を解除しますか", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
+                    If Settings.ShowDialogMessage("完全一致を解除しますか", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                         LockCheckBox.Checked = False
                     Else
                         ' Declining the exact-fit question skips the text hint and goes straight
@@ -396,16 +396,16 @@ Partial Public Class MainForm
         PreviewImageBox.Refresh()
         HoverPictureBox.Refresh()
     End Sub
-    Private Sub OnPreviewResized(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ResizePreviewButton.Click
+    Private Sub OnPreviewResized(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SaveButton.Click
         ResizeImagePreviews()
     End Sub
-    Private Sub OnStatusClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles VerifyButton.Click
+    Private Sub OnStatusClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ResetButton2.Click
         Dim verified As Boolean
         Dim sample As String = "########" & vbNewLine & "AAAAAA"
         _engine.VerifyRoundTrip(sample, verified)
         _engine.VerifyRoundTrip(Settings.Word, verified)
     End Sub
-    Private Sub OnPreviewPaint2(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PaintEventArgs)
+    Private Sub OnPreviewPaint2(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles MyBase.Paint
         Dim x, y, w, h As Integer
         x = MainImageBox.Left
         y = MainImageBox.Top
@@ -437,7 +437,7 @@ Partial Public Class MainForm
             If Settings.IsCancelled = True Then
                 ' Exact fit and rotate/scale exclude each other, so turning it on clears both
                 ' checkboxes; the warning appears only when not loading.
-                Settings.ShowMsg("画像とマスクをぴったりに合わせるので回転拡大縮小をキャンセルします")
+                Settings.ShowDialogMessage("画像とマスクをぴったりに合わせるので回転拡大縮小をキャンセルします")
                 WordWrapCheckBox.Checked = False
                 ShowHiddenCheckBox.Checked = False
             End If
@@ -476,7 +476,7 @@ Partial Public Class MainForm
         End If
         ToolsContextMenu.Visible = False
         ' Without text insertion, a release on this box only hides or shows the context menu.
-        If Settings.UseInsertText = False Then Exit Sub
+        If Settings.IsReserved = False Then Exit Sub
         _lastActionTime = Now
         IsSelecting = False
         _needsRedraw = True
@@ -487,7 +487,7 @@ Partial Public Class MainForm
         Call RefreshLabels()
         ' Guide steps after a drag: 10 goes to 11, or 16 when modified; 17 to 18; 19 to 11; 22 to
         ' 27, or 23 when modified; 24 to 25; 26 stays.
-        If Settings.UseInsertText = True Then
+        If Settings.IsReserved = True Then
             If _currentStep = 10 Then
                 If Settings.IsModified = False Then
                     _currentStep = 11
@@ -552,7 +552,7 @@ Partial Public Class MainForm
                 NoteLabel2.Refresh()
                 Exit Sub
         End Select
-        If Settings.UseInsertText = True Then
+        If Settings.IsReserved = True Then
             _currentStep = 10
         Else
             _currentStep = 5
@@ -576,7 +576,7 @@ Partial Public Class MainForm
     End Sub
     Private Sub DrawMaskOverlay() '完全一致
         ' Does nothing unless text insertion is on.
-        If Settings.UseInsertText = False Then Exit Sub
+        If Settings.IsReserved = False Then Exit Sub
         Dim boxY As Integer = Settings.BoxY
         Dim bicubic As Boolean = True 'バイ三次補間 F False B True
         '三次補間時の補間領域
@@ -661,20 +661,20 @@ Partial Public Class MainForm
         Dim destPoints As Point() = {point1, point2, point3}
         g.DrawImage(Settings.ThumbnailBitmap, destPoints)
     End Sub
-    Private Sub OnOverlayRefresh(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OverlayButton.Click
+    Private Sub OnOverlayRefresh(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CancelButton2.Click
         DrawMaskOverlay()
         PreviewPicture.Image = RegionImage
         PreviewPicture.Refresh()
     End Sub
     Private Sub OnAppModeChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AutoSaveCheckBox.CheckedChanged
-        Settings.UseInsertText = AutoSaveCheckBox.Checked
+        Settings.IsReserved = AutoSaveCheckBox.Checked
         _needsRedraw = True
         Call RenderOverlays()
         Call UpdatePreview()
         Call ApplyCrop()
         Call RefreshLabels()
         PreviewPicture.Refresh()
-        If Settings.UseInsertText = True Then
+        If Settings.IsReserved = True Then
             If _currentStep = 5 Then
                 Exit Sub
             End If
@@ -683,7 +683,7 @@ Partial Public Class MainForm
             Call UpdateStepInstructions()
         End If
     End Sub
-    Private Sub OnMaskResetClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ResetMaskButton.Click, ResetMaskMenuItem.Click
+    Private Sub OnMaskResetClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DeleteButton.Click, RedoMenuItem.Click
         Call CalculateMaskBounds()
         _needsRedraw = True
         Call RenderOverlays()
@@ -738,7 +738,7 @@ Partial Public Class MainForm
             If Settings.AutoFit = True Then
                 'おおまかドラッグチェックを外すと最小切抜きの時に精度が上がるから警告
                 If Settings.IsEnabled = True Then
-                    If Settings.ShowMsg("最小切抜の際に切抜精度が粗くて余白が大きくなるので" & vbNewLine & "「□ドラッグ粗く」 を解除しますか", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
+                    If Settings.ShowDialogMessage("最小切抜の際に切抜精度が粗くて余白が大きくなるので" & vbNewLine & "「□ドラッグ粗く」 を解除しますか", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                         ShowHintCheckBox.Checked = False
                     End If
                 End If
@@ -799,7 +799,7 @@ Partial Public Class MainForm
             g.DrawImage(_backupBitmap, destPoints)
         End If
     End Sub
-    Private Sub OnDeleteMasksClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DeleteMasksButton.Click
+    Private Sub OnDeleteMasksClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SubmitButton.Click
         Call SuspendTopMost()
         Dim files As String()
         files = System.IO.Directory.GetFiles(ImageFolder)  'ImageFolder=マスク画像のあるフォルダ
@@ -807,13 +807,13 @@ Partial Public Class MainForm
         If files.Length >= 7 Then
             Dim prompt As String
             prompt = "マスク画像をいくつか削除しますか"
-            If Settings.ShowMsg(prompt, MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
+            If Settings.ShowDialogMessage(prompt, MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
 SelectFile:     FileDialog.InitialDirectory = ImageFolder
                 If FileDialog.ShowDialog() = System.Windows.Forms.DialogResult.Cancel Then GoTo ShowEditor
                 Dim fileName As String
                 fileName = FileDialog.FileName
                 prompt = fileName & "を削除しますか"
-                If Settings.ShowMsg(prompt, MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
+                If Settings.ShowDialogMessage(prompt, MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                     ' Kill deletes at once; the file dialog then reopens so more files can be
                     ' removed. Cancel or No leads on to the mask editor.
                     Kill(fileName)
@@ -835,7 +835,7 @@ ShowEditor: Me.Hide()
         ShowGridCheckBox.Checked = Settings.AllowPaste
         Call RestoreTopMost()
     End Sub
-    Private Sub OnHelpClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ShowHelpButton.Click
+    Private Sub OnHelpClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ApplyButton3.Click
         Dim found As Boolean
         Dim helpPath As String
         Dim fileName As String
@@ -851,7 +851,7 @@ ShowEditor: Me.Hide()
             If System.IO.File.Exists(helpPath) = True Then
                 System.Diagnostics.Process.Start(helpPath)
             Else
-                Call Settings.ShowMsg("ヘルプが見つかりません")
+                Call Settings.ShowDialogMessage("ヘルプが見つかりません")
             End If
         End If
     End Sub

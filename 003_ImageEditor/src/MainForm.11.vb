@@ -11,7 +11,7 @@ Partial Public Class MainForm
     ''' Opens the manual through its shell association. When no file is found, only a message is
     ''' shown.
     ''' </summary>
-    Private Sub OpenManual(ByVal sender As Object, ByVal e As EventArgs) Handles bbe.Click
+    Private Sub OpenManual(ByVal sender As Object, ByVal e As EventArgs) Handles CloseButton2.Click
         Const manualName As String = "即切抜Win11.txt"
         Dim found As Boolean = False
         Dim manualPath As String = CStr(FindDataFile(manualName, found))
@@ -19,7 +19,7 @@ Partial Public Class MainForm
         manualPath = Application.StartupPath + "\説明書\" + manualName
         manualPath = CStr(FindDataFile(manualName, found))
         If File.Exists(manualPath) Then Process.Start(manualPath) : Return
-        Settings.arj("説明書が見つかりません")
+        Settings.ShowDialogMessage("説明書が見つかりません")
     End Sub
     Private Sub StripFileName(ByRef fullPath As Object)
         'ドライブ、ファイル、フォルダを区切る
@@ -43,27 +43,27 @@ Partial Public Class MainForm
     ''' <summary>
     ''' Each preset pairs its own Quality code, 81 to 86, with page 1 to 6.
     ''' </summary>
-    Private Sub ApplyPreset1Click(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles bas.MouseDown
+    Private Sub ApplyPreset1Click(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailSix.MouseDown
         Settings.Quality = 81
         SelectPage(1)
     End Sub
-    Private Sub ApplyPreset2Click(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles bar.MouseDown
+    Private Sub ApplyPreset2Click(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailFive.MouseDown
         Settings.Quality = 82
         SelectPage(2)
     End Sub
-    Private Sub ApplyPreset3Click(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles baq.MouseDown
+    Private Sub ApplyPreset3Click(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailFour.MouseDown
         Settings.Quality = 83
         SelectPage(3)
     End Sub
-    Private Sub ApplyPreset4Click(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles bap.MouseDown
+    Private Sub ApplyPreset4Click(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailThree.MouseDown
         Settings.Quality = 84
         SelectPage(4)
     End Sub
-    Private Sub ApplyPreset5Click(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles bao.MouseDown
+    Private Sub ApplyPreset5Click(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailTwo.MouseDown
         Settings.Quality = 85
         SelectPage(5)
     End Sub
-    Private Sub ApplyPreset6Click(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ban.MouseDown
+    Private Sub ApplyPreset6Click(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailOne.MouseDown
         Settings.Quality = 86
         SelectPage(6)
     End Sub
@@ -73,7 +73,7 @@ Partial Public Class MainForm
         ' ThumbnailBitmap is a fresh Clone of PreviewImage, so drawing on the thumbnail leaves
         ' PreviewImage unchanged.
         Settings.ThumbnailBitmap = DirectCast(Settings.PreviewImage.Clone, Bitmap)
-        MainWindow.avp.akm(Settings.ThumbnailBitmap)
+        My.Forms.CaptionForm.ApplyAlpha(Settings.ThumbnailBitmap)
         _needsRedraw = True
         RenderOverlays()
         UpdatePreview()
@@ -85,7 +85,7 @@ Partial Public Class MainForm
             _currentStep = 5
             HideResultPanels()
         End If
-        If Not Settings.app Then AutoSaveCheckBox.Checked = True
+        If Not Settings.IsReserved Then AutoSaveCheckBox.Checked = True
     End Sub
     Private Sub TrackShiftKeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.PreviewKeyDownEventArgs) Handles PreviewImageBox.PreviewKeyDown
         ' This only sets IsSelecting; neither Shift handler clears it.
@@ -169,11 +169,11 @@ Partial Public Class MainForm
         End If
         UpdateStepInstructions()
     End Sub
-    Private Sub OnBeginClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles bbg.Click
+    Private Sub OnBeginClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles BrowseButton2.Click
         _engine.ResetDefaults()
         InitializeWorkspace()
     End Sub
-    Private Sub OnResetClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles bcq.Click
+    Private Sub OnResetClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles HelpButton2.Click
         Settings.Quality = 1
         RefreshPreview()
         Settings.DefaultZoom = 1
@@ -186,8 +186,8 @@ Partial Public Class MainForm
         Settings.HighlightAlpha = ZoomScrollBar.Value
         Settings.AlertAlpha = ZoomScrollBar.Value
         Settings.ThumbnailBitmap = DirectCast(Settings.PreviewImage.Clone, Bitmap)
-        MainWindow.avp.akk()
-        MainWindow.avp.akm(Settings.ThumbnailBitmap)
+        My.Forms.CaptionForm.ApplyCaption()
+        My.Forms.CaptionForm.ApplyAlpha(Settings.ThumbnailBitmap)
         Settings.IsPinned = True
         If Not _hasSourceImage Then
             MuteCheckBox.Checked = True
@@ -209,7 +209,7 @@ Partial Public Class MainForm
         UpdateStepInstructions()
         DetailLabel.Visible = False
         If Not _hasSourceImage Then
-            Settings.arj("透かしを入れたい画像を読み込んで下さい")
+            Settings.ShowDialogMessage("透かしを入れたい画像を読み込んで下さい")
             OnOpenClick(sender, e)
             _hasSourceImage = False
             _autoScroll = False
@@ -235,14 +235,14 @@ Partial Public Class MainForm
         ' _isLoading makes CaptureClientSize and OnFormResized return at once until it is cleared
         ' below.
         _isLoading = True
-        Settings.api = Color.FromArgb(Settings.HighlightRed, Settings.HighlightGreen, Settings.HighlightBlue)
+        Settings.HighlightColor = Color.FromArgb(Settings.HighlightRed, Settings.HighlightGreen, Settings.HighlightBlue)
         Settings.AlertColor = Color.FromArgb(Settings.AlertRed, Settings.AlertGreen, Settings.AlertBlue)
         If Not Directory.Exists(ImageFolder) Then Directory.CreateDirectory(ImageFolder)
         If Not Directory.Exists(_outputFolder) Then Directory.CreateDirectory(_outputFolder)
         Settings.MessageTitle = "*メッセージ*"
-        MainWindow.avp.akk()
+        My.Forms.CaptionForm.ApplyCaption()
         FilterTextBox.Text = Settings.Word
-        MainWindow.avp.akk()
+        My.Forms.CaptionForm.ApplyCaption()
         If Me.WindowState = FormWindowState.Maximized Then
             ButtonPanel.Refresh()
             ErrorLabel.Text = Application.StartupPath
@@ -285,7 +285,7 @@ Partial Public Class MainForm
         End If
         ShowGridCheckBox.Checked = Settings.AllowPaste
         EnableCheckBox.Checked = True
-        AutoSaveCheckBox.Checked = Settings.app
+        AutoSaveCheckBox.Checked = Settings.IsReserved
         NotifyCheckBox.Checked = Settings.IsInverted
         ReminderCheckBox.Checked = Settings.AutoSave
         ConfirmCheckBox.Checked = Settings.AutoFit
@@ -329,10 +329,10 @@ Partial Public Class MainForm
     End Sub
 #End Region
 #Region "長方形フォーム"
-    Private Sub FitToScreenSize(ByVal sender As Object, ByVal e As System.EventArgs) Handles bbj.Click
+    Private Sub FitToScreenSize(ByVal sender As Object, ByVal e As System.EventArgs) Handles ExportButton3.Click
         'キャプチャ
         CaptureScrollOffset()
-        Dim workArea As Rectangle = SystemInfo.Screen.WorkingArea
+        Dim workArea As Rectangle = My.Computer.Screen.WorkingArea
         ' Scales the base client area to fill the work-area width minus the window chrome, keeping
         ' its aspect ratio. With a base of 800x600, chrome of 16x39 and a 1920x1040 work area,
         ' fitting to the width gives a height of 1467, which is too tall.
@@ -360,9 +360,9 @@ Partial Public Class MainForm
     End Sub
 #End Region
 #Region "フォームサイズ"
-    Private Sub SetDefaultSize(ByVal sender As Object, ByVal e As System.EventArgs) Handles bbi.Click
+    Private Sub SetDefaultSize(ByVal sender As Object, ByVal e As System.EventArgs) Handles DeleteButton2.Click
         CaptureScrollOffset()
-        Dim workArea As Rectangle = SystemInfo.Screen.WorkingArea
+        Dim workArea As Rectangle = My.Computer.Screen.WorkingArea
         Dim newWidth As Integer = _baseClientSize.Width + _chromeWidth
         Dim newHeight As Integer = _baseClientSize.Height + _chromeHeight
         Me.Size = New Size(newWidth, newHeight)
@@ -375,9 +375,9 @@ Partial Public Class MainForm
     End Sub
 #End Region
 #Region "800"
-    Private Sub ResizeToSeventyPercent(ByVal sender As Object, ByVal e As System.EventArgs) Handles bbh.Click
+    Private Sub ResizeToSeventyPercent(ByVal sender As Object, ByVal e As System.EventArgs) Handles RefreshButton2.Click
         CaptureScrollOffset()
-        Dim workArea As Rectangle = SystemInfo.Screen.WorkingArea
+        Dim workArea As Rectangle = My.Computer.Screen.WorkingArea
         Dim ratio As Single = 0.7
         ' 800x600 times 0.7 gives a 560x420 target. It is fitted with the same rule as the screen
         ' fit: width first, then height if too tall.
@@ -400,7 +400,7 @@ Partial Public Class MainForm
     End Sub
 #End Region
 #Region "仮保存"
-    Private Sub SaveAndOpenPreview(ByVal sender As Object, ByVal e As System.EventArgs) Handles bbk.Click, bcg.Click
+    Private Sub SaveAndOpenPreview(ByVal sender As Object, ByVal e As System.EventArgs) Handles ImportButton2.Click, PrintMenuItem.Click
         FindViewerInstallations()
         Dim filePath As String
         Dim tempFolder, baseName As String
@@ -456,7 +456,7 @@ Partial Public Class MainForm
         Me.TopMost = _isPinnedBack
         Me.Refresh()
     End Sub
-    Private Sub OnSettingsClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles bbn.Click
+    Private Sub OnSettingsClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles EditMenuItem.Click
         Me.Hide()
         Dim dialog As DragDropForm = New DragDropForm
         dialog.ShowDialog()
@@ -520,7 +520,7 @@ Partial Public Class MainForm
         'アイコンファイルのパス
         iconPath = iconSpec
     End Sub
-    Private Sub ShowBasicTab(ByVal sender As Object, ByVal e As System.EventArgs) Handles bbz.Click
+    Private Sub ShowBasicTab(ByVal sender As Object, ByVal e As System.EventArgs) Handles UndoMenuItem.Click
         SettingsTabs.SelectedTab = ThemeTab
         AutoSaveCheckBox.Checked = True
         OnInsertTextClick(sender, e)
@@ -679,7 +679,7 @@ Partial Public Class MainForm
             TouchProbeWorker.RunWorkerAsync()
         End If
     End Sub
-    Private Sub CaptureClientSize(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub CaptureClientSize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.ResizeBegin, MyBase.SizeChanged
         ' While _isLoading is set, the stored client size is left alone. InitializeWorkspace holds
         ' the flag during setup.
         If _isLoading Then Return
@@ -687,7 +687,7 @@ Partial Public Class MainForm
         _clientHeight = Me.ClientSize.Height
         CaptureScrollOffset()
     End Sub
-    Private Sub OnFormResized(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub OnFormResized(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Resize
         If _isLoading Then Return
         ' Both statics start at 100, so the first call with any other size does the work. Later
         ' calls with an unchanged size do nothing.
@@ -697,7 +697,7 @@ Partial Public Class MainForm
             lastWidth = Me.Width
             lastHeight = Me.Height
             UpdateScale()
-            zz()
+            ApplyScaledLayout()
             _isDisplayOnly = True
             UpdateStepInstructions()
             _isDisplayOnly = False

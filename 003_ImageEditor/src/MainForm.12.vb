@@ -244,7 +244,7 @@ Partial Public Class MainForm
         End If
         If Not tokushu Then
             ' Rejected input reverts to the last applied caption.
-            If Not tadashii Then Settings.ShowMessage("この文字は使えません") : SearchTextBox.Text = Settings.MessageTitle : Exit Sub
+            If Not tadashii Then Settings.ShowDialogMessage("この文字は使えません") : SearchTextBox.Text = Settings.MessageTitle : Exit Sub
         End If
 
         Static _lastInput As String = "$"

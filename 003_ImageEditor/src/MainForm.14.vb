@@ -7,49 +7,49 @@ Partial Public Class MainForm
         Dim scrollPosition As Point = Me.ScrollPanel.AutoScrollPosition
     End Sub
 
-    Private Sub OnClosingConfirm(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MainContextMenu.Opening
+    Private Sub OnClosingConfirm(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TreeContextMenu.Opening
     End Sub
 
-    Private Sub OnResetChecksClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ResetChecksMenuItem.Click
+    Private Sub OnResetChecksClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExitMenuItem.Click
         Me.WordWrapCheckBox.Checked = False
         Me.ShowHiddenCheckBox.Checked = False
         ' Showing the menu again keeps it open, so several options can be changed in a row.
         Me.ListContextMenu.Show()
     End Sub
 
-    Private Sub OnToggleFirstClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToggleWordWrapMenuItem.Click
+    Private Sub OnToggleFirstClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OpenMenuItem.Click
         Me.WordWrapCheckBox.Checked = Not (Me.WordWrapCheckBox.Checked)
         Me.ListContextMenu.Show()
     End Sub
 
-    Private Sub OnToggleSecondClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToggleShowHiddenMenuItem.Click
+    Private Sub OnToggleSecondClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SaveMenuItem.Click
         Me.ShowHiddenCheckBox.Checked = Not (Me.ShowHiddenCheckBox.Checked)
         Me.ListContextMenu.Show()
     End Sub
 
-    Private Sub OnToggleFlagOne(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToggleHintMenuItem1.Click
+    Private Sub OnToggleFlagOne(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ClearMenuItem.Click
         Me.ShowHintCheckBox.Checked() = Not (Me.ShowHintCheckBox.Checked)
     End Sub
 
-    Private Sub OnToggleFlagTwo(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToggleHintMenuItem2.Click
+    Private Sub OnToggleFlagTwo(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ShowRulerMenuItem.Click
         Me.ShowHintCheckBox.Checked() = Not (Me.ShowHintCheckBox.Checked)
     End Sub
 
-    Private Sub OnToggleFlagThree(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToggleHintMenuItem3.Click
+    Private Sub OnToggleFlagThree(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ReloadMenuItem.Click
         Me.ShowHintCheckBox.Checked() = Not (Me.ShowHintCheckBox.Checked)
     End Sub
 
-    Private Sub OnToggleThirdClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToggleSpellMenuItem.Click
+    Private Sub OnToggleThirdClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FindMenuItem.Click
         Me.SpellCheckBox.Checked = Not (Me.SpellCheckBox.Checked)
         Me.ToolsContextMenu.Show()
     End Sub
 
-    Private Sub OnToggleFourthClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToggleLineNumbersMenuItem.Click
+    Private Sub OnToggleFourthClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ReplaceMenuItem.Click
         Me.LineNumbersCheckBox.Checked = Not (Me.LineNumbersCheckBox.Checked)
         Me.ToolsContextMenu.Show()
     End Sub
 
-    Private Sub OnResetThirdFourthClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ResetToolsMenuItem.Click
+    Private Sub OnResetThirdFourthClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles GoToMenuItem.Click
         Me.SpellCheckBox.Checked = False
         Me.LineNumbersCheckBox.Checked = False
         Me.ToolsContextMenu.Show()
@@ -146,7 +146,7 @@ Partial Public Class MainForm
             Return False
         End Try
         ' The Integer rotation goes into a String parameter, so 270 arrives as "270".
-        Dim rotation As Integer = Settings.Cache.GetRotation(path)
+        Dim rotation As Integer = Settings.Cache.GetOrientation(path)
         If rotation <> 0 Then
             Me.ApplyRotation(source, rotation)
         End If
@@ -238,7 +238,7 @@ Partial Public Class MainForm
         If showError = False Then Return filePath
         Me.RefreshTimer.Enabled = True
         message = "「" + fileName + "」 が見つかりません"
-        Settings.ShowMessage(message)
+        Settings.ShowDialogMessage(message)
         ' With showError the message is shown and the process ends here.
         ExitApplication()
         Return filePath
@@ -259,7 +259,7 @@ Partial Public Class MainForm
     End Sub
 
 
-    Private Sub OnBackgroundWork(ByVal sender As System.Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles MouseWatchWorker.DoWork
+    Private Sub OnBackgroundWork(ByVal sender As System.Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles TouchProbeWorker.DoWork
         MonitorMouseActivity()
     End Sub
 
@@ -334,7 +334,7 @@ hogehoge:
         message = message + "設定を完了するとサブフォルダにまたがった全ファイルの切り抜きを " + vbCrLf
         message = message + "D拡ランチャのアイコンにフォルダドラッグドロップだけで簡単に" + vbCrLf
         message = message + "まとめて実行できます"
-        Settings.ShowMessage(message)
+        Settings.ShowDialogMessage(message)
     End Sub
 
 
@@ -478,7 +478,7 @@ hogehoge:
     ''' when the pointer is above the middle and subtracts 2 when below. e.Y is in the sender's
     ''' coordinates but is compared with half of ThumbnailBox5's height.
     ''' </summary>
-    Private Sub OnPanelMouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox5.MouseMove, DragPanel1.MouseMove, DragPanel2.MouseMove, DragPanel3.MouseMove, DragPanel4.MouseMove, DragPanel5.MouseMove, DragPanel6.MouseMove, DragPanel7.MouseMove, DragPanel8.MouseMove, DragPanel9.MouseMove, DragPanel10.MouseMove, DragPanel11.MouseMove, DragPanel12.MouseMove, DragPanel13.MouseMove, DragPanel14.MouseMove, DragPanel15.MouseMove, DragPanel16.MouseMove, DragPanel17.MouseMove, DragPanel18.MouseMove, DragPanel19.MouseMove, DragPanel20.MouseMove, DragPanel21.MouseMove, DragPanel22.MouseMove, DragPanel23.MouseMove, DragPanel24.MouseMove, DragPanel25.MouseMove, DragPanel26.MouseMove, DragPanel27.MouseMove, DragPanel28.MouseMove, DragPanel29.MouseMove, DragPanel30.MouseMove, DragPanel31.MouseMove, DragPanel32.MouseMove, DragPanel33.MouseMove, DragPanel34.MouseMove, DragPanel35.MouseMove, DragPanel36.MouseMove, DragPanel37.MouseMove, DragPanel38.MouseMove, DragPanel39.MouseMove, DragPanel40.MouseMove, DragPanel41.MouseMove, DragPanel42.MouseMove, DragPanel43.MouseMove, DragPanel44.MouseMove, DragPanel45.MouseMove, DragPanel46.MouseMove, DragPanel47.MouseMove
+    Private Sub OnPanelMouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox5.MouseMove, ThumbnailBox6.MouseMove, ThumbnailBox7.MouseMove, ThumbnailBox8.MouseMove, ThumbnailBox14.MouseMove, ThumbnailBox13.MouseMove, ThumbnailBox12.MouseMove, ThumbnailBox11.MouseMove, ThumbnailBox10.MouseMove, ThumbnailBox9.MouseMove, ThumbnailBox25.MouseMove, ThumbnailBox24.MouseMove, ThumbnailBox23.MouseMove, ThumbnailBox22.MouseMove, ThumbnailBox21.MouseMove, ThumbnailBox20.MouseMove, ThumbnailBox19.MouseMove, ThumbnailBox18.MouseMove, ThumbnailBox17.MouseMove, ThumbnailBox16.MouseMove, ThumbnailBox15.MouseMove, ThumbnailBox27.MouseMove, SwatchPictureTwo.MouseMove, SwatchPictureOne.MouseMove, SwatchPictureFive.MouseMove, SwatchPictureFour.MouseMove, SwatchPictureThree.MouseMove, SwatchPictureEight.MouseMove, SwatchPictureSeven.MouseMove, SwatchPictureSix.MouseMove, SwatchPictureEleven.MouseMove, SwatchPictureTen.MouseMove, SwatchPictureNine.MouseMove, ThumbnailPicture.MouseMove, EmblemPicture.MouseMove, FramePicture.MouseMove, CoverPicture.MouseMove, BadgePicture.MouseMove, AvatarPicture.MouseMove, LogoPicture.MouseMove, BannerPicture.MouseMove, IconPicture.MouseMove, ThumbnailOne.MouseMove, ThumbnailTwo.MouseMove, ThumbnailThree.MouseMove, ThumbnailFour.MouseMove, ThumbnailFive.MouseMove, ThumbnailSix.MouseMove
         If e.Button = Windows.Forms.MouseButtons.Left Then
             Dim scrollX As Integer
             Dim scrollY As Integer
@@ -631,7 +631,7 @@ hogehoge:
         If result = "XP" Then
             Me.RefreshTimer.Enabled = True
             Settings.StatusText = "このソフトはＸＰでは動きません"
-            Settings.ShowMessage(Settings.StatusText)
+            Settings.ShowDialogMessage(Settings.StatusText)
             ExitApplication()
         ElseIf result = "Vista" Then
             Settings.IsRepositioned = True

@@ -37,7 +37,7 @@ Partial Class MainForm
     Friend WithEvents NoteLabel As System.Windows.Forms.Label
     Friend WithEvents LockCheckBox As System.Windows.Forms.CheckBox
     Friend WithEvents StatusLabel2 As System.Windows.Forms.Label
-    Friend WithEvents HelpButton As System.Windows.Forms.Button
+    Friend Shadows WithEvents HelpButton As System.Windows.Forms.Button
     Friend WithEvents OkButton As System.Windows.Forms.Button
     Friend WithEvents BrowseButton As System.Windows.Forms.Button
     Friend WithEvents ExportButton2 As System.Windows.Forms.Button

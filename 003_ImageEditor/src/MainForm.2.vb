@@ -16,7 +16,7 @@ Partial Public Class MainForm
     ''' </summary>
     Private Shadows Opacity As Integer
 
-    Private Sub HandleFormClosed(sender As Object, e As System.Windows.Forms.FormClosedEventArgs)
+    Private Sub HandleFormClosed(sender As Object, e As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
         _autoSaveEnabled = False  'アプリケーション終了
         ReservedCloseHook()
         _engine.RewriteSettings()
@@ -69,7 +69,7 @@ Partial Public Class MainForm
 
     End Sub
 
-    Private Sub HandleFormLoad(sender As Object, e As System.EventArgs)
+    Private Sub HandleFormLoad(sender As Object, e As System.EventArgs) Handles MyBase.Load
         MyBase.Opacity = 0.01
         GetWindowsVersionName()
         BuildDateFolder()
@@ -78,7 +78,7 @@ Partial Public Class MainForm
             _isLoading2 = False
         End If
         Settings.DetectWebpSupport()
-        If Settings.SupportsWebp = True Then
+        If Settings.IsWebpSupported = True Then
             FilterLabel &= "*.Webp;"
             Dim length As Integer = _exportFiles.Length
             ' ReDim Preserve with the old length as upper bound adds exactly one slot: 3 entries
@@ -136,15 +136,15 @@ Partial Public Class MainForm
                         DropButton.Visible = False
                         ApplyButton.Visible = False
                     Catch ex As Exception
-                        Settings.ShowError("読み込みに失敗しました")
+                        Settings.ShowDialogMessage("読み込みに失敗しました")
                         ExitApplication()
                     End Try
                 End If
             End If
         End If
 
-        My.Forms.ViewerForm.SetFolder(Settings.CurrentFolder)
-        My.Forms.ViewerForm.TitleLabel.Text = Settings.MessageTitle
+        My.Forms.CaptionForm.SetCaption(Settings.CurrentFolder)
+        My.Forms.CaptionForm.CaptionBox.Text = Settings.MessageTitle
         SearchTextBox.Text = Settings.MessageTitle
 
 
@@ -156,7 +156,7 @@ Partial Public Class MainForm
         VolumeScrollBar.Value = CInt(Settings.DefaultZoom * 255)
         OpacityScrollBar.Value = CInt(Settings.ZoomStep * 255)
 
-        My.Forms.ViewerForm.RefreshView()
+        My.Forms.CaptionForm.ApplyCaption()
 
         If WindowState = FormWindowState.Maximized Then
             ButtonPanel.Refresh()
@@ -217,7 +217,7 @@ Partial Public Class MainForm
 
         EnableCheckBox.Checked = True
 
-        AutoSaveCheckBox.Checked = Settings.RepeatWrite
+        AutoSaveCheckBox.Checked = Settings.IsReserved
         MuteCheckBox.Checked = Settings.IsPinned
         MuteCheckBox.Enabled = Settings.IsPinned
 
@@ -277,7 +277,7 @@ Partial Public Class MainForm
         _clientHeight = ClientSize.Height
         FitWindowToScreen()
         UpdateScale()
-        ApplyLayout()
+        ApplyScaledLayout()
         If Settings.IsLoaded Then
             CreateDesktopShortcut()
         End If
@@ -322,14 +322,14 @@ Partial Public Class MainForm
         _invertMask = True
 
         ' Settings are read a second time here, so values changed during loading are replaced from
-        ' the file before the checkbox is refreshed. Cropping mode then forces RepeatWrite off and
+        ' the file before the checkbox is refreshed. Cropping mode then forces IsReserved off and
         ' locks its controls.
         If Settings.IsCropping Then
             _activeToken = ""
             _engine.ReadSettings()
             ShowHintCheckBox.Checked = Settings.IsEnabled
-            Settings.RepeatWrite = False
-            AutoSaveCheckBox.Checked = Settings.RepeatWrite
+            Settings.IsReserved = False
+            AutoSaveCheckBox.Checked = Settings.IsReserved
             AutoSaveCheckBox.Enabled = False
             ZoomScrollBar.Enabled = False
             ContentPanel2.Visible = False

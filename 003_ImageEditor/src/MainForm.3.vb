@@ -696,7 +696,7 @@ jp1:
     Public Sub OnViewRefreshRequested()
         RedrawView()
     End Sub
-    Private Sub HandleThumbnailRightClick(ByVal sender As Object, ByVal e As MouseEventArgs) Handles MenuPictureBox.MouseDown
+    Private Sub HandleThumbnailRightClick(ByVal sender As Object, ByVal e As MouseEventArgs) Handles LogoImage.MouseDown
         If e.Button = MouseButtons.Right Then
             OnSettingsClick(sender, e)
         End If

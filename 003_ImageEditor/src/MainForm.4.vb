@@ -7,11 +7,11 @@ Partial Public Class MainForm
 #Region "Dim"
 #End Region
 #Region "画像読み込み"
-    Private Sub OnOpenClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OpenToolStripMenuItem.Click, OpenToolStripButton.Click
+    Private Sub OnOpenClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FileMenuItem.Click, DropButton.Click
         OpenImageDialog.InitialDirectory = Environment.GetFolderPath(Environment.SpecialFolder.MyPictures)
         OpenImageDialog.FileName = _currentFilePath
         OpenImageDialog.Filter = "イメージ|" & FilterLabel & "|JPEG形式|*.jpg;*.jpeg;*.jpe;*.jfif;|PNG形式|*.png;|BMP形式|*.bmp;*.dib;|TIFF形式|*.tiff;*.tif;|GIF形式|*.gif"
-        If Settings.WebpEnabled Then
+        If Settings.IsWebpSupported Then
             OpenImageDialog.Filter &= ";|Webp形式|*.webp"
         End If
         SuspendTopMost()
@@ -35,7 +35,7 @@ Partial Public Class MainForm
         Static once As Boolean = False
         If Not once Then
             once = True
-            Settings.Cache.AddAppUserModel(Application.ExecutablePath)
+            Settings.Cache.LocateColumns(Application.ExecutablePath)
         End If
         Dim crappyBitmap As New Bitmap(10, 10)
         If Not TryLoadBitmap(CStr(File_f), crappyBitmap) Then Return
@@ -46,7 +46,7 @@ Partial Public Class MainForm
             ' The prompt appears only when the image is both wider than 3000 and taller than 2000.
             ' AndAlso keeps the message box from showing in any other case. AutoSave skips the
             ' prompt because the image is shrunk anyway.
-            If File_v > 3000 And File_w > 2000 AndAlso Settings.Msg(large_size_comfirm, MsgBoxStyle.YesNo) = MsgBoxResult.No Then
+            If File_v > 3000 And File_w > 2000 AndAlso Settings.ShowDialogMessage(large_size_comfirm, MsgBoxStyle.YesNo) = MsgBoxResult.No Then
                 crappyBitmap.Dispose()
                 Return
             End If
@@ -128,7 +128,7 @@ Partial Public Class MainForm
     End Sub
 #End Region
 #Region "画像名を設定"
-    Private Sub OnSaveAsClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OpenToolStripMenuItem1.Click
+    Private Sub OnSaveAsClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ApplyButton.Click
         SuspendTopMost()
         Dim SaveName_a As String
         If _currentDirectory = "" Then
@@ -202,12 +202,12 @@ Partial Public Class MainForm
                 Case ".GIF", ".gif", ".Gif"
                     savedBitmap.Save(SaveName_p, Imaging.ImageFormat.Gif)
                 Case Else
-                    Settings.Msg("ファイル名が異常です")
+                    Settings.ShowDialogMessage("ファイル名が異常です")
                     Continue Do
             End Select
             savedBitmap.Dispose()
             SetPathParts(SaveName_p)
-            Settings.Msg("変更後の画像を保存しました")
+            Settings.ShowDialogMessage("変更後の画像を保存しました")
             _fontBold = False
             RestoreTopMost()
             Exit Do
@@ -275,7 +275,7 @@ Partial Public Class MainForm
 
         ' A folder argument ends the process after the message.
         If IO.Directory.Exists(_activeToken) Then
-            Settings.Msg("このプログラムでは起動時にフォルダを直接指定することはできません" & vbCrLf & _
+            Settings.ShowDialogMessage("このプログラムでは起動時にフォルダを直接指定することはできません" & vbCrLf & _
                "「フォルダ毎DragDrop.exe」や「DragDrop機能拡張ランチャ」などを介して行って下さい")
             End
         End If
@@ -292,7 +292,7 @@ Partial Public Class MainForm
             _activeToken = fro
             If Not IO.File.Exists(_activeToken) Then
                 RefreshTimer.Enabled = True
-                Settings.Msg("画像ファイルが見つかりません")
+                Settings.ShowDialogMessage("画像ファイルが見つかりません")
                 End
             End If
             Fileext = Microsoft.VisualBasic.Right(_activeToken, 4)
@@ -314,14 +314,14 @@ Partial Public Class MainForm
                 kariio = True
             Case Else
                 RefreshTimer.Enabled = True
-                Settings.Msg("このﾌｧｲﾙは画像として認識できませんでした")
+                Settings.ShowDialogMessage("このﾌｧｲﾙは画像として認識できませんでした")
         End Select
         If kariio Then
             Settings.HighlightColor = Color.FromArgb(Settings.HighlightRed, Settings.HighlightGreen, Settings.HighlightBlue)
             Settings.AlertColor = Color.FromArgb(Settings.AlertRed, Settings.AlertGreen, Settings.AlertBlue)
-            Ui.Views.MainWindow.Instance.LoadFolder(Settings.CurrentFolder)
-            Ui.Views.MainWindow.Instance.TitleLabel.Text = Settings.MessageTitle
-            Ui.Views.MainWindow.Instance.Initialize()
+            My.Forms.CaptionForm.SetCaption(Settings.CurrentFolder)
+            My.Forms.CaptionForm.CaptionBox.Text = Settings.MessageTitle
+            My.Forms.CaptionForm.ApplyCaption()
             _isInitializing = True
             LoadMaterialImages()
             _isInitializing = True
@@ -332,11 +332,11 @@ Partial Public Class MainForm
             Static once As Boolean = False
             If Not once Then
                 once = True
-                Settings.Cache.AddAppUserModel(Application.ExecutablePath)
+                Settings.Cache.LocateColumns(Application.ExecutablePath)
             End If
             If Not TryLoadBitmap(KariSaveName, myBitmap) Then
                 RefreshTimer.Enabled = True
-                Settings.Msg("画像読み込みに失敗しました")
+                Settings.ShowDialogMessage("画像読み込みに失敗しました")
                 ExitApplication()
             End If
 
@@ -497,19 +497,19 @@ Partial Public Class MainForm
     ''' these handlers set. The modes are 0 for the desktop crop folder, 1 for the source folder and
     ''' 2 for the custom folder.
     ''' </summary>
-    Private Sub SetSaveModeSource(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 元のファイルと同じフォルダToolStripMenuItem.CheckedChanged
+    Private Sub SetSaveModeSource(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ModeOneRadio.CheckedChanged
         Settings.IsDirty = False
         Settings.StepCount = 1
     End Sub
-    Private Sub SetSaveModeDesktop(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles デスクトップに切り抜きフォルダ作ってそこに保存ToolStripMenuItem.CheckedChanged
+    Private Sub SetSaveModeDesktop(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ModeTwoRadio.CheckedChanged
         Settings.IsDirty = True
         Settings.StepCount = 0
     End Sub
-    Private Sub SetSaveModeCustom(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles 任意の場所を指定するToolStripMenuItem.CheckedChanged
+    Private Sub SetSaveModeCustom(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PrimaryRadio.CheckedChanged
         Settings.StepCount = 2
     End Sub
 
-    Private Sub OnOpenFolderClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles フォルダを開くToolStripMenuItem.Click
+    Private Sub OnOpenFolderClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ResetButton3.Click
         Dim yjusrr As String = Environment.GetFolderPath(Environment.SpecialFolder.MyPictures)
         Select Case Settings.StepCount
             Case 0

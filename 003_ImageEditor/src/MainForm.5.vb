@@ -93,7 +93,7 @@ Partial Public Class MainForm
         '重ねる
         EnableCheckBox2.Checked = Settings.IsSelecting
         LockCheckBox.Checked = Settings.IsCancelled
-        AutoSaveCheckBox.Checked = Settings.AutoSaveEnabled
+        AutoSaveCheckBox.Checked = Settings.IsReserved
         _previewView.Show()
 
         Dim c, d As Integer
@@ -104,9 +104,9 @@ Partial Public Class MainForm
         Settings.HighlightColor = Color.FromArgb(Settings.HighlightRed, Settings.HighlightGreen, Settings.HighlightBlue)
 
         Settings.AlertColor = Color.FromArgb(Settings.AlertRed, Settings.AlertGreen, Settings.AlertBlue)
-        My.Forms.FolderViewForm.ShowFolder(Settings.CurrentFolder)
-        My.Forms.FolderViewForm.CaptionLabel.Text = Settings.MessageTitle
-        My.Forms.FolderViewForm.RefreshView()
+        My.Forms.CaptionForm.SetCaption(Settings.CurrentFolder)
+        My.Forms.CaptionForm.CaptionBox.Text = Settings.MessageTitle
+        My.Forms.CaptionForm.ApplyCaption()
 
         Dim i As Integer
         Dim s As String
@@ -285,20 +285,20 @@ Partial Public Class MainForm
         ' process at once, without running form closing events.
         If System.IO.File.Exists(_cgFolder) = True Then
             Aborted = True
-            Settings.ShowMessage("強制終了します")
+            Settings.ShowDialogMessage("強制終了します")
             End
         End If
 
         If System.IO.File.Exists(BatchListFile) = False Then
             Aborted = True
-            Settings.ShowMessage("ファイル一覧を見失ったので強制終了します")
+            Settings.ShowDialogMessage("ファイル一覧を見失ったので強制終了します")
             End
         End If
 
 
         If System.IO.File.Exists(_activeToken) = False Then
             Aborted = True
-            Settings.ShowMessage("ファイルが消去された形跡があるので強制終了します")
+            Settings.ShowDialogMessage("ファイルが消去された形跡があるので強制終了します")
             End
         End If
 
@@ -326,7 +326,7 @@ Partial Public Class MainForm
         isValid = False
 
         If Directory.Exists(ss) = True Then
-            Settings.ShowMessage("フォルダは指定できません")
+            Settings.ShowDialogMessage("フォルダは指定できません")
             Exit Sub
         End If
 
@@ -349,7 +349,7 @@ Partial Public Class MainForm
             If IsImageFile(ext) = True Then
                 isValid = True
             Else
-                Settings.ShowMessage("このﾌｧｲﾙは画像として認識できませんでした")
+                Settings.ShowDialogMessage("このﾌｧｲﾙは画像として認識できませんでした")
                 Exit Sub
             End If
         End If
@@ -370,7 +370,7 @@ Partial Public Class MainForm
                 ' shrunk. For example, 4000x1500 loads without a prompt.
                 If w > 3000 And h > 2000 Then
                     Dim ret As Integer
-                    ret = Settings.ShowMessage("画像サイズが大きいので、メモリ不足により固まる可能性があります" + vbCrLf + "それでもこの画像を読み込みますか？", MsgBoxStyle.YesNo)
+                    ret = Settings.ShowDialogMessage("画像サイズが大きいので、メモリ不足により固まる可能性があります" + vbCrLf + "それでもこの画像を読み込みますか？", MsgBoxStyle.YesNo)
                     If ret = MsgBoxResult.No Then
 
                         img_tmp.Dispose()
@@ -515,232 +515,232 @@ Partial Public Class MainForm
         RefreshPreview()
 
     End Sub
-    Private Sub SelectPreset1(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox1.MouseDown
+    Private Sub SelectPreset1(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox1.MouseDown
         Settings.Quality = 1
         RefreshPreview()
 
     End Sub
-    Private Sub SelectPreset2(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox2.MouseDown
+    Private Sub SelectPreset2(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox2.MouseDown
         Settings.Quality = 2
         RefreshPreview()
 
     End Sub
-    Private Sub SelectPreset3(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox3.MouseDown
+    Private Sub SelectPreset3(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox3.MouseDown
         Settings.Quality = 3
         RefreshPreview()
 
     End Sub
-    Private Sub SelectPreset4(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox4.MouseDown
+    Private Sub SelectPreset4(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox4.MouseDown
         Settings.Quality = 4
         RefreshPreview()
 
     End Sub
-    Private Sub SelectPreset5(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox5.MouseUp
+    Private Sub SelectPreset5(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox5.MouseUp
         Settings.Quality = 5
         RefreshPreview()
 
     End Sub
-    Private Sub SelectPreset6(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox6.MouseUp
+    Private Sub SelectPreset6(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox6.MouseUp
         Settings.Quality = 6
         RefreshPreview()
 
     End Sub
-    Private Sub SelectPreset7(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox7.MouseUp
+    Private Sub SelectPreset7(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox7.MouseUp
         Settings.Quality = 7
         RefreshPreview()
 
     End Sub
-    Private Sub SelectPreset8(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox8.MouseUp
+    Private Sub SelectPreset8(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox8.MouseUp
         Settings.Quality = 8
         RefreshPreview()
 
     End Sub
-    Private Sub SelectPreset9(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox9.MouseUp
+    Private Sub SelectPreset9(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox14.MouseUp
         Settings.Quality = 9
         RefreshPreview()
 
     End Sub
-    Private Sub SelectPreset10(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox10.MouseUp
+    Private Sub SelectPreset10(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox13.MouseUp
         Settings.Quality = 10
         RefreshPreview()
 
     End Sub
-    Private Sub SelectPreset11(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox11.MouseUp
+    Private Sub SelectPreset11(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox12.MouseUp
         Settings.Quality = 11
         RefreshPreview()
 
     End Sub
-    Private Sub SelectPreset12(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox12.MouseUp
+    Private Sub SelectPreset12(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox11.MouseUp
         Settings.Quality = 12
         RefreshPreview()
 
     End Sub
-    Private Sub SelectPreset13(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox13.MouseUp
+    Private Sub SelectPreset13(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox10.MouseUp
         Settings.Quality = 13
         RefreshPreview()
 
     End Sub
-    Private Sub SelectPreset14(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox14.MouseUp
+    Private Sub SelectPreset14(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox9.MouseUp
         Settings.Quality = 14
         RefreshPreview()
 
     End Sub
-    Private Sub SelectPreset15(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox15.MouseUp
+    Private Sub SelectPreset15(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox25.MouseUp
         Settings.Quality = 15
         RefreshPreview()
 
     End Sub
-    Private Sub SelectPreset16(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox16.MouseUp
+    Private Sub SelectPreset16(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox24.MouseUp
         Settings.Quality = 16
         RefreshPreview()
 
     End Sub
-    Private Sub SelectPreset17(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox17.MouseUp
+    Private Sub SelectPreset17(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox23.MouseUp
         Settings.Quality = 17
         RefreshPreview()
 
     End Sub
-    Private Sub SelectPreset18(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox18.MouseUp
+    Private Sub SelectPreset18(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox22.MouseUp
         Settings.Quality = 18
         RefreshPreview()
 
     End Sub
-    Private Sub SelectPreset19(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox19.MouseUp
+    Private Sub SelectPreset19(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox21.MouseUp
         Settings.Quality = 19
         RefreshPreview()
 
     End Sub
-    Private Sub SelectPreset20(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox20.MouseUp
+    Private Sub SelectPreset20(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox20.MouseUp
         Settings.Quality = 20
         RefreshPreview()
 
     End Sub
-    Private Sub SelectPreset21(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox21.MouseUp
+    Private Sub SelectPreset21(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox19.MouseUp
         Settings.Quality = 21
         RefreshPreview()
 
     End Sub
-    Private Sub SelectPreset22(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox22.MouseUp
+    Private Sub SelectPreset22(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox18.MouseUp
         Settings.Quality = 22
         RefreshPreview()
 
     End Sub
-    Private Sub SelectPreset23(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox23.MouseUp
+    Private Sub SelectPreset23(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox17.MouseUp
         Settings.Quality = 23
         RefreshPreview()
 
     End Sub
-    Private Sub SelectPreset24(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox24.MouseUp
+    Private Sub SelectPreset24(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox16.MouseUp
         Settings.Quality = 24
         RefreshPreview()
 
     End Sub
-    Private Sub SelectPreset25(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox25.MouseUp
+    Private Sub SelectPreset25(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox15.MouseUp
         Settings.Quality = 25
         RefreshPreview()
 
     End Sub
-    Private Sub SelectPreset26(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox26.MouseUp
+    Private Sub SelectPreset26(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox27.MouseUp
         Settings.Quality = 26
         RefreshPreview()
 
     End Sub
-    Private Sub SelectPreset27(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox27.MouseUp
+    Private Sub SelectPreset27(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureTwo.MouseUp
         Settings.Quality = 27
         RefreshPreview()
 
     End Sub
-    Private Sub SelectPreset28(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox28.MouseUp
+    Private Sub SelectPreset28(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureOne.MouseUp
         Settings.Quality = 28
         RefreshPreview()
 
     End Sub
-    Private Sub SelectPreset29(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox29.MouseUp
+    Private Sub SelectPreset29(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureFive.MouseUp
         Settings.Quality = 29
         RefreshPreview()
 
     End Sub
-    Private Sub SelectPreset30(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox30.MouseUp
+    Private Sub SelectPreset30(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureFour.MouseUp
         Settings.Quality = 30
         RefreshPreview()
 
     End Sub
-    Private Sub SelectPreset31(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox31.MouseUp
+    Private Sub SelectPreset31(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureThree.MouseUp
         Settings.Quality = 31
         RefreshPreview()
 
     End Sub
-    Private Sub SelectPreset32(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox32.MouseUp
+    Private Sub SelectPreset32(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureEight.MouseUp
         Settings.Quality = 32
         RefreshPreview()
 
     End Sub
-    Private Sub SelectPreset33(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox33.MouseUp
+    Private Sub SelectPreset33(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureSeven.MouseUp
         Settings.Quality = 33
         RefreshPreview()
 
     End Sub
-    Private Sub SelectPreset34(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox34.MouseUp
+    Private Sub SelectPreset34(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureSix.MouseUp
         Settings.Quality = 34
         RefreshPreview()
 
     End Sub
-    Private Sub SelectPreset35(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox35.MouseUp
+    Private Sub SelectPreset35(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureEleven.MouseUp
         Settings.Quality = 35
         RefreshPreview()
 
     End Sub
-    Private Sub SelectPreset36(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox36.MouseUp
+    Private Sub SelectPreset36(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureTen.MouseUp
         Settings.Quality = 36
         RefreshPreview()
 
     End Sub
-    Private Sub SelectPreset37(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox37.MouseUp
+    Private Sub SelectPreset37(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureNine.MouseUp
         Settings.Quality = 37
         RefreshPreview()
 
     End Sub
-    Private Sub SelectPreset38(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox38.MouseUp
+    Private Sub SelectPreset38(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailPicture.MouseUp
         Settings.Quality = 38
         RefreshPreview()
 
     End Sub
-    Private Sub SelectPreset39(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox39.MouseUp
+    Private Sub SelectPreset39(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles EmblemPicture.MouseUp
         Settings.Quality = 39
         RefreshPreview()
 
     End Sub
-    Private Sub SelectPreset40(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox40.MouseUp
+    Private Sub SelectPreset40(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles FramePicture.MouseUp
         Settings.Quality = 40
         RefreshPreview()
 
     End Sub
-    Private Sub SelectPreset41(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox41.MouseUp
+    Private Sub SelectPreset41(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles CoverPicture.MouseUp
         Settings.Quality = 41
         RefreshPreview()
 
     End Sub
-    Private Sub SelectPreset42(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox42.MouseUp
+    Private Sub SelectPreset42(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles BadgePicture.MouseUp
         Settings.Quality = 42
         RefreshPreview()
 
     End Sub
-    Private Sub SelectPreset43(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox43.MouseUp
+    Private Sub SelectPreset43(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles AvatarPicture.MouseUp
         Settings.Quality = 43
         RefreshPreview()
 
     End Sub
-    Private Sub SelectPreset44(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox44.MouseUp
+    Private Sub SelectPreset44(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles LogoPicture.MouseUp
         Settings.Quality = 44
         RefreshPreview()
 
     End Sub
-    Private Sub SelectPreset45(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox45.MouseUp
+    Private Sub SelectPreset45(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles BannerPicture.MouseUp
         Settings.Quality = 45
         RefreshPreview()
 
     End Sub
-    Private Sub SelectPreset46(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PresetBox46.MouseUp
+    Private Sub SelectPreset46(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles IconPicture.MouseUp
         Settings.Quality = 46
         RefreshPreview()
 
@@ -948,7 +948,7 @@ Partial Public Class MainForm
             Dim st As String
             st = "完全一致状態を解除しますか"
             Dim ret As Integer
-            ret = Settings.ShowMessage(st, MsgBoxStyle.YesNo)
+            ret = Settings.ShowDialogMessage(st, MsgBoxStyle.YesNo)
             If ret = MsgBoxResult.Yes Then
                 SettingsTabs.SelectedTab = GeneralTab
                 GeneralTab.Refresh()
@@ -968,7 +968,7 @@ Partial Public Class MainForm
             Dim st As String
             st = "透かし合成状態を解除しますか"
             Dim ret As Integer
-            ret = Settings.ShowMessage(st, MsgBoxStyle.YesNo)
+            ret = Settings.ShowDialogMessage(st, MsgBoxStyle.YesNo)
             If ret = MsgBoxResult.Yes Then
                 SettingsTabs.SelectedTab = AdvancedTab
                 AdvancedTab.Refresh()

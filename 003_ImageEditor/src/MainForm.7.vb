@@ -22,7 +22,7 @@ Partial Public Class MainForm
         ' The overlay is always 256 wide. A 512x384 preview gives ratio 0.5 and a 256x192 overlay.
         Dim overlayWidth As Integer = CInt(PreviewPicture.Width * ratio)
         Dim overlayHeight As Integer = CInt(PreviewPicture.Height * ratio)
-        If Not Settings.ShowGuide Then
+        If Not Settings.IsReserved Then
             OverlayImage = New System.Drawing.Bitmap(overlayWidth, overlayHeight)
 
             PreviewImage = OverlayImage.Clone
@@ -198,7 +198,7 @@ Partial Public Class MainForm
     ''' <summary>
     ''' 切り抜き
     ''' </summary>
-    Private Sub OnLayoutChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CropButton.Click
+    Private Sub OnLayoutChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SelectButton.Click
         ' UpdatePreview must come first, because it rebuilds _backupImage, which ApplyCrop crops.
         UpdatePreview()
         ApplyCrop()
@@ -323,7 +323,7 @@ Partial Public Class MainForm
     ''' <summary>
     ''' 頂点座標から、小さいほうの座標を決める（マウスup）
     ''' </summary>
-    Private Sub OnSizeSettled(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ApplyRangeButton.Click
+    Private Sub OnSizeSettled(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CancelButton.Click
         ApplyCrop()
 
     End Sub
@@ -660,7 +660,7 @@ Partial Public Class MainForm
             ' whole process at once.
             If (freeMemory / 1000 / 1000) < 10 + (target.Width * target.Height * 4 + source.Width * source.Height * 4) / 1000 / 1000 Then
                 Aborted = True
-                Settings.ShowMessage("メモリが不足しているので生成せずに強制終了します")
+                Settings.ShowDialogMessage("メモリが不足しているので生成せずに強制終了します")
 
                 End
             End If

@@ -86,7 +86,7 @@ Partial Public Class MainForm
 
     End Sub
 
-    Private Sub RefreshEditorLayout(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RefreshLayoutButton.Click
+    Private Sub RefreshEditorLayout(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ResetButton.Click
 
         ' _hasError stays True for the whole rebuild and is cleared before the labels are
         ' refreshed.
@@ -147,7 +147,7 @@ Partial Public Class MainForm
         End If
     End Sub
 
-    Private Sub OpenMaskImage(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OpenMaskButton.Click
+    Private Sub OpenMaskImage(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExportButton.Click
 
         Dim s As Bitmap
         Dim tr As Bitmap
@@ -170,7 +170,7 @@ Partial Public Class MainForm
         End If
 
         LoadImageDialog.Filter = "イメージ|" & FilterLabel & "|JPEG形式|*.jpg;*.jpeg;*.jpe;*.jfif;|PNG形式|*.png;|BMP形式|*.bmp;*.dib;|TIFF形式|*.tiff;*.tif;|GIF形式|*.gif"
-        If Settings.SupportsWebp = True Then LoadImageDialog.Filter += ";|Webp形式|*.webp"
+        If Settings.IsWebpSupported = True Then LoadImageDialog.Filter += ";|Webp形式|*.webp"
 
         If LoadImageDialog.ShowDialog() = DialogResult.Cancel Then
             RestoreTopMost()
@@ -182,7 +182,7 @@ Partial Public Class MainForm
         pr = False
         _engine.VerifyRoundTrip(iz, pr)
         If pr = False Then
-            Settings.ShowMessage("このファイルはマスク画像には使えません")
+            Settings.ShowDialogMessage("このファイルはマスク画像には使えません")
             RestoreTopMost()
             Exit Sub
         End If
@@ -248,7 +248,7 @@ Partial Public Class MainForm
         j = False
         _engine.VerifyRoundTrip(i, j)
         If j = False Then
-            Settings.ShowMessage("この文字は使えません")
+            Settings.ShowDialogMessage("この文字は使えません")
             ' Restoring the last accepted word raises TextChanged again, which validates and
             ' renders that word.
             FilterTextBox.Text = Settings.Word
@@ -722,7 +722,7 @@ here1:
 
     End Sub
 
-    Private Sub ChooseFont(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FontButton.Click
+    Private Sub ChooseFont(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ClearButton.Click
 
         Dim temp As Font
         Dim temp2 As FontStyle
@@ -766,7 +766,7 @@ here1:
 
     End Sub
 
-    Private Sub SaveBackup(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BackupButton.Click
+    Private Sub SaveBackup(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ApplyButton2.Click
 
         ' _isBackupMode is set only for this refresh. The selection box is reset to the full area
         ' before the backup copy is taken.

@@ -155,7 +155,7 @@ Partial Public Class MainForm
         If Settings.IsCancelled AndAlso e.Button = Windows.Forms.MouseButtons.Left Then
             '完全一致中なら解除
             Dim stringDialog As String = "完全一致状態を解除しますか"
-            If Settings.AskYesNo(stringDialog, MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
+            If Settings.ShowDialogMessage(stringDialog, MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                 SettingsTabs.SelectedTab = GeneralTab
                 ' Refresh paints the tab at once, so the tab is on screen during the one-second
                 ' Sleep, which blocks the UI thread.
@@ -169,7 +169,7 @@ Partial Public Class MainForm
         ElseIf Settings.AutoFit AndAlso e.Button = Windows.Forms.MouseButtons.Left Then
             '最小切抜中なら確認
             Dim stringDialog As String = "_最小切抜状態を解除しますか"
-            If Settings.AskYesNo(stringDialog, MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
+            If Settings.ShowDialogMessage(stringDialog, MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                 SettingsTabs.SelectedTab = AdvancedTab
                 AdvancedTab.Refresh()
                 Threading.Thread.Sleep(1000)
@@ -181,7 +181,7 @@ Partial Public Class MainForm
             End If
         ElseIf Settings.IsPinned AndAlso e.Button = Windows.Forms.MouseButtons.Left Then
             Dim stringDialog As String = "透かし合成状態を解除しますか"
-            If Settings.AskYesNo(stringDialog, MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
+            If Settings.ShowDialogMessage(stringDialog, MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                 SettingsTabs.SelectedTab = AdvancedTab
                 AdvancedTab.Refresh()
                 Threading.Thread.Sleep(1000)
@@ -306,7 +306,7 @@ Partial Public Class MainForm
             If Settings.IsEnabled Then
                 If Settings.AutoFit = True Then
                     ' Answering No leaves both IsEnabled and AutoFit on.
-                    If Settings.AskYesNo("動きが粗くなるので" & Chr(13) & Chr(10) & "最小切抜を解除しますか" _
+                    If Settings.ShowDialogMessage("動きが粗くなるので" & Chr(13) & Chr(10) & "最小切抜を解除しますか" _
                             , MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                         ConfirmCheckBox.Checked = False
                     End If
@@ -339,7 +339,7 @@ Partial Public Class MainForm
 
     End Sub
 
-    Private Sub HandleUnusedEvent(sender As System.Object, e As System.EventArgs) Handles ExtraButton.Click
+    Private Sub HandleUnusedEvent(sender As System.Object, e As System.EventArgs) Handles HelpButton.Click
     End Sub
 
     Private Sub HandleSmoothCheckedChanged(sender As System.Object, e As System.EventArgs) Handles EnableCheckBox2.CheckedChanged
@@ -460,12 +460,12 @@ Partial Public Class MainForm
     ''' </summary>
     Private Sub HandleSourceMouseDown(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles PreviewPicture.MouseDown
 
-        If Settings.IsSourceEnabled = False Then Exit Sub
+        If Settings.IsReserved = False Then Exit Sub
 
         If Settings.IsCancelled AndAlso e.Button = Windows.Forms.MouseButtons.Left Then
             '完全一致中なら解除
             Dim stringDialog As String = "完全一致状態を解除しますか"
-            If Settings.AskYesNo(stringDialog, MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
+            If Settings.ShowDialogMessage(stringDialog, MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                 SettingsTabs.SelectedTab = GeneralTab
                 GeneralTab.Refresh()
                 Threading.Thread.Sleep(1000)
@@ -544,7 +544,7 @@ Partial Public Class MainForm
         _lastMouseX = e.X
         _lastMouseY = e.Y
 
-        If Settings.IsSourceEnabled = False Then Exit Sub
+        If Settings.IsReserved = False Then Exit Sub
         If e.Button = Windows.Forms.MouseButtons.None Then
             Exit Sub
         ElseIf e.Button = Windows.Forms.MouseButtons.Right Then

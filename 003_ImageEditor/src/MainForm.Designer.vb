@@ -11,11 +11,7 @@ Partial Class MainForm
     Friend WithEvents _originalLabel As System.Windows.Forms.Label
     Friend WithEvents _displayLabel As System.Windows.Forms.Label
     Friend WithEvents _toolTip As System.Windows.Forms.ToolTip
-    Friend WithEvents _refreshTimer As System.Windows.Forms.Timer
     Friend WithEvents _loadButton As System.Windows.Forms.Button
-    Friend WithEvents _saveButton As System.Windows.Forms.Button
-    Friend WithEvents _openImageDialog As System.Windows.Forms.OpenFileDialog
-    Friend WithEvents _saveImageDialog As System.Windows.Forms.SaveFileDialog
     Friend WithEvents _filePositionRadio As System.Windows.Forms.RadioButton
     Friend WithEvents _desktopRadio As System.Windows.Forms.RadioButton
     Friend WithEvents _readWriteFrameLabel As System.Windows.Forms.Label
@@ -76,7 +72,6 @@ Partial Class MainForm
     Friend WithEvents _jyouzanRadio As System.Windows.Forms.RadioButton
     Friend WithEvents _normalRadio As System.Windows.Forms.RadioButton
     Friend WithEvents _blackWhiteRadio As System.Windows.Forms.RadioButton
-    Friend WithEvents _noteLabel As System.Windows.Forms.Label
     Friend WithEvents _cgThumbnail31 As System.Windows.Forms.PictureBox
     Friend WithEvents _cgThumbnail30 As System.Windows.Forms.PictureBox
     Friend WithEvents _cgThumbnail29 As System.Windows.Forms.PictureBox
@@ -131,7 +126,6 @@ Partial Class MainForm
     Friend WithEvents _originalFlipCheck As System.Windows.Forms.CheckBox
     Friend WithEvents _createMaskButton As System.Windows.Forms.Button
     Friend WithEvents _mainPanel As System.Windows.Forms.Panel
-    Friend WithEvents _helpButton As System.Windows.Forms.Button
     Friend WithEvents _utilityBox6 As System.Windows.Forms.PictureBox
     Friend WithEvents _utilityBox5 As System.Windows.Forms.PictureBox
     Friend WithEvents _utilityBox4 As System.Windows.Forms.PictureBox
@@ -139,7 +133,6 @@ Partial Class MainForm
     Friend WithEvents _utilityBox2 As System.Windows.Forms.PictureBox
     Friend WithEvents _utilityBox1 As System.Windows.Forms.PictureBox
     Friend WithEvents _deleteDialog As System.Windows.Forms.OpenFileDialog
-    Friend WithEvents _opacityScrollBar As System.Windows.Forms.HScrollBar
     Friend WithEvents _opacityLabel As System.Windows.Forms.Label
     Friend WithEvents _measureRadio As System.Windows.Forms.RadioButton
     Friend WithEvents _mainTabs As System.Windows.Forms.TabControl
@@ -151,7 +144,6 @@ Partial Class MainForm
     Friend WithEvents _openFolderButton As System.Windows.Forms.Button
     Friend WithEvents _manualButton As System.Windows.Forms.Button
     Friend WithEvents _topmostCheck As System.Windows.Forms.CheckBox
-    Friend WithEvents _resetButton As System.Windows.Forms.Button
     Friend WithEvents _smallButton As System.Windows.Forms.Button
     Friend WithEvents _mediumButton As System.Windows.Forms.Button
     Friend WithEvents _largeButton As System.Windows.Forms.Button
@@ -177,7 +169,6 @@ Partial Class MainForm
     Friend WithEvents _redDragZoomMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents _otherDragShiftMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents _menuItem5 As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents _viewMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents _maskRotateCheck As System.Windows.Forms.CheckBox
     Friend WithEvents _textScaleCheck As System.Windows.Forms.CheckBox
     Friend WithEvents _textRotateCheck As System.Windows.Forms.CheckBox
@@ -205,10 +196,8 @@ Partial Class MainForm
     Friend WithEvents _infoLabel11 As System.Windows.Forms.Label
     Friend WithEvents _oneLineNaviLabel As System.Windows.Forms.Label
     Friend WithEvents _darkenCheck As System.Windows.Forms.CheckBox
-    Friend WithEvents _touchProbeWorker As System.ComponentModel.BackgroundWorker
     Friend WithEvents _touchPanelCheck As System.Windows.Forms.CheckBox
     Friend WithEvents _imageOpacityMinScrollBar As System.Windows.Forms.HScrollBar
-    Friend WithEvents _launcherSettingsButton As System.Windows.Forms.Button
 
     Private _displayBitmap As System.Drawing.Bitmap
     Public _autoSaveEnabled As Boolean

@@ -59,11 +59,9 @@ Partial Public Class PhotoMetadata
     ''' </summary>
     Public Sub LocateColumns(ByVal basedir As String)
 
-        InitializeNameTable()
-
         ' The argument is replaced here. The folder that is probed is the one holding 計測.jpg, as
         ' found by the main window's search.
-        basedir = CStr(Ui.Views.MainWindow.Instance.ファイル_検索("計測.jpg", True))
+        basedir = CStr(My.Forms.MainForm.FindDataFile("計測.jpg", True))
         Settings.Notice = basedir
 
         Dim dirName2 As String

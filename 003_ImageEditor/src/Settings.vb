@@ -184,11 +184,11 @@ Module Settings
         ' the dialog opens.
         LastActivity = System.DateTime.Now
 
-        ' BeginDialog and EndDialog bracket the message box. The three overloads differ only in
+        ' SuspendTopMost and RestoreTopMost bracket the message box. The three overloads differ only in
         ' the MsgBox arguments.
-        Ui.Views.MainWindow.Current.BeginDialog()
+        My.Forms.MainForm.SuspendTopMost()
         Dim result As MsgBoxResult = MsgBox(prompt, style)
-        Ui.Views.MainWindow.Current.EndDialog()
+        My.Forms.MainForm.RestoreTopMost()
 
         IsShowingDialog = False
 
@@ -202,9 +202,9 @@ Module Settings
         IsShowingDialog = True
         Cursor.Show()
         LastActivity = System.DateTime.Now
-        Ui.Views.MainWindow.Current.BeginDialog()
+        My.Forms.MainForm.SuspendTopMost()
         Dim result As MsgBoxResult = MsgBox(prompt, style, title)
-        Ui.Views.MainWindow.Current.EndDialog()
+        My.Forms.MainForm.RestoreTopMost()
 
         IsShowingDialog = False
 
@@ -218,9 +218,9 @@ Module Settings
         Cursor.Show()
         LastActivity = System.DateTime.Now
 
-        Ui.Views.MainWindow.Current.BeginDialog()
+        My.Forms.MainForm.SuspendTopMost()
         MsgBox(prompt)
-        Ui.Views.MainWindow.Current.EndDialog()
+        My.Forms.MainForm.RestoreTopMost()
 
         IsShowingDialog = False
 
@@ -246,12 +246,12 @@ Module Settings
                 Dim warnTime As DateTime = DateAdd(DateInterval.Second, 10, limit)
 
                 If LastActivity < warnTime Then
-                    AppSupport.Runtime2.SystemInfo.Audio.PlaySystemSound(System.Media.SystemSounds.Beep)
+                    My.Computer.Audio.PlaySystemSound(System.Media.SystemSounds.Beep)
                 End If
 
                 If LastActivity < limit Then
-                    Ui.Views.MainWindow.Current.Hide()
-                    Ui.Views.MainWindow.Current.Close()
+                    My.Forms.MainForm.Hide()
+                    My.Forms.MainForm.Close()
 
                     Return
                 End If

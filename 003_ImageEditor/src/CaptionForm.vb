@@ -1,0 +1,59 @@
+Imports System.Drawing.Drawing2D
+Imports System.Drawing.Imaging
+
+Namespace ImageEditor
+''' <summary>
+''' The caption renderer. ApplyCaption draws Settings.MessageTitle in Settings.MessageFont, filled
+''' with HighlightColor and outlined with AlertColor, into Settings.PreviewImage, and puts a copy
+''' with the alpha applied into Settings.ThumbnailBitmap, which MainForm draws as the inserted text.
+''' MainForm never shows the form itself; CaptionBox holds the text as last set.
+''' </summary>
+Public Class CaptionForm
+    Inherits System.Windows.Forms.Form
+
+    Friend CaptionBox As New TextBox With {.Multiline = True, .Dock = DockStyle.Fill}
+    Public CaptionLength As Integer
+
+    Public Sub New()
+        Controls.Add(CaptionBox)
+    End Sub
+
+    Public Sub SetCaption(ByVal text As String)
+        CaptionBox.Text = text
+        CaptionLength = Len(text)
+    End Sub
+
+    Public Sub ApplyCaption()
+        Dim font As Font = Settings.MessageFont
+        Using path As New GraphicsPath
+            ' An empty caption still gives a one-pixel transparent bitmap.
+            path.AddString(Settings.MessageTitle & "", font.FontFamily, CInt(font.Style), font.SizeInPoints * 96 / 72, New PointF(0, 0), StringFormat.GenericDefault)
+            Dim bounds As RectangleF = path.GetBounds()
+            Dim outline As Single = Math.Max(2, font.SizeInPoints / 16)
+            Using move As New Matrix
+                move.Translate(outline - bounds.X, outline - bounds.Y)
+                path.Transform(move)
+            End Using
+            Settings.PreviewImage = New Bitmap(CInt(Math.Ceiling(bounds.Width + outline * 2)) + 1, CInt(Math.Ceiling(bounds.Height + outline * 2)) + 1)
+            Using g As Graphics = Graphics.FromImage(Settings.PreviewImage), fill As New SolidBrush(Settings.HighlightColor), pen As New Pen(Settings.AlertColor, outline)
+                g.SmoothingMode = SmoothingMode.AntiAlias
+                g.DrawPath(pen, path)
+                g.FillPath(fill, path)
+            End Using
+        End Using
+        Settings.ThumbnailBitmap = DirectCast(Settings.PreviewImage.Clone, Bitmap)
+        ApplyAlpha(Settings.ThumbnailBitmap)
+    End Sub
+
+    ''' <summary>
+    ''' Scales every pixel's alpha of the bitmap by Settings.HighlightAlpha (0 to 255).
+    ''' </summary>
+    Public Sub ApplyAlpha(ByVal bitmap As Bitmap)
+        Using copy As Bitmap = DirectCast(bitmap.Clone, Bitmap), g As Graphics = Graphics.FromImage(bitmap), attributes As New ImageAttributes
+            attributes.SetColorMatrix(New ColorMatrix With {.Matrix33 = Settings.HighlightAlpha / 255.0F})
+            g.Clear(Color.Transparent)
+            g.DrawImage(copy, New Rectangle(0, 0, bitmap.Width, bitmap.Height), 0, 0, bitmap.Width, bitmap.Height, GraphicsUnit.Pixel, attributes)
+        End Using
+    End Sub
+End Class
+End Namespace
