@@ -8,8 +8,8 @@ Partial Public Class CutoutSettingsFile
     ''' </summary>
     Public FilePath As String = "形状切抜設定4.dat"
     ''' <summary>
-    ''' The item count written after the footer. It stays 0 until CheckHeader has counted a file, so
-    ''' the first file written fails the count check once and is rewritten.
+    ''' The item count written after the footer: WriteSettings counts the items it has just written,
+    ''' as CheckHeader counts them.
     ''' </summary>
     Dim savedCount As Integer = 0          '保存データ個数カウンタ
     ''' <summary>
@@ -164,7 +164,7 @@ Partial Public Class CutoutSettingsFile
         PrintLine(fileNo, Settings.AlertGreen)      ' RGB分解計算用
         PrintLine(fileNo, Settings.AlertBlue)      ' RGB分解計算用
         'Option Text
-        PrintLine(fileNo, Settings.CurrentFolder)
+        PrintLine(fileNo, Settings.MessageTitle)
         'NewOption
         PrintLine(fileNo, Settings.Index)            '基本幅設定（ピクセル）
         'アイコン作成
@@ -179,6 +179,9 @@ Partial Public Class CutoutSettingsFile
         PrintLine(fileNo, Settings.IsPinned)
         '終端
         PrintLine(fileNo, footerText)
+        FileClose(fileNo)
+        savedCount = CountItems()
+        FileOpen(fileNo, FilePath, OpenMode.Append)
         '保存個数
         PrintLine(fileNo, savedCount)            ' 保存データの保存数
         '保存時の追記フラグ初期化
@@ -188,6 +191,21 @@ Partial Public Class CutoutSettingsFile
         [handles](0) = fileNo
         FileClose([handles])
     End Sub
+
+    ' Counts the items after the header up to and including the footer, as CheckHeader does.
+    Private Function CountItems() As Integer
+        Dim fileNo As Integer = FreeFile()
+        Dim buffer As String = ""
+        Dim count As Integer = 0
+        FileOpen(fileNo, FilePath, OpenMode.Input)
+        Input(fileNo, buffer)
+        Do Until buffer = footerText
+            Input(fileNo, buffer)
+            count = count + 1
+        Loop
+        FileClose(fileNo)
+        Return count
+    End Function
 
     '保存ファイルからの読み込み（Info適用）
     Public Sub ReadSettings()
@@ -285,6 +303,7 @@ Partial Public Class CutoutSettingsFile
             'Option sonota
             buffer = LineInput(fileNo)
             Settings.FontName = buffer
+            Settings.MessageFont = New Font(Settings.FontName, Settings.FontSize)
             Input(fileNo, flag)
             Settings.IsLocked = flag
             Input(fileNo, flag)
@@ -314,7 +333,7 @@ Partial Public Class CutoutSettingsFile
 
             'Option Text
             buffer = LineInput(fileNo)
-            Settings.CurrentFolder = buffer
+            Settings.MessageTitle = buffer
 
             'NewOption
             Input(fileNo, value) '基本幅設定（ピクセル）
@@ -370,8 +389,7 @@ Partial Public Class CutoutSettingsFile
 
             'ヘッダチェック
             Input(fileNo, buffer)
-            ' On a header mismatch, count is not recounted. The rewrite carries the previous count
-            ' (0 on the first pass) and fails the count check once more before it matches.
+            ' On a header mismatch, count is not recounted; the rewritten file carries its own count.
             If buffer <> headerText Then
                 'ファイルバージョンが異なる
                 checkState = CheckResult.ContentMismatch
@@ -413,15 +431,13 @@ Partial Public Class CutoutSettingsFile
             FileClose([handles])
             '読み込み＆読み込み情報のチェックが全てＯＫだったときの終了処理
             If checkState = CheckResult.Valid Then
-                ' Kept so the next WriteSettings writes the same count and the next check passes.
                 savedCount = count
                 Exit Sub
             End If
 
             '読み込みエラーだったら設定を初期化してファイルを再生成
             ResetDefaults()
-            ' The rewritten file stores the count of the rejected file, and the loop checks it
-            ' again. The loop ends only on a valid pass.
+            ' The loop checks the rewritten file again and ends only on a valid pass.
             savedCount = count
             RewriteSettings()
         End While

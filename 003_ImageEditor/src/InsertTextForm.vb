@@ -7,7 +7,7 @@ Namespace ImageEditor
 Public Class InsertTextForm
     Inherits System.Windows.Forms.Form
 
-    Friend WithEvents InsertTextBox As New TextBox With {.Multiline = True, .AcceptsReturn = True, .Dock = DockStyle.Top, .Height = 60}
+    Friend WithEvents InsertTextBox As New TextBox With {.Dock = DockStyle.Top}
     Friend WithEvents PreviewBox As New PictureBox With {.Dock = DockStyle.Fill, .BackgroundImageLayout = ImageLayout.Tile}
     Private ReadOnly OkButton As New Button With {.Text = "OK", .Dock = DockStyle.Bottom, .DialogResult = DialogResult.OK}
 

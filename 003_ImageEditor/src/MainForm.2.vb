@@ -143,7 +143,7 @@ Partial Public Class MainForm
             End If
         End If
 
-        My.Forms.CaptionForm.SetCaption(Settings.CurrentFolder)
+        My.Forms.CaptionForm.SetCaption(Settings.MessageTitle)
         My.Forms.CaptionForm.CaptionBox.Text = Settings.MessageTitle
         SearchTextBox.Text = Settings.MessageTitle
 

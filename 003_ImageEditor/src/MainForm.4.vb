@@ -319,7 +319,7 @@ Partial Public Class MainForm
         If kariio Then
             Settings.HighlightColor = Color.FromArgb(Settings.HighlightRed, Settings.HighlightGreen, Settings.HighlightBlue)
             Settings.AlertColor = Color.FromArgb(Settings.AlertRed, Settings.AlertGreen, Settings.AlertBlue)
-            My.Forms.CaptionForm.SetCaption(Settings.CurrentFolder)
+            My.Forms.CaptionForm.SetCaption(Settings.MessageTitle)
             My.Forms.CaptionForm.CaptionBox.Text = Settings.MessageTitle
             My.Forms.CaptionForm.ApplyCaption()
             _isInitializing = True

@@ -104,7 +104,7 @@ Partial Public Class MainForm
         Settings.HighlightColor = Color.FromArgb(Settings.HighlightRed, Settings.HighlightGreen, Settings.HighlightBlue)
 
         Settings.AlertColor = Color.FromArgb(Settings.AlertRed, Settings.AlertGreen, Settings.AlertBlue)
-        My.Forms.CaptionForm.SetCaption(Settings.CurrentFolder)
+        My.Forms.CaptionForm.SetCaption(Settings.MessageTitle)
         My.Forms.CaptionForm.CaptionBox.Text = Settings.MessageTitle
         My.Forms.CaptionForm.ApplyCaption()
 
