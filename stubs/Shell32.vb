@@ -37,7 +37,7 @@ Namespace Shell32
             Dim file = TryCast(item, FolderItem)
             If file Is Nothing Then Return If(Headers.ContainsKey(column), Headers(column), "")
             If column <> 241 Then Return ""
-            Using img = Image.FromFile(file.Path)
+            Using img = Image.FromFile(file.Path.Replace("\"c, IO.Path.DirectorySeparatorChar))
                 If Array.IndexOf(img.PropertyIdList, &H112) >= 0 Then
                     Select Case BitConverter.ToUInt16(img.GetPropertyItem(&H112).Value, 0)
                         Case 3 : Return "180"

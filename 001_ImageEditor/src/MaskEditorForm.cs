@@ -6,6 +6,7 @@ using System.Drawing.Imaging;
 using System.Drawing.Printing;
 using System.IO;
 using System.Linq;
+using System.Runtime.InteropServices;
 using System.Windows.Forms;
 
 namespace ImageEditor
@@ -323,7 +324,8 @@ namespace ImageEditor
         private void Turn(RotateFlipType how)
         {
             if (!HasPicture()) return;
-            var picture = new Bitmap(_picture);
+            // A clone: Mono's RotateFlip does not flip a bitmap that has been drawn on.
+            var picture = (Bitmap)_picture.Clone();
             picture.RotateFlip(how);
             Commit(picture);
         }
@@ -446,23 +448,25 @@ namespace ImageEditor
         }
 
         // m: 3x3, row i gives output channel i (R, G, B) from the input channels; offset is added to each.
+        // Done per pixel, as Mono's ColorMatrix wraps results below 0 instead of clamping them.
         private static Bitmap Transform(Bitmap source, float[] m, float offset = 0, float alpha = 1)
         {
-            var matrix = new ColorMatrix(new[] {
-                new[] { m[0], m[3], m[6], 0, 0 },
-                new[] { m[1], m[4], m[7], 0, 0 },
-                new[] { m[2], m[5], m[8], 0, 0 },
-                new[] { 0, 0, 0, alpha, 0 },
-                new[] { offset, offset, offset, 0, 1 } });
-            var result = new Bitmap(source.Width, source.Height);
-            using (var g = Graphics.FromImage(result))
-            using (var attributes = new ImageAttributes())
+            var result = source.Clone(new Rectangle(0, 0, source.Width, source.Height), PixelFormat.Format32bppArgb);
+            var data = result.LockBits(new Rectangle(0, 0, result.Width, result.Height), ImageLockMode.ReadWrite, PixelFormat.Format32bppArgb);
+            var pixels = new int[data.Stride / 4 * data.Height];
+            Marshal.Copy(data.Scan0, pixels, 0, pixels.Length);
+            for (int i = 0; i < pixels.Length; i++)
             {
-                attributes.SetColorMatrix(matrix);
-                g.DrawImage(source, new Rectangle(0, 0, source.Width, source.Height), 0, 0, source.Width, source.Height, GraphicsUnit.Pixel, attributes);
+                var c = Color.FromArgb(pixels[i]);
+                pixels[i] = Color.FromArgb((int)(c.A * alpha), Clamp(m[0] * c.R + m[1] * c.G + m[2] * c.B + offset * 255),
+                    Clamp(m[3] * c.R + m[4] * c.G + m[5] * c.B + offset * 255), Clamp(m[6] * c.R + m[7] * c.G + m[8] * c.B + offset * 255)).ToArgb();
             }
+            Marshal.Copy(pixels, 0, data.Scan0, pixels.Length);
+            result.UnlockBits(data);
             return result;
         }
+
+        private static int Clamp(float value) => (int)Math.Round(Math.Max(0, Math.Min(255, value)));
 
         private void ResetBars()
         {
@@ -603,6 +607,11 @@ namespace ImageEditor
         private void PrintButton_Click(object sender, EventArgs e)
         {
             if (!HasPicture()) return;
+            if (PrinterSettings.InstalledPrinters.Count == 0)
+            {
+                StatusLabel.Text = "プリンタがありません";
+                return;
+            }
             var document = new PrintDocument();
             document.PrintPage += (s, a) => a.Graphics.DrawImage(_picture, a.MarginBounds.Location);
             using (var dialog = new PrintDialog { Document = document })

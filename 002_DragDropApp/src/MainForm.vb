@@ -108,9 +108,9 @@ Partial Public Class MainForm
         '----- 処理するEXEがない場合ループ
 LoopRestart:
 
-        '----- 存在チェック(dataフオルダーは再度アプリフオルダーで再チェック)
+        '----- 存在チェック(格納フオルダーになければ、その下のdataフオルダーで再チェックし、そこから実行)
         If System.IO.File.Exists(StoreFolder & "\" & mySettei) = True Then GoTo ExeFound
-        If System.IO.File.Exists(StoreFolder & "\data" & mySettei) = True Then GoTo ExeFound
+        If System.IO.File.Exists(StoreFolder & "\data\" & mySettei) = True Then StoreFolder = StoreFolder & "\data" : GoTo ExeFound
 
         ' Static keeps the count across GoTo passes. The third failed check ends the program, so
         ' after a missed check the dialog can be offered at most twice.
@@ -161,7 +161,7 @@ ExeFound:
         StatusLabel.Text = "格納フォルダ　:　" & StoreFolder
         FileNameLabel.Text = "ファイル名　　:　" & mySettei
 
-        Me.AllowDrop = True
+        If MyCmd = "" Then Me.AllowDrop = True
 
     End Sub
 
@@ -266,6 +266,19 @@ ExeFound:
 
         Dim FileName As String()
         FileName = System.IO.Directory.GetFiles(LoopFile)
+        FileListRun(FileName)
+
+    End Sub
+
+    '<---------------- サブフォルダも含め、フォルダ内の該当ファイルを順に実行するサブ ----------------->
+    Private Sub FolderChk(ByVal LoopFile As Object)
+
+        FileListRun(System.IO.Directory.GetFiles(LoopFile, "*", System.IO.SearchOption.AllDirectories))
+
+    End Sub
+
+    '<---------------- ファイル一覧の該当ファイルを順に実行するサブ ----------------->
+    Private Sub FileListRun(ByVal FileName As String())
 
         Dim FileFlag() As Boolean
         ReDim FileFlag(0 To FileName.Length - 1)

@@ -129,7 +129,7 @@ Partial Public Class MainForm
                 ' Each save sits in its own Try, so a failure in one still lets the others run
                 ' before End. Errors are dropped without a message.
                 Try
-                    _backupImage.Save(Settings.AfterCutOnlyPath)
+                    _backupImage.Save(Settings.AfterCutOnlyPath.Replace("\"c, IO.Path.DirectorySeparatorChar))
                 Catch ex As Exception
                 End Try
                 Try
@@ -415,7 +415,7 @@ Partial Public Class MainForm
             If Not File.Exists(filePath) Then Exit Do
             index += 1
         Loop
-        RegionImage.Save(filePath, System.Drawing.Imaging.ImageFormat.Png)
+        RegionImage.Save(filePath.Replace("\"c, IO.Path.DirectorySeparatorChar), System.Drawing.Imaging.ImageFormat.Png)
         Me.Hide()
         If SelectedViewerPath = "" Then
             ' Without a usable viewer path, the file opens through its shell association and

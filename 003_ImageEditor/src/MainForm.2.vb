@@ -29,7 +29,7 @@ Partial Public Class MainForm
         ' the hide or reveal steps below run.
         If Settings.IsCropping = True Then
             Try
-                _backupImage.Save(Settings.AfterCutOnlyPath)
+                _backupImage.Save(Settings.AfterCutOnlyPath.Replace("\"c, IO.Path.DirectorySeparatorChar))
             Catch ex As Exception
 
             End Try

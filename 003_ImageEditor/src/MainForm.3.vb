@@ -402,7 +402,7 @@ Partial Public Class MainForm
         For i = 0 To _materialFiles.Length - 1
             f = _materialFiles(i)
 
-            i2 = Image.FromFile(f)
+            i2 = Image.FromFile(f.Replace("\"c, IO.Path.DirectorySeparatorChar))
             o2 = New Bitmap(ThumbnailBox1.Width, ThumbnailBox1.Height)
             Dim bmg As Graphics = Graphics.FromImage(o2)
             bmg.DrawImage(i2, 0, 0, o2.Width, o2.Height)
@@ -513,7 +513,7 @@ jp1:
             e = _materialFiles(2)
             Settings.LastError = e
         End If
-        i2 = Image.FromFile(e)
+        i2 = Image.FromFile(e.Replace("\"c, IO.Path.DirectorySeparatorChar))
         o2 = New Bitmap(ThumbnailBox1.Width, ThumbnailBox1.Height)
         Dim bmg2 As Graphics = Graphics.FromImage(o2)
         bmg2.DrawImage(i2, 0, 0, o2.Width, o2.Height)
@@ -599,7 +599,7 @@ jp1:
 
         If _isInitializing Then GoTo jp1
 
-        i2 = Image.FromFile(filePath)
+        i2 = Image.FromFile(filePath.Replace("\"c, IO.Path.DirectorySeparatorChar))
         thumb = New Bitmap(ThumbnailBox1.Width, ThumbnailBox1.Height)
         Dim bmg As Graphics = Graphics.FromImage(thumb)
         bmg.DrawImage(i2, 0, 0, thumb.Width, thumb.Height)
@@ -651,7 +651,7 @@ jp1:
             Exit Sub
         End If
 
-        i3 = Image.FromFile(_pageFilePaths(ii))
+        i3 = Image.FromFile(_pageFilePaths(ii).Replace("\"c, IO.Path.DirectorySeparatorChar))
         ' Copying into a new 32bpp ARGB bitmap and disposing the source releases the file lock
         ' that Image.FromFile holds. The explicit size keeps the copy 1:1 instead of scaling by
         ' DPI.

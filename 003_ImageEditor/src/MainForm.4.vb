@@ -387,6 +387,7 @@ Partial Public Class MainForm
             End If
             _backupBitmap = DirectCast(_displayBitmap.Clone(), Bitmap)
             ApplyFlip()
+            _sourceImage = DirectCast(_displayBitmap.Clone(), Bitmap)
             UpdatePreview()
             ApplyCrop()
             RenderOverlays()
@@ -394,7 +395,6 @@ Partial Public Class MainForm
             RefreshLabels()
             PreviewPicture.Refresh()
             Settings.IsEnabled = False
-            _sourceImage = DirectCast(_displayBitmap.Clone(), Bitmap)
             RefreshPreview()
             UpdatePreview()
             ApplyCrop()
@@ -411,7 +411,7 @@ Partial Public Class MainForm
             If System.IO.File.Exists(_outputPath) Then
                 My.Computer.FileSystem.DeleteFile(_outputPath, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.SendToRecycleBin)
             End If
-            RegionImage.Save(_outputPath)
+            RegionImage.Save(_outputPath.Replace("\"c, IO.Path.DirectorySeparatorChar))
             My.Computer.Audio.PlaySystemSound(Media.SystemSounds.Exclamation)
 
             ' In custom-folder mode, Explorer opens the folder each time its file count is a

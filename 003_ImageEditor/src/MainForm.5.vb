@@ -256,7 +256,7 @@ Partial Public Class MainForm
                 End If
 
 
-                RegionImage.Save(_outputPath)
+                RegionImage.Save(_outputPath.Replace("\"c, IO.Path.DirectorySeparatorChar))
 
                 Dim w2, h2, size As Integer
                 w2 = _displayBitmap.Width
@@ -765,7 +765,7 @@ Partial Public Class MainForm
                 Dim bm As Bitmap
                 ' The loaded image is copied into a new bitmap and then disposed, because
                 ' Image.FromFile keeps the file locked until disposal.
-                bm = CType(Image.FromFile(Settings.LastError), Bitmap)
+                bm = CType(Image.FromFile(Settings.LastError.Replace("\"c, IO.Path.DirectorySeparatorChar)), Bitmap)
                 MaskImage = New Bitmap(bm.Width, bm.Height)
                 Dim g As Graphics
                 g = Graphics.FromImage(MaskImage)
@@ -792,7 +792,7 @@ Partial Public Class MainForm
             ay = ThumbnailBox28.Top
         Else
             Dim bm As Bitmap
-            bm = CType(Image.FromFile(_materialFiles(Settings.Quality - 1)), Bitmap)
+            bm = CType(Image.FromFile(_materialFiles(Settings.Quality - 1).Replace("\"c, IO.Path.DirectorySeparatorChar)), Bitmap)
 
             MaskImage = New Bitmap(bm.Width, bm.Height)
 

@@ -295,7 +295,7 @@ Module Settings
                 End If
 
             Else
-                source = Bitmap.FromFile(filePath)
+                source = Bitmap.FromFile(filePath.Replace("\"c, IO.Path.DirectorySeparatorChar))
             End If
 
 

@@ -1,0 +1,121 @@
+Imports System.IO
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports Xunit
+
+' Each test runs the chosen program (Recorder's rec.sh) through DragDropApp. Runs that end with End
+' start the copied exe as its own process under the test's X display; one class, so no two of them
+' show a "DragDropApp" message box at once.
+Public Class DragDropAppTests
+
+    ' Starts the program with the path as its argument, presses Return on each message box it
+    ' shows, and waits for it to end (a crash at its end still leaves the runs it made behind).
+    Private Shared Function Start(app As String, arg As String, Optional boxes As Integer = 0) As Boolean
+        Dim info As New ProcessStartInfo("mono", """" & Path.Combine(app, "DragDropApp.exe") & """ """ & arg & """") With {.UseShellExecute = False}
+        info.EnvironmentVariables("HOME") = app
+        info.EnvironmentVariables("MONO_IOMAP") = "all"
+        Using p = Process.Start(info)
+            For i = 1 To boxes
+                Using search = Process.Start(New ProcessStartInfo("xdotool", "search --sync --onlyvisible --name ^DragDropApp$ windowfocus --sync key Return") With {.UseShellExecute = False})
+                    If Not search.WaitForExit(30000) Then search.Kill()
+                End Using
+            Next
+            If p.WaitForExit(30000) Then Return True
+            p.Kill()
+            Return False
+        End Using
+    End Function
+
+    ' Waits for a window named so (a form's title or a label's text; xdotool's --name matches
+    ' ASCII names only, so all names are listed).
+    Private Shared Function WindowNamed(name As String) As Boolean
+        For i = 1 To 60
+            Using list = Process.Start(New ProcessStartInfo("xdotool", "search --name . getwindowname %@") With {.UseShellExecute = False, .RedirectStandardOutput = True, .StandardOutputEncoding = Text.Encoding.UTF8})
+                If list.StandardOutput.ReadToEnd().Split(ChrW(10)).Contains(name) Then Return True
+            End Using
+            Threading.Thread.Sleep(250)
+        Next
+        Return False
+    End Function
+
+    <Fact>
+    Public Sub AFileArgumentRunsTheProgramOnceOnIt()
+        Dim app = PrepareApp()
+        Dim given = Path.Combine(MakeFolder(app, "a b.jpg", "c.jpg"), "a b.jpg")
+        Start(app, given)
+        Assert.Equal(New String() {given}, Recorded(app))
+    End Sub
+
+    <Fact>
+    Public Sub AFolderArgumentRunsTheProgramOnEachFile()
+        Dim app = PrepareApp()
+        Dim folder = MakeFolder(app, "a.jpg", "b.txt")
+        Start(app, folder)
+        Assert.Equal(New String() {Path.Combine(folder, "a.jpg"), Path.Combine(folder, "b.txt")}, Recorded(app))
+    End Sub
+
+    <Fact>
+    Public Sub AFolderWithSubfoldersRunsTheListedExtensionsOfAllOfThem()
+        Dim app = PrepareApp()
+        File.WriteAllText(Path.Combine(app, "使用拡張子一覧.dat"), ".jpg" & vbCrLf & ".png" & vbCrLf)
+        Dim folder = MakeFolder(app, "a.jpg", "b.txt", "sub/c.PNG", "sub/deep/d.jpg", "sub/deep/e.bmp")
+        Start(app, folder)
+        Assert.Equal(New String() {Path.Combine(folder, "a.jpg"), Path.Combine(folder, "sub/c.PNG"), Path.Combine(folder, "sub/deep/d.jpg")}, Recorded(app))
+    End Sub
+
+    <Fact>
+    Public Sub AProgramInTheDataFolderIsRunFromThere()
+        Dim app = PrepareApp("data")
+        Dim given = Path.Combine(MakeFolder(app, "a.jpg"), "a.jpg")
+        Start(app, given)
+        Assert.Equal(New String() {given}, Recorded(Path.Combine(app, "data")))
+    End Sub
+
+    ' Its "ファイルでもフォルダでもありません" box is answered; the program then ends, running nothing.
+    <Fact>
+    Public Sub APathThatIsNeitherFileNorFolderIsRefused()
+        Dim app = PrepareApp()
+        Assert.True(Start(app, Path.Combine(app, "none"), 1))
+        Assert.Empty(Recorded(app))
+    End Sub
+
+    <Fact>
+    Public Sub AFolderWithoutAMatchingFileEndsSayingSo()
+        Dim app = PrepareApp()
+        File.WriteAllText(Path.Combine(app, "使用拡張子一覧.dat"), ".jpg" & vbCrLf)
+        Dim folder = MakeFolder(app, "b.txt")
+        Dim shown = False
+        Dim t = Threading.Tasks.Task.Run(Sub() shown = WindowNamed("フォルダに該当ファイルなし"))
+        Start(app, folder)
+        t.Wait()
+        Assert.True(shown)
+        Assert.Empty(Recorded(app))
+    End Sub
+
+    ' The form is not shown, so its Load (which would read this test host's command line) does not
+    ' run; the program Load would read is set instead.
+    <Fact>
+    Public Sub DroppingAFileOnTheWindowRunsTheProgramOnIt()
+        Dim app = PrepareApp()
+        Dim dropped = Path.Combine(MakeFolder(app, "a b.jpg"), "a b.jpg")
+        Dim form As New DragDropApp.MainForm()
+        Dim flags = BindingFlags.Instance Or BindingFlags.NonPublic
+        GetType(DragDropApp.MainForm).GetField("StoreFolder", flags).SetValue(form, app)
+        GetType(DragDropApp.MainForm).GetField("mySettei", flags).SetValue(form, "rec.sh")
+        Dim e As New DragEventArgs(New DataObject(DataFormats.FileDrop, New String() {dropped}), 0, 0, 0, DragDropEffects.Copy, DragDropEffects.Copy)
+        GetType(DragDropApp.MainForm).GetMethod("MainForm_DragDrop", flags).Invoke(form, New Object() {form, e})
+
+        ' The worker ends with its "全て終了しました" box, closed here on its own thread; the timer
+        ' that would end the process never ticks, as this thread runs no message loop.
+        Dim waited = 0
+        Do While Application.OpenForms.Count = 0 AndAlso waited < 30000
+            Threading.Thread.Sleep(100)
+            waited += 100
+        Loop
+        Assert.Equal(New String() {dropped}, Recorded(app))
+        For Each box In Application.OpenForms.Cast(Of Form)().ToArray()
+            box.Invoke(New MethodInvoker(AddressOf box.Close))
+        Next
+        form.Dispose()
+    End Sub
+End Class
