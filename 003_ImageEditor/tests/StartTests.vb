@@ -1,0 +1,23 @@
+Imports ImageEditor
+Imports Xunit
+
+Public Class StartTests
+
+    <Fact>
+    Public Sub TheMainWindowLoadsTheShapesAndTheSettingsAndSavesThemOnClose()
+        If RunsElsewhere() Then Return
+        Dim form = My.MyProject.Forms.MainForm
+        form.Show()
+        Application.DoEvents()
+        Dim settingsFile = Path.Combine(Home, ".config", "Galrero", "DragDrop", "形状切抜設定4.dat")
+        Assert.True(File.Exists(settingsFile))
+        Assert.NotNull(form.ThumbnailBox1.Image)
+        Assert.NotNull(form.IconPicture.Image)
+        Assert.NotNull(form.ThumbnailBox28.Image)
+        Assert.Equal(3, Settings.Quality)
+
+        File.Delete(settingsFile)
+        form.Close()
+        Assert.True(File.Exists(settingsFile))
+    End Sub
+End Class
