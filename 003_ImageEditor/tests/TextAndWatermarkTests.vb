@@ -1,0 +1,243 @@
+Imports System.Reflection
+Imports ImageEditor
+Imports Xunit
+
+''' <summary>
+''' Jobs 10-12: text as the shape, text inserted on the cut-out, the watermark; and the rules they
+''' rest on (characters that do not survive the round trip are refused; the caption and its font
+''' survive a restart).
+''' </summary>
+Public Class TextAndWatermarkTests
+
+    Private Shared Function StartForm() As MainForm
+        Dim form = My.MyProject.Forms.MainForm
+        form.Show()
+        Application.DoEvents()
+        Return form
+    End Function
+
+    ' Raises a control's own event through its protected On... method, so the form's handlers run.
+    Private Shared Sub Raise(ByVal control As Control, ByVal onEvent As String, ByVal args As EventArgs)
+        control.GetType().GetMethod(onEvent, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(control, {args})
+    End Sub
+
+    ' Runs the message loop (the form's timers) until done() holds or ten seconds have passed.
+    Private Shared Sub WaitFor(ByVal done As Func(Of Boolean))
+        Dim limit = Now.AddSeconds(10)
+        Do Until done() OrElse Now > limit
+            Application.DoEvents()
+            Threading.Thread.Sleep(50)
+        Loop
+    End Sub
+
+    ' While it lives, hands each open insert-text, file or font dialog to answer.
+    Private Shared Function Answering(ByVal answer As Action(Of Form)) As IDisposable
+        Dim timer As New Timer With {.Interval = 300}
+        AddHandler timer.Tick, Sub()
+                                   For Each dialog In Application.OpenForms.Cast(Of Form)().Where(Function(f) TypeOf f Is InsertTextForm OrElse f.GetType().Name = "DialogForm").ToList()
+                                       answer(dialog)
+                                   Next
+                               End Sub
+        timer.Start()
+        Return timer
+    End Function
+
+    Private Shared Function Descendants(ByVal parent As Control) As IEnumerable(Of Control)
+        Return parent.Controls.Cast(Of Control)().SelectMany(Function(c) {c}.Concat(Descendants(c)))
+    End Function
+
+    Private Shared Function CountYellow(ByVal image As Bitmap, ByVal area As Rectangle) As Integer
+        Dim count = 0
+        For x = area.Left To area.Right - 1
+            For y = area.Top To area.Bottom - 1
+                Dim c = image.GetPixel(x, y)
+                If c.A > 200 AndAlso c.R > 200 AndAlso c.G > 200 AndAlso c.B < 80 Then count += 1
+            Next
+        Next
+        Return count
+    End Function
+
+    ' What the control shows on screen.
+    Private Shared Function Shown(ByVal control As Control) As Bitmap
+        Dim shot As New Bitmap(control.Width, control.Height)
+        control.DrawToBitmap(shot, New Rectangle(Point.Empty, control.Size))
+        Return shot
+    End Function
+
+    Private Shared Function MiddleRow(ByVal control As Control) As Color()
+        Dim shot = Shown(control)
+        Return Enumerable.Range(0, shot.Width).Select(Function(x) shot.GetPixel(x, shot.Height \ 2)).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub TypedTextInTheChosenFontBecomesTheShape()
+        If RunsElsewhere() Then Return
+        Dim form = StartForm()
+        form.SettingsTabs.SelectedTab = form.GeneralTab
+        Dim start = MiddleRow(form.ThumbnailBox26)
+        form.FilterTextBox.Text = "Cut"
+        Assert.Equal("Cut", Settings.Word)
+        Dim upright = MiddleRow(form.ThumbnailBox26)
+        Assert.NotEqual(start, upright)
+        Assert.Contains(upright, Function(c) c.R < 128)
+
+        Dim serif = FontFamily.GenericSerif.Name
+        Using Answering(Sub(dialog)
+                            form.FontChooser.Font = New Font(serif, 12, FontStyle.Italic)
+                            dialog.AcceptButton.PerformClick()
+                        End Sub)
+            form.ClearButton.PerformClick()
+        End Using
+        Assert.Equal(serif, Settings.Separator)
+        Assert.True(Settings.IsDragging)
+        Assert.NotEqual(upright, MiddleRow(form.ThumbnailBox26))
+
+        ' Choosing the text box makes the text the mask of the cut-out.
+        Dim cut = MiddleRow(form.PreviewPicture)
+        Raise(form.ThumbnailBox26, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
+        Assert.Equal(100, Settings.Quality)
+        Assert.NotEqual(cut, MiddleRow(form.PreviewPicture))
+    End Sub
+
+    <Fact>
+    Public Sub CharactersThatDoNotSurviveTheRoundTripAreRefused()
+        If RunsElsewhere() Then Return
+        Dim form = StartForm()
+        form.FilterTextBox.Text = "形"
+        form.SearchTextBox.Text = "見出し"
+        Using boxes As New MessageBoxes()
+            form.FilterTextBox.Text = "形" & ChrW(&HD800)
+            Assert.Equal({"この文字は使えません"}, boxes.Texts)
+            Assert.Equal("形", form.FilterTextBox.Text)
+            Assert.Equal("形", Settings.Word)
+
+            form.SearchTextBox.Text = "見" & ChrW(&HD800)
+            Assert.Equal(2, boxes.Texts.Count)
+            Assert.Equal(Settings.MessageTitle, form.SearchTextBox.Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub InsertedTextIsDrawnAndSavedWherePlaced()
+        If RunsElsewhere() Then Return
+        Dim desktop = Path.Combine(Home, "Desktop")
+        Using blue As New Bitmap(800, 800), g = Graphics.FromImage(blue)
+            g.Clear(Color.Blue)
+            blue.Save(Path.Combine(desktop, "blue.png"))
+        End Using
+        Dim form = StartForm()
+        Using Answering(Sub(dialog)
+                            Descendants(dialog).OfType(Of ComboBox)().First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = desktop & "\blue.png"
+                            dialog.AcceptButton.PerformClick()
+                        End Sub)
+            form.DropButton.PerformClick()
+        End Using
+        form.AutoSaveCheckBox.Checked = True
+        Using Answering(Sub(dialog)
+                            DirectCast(dialog, InsertTextForm).InsertTextBox.Text = "Hello"
+                            dialog.AcceptButton.PerformClick()
+                        End Sub)
+            form.UndoButton.PerformClick()
+        End Using
+        Assert.Equal("Hello", form.SearchTextBox.Text)
+        ' The caption is rendered only after the idle delay.
+        WaitFor(Function() Settings.MessageTitle = "Hello")
+        Assert.Equal("Hello", My.Forms.CaptionForm.CaptionBox.Text)
+        Dim caption = Settings.ThumbnailBitmap
+        Assert.True(CountYellow(caption, New Rectangle(Point.Empty, caption.Size)) > 0)
+
+        ' Drag the text from its place in the upper left to the lower right.
+        Dim px = Function(v As Single) CInt(v * form.PreviewPicture.Width / 256)
+        Raise(form.PreviewPicture, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, px(Settings.MinWidth), px(Settings.MinHeight), 0))
+        Raise(form.PreviewPicture, "OnMouseMove", New MouseEventArgs(MouseButtons.Left, 0, px(192), px(192), 0))
+        Raise(form.PreviewPicture, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, px(192), px(192), 0))
+        Assert.Equal(192, Settings.MinWidth)
+        Dim preview = Shown(form.PreviewPicture)
+        Dim half = preview.Width \ 2
+        Assert.Equal(0, CountYellow(preview, New Rectangle(0, 0, half, half)))
+        Assert.True(CountYellow(preview, New Rectangle(half, half, half, half)) > 100)
+
+        Using boxes As New MessageBoxes(), answers = Answering(Sub(dialog) dialog.AcceptButton.PerformClick())
+            form.ApplyButton.PerformClick()
+            Assert.Equal({"変更後の画像を保存しました"}, boxes.Texts)
+        End Using
+        Dim saved = Directory.GetFiles(Home, "*.png", SearchOption.AllDirectories).Single(Function(f) Path.GetFileName(f) <> "blue.png")
+        Using cut As New Bitmap(saved)
+            Assert.Equal(0, CountYellow(cut, New Rectangle(0, 0, 400, 400)))
+            Assert.True(CountYellow(cut, New Rectangle(400, 400, 400, 400)) > 100)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TheTextIsCentredAndItsOpacityFollowsTheBar()
+        If RunsElsewhere() Then Return
+        Dim form = StartForm()
+        form.AutoSaveCheckBox.Checked = True
+        form.DeleteButton.PerformClick()
+        Assert.Equal(128, Settings.MinWidth)
+        Assert.Equal(128, Settings.MinHeight)
+        Assert.Equal(0, Settings.Index)
+
+        form.ZoomScrollBar.Value = 51
+        Raise(form.ZoomScrollBar, "OnScroll", New ScrollEventArgs(ScrollEventType.EndScroll, 51))
+        Dim alphas = From x In Enumerable.Range(0, Settings.ThumbnailBitmap.Width)
+                     From y In Enumerable.Range(0, Settings.ThumbnailBitmap.Height)
+                     Select CInt(Settings.ThumbnailBitmap.GetPixel(x, y).A)
+        Assert.InRange(alphas.Max(), 40, 60)
+    End Sub
+
+    <Fact>
+    Public Sub TheWatermarkSetsShapeBlendPlaceAndTextAndAsksForAnImage()
+        If RunsElsewhere() Then Return
+        Dim form = StartForm()
+        form.SettingsTabs.SelectedTab = form.AdvancedTab
+        Using boxes As New MessageBoxes(), answers = Answering(Sub(dialog)
+                                                         If TypeOf dialog Is InsertTextForm Then
+                                                             DirectCast(dialog, InsertTextForm).InsertTextBox.Text = "(c) 透かし"
+                                                             dialog.AcceptButton.PerformClick()
+                                                         Else
+                                                             dialog.CancelButton.PerformClick()
+                                                         End If
+                                                     End Sub)
+            form.HelpButton2.PerformClick()
+            Assert.Equal({"透かしを入れたい画像を読み込んで下さい"}, boxes.Texts)
+        End Using
+        Assert.Equal(1, Settings.Quality)
+        Assert.True(form.SecondaryRadio.Checked)
+        Assert.True(form.ModeTwoRadio.Checked)
+        Assert.Equal(0, Settings.StepCount)
+        Assert.True(Settings.IsReserved)
+        Assert.Equal("(c) 透かし", form.SearchTextBox.Text)
+        Assert.True(Settings.IsPinned)
+        Assert.True(form.MuteCheckBox.Checked)
+
+        form.MuteCheckBox.Checked = False
+        Assert.False(Settings.IsPinned)
+        Assert.False(form.MuteCheckBox.Enabled)
+    End Sub
+
+    <Fact>
+    Public Sub TheCaptionAndItsFontSurviveARestart()
+        If RunsElsewhere() Then Return
+        ' A settings file as an earlier run left it, written by the program's own writer.
+        Dim engine As New CutoutSettingsFile()
+        engine.Initialize()
+        Settings.MessageTitle = "保存した文字"
+        Settings.FontName = FontFamily.GenericSerif.Name
+        engine.RewriteSettings()
+        engine.ResetDefaults()
+
+        Dim form = StartForm()
+        Assert.Equal("保存した文字", form.SearchTextBox.Text)
+        Assert.Equal(FontFamily.GenericSerif.Name, Settings.MessageFont.Name)
+        form.SearchTextBox.Text = "次の文字"
+        WaitFor(Function() Settings.MessageTitle = "次の文字")
+        form.Close()
+
+        engine.ResetDefaults()
+        Dim restarted As New CutoutSettingsFile()
+        restarted.Initialize()
+        Assert.Equal("次の文字", Settings.MessageTitle)
+        Assert.Equal(FontFamily.GenericSerif.Name, Settings.MessageFont.Name)
+    End Sub
+End Class
