@@ -164,7 +164,9 @@ Partial Public Class CutoutSettingsFile
         PrintLine(fileNo, Settings.AlertGreen)      ' RGB分解計算用
         PrintLine(fileNo, Settings.AlertBlue)      ' RGB分解計算用
         'Option Text
-        PrintLine(fileNo, Settings.MessageTitle)
+        ' The caption box takes several lines; its line breaks are written as tabs, so the caption
+        ' stays one line of the file, as the reader takes it.
+        PrintLine(fileNo, Replace(Replace(Settings.MessageTitle, vbCrLf, vbTab), vbLf, vbTab))
         'NewOption
         PrintLine(fileNo, Settings.Index)            '基本幅設定（ピクセル）
         'アイコン作成
@@ -333,7 +335,7 @@ Partial Public Class CutoutSettingsFile
 
             'Option Text
             buffer = LineInput(fileNo)
-            Settings.MessageTitle = buffer
+            Settings.MessageTitle = Replace(buffer, vbTab, vbCrLf)
 
             'NewOption
             Input(fileNo, value) '基本幅設定（ピクセル）

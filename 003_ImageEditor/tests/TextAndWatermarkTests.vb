@@ -230,14 +230,14 @@ Public Class TextAndWatermarkTests
         Dim form = StartForm()
         Assert.Equal("保存した文字", form.SearchTextBox.Text)
         Assert.Equal(FontFamily.GenericSerif.Name, Settings.MessageFont.Name)
-        form.SearchTextBox.Text = "次の文字"
-        WaitFor(Function() Settings.MessageTitle = "次の文字")
+        form.SearchTextBox.Text = "次の" & vbCrLf & "文字"
+        WaitFor(Function() Settings.MessageTitle = form.SearchTextBox.Text)
         form.Close()
 
         engine.ResetDefaults()
         Dim restarted As New CutoutSettingsFile()
         restarted.Initialize()
-        Assert.Equal("次の文字", Settings.MessageTitle)
+        Assert.Equal("次の" & vbCrLf & "文字", Settings.MessageTitle)
         Assert.Equal(FontFamily.GenericSerif.Name, Settings.MessageFont.Name)
     End Sub
 End Class
