@@ -255,7 +255,9 @@ Partial Public Class MainForm
             Exit Sub
         End If
 
-        Settings.Word = FilterTextBox.Text
+        ' Mono's text box breaks lines with LF alone; the line count (Step) counts CR, so LF becomes
+        ' CRLF (no-op on Windows).
+        Settings.Word = Replace(Replace(FilterTextBox.Text, vbCrLf, vbLf), vbLf, vbCrLf)
 
         RenderTextPreview()
         _fadeSteps = 10

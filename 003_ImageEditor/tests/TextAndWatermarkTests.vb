@@ -75,11 +75,14 @@ Public Class TextAndWatermarkTests
         Dim form = StartForm()
         form.SettingsTabs.SelectedTab = form.GeneralTab
         Dim start = MiddleRow(form.ThumbnailBox26)
-        form.FilterTextBox.Text = "Cut"
-        Assert.Equal("Cut", Settings.Word)
+        ' Two lines, broken as Mono's text box breaks them.
+        form.FilterTextBox.Text = "Cut" & vbLf & "Out"
+        Assert.Equal("Cut" & vbCrLf & "Out", Settings.Word)
         Dim upright = MiddleRow(form.ThumbnailBox26)
         Assert.NotEqual(start, upright)
-        Assert.Contains(upright, Function(c) c.R < 128)
+        Dim shot = Shown(form.ThumbnailBox26)
+        Dim pixels = From x In Enumerable.Range(0, shot.Width) From y In Enumerable.Range(0, shot.Height) Select shot.GetPixel(x, y)
+        Assert.Contains(pixels, Function(c) c.R < 128)
 
         Dim serif = FontFamily.GenericSerif.Name
         Using Answering(Sub(dialog)
@@ -97,6 +100,14 @@ Public Class TextAndWatermarkTests
         Raise(form.ThumbnailBox26, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
         Assert.Equal(100, Settings.Quality)
         Assert.NotEqual(cut, MiddleRow(form.PreviewPicture))
+
+        ' The text and its font are kept in the settings file.
+        form.Close()
+        Dim restarted As New CutoutSettingsFile()
+        restarted.ResetDefaults()
+        restarted.Initialize()
+        Assert.Equal("Cut" & vbCrLf & "Out", Settings.Word)
+        Assert.Equal(serif, Settings.Separator)
     End Sub
 
     <Fact>
