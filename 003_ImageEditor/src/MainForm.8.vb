@@ -201,7 +201,7 @@ Partial Public Class MainForm
 
         ' Quality is reset to 0 so that preset 0 is applied for the new mask.
         Settings.Quality = 0
-        If Settings.Quality = 0 Then SelectPreset0(sender, e)
+        If Settings.Quality = 0 Then SelectPreset0(sender, Nothing)
 
         RenderOverlays()
         UpdatePreview()
