@@ -36,6 +36,12 @@ Public Class ShapeTests
         End Using
         ' Job 1 (another issue) opens it through a dialog; the Windows form of the path is used here.
         GetType(MainForm).GetMethod("LoadImage", F).Invoke(form, {photo.Replace("/"c, "\"c)})
+        ' Other tests move the shared display's pointer, which the touch probe may take for a touch
+        ' panel (then every drag moves). The probe's finding is applied once: give it "mouse", and
+        ' untick the touch panel box in case a touch was applied already.
+        GetType(MainForm).GetField("_inputMode", F).SetValue(form, "MOUSE")
+        GetType(MainForm).GetMethod("HandleTick", F).Invoke(form, {form, EventArgs.Empty})
+        form.TouchPanelCheckBox.Checked = False
         Return form
     End Function
 
