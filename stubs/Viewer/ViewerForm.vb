@@ -13,7 +13,7 @@ Public Class ViewerForm
         Text = "半透明Viewer " & path
         ClientSize = New Size(640, 480)
         Dim box As New PictureBox With {.Dock = DockStyle.Fill, .SizeMode = PictureBoxSizeMode.Zoom, .BackColor = Color.Gray}
-        If IO.File.Exists(path) Then box.Image = Image.FromFile(path)
+        If IO.File.Exists(path) Then box.Image = Image.FromFile(path.Replace("\"c, IO.Path.DirectorySeparatorChar))
         Controls.Add(box)
     End Sub
 End Class
