@@ -79,6 +79,7 @@ Partial Public Class CutoutSettingsFile
             'Info適用
             ReadSettings()
         Catch ex As Exception
+            FileClose() ' the file CheckHeader still holds when Input met the end before the footer
             ResetDefaults()
             RewriteSettings()
         End Try

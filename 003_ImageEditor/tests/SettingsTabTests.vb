@@ -1,0 +1,76 @@
+Imports ImageEditor
+Imports Xunit
+
+' Job 19 of JOBS.md: the settings tab (AdvancedTab).
+Public Class SettingsTabTests
+
+    <Fact>
+    Public Sub TheSettingsTabSizesPinsTipsAndResetsTheWindow()
+        If RunsElsewhere() Then Return
+        Dim form = My.MyProject.Forms.MainForm
+        form.Show()
+        Application.DoEvents()
+        form.SettingsTabs.SelectedTab = form.AdvancedTab
+        Dim medium = form.MainImageBox.Width
+        form.RefreshButton2.PerformClick()
+        Assert.True(form.MainImageBox.Width < medium)
+        form.ExportButton3.PerformClick()
+        Assert.True(form.MainImageBox.Width > medium)
+        form.DeleteButton2.PerformClick()
+        Assert.Equal(medium, form.MainImageBox.Width)
+
+        form.AutoSaveCheckBox2.Checked = True
+        Assert.True(form.TopMost)
+        form.ConfirmCheckBox2.Checked = False
+        Assert.False(form.HelpToolTip.Active)
+        ' No DD拡張ランチャ is installed here.
+        Assert.False(form.LauncherSettingsButton.Enabled)
+
+        form.ModeTwoRadio.Checked = True
+        form.NotifyCheckBox.Checked = True
+        form.FilterTextBox.Text = "別の言葉"
+        form.BrowseButton2.PerformClick()
+        Assert.True(form.ModeOneRadio.Checked)
+        Assert.False(form.NotifyCheckBox.Checked)
+        Assert.Equal("言葉", form.FilterTextBox.Text)
+        form.Close()
+        Dim saved = File.ReadAllLines(Path.Combine(Home, ".config", "Galrero", "DragDrop", "形状切抜設定4.dat"))
+        Assert.Contains("言葉", saved)
+        Assert.DoesNotContain("別の言葉", saved)
+    End Sub
+
+    <Fact>
+    Public Sub TheManualShipsBesideTheProgramAndAMissingHelpFileIsReported()
+        If RunsElsewhere() Then Return
+        Dim form = My.MyProject.Forms.MainForm
+        form.Show()
+        Application.DoEvents()
+        form.SettingsTabs.SelectedTab = form.AdvancedTab
+        Using boxes As New MessageBoxes()
+            ' Found, the manual is handed to Process.Start, which cannot open a document under Mono.
+            Assert.Throws(Of ComponentModel.Win32Exception)(Sub() form.CloseButton2.PerformClick())
+            form.ApplyButton3.PerformClick()
+            Assert.Equal({"ヘルプが見つかりません"}, boxes.Texts)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AJumpOfThePointerAfterARestIsTakenForATouchPanel()
+        If RunsElsewhere() Then Return
+        Dim form = My.MyProject.Forms.MainForm
+        form.Show()
+        Dim rest = form.PointToScreen(New Point(300, 300))
+        Cursor.Position = rest
+        Application.DoEvents()
+        Threading.Thread.Sleep(1500)
+        Application.DoEvents()
+        Cursor.Position = rest + New Size(60, 0)
+        Dim waited = Stopwatch.StartNew()
+        Do Until form.TouchPanelCheckBox.Checked OrElse waited.ElapsedMilliseconds > 10000
+            Application.DoEvents()
+            Threading.Thread.Sleep(50)
+        Loop
+        Assert.True(form.TouchPanelCheckBox.Checked)
+        Assert.True(Settings.IsModified)
+    End Sub
+End Class

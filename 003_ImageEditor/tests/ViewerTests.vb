@@ -1,0 +1,91 @@
+Imports ImageEditor
+Imports Xunit
+
+' Jobs 16, 17 and 20 of JOBS.md: the companion viewer (半透明Viewer; stubs/Viewer stands in for it).
+Public Class ViewerTests
+
+    <Fact>
+    Public Sub TheViewerButtonShowsTheCutOutInTheViewerAndThenRemovesTheTemporaryFile()
+        If RunsElsewhere() Then Return
+        Dim form = My.MyProject.Forms.MainForm
+        form.Show()
+        Application.DoEvents()
+        ' SaveAndOpenPreview waits for the viewer; the user closes it once it shows the file.
+        Dim shown As String = Nothing, corner As Color
+        Dim user = Task.Run(Sub()
+                                Do While shown Is Nothing
+                                    For Each p In Process.GetProcesses()
+                                        Dim line = ""
+                                        Try
+                                            line = File.ReadAllText("/proc/" & p.Id & "/cmdline")
+                                        Catch ex As IOException
+                                        End Try
+                                        If Not line.Contains("半透明Viewer2.exe") OrElse Not line.Contains(Home) Then Continue For
+                                        Dim saved = line.Split({ChrW(0)}, StringSplitOptions.RemoveEmptyEntries).Last().Replace("\"c, "/"c)
+                                        Using picture As New Bitmap(saved)
+                                            corner = picture.GetPixel(0, 0)
+                                        End Using
+                                        shown = saved
+                                        p.Kill()
+                                    Next
+                                    Threading.Thread.Sleep(500)
+                                Loop
+                            End Sub)
+        form.ImportButton2.PerformClick()
+        Assert.True(user.Wait(0))
+        Assert.StartsWith(Path.Combine(Home, "Pictures"), shown)
+        Assert.Equal(0, corner.A)
+        Assert.False(Directory.Exists(Path.GetDirectoryName(shown)))
+    End Sub
+
+    <Fact>
+    Public Sub OnExitWithShowOnExitCheckedTheSavedCutOutIsRevealed()
+        If RunsElsewhere() Then Return
+        Dim form = My.MyProject.Forms.MainForm
+        form.Show()
+        Application.DoEvents()
+        Assert.True(form.ReadOnlyCheckBox.Checked)
+        Dim saved = Path.Combine(Home, "cut.png")
+        Using typing = TypeInFileDialog(form.SaveImageDialog, saved), boxes As New MessageBoxes()
+            form.ApplyButton.PerformClick()
+        End Using
+        Assert.True(File.Exists(saved))
+
+        Dim thrown As Exception = Nothing
+        AddHandler Application.ThreadException, Sub(s, e) thrown = e.Exception
+        form.Close()
+        ' Mono has no explorer: HandleFormClosed's Process.Start("explorer", "/Select," & file)
+        ' throws here, so the viewer, started on the next line, is never reached.
+        Assert.IsType(Of ComponentModel.Win32Exception)(thrown)
+        Assert.Contains("HandleFormClosed", thrown.StackTrace)
+    End Sub
+
+    <Fact>
+    Public Sub StartedByTheViewerItCutsAndLeavesTheCutAndItsPlaceOnClosing()
+        Dim scratch As String = Nothing
+        If RunsToEnd(scratch, Function(h)
+                                  Dim folder = Directory.CreateDirectory(Path.Combine(h, ".config", "Galrero", "半透明Viewer_")).FullName
+                                  Using picture As New Bitmap(400, 300)
+                                      Graphics.FromImage(picture).Clear(Color.Blue)
+                                      picture.Save(Path.Combine(folder, "切抜前CG.png"))
+                                  End Using
+                                  ' The viewer names the file as Settings.BeforeCutPath does.
+                                  Return h & "/.config\Galrero\半透明Viewer_\切抜前CG.png"
+                              End Function) Then
+            Dim folder = Path.Combine(scratch, ".config", "Galrero", "半透明Viewer_")
+            Assert.Equal("0,400,0,300", File.ReadAllText(Path.Combine(folder, "貼付位置.dat")).Trim())
+            Using cut As New Bitmap(Path.Combine(folder, "切抜後のみCG.png"))
+                Assert.Equal(New Size(400, 300), cut.Size)
+                Assert.Equal(0, cut.GetPixel(0, 0).A)
+                Assert.Equal(Color.Blue.ToArgb(), cut.GetPixel(200, 150).ToArgb())
+            End Using
+            Return
+        End If
+        Dim form = My.MyProject.Forms.MainForm
+        form.Show()
+        Application.DoEvents()
+        Assert.False(form.DropButton.Visible)
+        Assert.False(form.ApplyButton.Visible)
+        form.Close()
+    End Sub
+End Class
