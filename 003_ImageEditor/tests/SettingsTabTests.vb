@@ -55,16 +55,16 @@ Public Class SettingsTabTests
     End Sub
 
     <Fact>
-    Public Sub AJumpOfThePointerAfterARestIsTakenForATouchPanel()
+    Public Sub AFarJumpOfThePointerIsTakenForATouchPanel()
         If RunsElsewhere() Then Return
         Dim form = My.MyProject.Forms.MainForm
         form.Show()
-        Dim rest = form.PointToScreen(New Point(300, 300))
-        Cursor.Position = rest
+        ' Away from the other tests' windows, which sit in the middle of the screen.
+        form.Location = Point.Empty
         Application.DoEvents()
-        Threading.Thread.Sleep(1500)
-        Application.DoEvents()
-        Cursor.Position = rest + New Size(60, 0)
+        Threading.Thread.Sleep(500)
+        ' One move of 300 px or more, as when a finger lands elsewhere; a mouse moves in small steps.
+        Cursor.Position = New Point(If(Control.MousePosition.X < 640, 900, 300), 60)
         Dim waited = Stopwatch.StartNew()
         Do Until form.TouchPanelCheckBox.Checked OrElse waited.ElapsedMilliseconds > 10000
             Application.DoEvents()
