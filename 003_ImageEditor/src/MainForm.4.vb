@@ -83,12 +83,12 @@ Partial Public Class MainForm
         _backupBitmap = DirectCast(_displayBitmap.Clone(), Bitmap)
         ApplyFlip()
         _currentFilePath = ""
-        ' This walks back to the last backslash and keeps what follows, which is the file name
-        ' with its extension. Setting File_B to 1 ends the loop there. Without a backslash the
-        ' whole string is kept.
+        ' This walks back to the last backslash (or the platform's separator) and keeps what
+        ' follows, which is the file name with its extension. Setting File_B to 1 ends the loop
+        ' there.
         For File_B As Integer = Len(File_f) To 1 Step -1
             Dim File_C As String = Mid(CStr(File_f), File_B, 1)
-            If File_C = "\" Then
+            If File_C = "\" Or File_C = IO.Path.DirectorySeparatorChar Then
                 File_B = 1
             Else
                 _currentFilePath = File_C & _currentFilePath
@@ -440,7 +440,7 @@ Partial Public Class MainForm
         ' are ignored.
         For i As Integer = Len(_activeToken) To 1 Step -1
             Dim ch As String = Mid(_activeToken, i, 1)
-            If ch = "\" Then
+            If ch = "\" Or ch = IO.Path.DirectorySeparatorChar Then
                 sepPos = i
                 i = 1
             ElseIf ch = "." And dotPos = 0 Then

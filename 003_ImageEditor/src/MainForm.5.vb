@@ -242,9 +242,6 @@ Partial Public Class MainForm
                 ' _isInitializing is True here, so RefreshPreview only rebuilds MaskImage and
                 ' returns before drawing overlays.
                 RefreshPreview()
-                If _isBusy = False Then
-                    ResizeImagePreviews()
-                End If
                 UpdatePreview()
                 ApplyCrop()
                 BuildOutputPath()
