@@ -160,13 +160,13 @@ Partial Public Class MainForm
                 Case ".gif"
                     isImage = True
 
-                Case ".jpeg"
+                Case "jpeg"
                     isImage = True
 
                 Case ".jpe"
                     isImage = True
 
-                Case ".jfif"
+                Case "jfif"
                     isImage = True
 
                 Case ".dib"
