@@ -13,12 +13,12 @@ Public Class CutoutRunTests
         Return home
     End Function
 
-    ' A red picture; format by extension.
+    ' A red picture, JPEG, TIFF or else PNG by its extension.
     Private Shared Function Picture(ByVal file As String, Optional ByVal width As Integer = 90, Optional ByVal height As Integer = 60) As String
         Directory.CreateDirectory(Path.GetDirectoryName(file))
         Using bmp As New Bitmap(width, height)
             Graphics.FromImage(bmp).Clear(Color.Red)
-            bmp.Save(file, If(file.EndsWith(".png"), Imaging.ImageFormat.Png, Imaging.ImageFormat.Jpeg))
+            bmp.Save(file, If(file.EndsWith("peg") OrElse file.EndsWith("jpg"), Imaging.ImageFormat.Jpeg, If(file.EndsWith("tiff"), Imaging.ImageFormat.Tiff, Imaging.ImageFormat.Png)))
         End Using
         Return file
     End Function
@@ -39,15 +39,20 @@ Public Class CutoutRunTests
         Return Process.Start(info)
     End Function
 
-    ' Runs App.exe with the argument, presses Return on the message boxes it is to show, and
-    ' tells whether it ended in time.
-    Private Shared Function Run(ByVal home As String, ByVal argument As String, Optional ByVal boxes As Integer = 0) As Boolean
+    Private Shared Function Xdotool(ByVal arguments As String) As Boolean
+        Using x = Process.Start(New ProcessStartInfo("xdotool", arguments) With {.UseShellExecute = False})
+            If x.WaitForExit(30000) Then Return x.ExitCode = 0
+            x.Kill()
+            Return False
+        End Using
+    End Function
+
+    ' Runs App.exe with the argument and tells whether it ended in time; with a box to answer,
+    ' whether that box held the program until Return was pressed on it.
+    Private Shared Function Run(ByVal home As String, ByVal argument As String, Optional ByVal box As Boolean = False) As Boolean
         Using p = Start(Path.Combine(AppFolder, "App.exe"), home, argument)
-            For i = 1 To boxes
-                Using search = Process.Start(New ProcessStartInfo("xdotool", "search --sync --onlyvisible --name ^App$ windowfocus --sync key Return") With {.UseShellExecute = False})
-                    If Not search.WaitForExit(30000) Then search.Kill()
-                End Using
-            Next
+            If box AndAlso (Not Xdotool("search --sync --onlyvisible --name ^App$") OrElse p.WaitForExit(1000) OrElse
+                            Not Xdotool("search --onlyvisible --name ^App$ windowfocus --sync key Return")) Then Return False
             If p.WaitForExit(60000) Then Return True
             p.Kill()
             Return False
@@ -70,17 +75,17 @@ Public Class CutoutRunTests
         Next
     End Sub
 
-    ' The folder's message box has to be answered before the program ends; the text file's
-    ' message ends it through RefreshTimer.
+    ' A folder is refused with a box the user answers; a file is taken by the last four characters
+    ' of its name in the listed casings (".PNG", ".png", ".Png", "tiff", ...), others end the
+    ' program with a message.
     <Fact>
-    Public Sub AFolderOrAFileOfAnotherKindEndsWithoutACutOut()
+    Public Sub AFolderOrAnUnlistedExtensionEndsWithoutACutOutAndTiffIsTaken()
         Dim home = NewHome()
-        Dim text = Path.Combine(home, "in", "a.txt")
-        Directory.CreateDirectory(Path.GetDirectoryName(text))
-        File.WriteAllText(text, "x")
-        Assert.True(Run(home, Path.GetDirectoryName(text), 1))
-        Assert.True(Run(home, text))
-        Assert.Empty(Directory.GetFiles(home, "*.png", SearchOption.AllDirectories))
+        Dim folder = Path.Combine(home, "in")
+        Assert.True(Run(home, Path.GetDirectoryName(Picture(Path.Combine(folder, "a.pNg"))), True))
+        Assert.True(Run(home, Path.Combine(folder, "a.pNg")))
+        Assert.True(Run(home, Picture(Path.Combine(folder, "b.tiff"))))
+        Assert.Equal({Path.Combine(folder, "b_1.png")}, Directory.GetFiles(home, "*_1.png", SearchOption.AllDirectories))
     End Sub
 
     ' The list (UTF-16, one path a line, "END", then the count done before) keeps the paths that
