@@ -39,20 +39,19 @@ Public Class CutoutRunTests
         Return Process.Start(info)
     End Function
 
-    Private Shared Function Xdotool(ByVal arguments As String) As Boolean
-        Using x = Process.Start(New ProcessStartInfo("xdotool", arguments) With {.UseShellExecute = False})
-            If x.WaitForExit(30000) Then Return x.ExitCode = 0
-            x.Kill()
-            Return False
-        End Using
-    End Function
-
-    ' Runs App.exe with the argument and tells whether it ended in time; with a box to answer,
-    ' whether that box held the program until Return was pressed on it.
+    ' Runs App.exe with the argument and tells whether it ended in time; with a box expected,
+    ' whether a box came up and held the program (it is then ended here: another test's box may
+    ' share its title, so no key is sent).
     Private Shared Function Run(ByVal home As String, ByVal argument As String, Optional ByVal box As Boolean = False) As Boolean
         Using p = Start(Path.Combine(AppFolder, "App.exe"), home, argument)
-            If box AndAlso (Not Xdotool("search --sync --onlyvisible --name ^App$") OrElse p.WaitForExit(1000) OrElse
-                            Not Xdotool("search --onlyvisible --name ^App$ windowfocus --sync key Return")) Then Return False
+            If box Then
+                Using search = Process.Start(New ProcessStartInfo("xdotool", "search --sync --onlyvisible --name ^App$") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+                    Dim held = search.WaitForExit(30000) AndAlso Not p.WaitForExit(3000)
+                    If Not search.HasExited Then search.Kill()
+                    If Not p.HasExited Then p.Kill()
+                    Return held
+                End Using
+            End If
             If p.WaitForExit(60000) Then Return True
             p.Kill()
             Return False
@@ -75,9 +74,9 @@ Public Class CutoutRunTests
         Next
     End Sub
 
-    ' A folder is refused with a box the user answers; a file is taken by the last four characters
-    ' of its name in the listed casings (".PNG", ".png", ".Png", "tiff", ...), others end the
-    ' program with a message.
+    ' A folder is refused with a box that holds the program; a file is taken by the last four
+    ' characters of its name in the listed casings (".PNG", ".png", ".Png", "tiff", ...), others
+    ' end the program with a message.
     <Fact>
     Public Sub AFolderOrAnUnlistedExtensionEndsWithoutACutOutAndTiffIsTaken()
         Dim home = NewHome()
