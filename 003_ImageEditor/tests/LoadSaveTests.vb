@@ -59,7 +59,7 @@ Public Class LoadSaveTests
             Dim shown = DirectCast(Part("form"), Form)
             waited = If(shown IsNot Nothing AndAlso shown.Visible, waited + 1, 0)
             ' The dialog fills its file list from another thread; it is answered once that had time.
-            If waited < 3 OrElse names.Count = 0 Then Return
+            If waited < 5 OrElse names.Count = 0 Then Return
             waited = 0
             Seen.Add(Path.Combine(dialog.InitialDirectory, dialog.FileName).Replace("\"c, "/"c))
             Dim name = names.Dequeue()
