@@ -160,13 +160,13 @@ Partial Public Class MainForm
                 Case ".gif"
                     isImage = True
 
-                Case ".jpeg"
+                Case "jpeg"
                     isImage = True
 
                 Case ".jpe"
                     isImage = True
 
-                Case ".jfif"
+                Case "jfif"
                     isImage = True
 
                 Case ".dib"
@@ -242,9 +242,6 @@ Partial Public Class MainForm
                 ' _isInitializing is True here, so RefreshPreview only rebuilds MaskImage and
                 ' returns before drawing overlays.
                 RefreshPreview()
-                If _isBusy = False Then
-                    ResizeImagePreviews()
-                End If
                 UpdatePreview()
                 ApplyCrop()
                 BuildOutputPath()
