@@ -227,9 +227,10 @@ Partial Class MainForm
         Me.PreviewImageBox.Size = New Size(256, 256)
         Me.HoverPictureBox.Size = New Size(256, 256)
         Me.PreviewPicture.Size = New Size(256, 256)
-        ' The cut-out and the mask text are drawn at full size and shown whole.
+        ' The cut-out, the mask text and the custom mask are given at full size and shown whole.
         Me.PreviewPicture.SizeMode = PictureBoxSizeMode.Zoom
         Me.ThumbnailBox26.SizeMode = PictureBoxSizeMode.Zoom
+        Me.ThumbnailBox28.SizeMode = PictureBoxSizeMode.Zoom
         Me.ThumbnailBox1.Size = New Size(56, 56)
 
         Me.Text = "即切抜"

@@ -79,24 +79,13 @@ Public Class LoadSaveTests
         Dim form = Start()
         Dim huge = Picture("huge.png", 3001, 2001)
         Dim photo = PhotoMetadataTests.WriteJpeg(Path.Combine(Home, "in", "photo.jpg"), 6)
-        Dim asked As New List(Of String)
-        ' Mono's Yes and No buttons carry no DialogResult that MessageBoxes could match, so this
-        ' box is answered through its own No handler.
-        Using no As New Timer With {.Interval = 200}, answers As New DialogAnswers(form.OpenImageDialog, huge, photo)
-            AddHandler no.Tick,
-                Sub()
-                    For Each box In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.GetType().Name = "MessageBoxForm").ToList()
-                        asked.Add(CStr(box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(box)))
-                        box.GetType().GetMethod("NoClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(box, New Object() {box, EventArgs.Empty})
-                    Next
-                End Sub
-            no.Start()
+        Using asked As New MessageBoxes(DialogResult.No), answers As New DialogAnswers(form.OpenImageDialog, huge, photo)
             form.DropButton.PerformClick()
-            Assert.StartsWith("画像サイズが大きいので", asked.Single())
+            Assert.StartsWith("画像サイズが大きいので", asked.Texts.Single())
             Assert.NotEqual(huge, form.HintLabel.Text)
             form.FileMenuItem.PerformClick()
+            Assert.Single(asked.Texts)
         End Using
-        Assert.Single(asked)
         Assert.Equal(photo, form.HintLabel.Text)
         ' The 8x4 photo is turned by its EXIF orientation, so the box shows it standing.
         Assert.True(form.MainImageBox.Image.Height > form.MainImageBox.Image.Width)

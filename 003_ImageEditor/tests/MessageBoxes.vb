@@ -2,7 +2,7 @@ Imports System.Reflection
 
 ''' <summary>
 ''' While it lives, answers each message box the test's own calls open on this thread: records its
-''' text and presses the button giving the next answer (the last answer repeats; OK by default).
+''' text and gives it the next answer (the last answer repeats; OK by default).
 ''' </summary>
 Public Class MessageBoxes
     Implements IDisposable
@@ -19,11 +19,11 @@ Public Class MessageBoxes
 
     Private Sub Answer(sender As Object, e As EventArgs)
         For Each box In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.GetType().Name = "MessageBoxForm").ToList()
-            Dim read = Function(name As String) box.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(box)
             Dim wanted = answers(Math.Min(Texts.Count, answers.Length - 1))
-            Texts.Add(CStr(read("msgbox_text")))
-            Dim button = DirectCast(read("buttons"), Button()).FirstOrDefault(Function(b) b IsNot Nothing AndAlso b.DialogResult = wanted)
-            If button Is Nothing Then box.Close() Else button.PerformClick()
+            Texts.Add(CStr(box.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(box)))
+            ' Mono's box answers through one handler a button (OkClick, YesClick, NoClick...); its Yes
+            ' and No buttons carry no DialogResult to press them by.
+            box.GetType().GetMethod(wanted.ToString() & "Click", BindingFlags.NonPublic Or BindingFlags.Instance Or BindingFlags.IgnoreCase).Invoke(box, {box, EventArgs.Empty})
         Next
     End Sub
 

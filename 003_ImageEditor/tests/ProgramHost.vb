@@ -26,12 +26,37 @@ Public Module ProgramHost
     ''' </summary>
     Public Function RunsElsewhere(Optional ByVal prepare As Action(Of String) = Nothing) As Boolean
         If Home IsNot Nothing Then Return False
-        Dim method = New StackFrame(1).GetMethod()
-        Dim scratch = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "ie-" & Guid.NewGuid().ToString("N"))).FullName
+        Dim scratch = NewHome()
         prepare?.Invoke(scratch)
+        Dim result = RunChild(New StackFrame(1).GetMethod(), scratch, "")
+        Assert.True(result.Output.Contains("TEST PASSED"), result.Output)
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' Like RunsElsewhere, for a body that ends with the program's End: the process gets the
+    ''' command line that commandLine makes from the scratch HOME, and must end with exit code 0
+    ''' before the body returns. Returns True with the scratch HOME in the test runner.
+    ''' </summary>
+    Public Function RunsToEnd(ByRef scratch As String, Optional commandLine As Func(Of String, String) = Nothing) As Boolean
+        If Home IsNot Nothing Then Return False
+        scratch = NewHome()
+        ' Quoted, so Mono keeps the backslashes of a Windows-style path in it.
+        Dim result = RunChild(New StackFrame(1).GetMethod(), scratch, If(commandLine Is Nothing, "", " """ & commandLine(scratch) & """"))
+        Assert.True(result.ExitCode = 0 AndAlso Not result.Output.Contains("TEST PASSED"), "the program did not end: " & result.Output)
+        Return True
+    End Function
+
+    Private Function NewHome() As String
+        Dim scratch = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "ie-" & Guid.NewGuid().ToString("N"))).FullName
         Directory.CreateDirectory(Path.Combine(scratch, "Desktop"))
-        ' The test is named in the environment, so the program's command line (Command()) stays empty.
-        Dim info As New ProcessStartInfo("mono", """" & New Uri(GetType(ProgramHost).Assembly.CodeBase).LocalPath & """") With {
+        Return scratch
+    End Function
+
+    ' The test is named in the environment, so the program's command line (Command()) is only the
+    ' one given.
+    Private Function RunChild(method As MethodBase, scratch As String, commandLine As String) As (Output As String, ExitCode As Integer)
+        Dim info As New ProcessStartInfo("mono", """" & New Uri(GetType(ProgramHost).Assembly.CodeBase).LocalPath & """" & commandLine) With {
             .UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True}
         info.EnvironmentVariables("HOME") = scratch
         info.EnvironmentVariables("MONO_IOMAP") = "all"
@@ -41,9 +66,9 @@ Public Module ProgramHost
             Dim errors = p.StandardError.ReadToEndAsync()
             Dim output = p.StandardOutput.ReadToEndAsync()
             If Not p.WaitForExit(120000) Then p.Kill()
-            Assert.True(output.Result.Contains("TEST PASSED"), output.Result & errors.Result)
+            p.WaitForExit()
+            Return (output.Result & errors.Result, p.ExitCode)
         End Using
-        Return True
     End Function
 
     Public Sub Main()

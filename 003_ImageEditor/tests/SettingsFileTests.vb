@@ -11,19 +11,26 @@ Public Class SettingsFileTests
         Settings.Word = "一行目" & vbCrLf & "二,行目"
         Settings.Step = 2
         Settings.MessageTitle = "見出し, その2"
-        Settings.Quality = 17
-        Settings.IsReserved = True
         engine.RewriteSettings()
-        Dim written = File.ReadAllText(engine.FilePath)
+        ' Every value in the file is changed before the restart: flags flipped, numbers raised by one,
+        ' texts lengthened. The header, the two line counts and what follows the footer stay.
+        Dim lines = File.ReadAllLines(engine.FilePath)
+        Dim footer = Array.FindLastIndex(lines, Function(l) l.StartsWith("＊"))
+        For i = 2 To footer - 1
+            Dim value = lines(i).Trim()
+            Dim number As Double
+            If i <> 11 Then lines(i) = If(value = "True", "False", If(value = "False", "True", If(Double.TryParse(value, number), CStr(number + 1), value & "x")))
+        Next
+        File.WriteAllLines(engine.FilePath, lines)
 
         engine.ResetDefaults()
         Using boxes As New MessageBoxes()
             Dim restarted As New CutoutSettingsFile()
             restarted.Initialize()
-            Assert.Equal("見出し, その2", Settings.MessageTitle)
+            Assert.Equal("見出し, その2x", Settings.MessageTitle)
             restarted.RewriteSettings()
             Assert.Empty(boxes.Texts)
-            Assert.Equal(written, File.ReadAllText(restarted.FilePath))
+            Assert.Equal(lines.Select(AddressOf Trim), File.ReadAllLines(restarted.FilePath).Select(AddressOf Trim))
         End Using
     End Sub
 

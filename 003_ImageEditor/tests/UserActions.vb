@@ -1,10 +1,8 @@
 Imports System.Reflection
-Imports Xunit
 
 ''' <summary>
-''' What the tests of jobs 16-23 do as the user: press the mouse on a control, type a file name in
-''' Mono's file dialog, and run a test whose body ends with the program's End in a process of its
-''' own.
+''' What the tests of jobs 16-23 do as the user: press the mouse on a control and type a file name
+''' in Mono's file dialog.
 ''' </summary>
 Public Module UserActions
 
@@ -35,36 +33,5 @@ Public Module UserActions
                                 End Sub
         typing.Start()
         Return typing
-    End Function
-
-    ''' <summary>
-    ''' Like ProgramHost.RunsElsewhere, for a body that ends with the program's End: in the test
-    ''' runner, runs the calling test in a process of its own with a scratch HOME (given to
-    ''' commandLine, whose result is the program's command line), fails unless that process ended
-    ''' with exit code 0 before the body returned, and returns True with the scratch HOME. In that
-    ''' process it returns False, so the body runs.
-    ''' </summary>
-    Public Function RunsToEnd(ByRef scratch As String, Optional commandLine As Func(Of String, String) = Nothing) As Boolean
-        If Home IsNot Nothing Then Return False
-        Dim method = New StackFrame(1).GetMethod()
-        scratch = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "ie-" & Guid.NewGuid().ToString("N"))).FullName
-        Directory.CreateDirectory(Path.Combine(scratch, "Desktop"))
-        Dim exe = New Uri(GetType(UserActions).Assembly.CodeBase).LocalPath
-        ' Quoted, so Mono keeps the backslashes of a Windows-style path in it.
-        Dim info As New ProcessStartInfo("mono", """" & exe & """" & If(commandLine Is Nothing, "", " """ & commandLine(scratch) & """")) With {
-            .UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True}
-        ' The same variables ProgramHost reads in the test's own process.
-        info.EnvironmentVariables("HOME") = scratch
-        info.EnvironmentVariables("MONO_IOMAP") = "all"
-        info.EnvironmentVariables("IMAGEEDITOR_TEST_HOME") = scratch
-        info.EnvironmentVariables("IMAGEEDITOR_TEST") = method.DeclaringType.FullName & " " & method.Name
-        Using p = Process.Start(info)
-            Dim errors = p.StandardError.ReadToEndAsync()
-            Dim output = p.StandardOutput.ReadToEndAsync()
-            If Not p.WaitForExit(120000) Then p.Kill()
-            p.WaitForExit()
-            Assert.True(p.ExitCode = 0 AndAlso Not output.Result.Contains("TEST PASSED"), "the program did not end: " & output.Result & errors.Result)
-        End Using
-        Return True
     End Function
 End Module
