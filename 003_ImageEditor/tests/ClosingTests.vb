@@ -32,9 +32,7 @@ Public Class ClosingTests
     <Fact>
     Public Sub AMessageBoxLeftOpenNinetySecondsHidesTheWindow()
         If RunsElsewhere() Then Return
-        Dim form = My.MyProject.Forms.MainForm
-        form.Show()
-        Application.DoEvents()
+        Dim form = ShowMainForm()
         form.SettingsTabs.SelectedTab = form.AdvancedTab
         ' While "ヘルプが見つかりません" is open, its opening time is set 91 s back; AnimationTimer's
         ' tick then applies the rule. The box is closed once the window has gone, or after 10 s.

@@ -5,13 +5,6 @@ Imports Xunit
 ' Opening, dropping and saving an image in the running main window (jobs 1-3, 13 and 14).
 Public Class LoadSaveTests
 
-    Private Shared Function Start() As MainForm
-        Dim form = My.MyProject.Forms.MainForm
-        form.Show()
-        Application.DoEvents()
-        Return form
-    End Function
-
     Private Shared Function Picture(ByVal name As String, ByVal width As Integer, ByVal height As Integer) As String
         Dim file = Path.Combine(Directory.CreateDirectory(Path.Combine(Home, "in")).FullName, name)
         Using bmp As New Bitmap(width, height)
@@ -76,7 +69,7 @@ Public Class LoadSaveTests
     <Fact>
     Public Sub TheOpenButtonAsksBeforeAHugeImageAndShowsAPhotoUpright()
         If RunsElsewhere() Then Return
-        Dim form = Start()
+        Dim form = ShowMainForm()
         Dim huge = Picture("huge.png", 3001, 2001)
         Dim photo = PhotoMetadataTests.WriteJpeg(Path.Combine(Home, "in", "photo.jpg"), 6)
         Using asked As New MessageBoxes(DialogResult.No), answers As New DialogAnswers(form.OpenImageDialog, huge, photo)
@@ -94,7 +87,7 @@ Public Class LoadSaveTests
     <Fact>
     Public Sub DroppingAShortcutLoadsItsImageAndAFolderOrTextIsRefused()
         If RunsElsewhere() Then Return
-        Dim form = Start()
+        Dim form = ShowMainForm()
         Dim image = Picture("a.png", 60, 40)
         Dim text = Path.Combine(Home, "in", "a.txt")
         File.WriteAllText(text, "x")
@@ -115,7 +108,7 @@ Public Class LoadSaveTests
     <Fact>
     Public Sub TheSmallDropWindowShowsWhyItRefusesAndLoadsAnImage()
         If RunsElsewhere() Then Return
-        Dim form = Start()
+        Dim form = ShowMainForm()
         Dim image = Picture("b.png", 60, 40)
         Dim text = Path.Combine(Home, "in", "b.txt")
         File.WriteAllText(text, "x")
@@ -145,7 +138,7 @@ Public Class LoadSaveTests
     <Fact>
     Public Sub EachSavePlaceIsKeptAndNamesTheNextCutOut()
         If RunsElsewhere() Then Return
-        Dim form = Start()
+        Dim form = ShowMainForm()
         Dim image = Picture("a.b.png", 60, 40)
         File.WriteAllText(Path.Combine(Home, "in", "a.b_1.png"), "x")
         Drop(form.MainImageBox, image)
@@ -184,7 +177,7 @@ Public Class LoadSaveTests
     <Fact>
     Public Sub SavingKeepsTransparencyOnlyInPngAndTiff()
         If RunsElsewhere() Then Return
-        Dim form = Start()
+        Dim form = ShowMainForm()
         Drop(form.MainImageBox, Picture("c.png", 90, 60))
         Dim out = Path.Combine(Home, "out")
         Directory.CreateDirectory(out)

@@ -47,6 +47,16 @@ Public Module ProgramHost
         Return True
     End Function
 
+    ''' <summary>
+    ''' Shows the program's main form, its default instance as the program starts it, and lets it load.
+    ''' </summary>
+    Public Function ShowMainForm() As ImageEditor.MainForm
+        Dim form = My.MyProject.Forms.MainForm
+        form.Show()
+        Application.DoEvents()
+        Return form
+    End Function
+
     Private Function NewHome() As String
         Dim scratch = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "ie-" & Guid.NewGuid().ToString("N"))).FullName
         Directory.CreateDirectory(Path.Combine(scratch, "Desktop"))

@@ -6,12 +6,13 @@ Imports Xunit
 Public Class SettingsFileRuleTests
 
     <Fact>
-    Public Sub AnOutOfRangeCountOrAMissingEndResetsEverySettingSilently()
+    Public Sub AnOutOfRangeCountAnOldHeaderOrAMissingEndResetsEverySettingSilently()
         If RunsElsewhere() Then Return
         Dim engine As New CutoutSettingsFile()
         engine.Initialize()
         For Each damage As Func(Of String(), String()) In {
                 Function(lines As String()) lines.Take(lines.Length - 2).Concat({"250", "0"}).ToArray(),
+                Function(lines As String()) {"old header"}.Concat(lines.Skip(1)).ToArray(),
                 Function(lines As String()) lines.Take(20).ToArray()}
             Settings.Quality = 17
             engine.RewriteSettings()

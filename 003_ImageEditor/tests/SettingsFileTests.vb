@@ -35,7 +35,7 @@ Public Class SettingsFileTests
     End Sub
 
     <Fact>
-    Public Sub AWrongCountOrHeaderResetsEverySetting()
+    Public Sub AWrongCountIsReportedAndResetsEverySetting()
         If RunsElsewhere() Then Return
         Dim engine As New CutoutSettingsFile()
         engine.Initialize()
@@ -48,18 +48,6 @@ Public Class SettingsFileTests
             Dim restarted As New CutoutSettingsFile()
             restarted.Initialize()
             Assert.StartsWith("保存データの個数が一致しません", boxes.Texts.Single())
-        End Using
-        Assert.Equal(3, Settings.Quality)
-
-        Settings.Quality = 17
-        engine.RewriteSettings()
-        lines = File.ReadAllLines(engine.FilePath)
-        lines(0) = "old header"
-        File.WriteAllLines(engine.FilePath, lines)
-        Using boxes As New MessageBoxes()
-            Dim restarted As New CutoutSettingsFile()
-            restarted.Initialize()
-            Assert.Empty(boxes.Texts)
         End Using
         Assert.Equal(3, Settings.Quality)
     End Sub

@@ -7,9 +7,7 @@ Public Class SettingsTabTests
     <Fact>
     Public Sub TheSettingsTabSizesPinsTipsAndResetsTheWindow()
         If RunsElsewhere() Then Return
-        Dim form = My.MyProject.Forms.MainForm
-        form.Show()
-        Application.DoEvents()
+        Dim form = ShowMainForm()
         form.SettingsTabs.SelectedTab = form.AdvancedTab
         Dim medium = form.MainImageBox.Width
         form.RefreshButton2.PerformClick()
@@ -42,9 +40,7 @@ Public Class SettingsTabTests
     <Fact>
     Public Sub TheManualShipsBesideTheProgramAndAMissingHelpFileIsReported()
         If RunsElsewhere() Then Return
-        Dim form = My.MyProject.Forms.MainForm
-        form.Show()
-        Application.DoEvents()
+        Dim form = ShowMainForm()
         form.SettingsTabs.SelectedTab = form.AdvancedTab
         Using boxes As New MessageBoxes()
             ' Found, the manual is handed to Process.Start, which cannot open a document under Mono.

@@ -23,9 +23,7 @@ Public Class ShapeTests
 
     ''' <summary>Starts the main form as the program does and opens the photo in it.</summary>
     Private Shared Function Start() As MainForm
-        Dim form = My.MyProject.Forms.MainForm
-        form.Show()
-        Application.DoEvents()
+        Dim form = ShowMainForm()
         Dim photo = Path.Combine(Home, "photo.png")
         Using b As New Bitmap(400, 300), g = Graphics.FromImage(b)
             g.Clear(Color.Yellow)

@@ -6,9 +6,7 @@ Public Class StartTests
     <Fact>
     Public Sub TheMainWindowLoadsTheShapesAndTheSettingsAndSavesThemOnClose()
         If RunsElsewhere() Then Return
-        Dim form = My.MyProject.Forms.MainForm
-        form.Show()
-        Application.DoEvents()
+        Dim form = ShowMainForm()
         Dim settingsFile = Path.Combine(Home, ".config", "Galrero", "DragDrop", "形状切抜設定4.dat")
         Assert.True(File.Exists(settingsFile))
         Assert.NotNull(form.ThumbnailBox1.Image)

@@ -13,9 +13,7 @@ Public Class StepGuideTests
             Assert.True(File.Exists(Path.Combine(scratch, ".config", "Galrero", "DragDrop", "形状切抜設定4.dat")))
             Return
         End If
-        Dim form = My.MyProject.Forms.MainForm
-        form.Show()
-        Application.DoEvents()
+        Dim form = ShowMainForm()
         Assert.True(form.ShowGridCheckBox.Checked)
         Assert.Equal("加工する画像を読み込みます", form.NoteLabel2.Text)
         ' Off, so closing does not reach the reveal that Mono cannot do (job 17).

@@ -9,13 +9,6 @@ Imports Xunit
 ''' </summary>
 Public Class TextAndWatermarkTests
 
-    Private Shared Function StartForm() As MainForm
-        Dim form = My.MyProject.Forms.MainForm
-        form.Show()
-        Application.DoEvents()
-        Return form
-    End Function
-
     ' Raises a control's own event through its protected On... method, so the form's handlers run.
     Private Shared Sub Raise(ByVal control As Control, ByVal onEvent As String, ByVal args As EventArgs)
         control.GetType().GetMethod(onEvent, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(control, {args})
@@ -72,7 +65,7 @@ Public Class TextAndWatermarkTests
     <Fact>
     Public Sub TypedTextInTheChosenFontBecomesTheShape()
         If RunsElsewhere() Then Return
-        Dim form = StartForm()
+        Dim form = ShowMainForm()
         form.SettingsTabs.SelectedTab = form.GeneralTab
         Dim start = MiddleRow(form.ThumbnailBox26)
         ' Two lines, broken as Mono's text box breaks them.
@@ -113,7 +106,7 @@ Public Class TextAndWatermarkTests
     <Fact>
     Public Sub CharactersThatDoNotSurviveTheRoundTripAreRefused()
         If RunsElsewhere() Then Return
-        Dim form = StartForm()
+        Dim form = ShowMainForm()
         form.FilterTextBox.Text = "形"
         form.SearchTextBox.Text = "見出し"
         Using boxes As New MessageBoxes()
@@ -136,7 +129,7 @@ Public Class TextAndWatermarkTests
             g.Clear(Color.Blue)
             blue.Save(Path.Combine(desktop, "blue.png"))
         End Using
-        Dim form = StartForm()
+        Dim form = ShowMainForm()
         Using Answering(Sub(dialog)
                             Descendants(dialog).OfType(Of ComboBox)().First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = desktop & "\blue.png"
                             dialog.AcceptButton.PerformClick()
@@ -182,7 +175,7 @@ Public Class TextAndWatermarkTests
     <Fact>
     Public Sub TheTextIsCentredAndItsOpacityFollowsTheBar()
         If RunsElsewhere() Then Return
-        Dim form = StartForm()
+        Dim form = ShowMainForm()
         form.AutoSaveCheckBox.Checked = True
         form.DeleteButton.PerformClick()
         Assert.Equal(128, Settings.MinWidth)
@@ -200,7 +193,7 @@ Public Class TextAndWatermarkTests
     <Fact>
     Public Sub TheWatermarkSetsShapeBlendPlaceAndTextAndAsksForAnImage()
         If RunsElsewhere() Then Return
-        Dim form = StartForm()
+        Dim form = ShowMainForm()
         form.SettingsTabs.SelectedTab = form.AdvancedTab
         Using boxes As New MessageBoxes(), answers = Answering(Sub(dialog)
                                                          If TypeOf dialog Is InsertTextForm Then
@@ -238,7 +231,7 @@ Public Class TextAndWatermarkTests
         engine.RewriteSettings()
         engine.ResetDefaults()
 
-        Dim form = StartForm()
+        Dim form = ShowMainForm()
         Assert.Equal("保存した文字", form.SearchTextBox.Text)
         Assert.Equal(FontFamily.GenericSerif.Name, Settings.MessageFont.Name)
         form.SearchTextBox.Text = "次の" & vbCrLf & "文字"

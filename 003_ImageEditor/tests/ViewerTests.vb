@@ -7,9 +7,7 @@ Public Class ViewerTests
     <Fact>
     Public Sub TheViewerButtonShowsTheCutOutInTheViewerAndThenRemovesTheTemporaryFile()
         If RunsElsewhere() Then Return
-        Dim form = My.MyProject.Forms.MainForm
-        form.Show()
-        Application.DoEvents()
+        Dim form = ShowMainForm()
         ' SaveAndOpenPreview waits for the viewer; the user closes it once it shows the file.
         Dim shown As String = Nothing, corner As Color
         Dim user = Task.Run(Sub()
@@ -41,9 +39,7 @@ Public Class ViewerTests
     <Fact>
     Public Sub OnExitWithShowOnExitCheckedTheSavedCutOutIsRevealed()
         If RunsElsewhere() Then Return
-        Dim form = My.MyProject.Forms.MainForm
-        form.Show()
-        Application.DoEvents()
+        Dim form = ShowMainForm()
         Assert.True(form.ReadOnlyCheckBox.Checked)
         Dim saved = Path.Combine(Home, "cut.png")
         Using typing = TypeInFileDialog(form.SaveImageDialog, saved), boxes As New MessageBoxes()
@@ -81,9 +77,7 @@ Public Class ViewerTests
             End Using
             Return
         End If
-        Dim form = My.MyProject.Forms.MainForm
-        form.Show()
-        Application.DoEvents()
+        Dim form = ShowMainForm()
         Assert.False(form.DropButton.Visible)
         Assert.False(form.ApplyButton.Visible)
         form.Close()
