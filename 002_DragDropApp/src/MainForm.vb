@@ -360,11 +360,12 @@ TryNext:
         Dim LoopCount As Integer = 0
         Dim LoopPath As String = ""
         Dim i As Integer
-        ' Scans back to the last backslash, and setting i to 1 stops the loop. For
-        ' "C:\tools\x.exe", LoopCount is 9, mySettei is "x.exe" and StoreFolder is "C:\tools".
+        ' Scans back to the last backslash (or the platform's separator), and setting i to 1 stops
+        ' the loop. For "C:\tools\x.exe", LoopCount is 9, mySettei is "x.exe" and StoreFolder is
+        ' "C:\tools".
         For i = Len(ExePath) To 1 Step -1
             LoopPath = Mid(ExePath, i, 1)
-            If LoopPath = "\" Then
+            If LoopPath = "\" Or LoopPath = IO.Path.DirectorySeparatorChar Then
                 LoopCount = i
                 i = 1
             End If

@@ -92,6 +92,52 @@ Public Class DragDropAppTests
         Assert.Empty(Recorded(app))
     End Sub
 
+    ' Runs xdotool with the arguments and tells whether it ended well within 30 s.
+    Private Shared Function XDoTool(arguments As String) As Boolean
+        Using tool = Process.Start(New ProcessStartInfo("xdotool", arguments) With {.UseShellExecute = False})
+            If tool.WaitForExit(30000) Then Return tool.ExitCode = 0
+            tool.Kill()
+            Return False
+        End Using
+    End Function
+
+    ' Types the name in the program chooser (Mono's "Open" dialog, in DragDropApp's folder) over
+    ' what it holds, and presses Return until the dialog has gone (the first Return may only close
+    ' the list of matching names).
+    Private Shared Function Choose(name As String) As Boolean
+        If Not (XDoTool("search --sync --onlyvisible --name ^Open$ windowfocus --sync key ctrl+a BackSpace") AndAlso XDoTool("type --delay 20 " & name)) Then Return False
+        For i = 1 To 3
+            XDoTool("key Return")
+            Threading.Thread.Sleep(1000)
+            If Not XDoTool("search --onlyvisible --name ^Open$") Then Return True
+        Next
+        Return False
+    End Function
+
+    ' Without ファイルDragDrop.dat the first start asks for the program: DragDropApp.exe itself is
+    ' refused with a message box and the dialog comes again; a program in DragDropApp's own folder
+    ' is kept as Same.
+    <Fact>
+    Public Sub TheFirstStartAsksForTheProgramRefusesItselfAndKeepsTheChoice()
+        Dim app = PrepareApp()
+        Dim data = Path.Combine(app, "ファイルDragDrop.dat")
+        File.Delete(data)
+        File.WriteAllText(Path.Combine(app, "tool.exe"), "")
+        Dim info As New ProcessStartInfo("mono", """" & Path.Combine(app, "DragDropApp.exe") & """") With {.UseShellExecute = False}
+        info.EnvironmentVariables("HOME") = app
+        info.EnvironmentVariables("MONO_IOMAP") = "all"
+        Using p = Process.Start(info)
+            Dim chosen = Choose("DragDropApp.exe")
+            Dim refused = XDoTool("search --sync --onlyvisible --name ^DragDropApp$")
+            XDoTool("search --sync --onlyvisible --name ^DragDropApp$ windowfocus --sync key Return")
+            Dim chosenAgain = Choose("tool.exe")
+            Dim shown = WindowNamed("ファイル名　　:　tool.exe")
+            p.Kill()
+            Assert.True(chosen And refused And chosenAgain And shown, String.Join(" ", chosen, refused, chosenAgain, shown))
+        End Using
+        Assert.Equal({"Same", "tool.exe"}, File.ReadAllLines(data))
+    End Sub
+
     ' The form is not shown, so its Load (which would read this test host's command line) does not
     ' run; the program Load would read is set instead.
     <Fact>

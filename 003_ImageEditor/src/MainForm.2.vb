@@ -121,10 +121,10 @@ Partial Public Class MainForm
         End If
 
         AnimationTimer.Enabled = False
-        FilterTextBox.Text = Settings.Word
 
 
         DrawRadialPattern()
+        FilterTextBox.Text = Settings.Word
         If _activeToken = "" = False Then
 
             If System.IO.File.Exists(_activeToken) Then

@@ -382,14 +382,15 @@ Partial Public Class MainForm
     End Sub
 
     ''' <summary>
-    ''' Loads materials in the order Directory.GetFiles returns them, which the framework does not
-    ''' guarantee. Files past the 46th get no box, and a non-image file makes Image.FromFile throw.
+    ''' Loads materials in name order (case-insensitive ordinal, as Windows lists them). Files past
+    ''' the 46th get no box, and a non-image file makes Image.FromFile throw.
     ''' </summary>
     Private Sub LoadMaterialImages()
         Dim s As String
         Dim e As String
         s = Application.StartupPath & "\切抜素材"
         _materialFiles = System.IO.Directory.GetFiles(s)
+        Array.Sort(_materialFiles, StringComparer.OrdinalIgnoreCase)
 
         Dim i As Integer
         Dim f As String
@@ -560,6 +561,7 @@ jp1:
 
         Dim files As String()
         files = System.IO.Directory.GetFiles(ImageFolder)
+        Array.Sort(files, StringComparer.OrdinalIgnoreCase)
         If files.Length = 0 Then
             Exit Sub
         End If

@@ -351,6 +351,35 @@ Partial Class MainForm
         Me.PreviewImageBox.ContextMenuStrip = Me.ListContextMenu
         Me.HoverPictureBox.ContextMenuStrip = Me.EditContextMenu
         Me.PreviewPicture.ContextMenuStrip = Me.ToolsContextMenu
+        ' Tooltips (shown while ツールチップ is checked): the step guide's sentence for the control it frames,
+        ' or the text of the context-menu item that does the same.
+        Me.HelpToolTip.SetToolTip(Me.DropButton, "加工する画像を読み込みます")
+        Me.HelpToolTip.SetToolTip(Me.MainImageBox, "加工する画像を読み込みます")
+        Me.HelpToolTip.SetToolTip(Me.ScrollPanel, "切り抜きに使うマスクを選択して下さい")
+        Me.HelpToolTip.SetToolTip(Me.ThumbnailBox1, "切り抜きに使うマスクを選択して下さい")
+        Me.HelpToolTip.SetToolTip(Me.ThumbnailBox2, "切り抜きに使うマスクを選択して下さい")
+        Me.HelpToolTip.SetToolTip(Me.ThumbnailBox3, "切り抜きに使うマスクを選択して下さい")
+        Me.HelpToolTip.SetToolTip(Me.ThumbnailBox4, "切り抜きに使うマスクを選択して下さい")
+        Me.HelpToolTip.SetToolTip(Me.PreviewImageBox, "画像上の切り抜きマスク位置をドラッグして調整して下さい")
+        Me.HelpToolTip.SetToolTip(Me.WordWrapCheckBox, "回転のチェックを入れて回転モードにして下さい")
+        Me.HelpToolTip.SetToolTip(Me.SpellCheckBox, "回転のチェックを入れて回転モードにして下さい")
+        Me.HelpToolTip.SetToolTip(Me.ShowHiddenCheckBox, "拡縮のチェックを入れて拡大縮小モードにして下さい")
+        Me.HelpToolTip.SetToolTip(Me.LineNumbersCheckBox, "拡縮のチェックを入れて拡大縮小モードにして下さい")
+        Me.HelpToolTip.SetToolTip(Me.HoverPictureBox, "型で切り抜いた画像の使用する範囲をドラッグして選択して下さい")
+        Me.HelpToolTip.SetToolTip(Me.ApplyButton, "完成した画像を名前を付けて保存します")
+        Me.HelpToolTip.SetToolTip(Me.AutoSaveCheckBox, "切り抜いた画像上に重ねる文字を設定します　文字を合成しないのなら「次へ」をクリックして下さい")
+        Me.HelpToolTip.SetToolTip(Me.UndoButton, "切り抜いた画像上に重ねる文字を設定します　文字を合成しないのなら「次へ」をクリックして下さい")
+        Me.HelpToolTip.SetToolTip(Me.PreviewPicture, "画像に重ねる文字の位置をドラッグして調整して下さい")
+        Me.HelpToolTip.SetToolTip(Me.TitleLabel3, "画像に重ねる挿入文字の透明度を調整して下さい")
+        Me.HelpToolTip.SetToolTip(Me.GrayscaleCheckBox, "白黒反転")
+        Me.HelpToolTip.SetToolTip(Me.EnableCheckBox2, "左右反転")
+        Me.HelpToolTip.SetToolTip(Me.LockCheckBox, "完全一致")
+        Me.HelpToolTip.SetToolTip(Me.ShowHintCheckBox, "ドラッグ粗く")
+        Me.HelpToolTip.SetToolTip(Me.ReminderCheckBox, "縮小読込")
+        Me.HelpToolTip.SetToolTip(Me.ConfirmCheckBox, "最小切抜")
+        Me.HelpToolTip.SetToolTip(Me.ArchiveCheckBox, "元画像反転")
+        Me.HelpToolTip.SetToolTip(Me.DeleteButton, "文字中央")
+        Me.HelpToolTip.SetToolTip(Me.ImportButton2, "Viewer表示")
 
         ' Earlier in a list is in front: highlight labels lie behind what they frame, frames behind all.
         Me.ScrollPanel.Controls.AddRange(New Control() {Me.ThumbnailBox5, Me.ThumbnailBox6, Me.ThumbnailBox7, Me.ThumbnailBox8, Me.ThumbnailBox14, Me.ThumbnailBox13, Me.ThumbnailBox12, Me.ThumbnailBox11, Me.ThumbnailBox10, Me.ThumbnailBox9, Me.ThumbnailBox25, Me.ThumbnailBox24, Me.ThumbnailBox23, Me.ThumbnailBox22, Me.ThumbnailBox21, Me.ThumbnailBox20, Me.ThumbnailBox19, Me.ThumbnailBox18, Me.ThumbnailBox17, Me.ThumbnailBox16, Me.ThumbnailBox15, Me.ThumbnailBox27, Me.SwatchPictureTwo, Me.SwatchPictureOne, Me.SwatchPictureFive, Me.SwatchPictureFour, Me.SwatchPictureThree, Me.SwatchPictureEight, Me.SwatchPictureSeven, Me.SwatchPictureSix, Me.SwatchPictureEleven, Me.SwatchPictureTen, Me.SwatchPictureNine, Me.ThumbnailPicture, Me.EmblemPicture, Me.FramePicture, Me.CoverPicture, Me.BadgePicture, Me.AvatarPicture, Me.LogoPicture, Me.BannerPicture, Me.IconPicture, Me.ThumbnailSix, Me.ThumbnailFive, Me.ThumbnailFour, Me.ThumbnailThree, Me.ThumbnailTwo, Me.ThumbnailOne, Me.TotalLabel})

@@ -172,6 +172,39 @@ Public Class LoadSaveTests
         Assert.True(Settings.IsInverted)
     End Sub
 
+    ' Overwrite on: saving over an existing file leaves the new cut-out at its name and the old
+    ' file in the desktop's trash (stubs/RecycleBin.vb stands in for the Recycle Bin).
+    <Fact>
+    Public Sub OverwritingSendsTheOldFileToTheTrash()
+        If RunsElsewhere() Then Return
+        Dim form = ShowMainForm()
+        Drop(form.MainImageBox, Picture("a.png", 60, 40))
+        form.NotifyCheckBox.Checked = True
+        Dim old = Path.Combine(Home, "in", "cut.png")
+        File.WriteAllText(old, "old")
+        ' The dialog asks before replacing; Yes.
+        Using answers As New DialogAnswers(form.SaveImageDialog, old), boxes As New MessageBoxes(DialogResult.Yes)
+            Save(form)
+        End Using
+        Using saved As New Bitmap(old)
+            Assert.Equal(Imaging.ImageFormat.Png.Guid, saved.RawFormat.Guid)
+        End Using
+        Dim trash = Path.Combine(Home, ".local", "share", "Trash")
+        Assert.Equal("old", File.ReadAllText(Path.Combine(trash, "files", "cut.png")))
+        Assert.Contains("Path=" & old, File.ReadAllLines(Path.Combine(trash, "info", "cut.png.trashinfo")))
+    End Sub
+
+    ' Job 15: with the source folder as the save place, the open-folder button shows the folder
+    ' with the source file selected (stubs/shell/explorer stands in for Explorer).
+    <Fact>
+    Public Sub TheOpenFolderButtonShowsTheSourceFileSelected()
+        If RunsElsewhere(check:=Sub(output) Assert.Matches("explorer: opens /\S+/in selecting /\S+/in/a b\.png", output)) Then Return
+        Dim form = ShowMainForm()
+        Drop(form.MainImageBox, Picture("a b.png", 60, 40))
+        form.ModeOneRadio.PerformClick()
+        form.ResetButton3.PerformClick()
+    End Sub
+
     ' PNG and TIFF keep the cut-out's transparent corner, BMP, JPEG and GIF put it on white; any
     ' other extension is refused and the dialog opens again.
     <Fact>

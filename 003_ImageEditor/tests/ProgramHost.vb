@@ -22,14 +22,16 @@ Public Module ProgramHost
 
     ''' <summary>
     ''' In the test runner, runs the calling test method in its own process, fails when the body
-    ''' failed there, and returns True. In that process it returns False, so the body runs.
+    ''' failed there, hands check what the process wrote (its own and that of the programs it
+    ''' started) and returns True. In that process it returns False, so the body runs.
     ''' </summary>
-    Public Function RunsElsewhere(Optional ByVal prepare As Action(Of String) = Nothing) As Boolean
+    Public Function RunsElsewhere(Optional ByVal prepare As Action(Of String) = Nothing, Optional ByVal check As Action(Of String) = Nothing) As Boolean
         If Home IsNot Nothing Then Return False
         Dim scratch = NewHome()
         prepare?.Invoke(scratch)
         Dim result = RunChild(New StackFrame(1).GetMethod(), scratch, "")
         Assert.True(result.Output.Contains("TEST PASSED"), result.Output)
+        check?.Invoke(result.Output)
         Return True
     End Function
 
@@ -56,6 +58,16 @@ Public Module ProgramHost
         Application.DoEvents()
         Return form
     End Function
+
+    ''' <summary>
+    ''' Inside a test's process: runs the named method of the calling class as the program's next
+    ''' start, in a process of its own with the same HOME, and fails when it failed there.
+    ''' </summary>
+    Public Sub StartsAgain(ByVal methodName As String)
+        Dim method = New StackFrame(1).GetMethod().DeclaringType.GetMethod(methodName)
+        Dim result = RunChild(method, Home, "")
+        Assert.True(result.Output.Contains("TEST PASSED"), result.Output)
+    End Sub
 
     Private Function NewHome() As String
         Dim scratch = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "ie-" & Guid.NewGuid().ToString("N"))).FullName

@@ -19,6 +19,9 @@ Public Class SettingsTabTests
 
         form.AutoSaveCheckBox2.Checked = True
         Assert.True(form.TopMost)
+        ' ツールチップ: the load button's tip is the step guide's sentence for it.
+        Assert.True(form.HelpToolTip.Active)
+        Assert.Equal("加工する画像を読み込みます", form.HelpToolTip.GetToolTip(form.DropButton))
         form.ConfirmCheckBox2.Checked = False
         Assert.False(form.HelpToolTip.Active)
         ' No DD拡張ランチャ is installed here.

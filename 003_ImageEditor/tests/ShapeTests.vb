@@ -241,15 +241,7 @@ Public Class ShapeTests
             form.LockCheckBox.Checked = True
         End Using
         form.Close()
-        ' The next start is a process of its own.
-        Dim info As New ProcessStartInfo("mono", """" & New Uri(GetType(ShapeTests).Assembly.CodeBase).LocalPath & """") With {
-            .UseShellExecute = False, .RedirectStandardOutput = True}
-        info.EnvironmentVariables("IMAGEEDITOR_TEST") = GetType(ShapeTests).FullName & " " & NameOf(OptionsComeBack)
-        Using p = Process.Start(info)
-            Dim output = p.StandardOutput.ReadToEndAsync()
-            If Not p.WaitForExit(100000) Then p.Kill()
-            Assert.True(output.Result.Contains("TEST PASSED"), output.Result)
-        End Using
+        StartsAgain(NameOf(OptionsComeBack))
     End Sub
 
     ''' <summary>The second start of TheOptionsAreSavedAndComeBackAtTheNextStart.</summary>

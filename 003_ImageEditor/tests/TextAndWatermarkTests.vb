@@ -93,6 +93,7 @@ Public Class TextAndWatermarkTests
         Raise(form.ThumbnailBox26, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
         Assert.Equal(100, Settings.Quality)
         Assert.NotEqual(cut, MiddleRow(form.PreviewPicture))
+        File.WriteAllLines(Path.Combine(Home, "cut.txt"), MiddleRow(form.PreviewPicture).Select(Function(c) CStr(c.ToArgb())))
 
         ' The text and its font are kept in the settings file.
         form.Close()
@@ -101,6 +102,15 @@ Public Class TextAndWatermarkTests
         restarted.Initialize()
         Assert.Equal("Cut" & vbCrLf & "Out", Settings.Word)
         Assert.Equal(serif, Settings.Separator)
+        StartsAgain(NameOf(TheTextShapeComesBack))
+    End Sub
+
+    ''' <summary>The next start of TypedTextInTheChosenFontBecomesTheShape: the same text cuts the same.</summary>
+    Public Sub TheTextShapeComesBack()
+        Dim form = ShowMainForm()
+        Assert.Equal(100, Settings.Quality)
+        Assert.Equal("Cut" & vbCrLf & "Out", Settings.Word)
+        Assert.Equal(File.ReadAllLines(Path.Combine(Home, "cut.txt")), MiddleRow(form.PreviewPicture).Select(Function(c) CStr(c.ToArgb())))
     End Sub
 
     <Fact>
@@ -195,17 +205,28 @@ Public Class TextAndWatermarkTests
         If RunsElsewhere() Then Return
         Dim form = ShowMainForm()
         form.SettingsTabs.SelectedTab = form.AdvancedTab
-        Using boxes As New MessageBoxes(), answers = Answering(Sub(dialog)
+        Dim photo = Path.Combine(Home, "photo.png")
+        Using b As New Bitmap(400, 300)
+            Graphics.FromImage(b).Clear(Color.Lime)
+            b.Save(photo, Imaging.ImageFormat.Png)
+        End Using
+        Using boxes As New MessageBoxes(), typing = TypeInFileDialog(form.OpenImageDialog, photo), answers = Answering(Sub(dialog)
                                                          If TypeOf dialog Is InsertTextForm Then
                                                              DirectCast(dialog, InsertTextForm).InsertTextBox.Text = "(c) 透かし"
                                                              dialog.AcceptButton.PerformClick()
-                                                         Else
-                                                             dialog.CancelButton.PerformClick()
                                                          End If
                                                      End Sub)
             form.HelpButton2.PerformClick()
             Assert.Equal({"透かしを入れたい画像を読み込んで下さい"}, boxes.Texts)
         End Using
+        ' Shape 1, the first material by name (0000.png, the full frame), keeps the whole picture,
+        ' and the text lies on it.
+        Dim cut = CType(GetType(MainForm).GetField("RegionImage", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(form), Bitmap)
+        Assert.Equal(New Size(400, 300), cut.Size)
+        For Each inside In {New Point(390, 10), New Point(10, 290), New Point(390, 290), New Point(200, 150)}
+            Assert.Equal(Color.Lime.ToArgb(), cut.GetPixel(inside.X, inside.Y).ToArgb())
+        Next
+        Assert.True(CountYellow(cut, New Rectangle(0, 0, 400, 300)) > 0)
         Assert.Equal(1, Settings.Quality)
         Assert.True(form.SecondaryRadio.Checked)
         Assert.True(form.ModeTwoRadio.Checked)

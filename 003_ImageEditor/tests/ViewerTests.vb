@@ -4,6 +4,14 @@ Imports Xunit
 ' Jobs 16, 17 and 20 of JOBS.md: the companion viewer (半透明Viewer; stubs/Viewer stands in for it).
 Public Class ViewerTests
 
+    Private Shared Function ReadCommandLine(ByVal p As Process) As String
+        Try
+            Return File.ReadAllText("/proc/" & p.Id & "/cmdline")
+        Catch ex As IOException
+            Return ""
+        End Try
+    End Function
+
     <Fact>
     Public Sub TheViewerButtonShowsTheCutOutInTheViewerAndThenRemovesTheTemporaryFile()
         If RunsElsewhere() Then Return
@@ -13,11 +21,7 @@ Public Class ViewerTests
         Dim user = Task.Run(Sub()
                                 Do While shown Is Nothing
                                     For Each p In Process.GetProcesses()
-                                        Dim line = ""
-                                        Try
-                                            line = File.ReadAllText("/proc/" & p.Id & "/cmdline")
-                                        Catch ex As IOException
-                                        End Try
+                                        Dim line = ReadCommandLine(p)
                                         If Not line.Contains("半透明Viewer2.exe") OrElse Not line.Contains(Home) Then Continue For
                                         Dim saved = line.Split({ChrW(0)}, StringSplitOptions.RemoveEmptyEntries).Last().Replace("\"c, "/"c)
                                         Using picture As New Bitmap(saved)
@@ -37,12 +41,20 @@ Public Class ViewerTests
     End Sub
 
     <Fact>
-    Public Sub OnExitWithShowOnExitCheckedTheSavedCutOutIsRevealed()
-        If RunsElsewhere() Then Return
+    Public Sub OnExitWithShowOnExitCheckedTheSavedCutOutIsRevealedAndShownInTheViewer()
+        If RunsElsewhere(check:=Sub(output) Assert.Matches("explorer: opens /\S+ selecting /\S+/cut\.png", output)) Then Return
         Dim form = ShowMainForm()
         Assert.True(form.ReadOnlyCheckBox.Checked)
+        Dim photo = Path.Combine(Home, "photo.png")
+        Using b As New Bitmap(40, 30)
+            b.Save(photo, Imaging.ImageFormat.Png)
+        End Using
+        Using typing = TypeInFileDialog(form.OpenImageDialog, photo)
+            form.DropButton.PerformClick()
+        End Using
         Dim saved = Path.Combine(Home, "cut.png")
         Using typing = TypeInFileDialog(form.SaveImageDialog, saved), boxes As New MessageBoxes()
+            form.SettingsTabs.SelectedTab = form.ThemeTab
             form.ApplyButton.PerformClick()
         End Using
         Assert.True(File.Exists(saved))
@@ -50,10 +62,11 @@ Public Class ViewerTests
         Dim thrown As Exception = Nothing
         AddHandler Application.ThreadException, Sub(s, e) thrown = e.Exception
         form.Close()
-        ' Mono has no explorer: HandleFormClosed's Process.Start("explorer", "/Select," & file)
-        ' throws here, so the viewer, started on the next line, is never reached.
-        Assert.IsType(Of ComponentModel.Win32Exception)(thrown)
-        Assert.Contains("HandleFormClosed", thrown.StackTrace)
+        Assert.Null(thrown)
+        ' HandleFormClosed reveals the file (stubs/shell/explorer) and starts the viewer on it.
+        Dim viewer = Process.GetProcesses().FirstOrDefault(Function(p) ReadCommandLine(p).Contains("半透明Viewer2.exe") AndAlso ReadCommandLine(p).Contains(Home))
+        Assert.NotNull(viewer)
+        viewer.Kill()
     End Sub
 
     <Fact>
