@@ -8,20 +8,35 @@ Imports Xunit
 ' show a "DragDropApp" message box at once.
 Public Class DragDropAppTests
 
+    ' Presses Return on a "DragDropApp" message box once one shows.
+    Private Const AnswerBox As String = "search --sync --onlyvisible --name ^DragDropApp$ windowfocus --sync key Return"
+
+    ' Starts the copied program, with the path as its argument when one is given.
+    Private Shared Function Launch(app As String, Optional arg As String = Nothing) As Process
+        Dim info As New ProcessStartInfo("mono", """" & Path.Combine(app, "DragDropApp.exe") & """" & If(arg Is Nothing, "", " """ & arg & """")) With {.UseShellExecute = False}
+        info.EnvironmentVariables("HOME") = app
+        info.EnvironmentVariables("MONO_IOMAP") = "all"
+        Return Process.Start(info)
+    End Function
+
     ' Starts the program with the path as its argument, presses Return on each message box it
     ' shows, and waits for it to end (a crash at its end still leaves the runs it made behind).
     Private Shared Function Start(app As String, arg As String, Optional boxes As Integer = 0) As Boolean
-        Dim info As New ProcessStartInfo("mono", """" & Path.Combine(app, "DragDropApp.exe") & """ """ & arg & """") With {.UseShellExecute = False}
-        info.EnvironmentVariables("HOME") = app
-        info.EnvironmentVariables("MONO_IOMAP") = "all"
-        Using p = Process.Start(info)
+        Using p = Launch(app, arg)
             For i = 1 To boxes
-                Using search = Process.Start(New ProcessStartInfo("xdotool", "search --sync --onlyvisible --name ^DragDropApp$ windowfocus --sync key Return") With {.UseShellExecute = False})
-                    If Not search.WaitForExit(30000) Then search.Kill()
-                End Using
+                XDoTool(AnswerBox)
             Next
             If p.WaitForExit(30000) Then Return True
             p.Kill()
+            Return False
+        End Using
+    End Function
+
+    ' Runs xdotool with the arguments and tells whether it ended well within 30 s.
+    Private Shared Function XDoTool(arguments As String) As Boolean
+        Using tool = Process.Start(New ProcessStartInfo("xdotool", arguments) With {.UseShellExecute = False})
+            If tool.WaitForExit(30000) Then Return tool.ExitCode = 0
+            tool.Kill()
             Return False
         End Using
     End Function
@@ -92,15 +107,6 @@ Public Class DragDropAppTests
         Assert.Empty(Recorded(app))
     End Sub
 
-    ' Runs xdotool with the arguments and tells whether it ended well within 30 s.
-    Private Shared Function XDoTool(arguments As String) As Boolean
-        Using tool = Process.Start(New ProcessStartInfo("xdotool", arguments) With {.UseShellExecute = False})
-            If tool.WaitForExit(30000) Then Return tool.ExitCode = 0
-            tool.Kill()
-            Return False
-        End Using
-    End Function
-
     ' Types the name in the program chooser (Mono's "Open" dialog, in DragDropApp's folder) over
     ' what it holds, and presses Return until the dialog has gone (the first Return may only close
     ' the list of matching names).
@@ -123,13 +129,10 @@ Public Class DragDropAppTests
         Dim data = Path.Combine(app, "ファイルDragDrop.dat")
         File.Delete(data)
         File.WriteAllText(Path.Combine(app, "tool.exe"), "")
-        Dim info As New ProcessStartInfo("mono", """" & Path.Combine(app, "DragDropApp.exe") & """") With {.UseShellExecute = False}
-        info.EnvironmentVariables("HOME") = app
-        info.EnvironmentVariables("MONO_IOMAP") = "all"
-        Using p = Process.Start(info)
+        Using p = Launch(app)
             Dim chosen = Choose("DragDropApp.exe")
             Dim refused = XDoTool("search --sync --onlyvisible --name ^DragDropApp$")
-            XDoTool("search --sync --onlyvisible --name ^DragDropApp$ windowfocus --sync key Return")
+            XDoTool(AnswerBox)
             Dim chosenAgain = Choose("tool.exe")
             Dim shown = WindowNamed("ファイル名　　:　tool.exe")
             p.Kill()

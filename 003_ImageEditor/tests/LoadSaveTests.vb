@@ -5,7 +5,7 @@ Imports Xunit
 ' Opening, dropping and saving an image in the running main window (jobs 1-3, 13 and 14).
 Public Class LoadSaveTests
 
-    Private Shared Function Picture(ByVal name As String, ByVal width As Integer, ByVal height As Integer) As String
+    Friend Shared Function Picture(ByVal name As String, ByVal width As Integer, ByVal height As Integer) As String
         Dim file = Path.Combine(Directory.CreateDirectory(Path.Combine(Home, "in")).FullName, name)
         Using bmp As New Bitmap(width, height)
             Graphics.FromImage(bmp).Clear(Color.Red)

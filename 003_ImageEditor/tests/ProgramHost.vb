@@ -29,9 +29,8 @@ Public Module ProgramHost
         If Home IsNot Nothing Then Return False
         Dim scratch = NewHome()
         prepare?.Invoke(scratch)
-        Dim result = RunChild(New StackFrame(1).GetMethod(), scratch, "")
-        Assert.True(result.Output.Contains("TEST PASSED"), result.Output)
-        check?.Invoke(result.Output)
+        Dim output = RunPassing(New StackFrame(1).GetMethod(), scratch)
+        check?.Invoke(output)
         Return True
     End Function
 
@@ -64,10 +63,16 @@ Public Module ProgramHost
     ''' start, in a process of its own with the same HOME, and fails when it failed there.
     ''' </summary>
     Public Sub StartsAgain(ByVal methodName As String)
-        Dim method = New StackFrame(1).GetMethod().DeclaringType.GetMethod(methodName)
-        Dim result = RunChild(method, Home, "")
-        Assert.True(result.Output.Contains("TEST PASSED"), result.Output)
+        RunPassing(New StackFrame(1).GetMethod().DeclaringType.GetMethod(methodName), Home)
     End Sub
+
+    ' Runs the method in its own process with the scratch HOME, fails unless it passed there, and
+    ' returns what the process wrote.
+    Private Function RunPassing(method As MethodBase, scratch As String) As String
+        Dim result = RunChild(method, scratch, "")
+        Assert.True(result.Output.Contains("TEST PASSED"), result.Output)
+        Return result.Output
+    End Function
 
     Private Function NewHome() As String
         Dim scratch = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "ie-" & Guid.NewGuid().ToString("N"))).FullName

@@ -205,12 +205,7 @@ Public Class TextAndWatermarkTests
         If RunsElsewhere() Then Return
         Dim form = ShowMainForm()
         form.SettingsTabs.SelectedTab = form.AdvancedTab
-        Dim photo = Path.Combine(Home, "photo.png")
-        Using b As New Bitmap(400, 300)
-            Graphics.FromImage(b).Clear(Color.Lime)
-            b.Save(photo, Imaging.ImageFormat.Png)
-        End Using
-        Using boxes As New MessageBoxes(), typing = TypeInFileDialog(form.OpenImageDialog, photo), answers = Answering(Sub(dialog)
+        Using boxes As New MessageBoxes(), typing = TypeInFileDialog(form.OpenImageDialog, LoadSaveTests.Picture("photo.png", 400, 300)), answers = Answering(Sub(dialog)
                                                          If TypeOf dialog Is InsertTextForm Then
                                                              DirectCast(dialog, InsertTextForm).InsertTextBox.Text = "(c) 透かし"
                                                              dialog.AcceptButton.PerformClick()
@@ -224,7 +219,7 @@ Public Class TextAndWatermarkTests
         Dim cut = CType(GetType(MainForm).GetField("RegionImage", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(form), Bitmap)
         Assert.Equal(New Size(400, 300), cut.Size)
         For Each inside In {New Point(390, 10), New Point(10, 290), New Point(390, 290), New Point(200, 150)}
-            Assert.Equal(Color.Lime.ToArgb(), cut.GetPixel(inside.X, inside.Y).ToArgb())
+            Assert.Equal(Color.Red.ToArgb(), cut.GetPixel(inside.X, inside.Y).ToArgb())
         Next
         Assert.True(CountYellow(cut, New Rectangle(0, 0, 400, 300)) > 0)
         Assert.Equal(1, Settings.Quality)

@@ -4,12 +4,14 @@ Imports Xunit
 ' Jobs 16, 17 and 20 of JOBS.md: the companion viewer (半透明Viewer; stubs/Viewer stands in for it).
 Public Class ViewerTests
 
-    Private Shared Function ReadCommandLine(ByVal p As Process) As String
+    ' The command line of the process when it is the viewer started by this test's program, else "".
+    Private Shared Function ViewerCommandLine(ByVal p As Process) As String
+        Dim line = ""
         Try
-            Return File.ReadAllText("/proc/" & p.Id & "/cmdline")
+            line = File.ReadAllText("/proc/" & p.Id & "/cmdline")
         Catch ex As IOException
-            Return ""
         End Try
+        Return If(line.Contains("半透明Viewer2.exe") AndAlso line.Contains(Home), line, "")
     End Function
 
     <Fact>
@@ -21,8 +23,8 @@ Public Class ViewerTests
         Dim user = Task.Run(Sub()
                                 Do While shown Is Nothing
                                     For Each p In Process.GetProcesses()
-                                        Dim line = ReadCommandLine(p)
-                                        If Not line.Contains("半透明Viewer2.exe") OrElse Not line.Contains(Home) Then Continue For
+                                        Dim line = ViewerCommandLine(p)
+                                        If line = "" Then Continue For
                                         Dim saved = line.Split({ChrW(0)}, StringSplitOptions.RemoveEmptyEntries).Last().Replace("\"c, "/"c)
                                         Using picture As New Bitmap(saved)
                                             corner = picture.GetPixel(0, 0)
@@ -45,11 +47,7 @@ Public Class ViewerTests
         If RunsElsewhere(check:=Sub(output) Assert.Matches("explorer: opens /\S+ selecting /\S+/cut\.png", output)) Then Return
         Dim form = ShowMainForm()
         Assert.True(form.ReadOnlyCheckBox.Checked)
-        Dim photo = Path.Combine(Home, "photo.png")
-        Using b As New Bitmap(40, 30)
-            b.Save(photo, Imaging.ImageFormat.Png)
-        End Using
-        Using typing = TypeInFileDialog(form.OpenImageDialog, photo)
+        Using typing = TypeInFileDialog(form.OpenImageDialog, LoadSaveTests.Picture("photo.png", 40, 30))
             form.DropButton.PerformClick()
         End Using
         Dim saved = Path.Combine(Home, "cut.png")
@@ -64,7 +62,7 @@ Public Class ViewerTests
         form.Close()
         Assert.Null(thrown)
         ' HandleFormClosed reveals the file (stubs/shell/explorer) and starts the viewer on it.
-        Dim viewer = Process.GetProcesses().FirstOrDefault(Function(p) ReadCommandLine(p).Contains("半透明Viewer2.exe") AndAlso ReadCommandLine(p).Contains(Home))
+        Dim viewer = Process.GetProcesses().FirstOrDefault(Function(p) ViewerCommandLine(p) <> "")
         Assert.NotNull(viewer)
         viewer.Kill()
     End Sub
