@@ -8,8 +8,12 @@ Imports Xunit
 ' show a "DragDropApp" message box at once.
 Public Class DragDropAppTests
 
-    ' Presses Return on a "DragDropApp" message box once one shows.
-    Private Const AnswerBox As String = "search --sync --onlyvisible --name ^DragDropApp$ windowfocus --sync key Return"
+    ' Presses Return on a "DragDropApp" message box once one shows, and tells whether one did. The
+    ' key is a call of its own: xdotool pressing it on the box it found dies once the key has
+    ' closed the box, before the key's release, and the key then stays down.
+    Private Shared Function AnswerBox() As Boolean
+        Return XDoTool("search --sync --onlyvisible --name ^DragDropApp$ windowfocus --sync") AndAlso XDoTool("key Return")
+    End Function
 
     ' Starts the copied program, with the path as its argument when one is given.
     Private Shared Function Launch(app As String, Optional arg As String = Nothing) As Process
@@ -24,7 +28,7 @@ Public Class DragDropAppTests
     Private Shared Function Start(app As String, arg As String, Optional boxes As Integer = 0) As Boolean
         Using p = Launch(app, arg)
             For i = 1 To boxes
-                XDoTool(AnswerBox)
+                AnswerBox()
             Next
             If p.WaitForExit(30000) Then Return True
             p.Kill()
@@ -111,7 +115,7 @@ Public Class DragDropAppTests
     ' what it holds, and presses Return until the dialog has gone (the first Return may only close
     ' the list of matching names).
     Private Shared Function Choose(name As String) As Boolean
-        If Not (XDoTool("search --sync --onlyvisible --name ^Open$ windowfocus --sync key ctrl+a BackSpace") AndAlso XDoTool("type --delay 20 " & name)) Then Return False
+        If Not (XDoTool("search --sync --onlyvisible --name ^Open$ windowfocus --sync") AndAlso XDoTool("key ctrl+a BackSpace") AndAlso XDoTool("type --delay 20 " & name)) Then Return False
         For i = 1 To 3
             XDoTool("key Return")
             Threading.Thread.Sleep(1000)
@@ -131,8 +135,7 @@ Public Class DragDropAppTests
         File.WriteAllText(Path.Combine(app, "tool.exe"), "")
         Using p = Launch(app)
             Dim chosen = Choose("DragDropApp.exe")
-            Dim refused = XDoTool("search --sync --onlyvisible --name ^DragDropApp$")
-            XDoTool(AnswerBox)
+            Dim refused = AnswerBox()
             Dim chosenAgain = Choose("tool.exe")
             Dim shown = WindowNamed("ファイル名　　:　tool.exe")
             p.Kill()

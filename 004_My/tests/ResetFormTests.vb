@@ -26,8 +26,11 @@ Public Class ResetFormTests
         info.EnvironmentVariables("MONO_IOMAP") = "all"
         Using p = Process.Start(info)
             For Each k In keys
-                Dim search = Process.Start(New ProcessStartInfo("xdotool", "search --sync --onlyvisible --name ^App$ windowfocus --sync key " & k) With {.UseShellExecute = False})
+                Dim search = Process.Start(New ProcessStartInfo("xdotool", "search --sync --onlyvisible --name ^App$ windowfocus --sync") With {.UseShellExecute = False})
                 search.WaitForExit(30000)
+                ' A call of its own: xdotool pressing keys on the box it found dies once the key has
+                ' closed the box, before the key's release, and the key then stays down.
+                Process.Start(New ProcessStartInfo("xdotool", "key " & k) With {.UseShellExecute = False}).WaitForExit(30000)
                 Threading.Thread.Sleep(500)
             Next
             Assert.True(p.WaitForExit(30000), "the reset tool did not end")
