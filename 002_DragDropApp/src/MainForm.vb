@@ -68,7 +68,12 @@ Partial Public Class MainForm
     '<---------- DragEnter --------->
     Private Sub MainForm_DragEnter(ByVal sender As Object, _
             ByVal e As System.Windows.Forms.DragEventArgs) Handles MyBase.DragEnter
-        e.Effect = DragDropEffects.Copy
+        If e.Data.GetDataPresent(DataFormats.FileDrop) Then
+            ' Only file drops are accepted, so DragDrop is reached with a file list.
+            e.Effect = DragDropEffects.Copy
+        Else
+            e.Effect = DragDropEffects.None
+        End If
     End Sub
 
     '<--------- 元呼び出し・・・ 外部よりファイル・フォルダドロップで呼ばれる --------->
@@ -178,7 +183,7 @@ ExeFound:
         '----- 実行ファイルが格納されているフオルダを記録する
         Dim BufNo As Integer = FreeFile()
         ' Output mode overwrites the file. The line order (folder, then exe name) must match the
-        ' Input calls in FolderLoad.
+        ' LineInput calls in FolderLoad.
         FileOpen(BufNo, StoreFileName, OpenMode.Output)
         PrintLine(BufNo, myFolder)
         PrintLine(BufNo, mySettei)
@@ -192,8 +197,9 @@ ExeFound:
         Dim BufNo As Integer = FreeFile()
         FileOpen(BufNo, StoreFileName, OpenMode.Input)
 
-        Input(BufNo, myFolder)
-        Input(BufNo, mySettei)
+        ' Whole lines, as FolderSet writes them, so a comma in a path stays part of it.
+        myFolder = LineInput(BufNo)
+        mySettei = LineInput(BufNo)
         FileClose(BufNo)
 
         ' "Same" stands for the application folder, so the setting still works after the
@@ -346,11 +352,15 @@ ExeFound:
         FileDialog.Filter = "実行ファイル (*.exe)|*.exe"
 
         '----- ダイアログを表示する
+        ' A cancelled dialog puts back the program set before it (also after a refused choice), so
+        ' the run button keeps it; at the first start that is still a name that the caller's
+        ' existence check counts as a failure.
+        Dim OldSettei As String = mySettei
+        Dim OldFolder As String = StoreFolder
 TryNext:
-        ' Resetting the name first means a cancelled dialog leaves "aaa.exe", which the caller's
-        ' existence check then counts as a failure.
-        mySettei = "aaa.exe"
         If FileDialog.ShowDialog() = System.Windows.Forms.DialogResult.Cancel Then
+            mySettei = OldSettei
+            StoreFolder = OldFolder
             Exit Sub
         End If
 

@@ -170,4 +170,35 @@ Public Class DragDropAppTests
         Next
         form.Dispose()
     End Sub
+
+    ' Dragged text brings no file list: the window refuses it, and still takes dropped files.
+    <Fact>
+    Public Sub TheWindowTakesOnlyDroppedFiles()
+        Dim form As New DragDropApp.MainForm()
+        Dim enter = GetType(DragDropApp.MainForm).GetMethod("MainForm_DragEnter", BindingFlags.Instance Or BindingFlags.NonPublic)
+        Dim text As New DragEventArgs(New DataObject(DataFormats.Text, "a b.jpg"), 0, 0, 0, DragDropEffects.Copy, DragDropEffects.None)
+        Dim files As New DragEventArgs(New DataObject(DataFormats.FileDrop, New String() {"a b.jpg"}), 0, 0, 0, DragDropEffects.Copy, DragDropEffects.None)
+        enter.Invoke(form, New Object() {form, text})
+        enter.Invoke(form, New Object() {form, files})
+        form.Dispose()
+        Assert.Equal(DragDropEffects.None, text.Effect)
+        Assert.Equal(DragDropEffects.Copy, files.Effect)
+    End Sub
+
+    ' The "EXEファイル読込" button's handler (the designer leaves the button disabled) with its
+    ' dialog cancelled keeps the program set before, which "EXEファイル実行" then runs with no argument.
+    <Fact>
+    Public Sub CancellingTheProgramChooserKeepsTheProgram()
+        Dim app = PrepareApp()
+        Dim form As New DragDropApp.MainForm()
+        Dim flags = BindingFlags.Instance Or BindingFlags.NonPublic
+        GetType(DragDropApp.MainForm).GetField("StoreFolder", flags).SetValue(form, app)
+        GetType(DragDropApp.MainForm).GetField("mySettei", flags).SetValue(form, "rec.sh")
+        Dim cancelled = Threading.Tasks.Task.Run(Function() XDoTool("search --sync --onlyvisible --name ^Open$ windowfocus --sync") AndAlso XDoTool("key Escape"))
+        GetType(DragDropApp.MainForm).GetMethod("ExeLoadButton_Click", flags).Invoke(form, New Object() {form, EventArgs.Empty})
+        Assert.True(cancelled.Result)
+        GetType(DragDropApp.MainForm).GetMethod("ExeRunButton_Click", flags).Invoke(form, New Object() {form, EventArgs.Empty})
+        form.Dispose()
+        Assert.Equal(New String() {""}, Recorded(app))
+    End Sub
 End Class
