@@ -189,6 +189,8 @@ ErrRtn:
 
         _mouseDownX = e.X : _mouseDownY = e.Y
         _formRight = Me.Left * 0 + Me.Width : _formBottom = Me.Top * 0 + Me.Height
+        ' The drag starts from where the form stands (centred when it opens).
+        _formLeft = Me.Left : _formTop = Me.Top
 
         _isMouseStill = False : _mouseFlag1 = False : _mouseFlag2 = False : _mouseFlag3 = False
         _isDragged = False

@@ -48,6 +48,7 @@ Public Class LoadingForm
 
         ' Font のサイズ調整
         Dim StFont As Font = New Font(DefaultFont.Name, 9 * Settings.MaxScale * Settings.MinScale)
+        Font = StFont
 
         BoolOnce = False
     End Sub

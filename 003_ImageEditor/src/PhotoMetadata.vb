@@ -410,9 +410,12 @@ Partial Public Class PhotoMetadata
         Dim fis2 As FolderItem = Nothing
         Dim fss2 As Folder = Nothing
 
-        ' With no rating column, Rating is 0 and the file-existence check below is skipped.
+        ' With no rating column, Rating is 0 and the file-existence check below is skipped; the
+        ' item is still looked up for the tags and dimensions below.
         If RatingColumnIndex < 0 Then
             Rating = 0
+            fss2 = shell.NameSpace(CType(IO.Path.GetDirectoryName(basedir), Object))
+            fis2 = fss2.ParseName(IO.Path.GetFileName(basedir))
         Else
             ' A missing file gives empty tags, a 0 by 0 size, rating 0 and both dates set twenty
             ' years before now, and the function returns before any shell call.
@@ -510,6 +513,7 @@ Partial Public Class PhotoMetadata
                     Dim img2 As Bitmap = CType(Bitmap.FromFile(basedir), Bitmap)
                     Width = img2.Width
                     Height = img2.Height
+                    img2.Dispose()
                 Catch ex As Exception
                     Width = 0
                     Height = 0

@@ -282,9 +282,11 @@ Module Settings
 
                 Dim cmd As String
 
-                ' dwebp always writes to the same OutWebp.png, so each decode replaces the
-                ' previous output. The paths are quoted so spaces in folder names survive.
+                ' dwebp always writes to the same OutWebp.png. The previous output is deleted first,
+                ' so a decode that writes nothing leaves no earlier image to be taken for this file.
+                ' The paths are quoted so spaces in folder names survive.
                 cmd = quote + _dwebpPath + quote + " " + quote + filePath + quote + " -o " + quote + file + quote
+                IO.File.Delete(file)
 
                 ' Wait is True, so the existence check below runs only after the decoder process
                 ' has exited.
@@ -301,13 +303,15 @@ Module Settings
 
         End If
 
-        ' source stays Nothing when the path has no extension or the decoder wrote no file, so
-        ' every caller must pass a decodable path.
+        ' source stays Nothing when the path has no extension or the decoder wrote no file. That
+        ' throws, as a file that does not decode does.
+        If source Is Nothing Then Throw New ArgumentException("画像を読み込めません: " & filePath)
         Dim result As Bitmap = New Bitmap(source.Width, source.Height)
         Dim g As Graphics = Graphics.FromImage(result)
         g.DrawImage(source, 0, 0, source.Width, source.Height)
+        g.Dispose()
         ' The pixels are copied into a fresh bitmap so the one from Bitmap.FromFile can be
-        ' disposed, which releases its hold on the file. The next WebP decode can then overwrite
+        ' disposed, which releases its hold on the file. The next WebP decode can then delete
         ' OutWebp.png.
         source.Dispose()
 

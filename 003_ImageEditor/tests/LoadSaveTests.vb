@@ -133,6 +133,40 @@ Public Class LoadSaveTests
         Assert.True(form.Visible)
     End Sub
 
+    ' Dragging the centred drop window by its message moves it with the pointer from where it stands.
+    <Fact>
+    Public Sub TheSmallDropWindowFollowsItsMessageDraggedFromTheCentre()
+        If RunsElsewhere() Then Return
+        Dim form = ShowMainForm()
+        Dim centred, moved As Point
+        Using timer As New Timer With {.Interval = 200}
+            AddHandler timer.Tick,
+                Sub()
+                    Dim small = Application.OpenForms.OfType(Of DragDropForm)().FirstOrDefault()
+                    If small Is Nothing OrElse Not small.Visible Then Return
+                    timer.Stop()
+                    centred = small.Location
+                    Drag(small.LabelDragMsg, 20, 20, 50, 40)
+                    moved = small.Location
+                    small.Close()
+                End Sub
+            timer.Start()
+            form.EditMenuItem.PerformClick()
+        End Using
+        Assert.True(centred.X > 100 AndAlso centred.Y > 100, centred.ToString())
+        Assert.Equal(centred + New Size(30, 20), moved)
+    End Sub
+
+    ' ConvertToBitmap, which every load goes through, fails as for an undecodable file on a path
+    ' it makes no image from.
+    <Fact>
+    Public Sub ALoadOfAPathWithoutExtensionFailsAsAnUndecodableFile()
+        If RunsElsewhere() Then Return
+        Dim noExtension = Path.ChangeExtension(Picture("c.png", 60, 40), Nothing)
+        File.Move(noExtension & ".png", noExtension)
+        Assert.Throws(Of ArgumentException)(Sub() Settings.ConvertToBitmap(noExtension))
+    End Sub
+
     ' The save dialog opens where the chosen save place puts the cut-out, named base_N.png after
     ' the first free number there, or base.png when overwriting.
     <Fact>

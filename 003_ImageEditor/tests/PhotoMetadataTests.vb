@@ -25,4 +25,17 @@ Public Class PhotoMetadataTests
         Assert.Equal(90, meta.GetOrientation(WriteJpeg(Path.Combine(folder, "eight.jpg"), 8)))
         Assert.Equal(0, meta.GetOrientation(WriteJpeg(Path.Combine(folder, "plain.jpg"), 0)))
     End Sub
+
+    ' Without a rating column the tags and the size are still read; a size column that gives
+    ' nothing is measured from the image.
+    <Fact>
+    Public Sub ReadFileInfoReadsTheSizeWithoutARatingColumn()
+        Dim folder = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))).FullName
+        If RunsElsewhere() Then Return
+        Dim meta As New PhotoMetadata()
+        meta.LocateColumns(folder)
+        meta.RatingColumnIndex = -1
+        Assert.Equal(0, meta.ReadFileInfo(WriteJpeg(Path.Combine(folder, "plain.jpg"), 0)))
+        Assert.Equal({8, 4}, {meta.Width, meta.Height})
+    End Sub
 End Class
