@@ -17,6 +17,7 @@ Partial Public Class MainForm
         Dim manualPath As String = CStr(FindDataFile(manualName, found))
         If File.Exists(manualPath) Then Process.Start(manualPath) : Return
         manualPath = Application.StartupPath + "\説明書\" + manualName
+        If File.Exists(manualPath) Then Process.Start(manualPath) : Return
         manualPath = CStr(FindDataFile(manualName, found))
         If File.Exists(manualPath) Then Process.Start(manualPath) : Return
         Settings.ShowDialogMessage("説明書が見つかりません")
@@ -71,8 +72,10 @@ Partial Public Class MainForm
         Settings.HighlightAlpha = ZoomScrollBar.Value
         Settings.AlertAlpha = ZoomScrollBar.Value
         ' ThumbnailBitmap is a fresh Clone of PreviewImage, so drawing on the thumbnail leaves
-        ' PreviewImage unchanged.
+        ' PreviewImage unchanged. The old thumbnail is held by that field alone and is disposed.
+        Dim oldThumbnail As Bitmap = Settings.ThumbnailBitmap
         Settings.ThumbnailBitmap = DirectCast(Settings.PreviewImage.Clone, Bitmap)
+        oldThumbnail.Dispose()
         My.Forms.CaptionForm.ApplyAlpha(Settings.ThumbnailBitmap)
         _needsRedraw = True
         RenderOverlays()
@@ -107,10 +110,14 @@ Partial Public Class MainForm
         ' ModeRadioButton's width fits inside ValueLabel. Setting fontSize to 1 ends the loop
         ' there.
         For fontSize As Integer = 40 To 5 Step -1
-            textSize = gr.MeasureString(caption + "", New Font(ModeOneRadio.Font.Name, fontSize))
+            Dim trialFont As New Font(ModeOneRadio.Font.Name, fontSize)
+            textSize = gr.MeasureString(caption + "", trialFont)
+            trialFont.Dispose()
             textWidth = CInt(textSize.Width)
             If textWidth + ModeRadioButton.Width < ValueLabel.Width - 0 Then bestSize = fontSize : fontSize = 1
         Next
+        gr.Dispose()
+        scratch.Dispose()
         ' If no size fits, the starting value of 50 is kept.
         Settings.HeaderFont = New Font(ModeOneRadio.Font.Name, bestSize)
     End Sub
@@ -313,15 +320,15 @@ Partial Public Class MainForm
         RefreshLabels()
         _fadeSteps = 0
         NoteLabel.Visible = False
-        ' Each label grows by 4 px and moves up by 2 px, so its centre stays put. Every call to
-        ' this method repeats the change, so OnBeginClick grows the labels again.
+        ' Each label is 4 px taller and 2 px higher than its scaled layout, so its centre stays
+        ' put. Set from the layout, a repeated call (OnBeginClick) leaves the labels where they are.
         With CountLabel
-            .Top -= 2
-            .Height += 4
+            .Top = CInt(288 * Settings.MinScale) - 2
+            .Height = CInt(176 * Settings.MinScale) + 4
         End With
         With CaptionLabel
-            .Top -= 2
-            .Height += 4
+            .Top = CInt(16 * Settings.MinScale) - 2
+            .Height = CInt(120 * Settings.MinScale) + 4
         End With
         _currentStep = 1
         UpdateStepInstructions()
@@ -460,6 +467,7 @@ Partial Public Class MainForm
         Me.Hide()
         Dim dialog As DragDropForm = New DragDropForm
         dialog.ShowDialog()
+        dialog.Dispose()
         ' The dialog's chosen file is loaded only when the path is non-empty and the file still
         ' exists. The main form stays hidden while the dialog is open.
         If Settings.CurrentFile <> "" Then
@@ -722,7 +730,11 @@ Partial Public Class MainForm
         Dim image As Bitmap = New Bitmap(96, 96)
         Dim gra As Graphics = Graphics.FromImage(image)
         Dim moji As String = "■"
-        Dim measured As SizeF = gra.MeasureString(moji, New Font(" ", 80))
+        Dim measureFont As New Font(" ", 80)
+        Dim measured As SizeF = gra.MeasureString(moji, measureFont)
+        measureFont.Dispose()
+        gra.Dispose()
+        image.Dispose()
         Dim gMojiW As Single = 156.35416F
         Dim gmojiTempW As Single = measured.Width
         ' MaxScale is 156.35416 divided by the measured width of "■" at size 80. A measured width

@@ -16,10 +16,10 @@ Partial Public Class MainForm
             ' When there are command-line arguments and no cropping, the window is locked to the
             ' base size at scale 1 and no fitting is done.
             If Command() <> "" Then
-                MaximumSize = Size
-                MinimumSize = Size
                 Settings.MinScale = 1
                 Me.ClientSize = New Size(_batchSize * Settings.MinScale, _batchIndex * Settings.MinScale)
+                MaximumSize = Size
+                MinimumSize = Size
                 _fontSize = Me.ClientSize.Width
                 _lineSpacing = Me.ClientSize.Height
                 Exit Sub
@@ -183,6 +183,7 @@ Partial Public Class MainForm
             ' The size grows until the text reaches 400 in either direction. The final font is the
             ' first one that does not fit, so the picture is at least 400 px on one side.
             If mejizai.Width < 400.0! And mejizai.Height < 400.0! Then
+                flont.Dispose()
                 flont_size += 1
                 Continue Do
             End If
@@ -194,6 +195,8 @@ Partial Public Class MainForm
         Width3 = mejizai.Width
         Dim Height3 As Integer
         Height3 = mejizai.Height
+        g.Dispose()
+        bmp.Dispose()
         bmp = New Bitmap(Width3, Height3)
         g = Graphics.FromImage(bmp)
 
@@ -203,6 +206,9 @@ Partial Public Class MainForm
         ' A fixed name per seki, so an existing picture on the desktop is overwritten.
         Dim file_pas As String = Environment.GetFolderPath(Environment.SpecialFolder.Desktop) & "\" & seki & "_cg000.png"
         bmp.Save(file_pas, System.Drawing.Imaging.ImageFormat.Png)
+        g.Dispose()
+        flont.Dispose()
+        bmp.Dispose()
 
     End Sub
 
@@ -369,7 +375,7 @@ Partial Public Class MainForm
         Dim tc As String = System.Environment.GetFolderPath(System.Environment.SpecialFolder.ApplicationData)
 
         Dim tc2 = tc & "\Galrero\起動時刻管理_"
-        If System.IO.Directory.Exists(tc2) Then
+        If System.IO.File.Exists(tc2 & "\保存NormalFile.dat") Then
             Dim bz As String
 
             Dim file As String = tc2 & "\保存NormalFile.dat"
@@ -461,16 +467,16 @@ Partial Public Class MainForm
 
         Dim f7 As String
         Dim tb As String = ""
-        Dim wo As String = ""
+        Dim wo As New Version()
         Dim tw As Integer = 0
 
         For f8 As Integer = 0 To ViewerPaths.Length - 1
             f7 = ViewerPaths(f8)
             If System.IO.File.Exists(f7) = False Then Continue For
             Dim ih = System.Diagnostics.FileVersionInfo.GetVersionInfo(f7)
-            Dim wq As String = ih.FileVersion
-            ' FileVersion strings are compared as text, not as parsed numbers. tw stays 0 if no
-            ' listed file exists.
+            Dim wq As New Version(ih.FileMajorPart, ih.FileMinorPart, ih.FileBuildPart, ih.FilePrivatePart)
+            ' File versions are compared as numbers, part by part, so 10.0 ranks above 9.9. tw
+            ' stays 0, the empty slot, if no listed file exists.
             If wq > wo Then wo = wq : tw = f8
 
             tb = tb & ih.FileVersion & vbCrLf
@@ -479,6 +485,8 @@ Partial Public Class MainForm
         '▲全てのフォルダーを調べて　最新ヴァージョンのファイルのパスを取得する。
 
         Dim fup = ViewerPaths(tw)
+        ' With no viewer found, none is selected and the callers open the file by itself.
+        If fup Is Nothing Then SelectedViewerPath = "" : Exit Sub
         Dim vi = System.Diagnostics.FileVersionInfo.GetVersionInfo(fup)
         '▲最新バージョンの情報を表示する。ver/path
 
@@ -508,7 +516,8 @@ Partial Public Class MainForm
         Dim ae As Integer = (_scrollOffsetX) * Settings.MinScale
         Dim ofb As Integer = (_scrollOffsetY) * Settings.MinScale
 
-        ScrollPanel.AutoScrollPosition = New Point(ae, ofb)
+        ' AutoScrollPosition reads back negative but must be set with positive values.
+        ScrollPanel.AutoScrollPosition = New Point(-ae, -ofb)
         ScrollPanel.Refresh()
 
         Dim szp11 As Point = ScrollPanel.AutoScrollPosition
@@ -518,7 +527,7 @@ Partial Public Class MainForm
         ' stored pair. It retries at most ten times and sleeps 100 ms from the third try on, which
         ' blocks the UI for up to 0.8 s.
         Do Until szp11 = szp
-            ScrollPanel.AutoScrollPosition = New Point(ae, -ofb)
+            ScrollPanel.AutoScrollPosition = New Point(-ae, -ofb)
             ScrollPanel.Refresh()
             szp11 = ScrollPanel.AutoScrollPosition
             com += 1

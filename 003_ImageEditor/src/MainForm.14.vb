@@ -153,6 +153,7 @@ Partial Public Class MainForm
         result = New Bitmap(source.Width, source.Height)
         Dim gr = Graphics.FromImage(result)
         gr.DrawImage(source, 0, 0, source.Width, source.Height)
+        gr.Dispose()
         source.Dispose()
         Return True
     End Function
@@ -590,9 +591,10 @@ hogehoge:
                 ' becomes "7  " (3 chars).
                 versionText = Mid(fullName, startPos, endPos - startPos + 1) + "  "
                 Dim firstChar = Mid(fullName, startPos, 1)
-                ' Tokens starting with 8 or 1 are kept out of the long-name list. "8.1  " is 5
-                ' chars and would otherwise end up 不明.
-                If Len(versionText) >= 5 And firstChar <> "8" And firstChar <> "1" Then
+                ' Tokens starting with 8, 1 or X are kept out of the long-name list, so "8.1  ",
+                ' "10  " and "XP  " reach the short names, and "98  ", "95  " and "Me  " (4 chars)
+                ' reach the long ones.
+                If Len(versionText) >= 4 And firstChar <> "8" And firstChar <> "1" And firstChar.ToLower <> "x" Then
                     If Mid(versionText, 1, 5).ToLower = "vista" Then
                         versionText = "Vista"
                     ElseIf Mid(versionText, 1, 2).ToLower = "98" Then

@@ -93,4 +93,39 @@ Public Class ViewerTests
         Assert.False(form.ApplyButton.Visible)
         form.Close()
     End Sub
+
+    ' Job 1 reaches the viewer search: installed without the viewer beside it, the program opens an
+    ' image and chooses no viewer.
+    <Fact>
+    Public Sub WithNoViewerBesideTheProgramAnImageOpensAndNoViewerIsChosen()
+        If RunsElsewhere() Then Return
+        Dim viewer = Path.Combine(Application.StartupPath, "半透明Viewer2.exe")
+        File.Move(viewer, viewer & ".away")
+        Try
+            Dim form = ShowMainForm()
+            Dim photo = LoadSaveTests.Picture("photo.png", 40, 30)
+            Using typing = TypeInFileDialog(form.OpenImageDialog, photo)
+                form.DropButton.PerformClick()
+            End Using
+            Assert.Equal(photo, form.HintLabel.Text)
+            Assert.Equal("", form.SelectedViewerPath)
+        Finally
+            File.Move(viewer & ".away", viewer)
+        End Try
+    End Sub
+
+    ' Another Galrero program's folder in AppData without its list of files: the viewer search
+    ' passes over it, the image opens and the viewer beside the program is chosen.
+    <Fact>
+    Public Sub AnAppDataFolderWithoutItsFileListLeavesTheViewerBesideTheProgramChosen()
+        If RunsElsewhere() Then Return
+        Directory.CreateDirectory(Path.Combine(Home, ".config", "Galrero", "起動時刻管理_"))
+        Dim form = ShowMainForm()
+        Dim photo = LoadSaveTests.Picture("photo.png", 40, 30)
+        Using typing = TypeInFileDialog(form.OpenImageDialog, photo)
+            form.DropButton.PerformClick()
+        End Using
+        Assert.Equal(photo, form.HintLabel.Text)
+        Assert.EndsWith("半透明Viewer2.exe", form.SelectedViewerPath)
+    End Sub
 End Class
