@@ -25,13 +25,13 @@ Partial Public Class MainForm
         My.Computer.Audio.PlaySystemSound(System.Media.SystemSounds.Exclamation)
 
         ' In cropping mode the image and the settings are saved in separate Try blocks, so a
-        ' failed image save still lets the settings save. End then stops the process, so none of
-        ' the hide or reveal steps below run.
+        ' failed image save is reported and still lets the settings save. End then stops the
+        ' process, so none of the hide or reveal steps below run.
         If Settings.IsCropping = True Then
             Try
                 _backupImage.Save(Settings.AfterCutOnlyPath.Replace("\"c, IO.Path.DirectorySeparatorChar))
             Catch ex As Exception
-
+                Settings.ShowDialogMessage("切り抜いた画像を保存できませんでした" & vbCrLf & ex.Message)
             End Try
             Try
                 SaveSettings()
@@ -56,12 +56,12 @@ Partial Public Class MainForm
             ' "", so a null path is skipped as well.
             If _fullPath = "" = False Then
                 If System.IO.File.Exists(_fullPath) Then
-                    Process.Start("explorer", "/Select," & _fullPath)
+                    Process.Start("explorer", "/Select,""" & _fullPath & """")
                     If SelectedViewerPath = "" Then
                         Process.Start(_fullPath)
                     Else
                         Dim viewerExe As String = Application.StartupPath & "\半透明Viewer2.exe"
-                        Process.Start(SelectedViewerPath, " /j7 " & _fullPath)
+                        Process.Start(SelectedViewerPath, " /j7 """ & _fullPath & """")
                     End If
                 End If
             End If
@@ -638,6 +638,7 @@ limitCheck:
         If _isInitializing = False Then
             _displayBitmap = New Bitmap(_sourceImage.Width, _sourceImage.Height)
         End If
+        _displayBitmap.Dispose()
         _displayBitmap = New Bitmap(_sourceImage.Width, _sourceImage.Height)
         Dim gr As Graphics = Graphics.FromImage(_displayBitmap)
         Dim ia As New ImageAttributes()
@@ -747,8 +748,10 @@ limitCheck:
 
 
         _gridBitmap = New Bitmap(_displayBitmap.Width, _displayBitmap.Height)
+        gr.Dispose()
         gr = Graphics.FromImage(_gridBitmap)
         gr.FillRectangle(Brushes.White, 0, 0, _displayBitmap.Width, _displayBitmap.Height)
+        gr.Dispose()
 
 
         For i = 0 To _displayBitmap.Width - 1

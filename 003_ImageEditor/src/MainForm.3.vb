@@ -32,6 +32,7 @@ Partial Public Class MainForm
         ' gives 100.5, which becomes 100.
         Dim ccx As Integer = _canvasWidth / 2
         Dim ccy As Integer = _canvasHeight / 2
+        bmg.Dispose()
         bmg = Graphics.FromImage(_gradientImage)
         ' The lower bound is 0, so rings run from radius ccx-1 down to 0 in half-pixel steps. With
         ' ccx=100: i=99 gives shade 249 and i=50 gives -1, clamped to 0. The inner half is solid
@@ -41,12 +42,15 @@ Partial Public Class MainForm
             Dim c As Integer = CInt(i * 2 / ccx * 255 - 256)
             If c < 0 Then c = 0
             Dim col As Color = Color.FromArgb(255, c, c, c)
-            bmg.DrawEllipse(New Pen(col), ccx - i, ccy - i, i + i, i + i)
+            Dim pn As New Pen(col)
+            bmg.DrawEllipse(pn, ccx - i, ccy - i, i + i, i + i)
+            pn.Dispose()
         Next
         ThumbnailBox2.Image = _gradientImage.Clone
 
         'Onion四角（ぼかし四角）
         _cornerArcImage = New Bitmap(_canvasWidth, _canvasHeight)
+        bmg.Dispose()
         bmg = Graphics.FromImage(_cornerArcImage)
         bmg.FillRectangle(Brushes.White, 0, 0, _canvasWidth, _canvasHeight)
         bmg.FillEllipse(Brushes.Black, ccx - 20, ccy - 20, 40, 40)
@@ -59,7 +63,9 @@ Partial Public Class MainForm
             jj = ccy - i
             ii = i * 2 / 2
             jj = i * 2 / 2
-            bmg.DrawRectangle(New Pen(col), ccx - i, ccy - i, i + i, i + i)
+            Dim pn As New Pen(col)
+            bmg.DrawRectangle(pn, ccx - i, ccy - i, i + i, i + i)
+            pn.Dispose()
         Next
 
         ' With ccx=100, each corner block is 50x50. The corners are cleared to white, and the arcs
@@ -82,10 +88,12 @@ Partial Public Class MainForm
             jj = ccy - i
             ii = i * 2 / 2
             jj = i * 2 / 2
-            bmg.DrawArc(New Pen(col), ccx - i, ccy - i, ii, jj, 180, 90)
-            bmg.DrawArc(New Pen(col), ii + ccx - i, jj + ccy - i, ii, jj, 0, 90)
-            bmg.DrawArc(New Pen(col), ii + ccx - i, ccy - i, ii, jj, 270, 90)
-            bmg.DrawArc(New Pen(col), ccx - i, jj + ccy - i, ii, jj, 90, 90)
+            Dim pn As New Pen(col)
+            bmg.DrawArc(pn, ccx - i, ccy - i, ii, jj, 180, 90)
+            bmg.DrawArc(pn, ii + ccx - i, jj + ccy - i, ii, jj, 0, 90)
+            bmg.DrawArc(pn, ii + ccx - i, ccy - i, ii, jj, 270, 90)
+            bmg.DrawArc(pn, ccx - i, jj + ccy - i, ii, jj, 90, 90)
+            pn.Dispose()
         Next
         ThumbnailBox3.Image = _cornerArcImage.Clone
 
@@ -93,6 +101,7 @@ Partial Public Class MainForm
 
         'Blur円（白四角ベース）
         _ringOfDotsImage = New Bitmap(_canvasWidth, _canvasHeight)
+        bmg.Dispose()
         bmg = Graphics.FromImage(_ringOfDotsImage)
         bmg.FillRectangle(Brushes.White, 0, 0, _canvasWidth, _canvasHeight)
         Dim j As Integer
@@ -110,6 +119,7 @@ Partial Public Class MainForm
 
         'Onion円（白四角ベース）
         _orbitImage = New Bitmap(_canvasWidth, _canvasHeight)
+        bmg.Dispose()
         bmg = Graphics.FromImage(_orbitImage)
         bmg.FillRectangle(Brushes.White, 0, 0, _canvasWidth, _canvasHeight)
         '回転
@@ -129,6 +139,7 @@ Partial Public Class MainForm
 
         'Onion中心筋（白四角ベース）
         _swirlImage = New Bitmap(_canvasWidth, _canvasHeight)
+        bmg.Dispose()
         bmg = Graphics.FromImage(_swirlImage)
         bmg.FillRectangle(Brushes.White, 0, 0, _canvasWidth, _canvasHeight)
         '回転
@@ -169,6 +180,7 @@ Partial Public Class MainForm
 
         'ズレ線（白四角ベース）
         Dim patternImage As New Bitmap(_canvasWidth, _canvasHeight)
+        bmg.Dispose()
         bmg = Graphics.FromImage(patternImage)
         bmg.FillRectangle(Brushes.White, 0, 0, _canvasWidth, _canvasHeight)
         Dim i0 As Integer
@@ -189,6 +201,7 @@ Partial Public Class MainForm
         _sourceImage = patternImage.Clone
 
         patternImage = New Bitmap(_canvasWidth, _canvasHeight)
+        bmg.Dispose()
         bmg = Graphics.FromImage(patternImage)
         bmg.FillRectangle(Brushes.White, 0, 0, _canvasWidth, _canvasHeight)
         ' Nested triangle outlines, half a pixel apart, fill a solid triangle centred at y =
@@ -211,9 +224,9 @@ Partial Public Class MainForm
             i00 = 2
             x2 = Math.Sin(Math.PI * 2 / 3 * i00) * t0 + ccx
             y2 = -Math.Cos(Math.PI * 2 / 3 * i00) * t0 + ccx / Math.Sin(2 * Math.PI / 3)
-            bmg.DrawLine(New Pen(Color.Black), x0, y0, x1, y1)
-            bmg.DrawLine(New Pen(Color.Black), x1, y1, x2, y2)
-            bmg.DrawLine(New Pen(Color.Black), x2, y2, x0, y0)
+            bmg.DrawLine(Pens.Black, x0, y0, x1, y1)
+            bmg.DrawLine(Pens.Black, x1, y1, x2, y2)
+            bmg.DrawLine(Pens.Black, x2, y2, x0, y0)
 
         Next
         Me.Show()
@@ -225,6 +238,7 @@ Partial Public Class MainForm
         _sourceImage = patternImage.Clone
 
         patternImage = New Bitmap(_canvasWidth, _canvasHeight)
+        bmg.Dispose()
         bmg = Graphics.FromImage(patternImage)
         bmg.FillRectangle(Brushes.White, 0, 0, _canvasWidth, _canvasHeight)
         For t0 As Single = 0 To ccx / Math.Sin(2 * Math.PI / 5) - 1 Step 0.5
@@ -240,7 +254,7 @@ Partial Public Class MainForm
                 x1 = Math.Sin(Math.PI * 2 * (i00 + 2) / 5) * t0 + ccx
                 y1 = -Math.Cos(Math.PI * 2 * (i00 + 2) / 5) * t0 + ccx / Math.Sin(2 * Math.PI / 5)
 
-                bmg.DrawLine(New Pen(Color.Black), x0, y0, x1, y1)
+                bmg.DrawLine(Pens.Black, x0, y0, x1, y1)
 
             Next
         Next
@@ -253,6 +267,7 @@ Partial Public Class MainForm
         _sourceImage = patternImage.Clone
 
         patternImage = New Bitmap(_canvasWidth, _canvasHeight)
+        bmg.Dispose()
         bmg = Graphics.FromImage(patternImage)
         bmg.FillRectangle(Brushes.White, 0, 0, _canvasWidth, _canvasHeight)
         bmg.FillRectangle(Brushes.Black, 0, 0, _canvasWidth, _canvasHeight)
@@ -276,7 +291,9 @@ Partial Public Class MainForm
                     y0 = j0 + Math.Sin(i00 / 6 * Math.PI * 2) * 30 * tg
                     x1 = i0 + Math.Cos(i01 / 6 * Math.PI * 2) * 30 * tg
                     y1 = j0 + Math.Sin(i01 / 6 * Math.PI * 2) * 30 * tg
-                    bmg.DrawLine(New Pen(Color.White, 6), x0, y0, x1, y1)
+                    Dim pn As New Pen(Color.White, 6)
+                    bmg.DrawLine(pn, x0, y0, x1, y1)
+                    pn.Dispose()
                 Next
             Next
         Next
@@ -290,6 +307,7 @@ Partial Public Class MainForm
         _sourceImage = patternImage.Clone
 
         patternImage = New Bitmap(_canvasWidth, _canvasHeight)
+        bmg.Dispose()
         bmg = Graphics.FromImage(patternImage)
         bmg.FillRectangle(Brushes.White, 0, 0, _canvasWidth, _canvasHeight)
 
@@ -330,7 +348,7 @@ Partial Public Class MainForm
         Me.Show()
         PreviewImageBox.Image = patternImage.Clone
 
-        ThumbnailBox14.Image = patternImage.Clone
+        ThumbnailBox12.Image = patternImage.Clone
 
         ' These are the last assignments in this method, so this ellipse pattern is what both
         ' fields hold afterwards.
@@ -338,15 +356,17 @@ Partial Public Class MainForm
         _sourceImage = patternImage.Clone
 
         patternImage = New Bitmap(_canvasWidth, _canvasHeight)
+        bmg.Dispose()
         bmg = Graphics.FromImage(patternImage)
         bmg.FillRectangle(Brushes.Black, 0, 0, _canvasWidth, _canvasHeight)
+        bmg.Dispose()
 
         Dim f, f2 As String
         ' Files are named 000 plus the index, so the names run 0000.png to 0009.png, then
-        ' 00010.png. Bitmap.Save throws if the 1111 folder does not exist, and this method does
-        ' not create it.
-        f = Application.StartupPath & "\1111\000"
+        ' 00010.png and 00011.png. The 1111 folder is created when it does not exist.
+        f = (Application.StartupPath & "\1111\000").Replace("\"c, IO.Path.DirectorySeparatorChar)
         f2 = ".png"
+        System.IO.Directory.CreateDirectory(Application.StartupPath & "\1111")
 
         '抜
         patternImage.Save(f & "0" & f2)
@@ -379,6 +399,8 @@ Partial Public Class MainForm
 
         ThumbnailBox13.Image.Save(f & "10" & f2)
 
+        ThumbnailBox12.Image.Save(f & "11" & f2)
+
     End Sub
 
     ''' <summary>
@@ -407,6 +429,7 @@ Partial Public Class MainForm
             o2 = New Bitmap(ThumbnailBox1.Width, ThumbnailBox1.Height)
             Dim bmg As Graphics = Graphics.FromImage(o2)
             bmg.DrawImage(i2, 0, 0, o2.Width, o2.Height)
+            bmg.Dispose()
 
             Select Case i + 1
                 Case 1
@@ -504,6 +527,9 @@ Partial Public Class MainForm
                 Case 46
                     IconPicture.Image = o2.Clone
             End Select
+            ' The boxes and _baseBitmap hold clones, so the loaded file is released here.
+            i2.Dispose()
+            o2.Dispose()
         Next
 jp1:
 
@@ -518,7 +544,10 @@ jp1:
         o2 = New Bitmap(ThumbnailBox1.Width, ThumbnailBox1.Height)
         Dim bmg2 As Graphics = Graphics.FromImage(o2)
         bmg2.DrawImage(i2, 0, 0, o2.Width, o2.Height)
+        bmg2.Dispose()
+        i2.Dispose()
         ThumbnailBox28.Image = o2.Clone
+        o2.Dispose()
 
         LoadFolderThumbnails()
 
@@ -605,6 +634,8 @@ jp1:
         thumb = New Bitmap(ThumbnailBox1.Width, ThumbnailBox1.Height)
         Dim bmg As Graphics = Graphics.FromImage(thumb)
         bmg.DrawImage(i2, 0, 0, thumb.Width, thumb.Height)
+        bmg.Dispose()
+        i2.Dispose()
 
         Select Case dx
             Case 1
@@ -660,11 +691,14 @@ jp1:
         o3 = New Bitmap(i3.Width, i3.Height)
         Dim o3g As Graphics = Graphics.FromImage(o3)
         o3g.DrawImage(i3, 0, 0, i3.Width, i3.Height)
+        o3g.Dispose()
         i3.Dispose()
 
         ' The mask is replaced even during initialization. Only the redraw steps below are
         ' skipped.
+        MaskImage.Dispose()
         MaskImage = o3.Clone
+        o3.Dispose()
 
         If _isInitializing Then GoTo jp1
         IsAlphaMode = False

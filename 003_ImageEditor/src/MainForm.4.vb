@@ -72,11 +72,13 @@ Partial Public Class MainForm
             _displayBitmap = New Bitmap(File_v, File_w)
             Dim File_y As Graphics = Graphics.FromImage(_displayBitmap)
             File_y.DrawImage(crappyBitmap, 0, 0, File_v, File_w)
+            File_y.Dispose()
             crappyBitmap.Dispose()
         Else
             _displayBitmap = New Bitmap(crappyBitmap.Width, crappyBitmap.Height)
             Dim File_z As Graphics = Graphics.FromImage(_displayBitmap)
             File_z.DrawImage(crappyBitmap, 0, 0, crappyBitmap.Width, crappyBitmap.Height)
+            File_z.Dispose()
             crappyBitmap.Dispose()
         End If
         ' This clone is taken before ApplyFlip runs.
@@ -183,13 +185,15 @@ Partial Public Class MainForm
             Dim SaveName_o As Graphics = Graphics.FromImage(savedBitmap)
             SaveName_o.FillRectangle(Brushes.White, 0, 0, RegionImage.Width, RegionImage.Height)
             SaveName_o.DrawImage(RegionImage, 0, 0, RegionImage.Width, RegionImage.Height)
+            SaveName_o.Dispose()
             Dim SaveName_p As String = SaveImageDialog.FileName
-            If Settings.IsInverted AndAlso IO.File.Exists(SaveName_p) Then
-                My.Computer.FileSystem.DeleteFile(SaveName_p, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.SendToRecycleBin)
-            End If
             ' Only the last four characters are compared, so ".tiff" matches as "tiff". Other
             ' casings such as ".JpG", and ".jpeg", fall to Case Else, and the dialog opens again.
             Dim SaveName_q As String = Strings.Right(SaveName_p, 4)
+            ' An existing file goes to the Recycle Bin only under a name that is saved below.
+            If Settings.IsInverted AndAlso IO.File.Exists(SaveName_p) AndAlso Array.IndexOf({".BMP", ".bmp", ".Bmp", ".JPG", ".jpg", ".Jpg", ".PNG", ".png", ".Png", ".TIF", ".tif", ".Tif", "TIFF", "tiff", "Tiff", ".GIF", ".gif", ".Gif"}, SaveName_q) >= 0 Then
+                My.Computer.FileSystem.DeleteFile(SaveName_p, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.SendToRecycleBin)
+            End If
             Select Case SaveName_q
                 Case ".BMP", ".bmp", ".Bmp"
                     savedBitmap.Save(SaveName_p, Imaging.ImageFormat.Bmp)
@@ -202,6 +206,7 @@ Partial Public Class MainForm
                 Case ".GIF", ".gif", ".Gif"
                     savedBitmap.Save(SaveName_p, Imaging.ImageFormat.Gif)
                 Case Else
+                    savedBitmap.Dispose()
                     Settings.ShowDialogMessage("ファイル名が異常です")
                     Continue Do
             End Select

@@ -214,12 +214,15 @@ Partial Public Class MainForm
                         End If
                     End If
 
+                    _displayBitmap.Dispose()
                     _displayBitmap = New Bitmap(w, h)
                     Dim g3 As Graphics
                     g3 = Graphics.FromImage(_displayBitmap)
                     g3.DrawImage(bm1, 0, 0, w, h)
+                    g3.Dispose()
                     bm1.Dispose()
                 Else
+                    _displayBitmap.Dispose()
                     _displayBitmap = New Bitmap(bm1.Width, bm1.Height)
                     Dim gr As Graphics
                     gr = Graphics.FromImage(_displayBitmap)
@@ -230,6 +233,8 @@ Partial Public Class MainForm
 
 
                 ' Cloned before ApplyFlip, so the backup does not include what ApplyFlip changes.
+                ' The previous file's bitmaps are held only by these fields, so they are released.
+                If _backupBitmap IsNot Nothing Then _backupBitmap.Dispose()
                 _backupBitmap = CType(_displayBitmap.Clone, Bitmap)
 
                 ApplyFlip()
@@ -238,6 +243,7 @@ Partial Public Class MainForm
                 HintLabel.Text = "" + _activeToken
 
                 ' Taken after ApplyFlip, unlike _backupBitmap.
+                If _sourceImage IsNot Nothing Then _sourceImage.Dispose()
                 _sourceImage = CType(_displayBitmap.Clone, Bitmap)
                 ' _isInitializing is True here, so RefreshPreview only rebuilds MaskImage and
                 ' returns before drawing overlays.
@@ -303,7 +309,12 @@ Partial Public Class MainForm
 
     'ドラッグ
     Private Sub HandleDragEnter(ByVal s As Object, ByVal by As System.Windows.Forms.DragEventArgs) Handles MainImageBox.DragEnter, DropButton.DragEnter
-        by.Effect = DragDropEffects.Copy
+        ' Only file drops are accepted, so HandleDragDrop is reached with file-drop data.
+        If by.Data.GetDataPresent(DataFormats.FileDrop) Then
+            by.Effect = DragDropEffects.Copy
+        Else
+            by.Effect = DragDropEffects.None
+        End If
     End Sub
     'ドロップ時　ファイル指定
     Private Sub HandleDragDrop(ByVal s As Object, ByVal by As System.Windows.Forms.DragEventArgs) Handles MainImageBox.DragDrop, DropButton.DragDrop
@@ -399,6 +410,7 @@ Partial Public Class MainForm
                 Dim g3 As Graphics
                 g3 = Graphics.FromImage(_displayBitmap)
                 g3.DrawImage(img_tmp, 0, 0, w, h)
+                g3.Dispose()
                 img_tmp.Dispose()
             Else
                 _displayBitmap = New Bitmap(img_tmp.Width, img_tmp.Height)
@@ -763,19 +775,23 @@ Partial Public Class MainForm
                 ' The loaded image is copied into a new bitmap and then disposed, because
                 ' Image.FromFile keeps the file locked until disposal.
                 bm = CType(Image.FromFile(Settings.LastError.Replace("\"c, IO.Path.DirectorySeparatorChar)), Bitmap)
+                MaskImage.Dispose()
                 MaskImage = New Bitmap(bm.Width, bm.Height)
                 Dim g As Graphics
                 g = Graphics.FromImage(MaskImage)
                 g.DrawImage(bm, 0, 0, bm.Width, bm.Height)
+                g.Dispose()
                 bm.Dispose()
             Else
 
                 ' Fallback mask is a solid black 200x200 square; the 300x300 fill is clipped to
                 ' the bitmap.
+                MaskImage.Dispose()
                 MaskImage = New Bitmap(200, 200)
                 Dim g As Graphics
                 g = Graphics.FromImage(MaskImage)
                 g.FillRectangle(Brushes.Black, 0, 0, 300, 300)
+                g.Dispose()
             End If
         ElseIf Settings.Quality >= 81 And Settings.Quality <= 89 Then
             ' Values 81 to 89 select pages 1 to 9.
@@ -791,11 +807,13 @@ Partial Public Class MainForm
             Dim bm As Bitmap
             bm = CType(Image.FromFile(_materialFiles(Settings.Quality - 1).Replace("\"c, IO.Path.DirectorySeparatorChar)), Bitmap)
 
+            MaskImage.Dispose()
             MaskImage = New Bitmap(bm.Width, bm.Height)
 
             Dim g As Graphics
             g = Graphics.FromImage(MaskImage)
             g.DrawImage(bm, 0, 0, bm.Width, bm.Height)
+            g.Dispose()
             bm.Dispose()
         End If
         ' During batch loading only MaskImage is rebuilt; overlay drawing and crop are skipped.

@@ -194,6 +194,23 @@ Public Class LoadSaveTests
         Assert.Contains("Path=" & old, File.ReadAllLines(Path.Combine(trash, "info", "cut.png.trashinfo")))
     End Sub
 
+    ' Overwrite on: an existing file chosen under a name that is refused stays where it is.
+    <Fact>
+    Public Sub OverwritingLeavesAnExistingFileWhoseNameIsRefused()
+        If RunsElsewhere() Then Return
+        Dim form = ShowMainForm()
+        Drop(form.MainImageBox, Picture("a.png", 60, 40))
+        form.NotifyCheckBox.Checked = True
+        Dim old = Path.Combine(Home, "in", "photo.jpeg")
+        File.WriteAllText(old, "old")
+        ' The dialog asks before replacing (Yes), the name is refused, then Cancel.
+        Using answers As New DialogAnswers(form.SaveImageDialog, old, Nothing), boxes As New MessageBoxes(DialogResult.Yes)
+            Save(form)
+            Assert.Equal("ファイル名が異常です", boxes.Texts.Last())
+        End Using
+        Assert.Equal("old", File.ReadAllText(old))
+    End Sub
+
     ' Job 15: with the source folder as the save place, the open-folder button shows the folder
     ' with the source file selected (stubs/shell/explorer stands in for Explorer).
     <Fact>
