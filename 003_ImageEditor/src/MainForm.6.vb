@@ -89,6 +89,7 @@ Partial Public Class MainForm
                     Me.NoOpHandler("-", BaseFont, Fonthenkan, radio_, Label3Lmar3, Label3Lmar2, StatusStr3_width, Label1_2_width)
                     radio_ = 0
                 End If
+                If font_1 IsNot BaseFont And font_1 IsNot TitleLabel.Font Then font_1.Dispose()
                 font_1 = Fonthenkan
             Next
         Else
@@ -107,6 +108,7 @@ Partial Public Class MainForm
                     TitleLabel.Font = font_1
                 Else
                 End If
+                If font_1 IsNot BaseFont And font_1 IsNot TitleLabel.Font Then font_1.Dispose()
                 font_1 = Fonthenkan
             Next
         End If
@@ -162,6 +164,8 @@ Partial Public Class MainForm
             End If
             .Refresh()
         End With
+        graphics1.Dispose()
+        bitmap1.Dispose()
 
     End Sub
 
@@ -192,6 +196,7 @@ Partial Public Class MainForm
 
 
             '大きな文字
+            vaFont.Dispose()
             vaFont = New Font(Control.DefaultFont.Name, vaFontSize, FontStyle.Bold)
             vaTextSize = e.Graphics.MeasureString(vaS, vaFont)
             Dim vaX As Integer = (PreviewImageBox.Width - vaTextSize.Width) / 2
@@ -199,6 +204,7 @@ Partial Public Class MainForm
             Dim vaBrush1 As New SolidBrush(Color.Yellow)
             Dim vaBrush2 As New SolidBrush(Color.Red)
             If Settings.IsPinned Then
+                vaBrush2.Dispose()
                 vaBrush2 = New SolidBrush(Color.DarkBlue)
             End If
             ' Yellow copies offset by ±1 and ±2 pixels form an outline. The coloured text is drawn
@@ -214,7 +220,9 @@ Partial Public Class MainForm
             e.Graphics.DrawString(vaS, vaFont, vaBrush2, vaX, vaY)
 
             '小さなチェック
+            vaFont.Dispose()
             vaFont = New Font(Control.DefaultFont.Name, vaFontSize)
+            vaBrush1.Dispose()
             vaBrush1 = New SolidBrush(Color.Red)
             vaS = "✔"
             e.Graphics.DrawString(vaS, vaFont, vaBrush1, vaX - 1, vaY - 0)
@@ -222,6 +230,9 @@ Partial Public Class MainForm
             e.Graphics.DrawString(vaS, vaFont, vaBrush1, vaX - 0, vaY - 1)
             e.Graphics.DrawString(vaS, vaFont, vaBrush1, vaX - 0, vaY + 1)
             e.Graphics.DrawString(vaS, vaFont, System.Drawing.Brushes.White, vaX, vaY)
+            vaFont.Dispose()
+            vaBrush1.Dispose()
+            vaBrush2.Dispose()
 
             Return
         End If
@@ -311,6 +322,7 @@ Partial Public Class MainForm
             ' Draws the whole preview at the top-left, scaled by bb. A 256 by 256 preview in a
             ' 400-wide box becomes 400 by 400.
             e.Graphics.DrawImage(PreviewImage, RectDestination2, 0, 0, SourceWidth, SourceHeight, GraphicsUnit.Pixel, IA2)
+            IA2.Dispose()
 
             RectDestination2 = New System.Drawing.Rectangle(0, 0, DestWidth, DestHeight)
         End If
@@ -372,17 +384,25 @@ Partial Public Class MainForm
         B = GuideImage.Width / 2 '内側の小さい円
 
         '1内側の太い青色の枠
+        Dim ringPen As New System.Drawing.Pen(System.Drawing.Color.Blue, 2)
         For i As Integer = A To Sqrt(2) * A
-            graphics5.DrawEllipse(New System.Drawing.Pen(System.Drawing.Color.Blue, 2), A - i, B - i, i + i, i + i)
+            graphics5.DrawEllipse(ringPen, A - i, B - i, i + i, i + i)
         Next
+        ringPen.Dispose()
 
         '2内側に赤色の枠
-        graphics5.DrawEllipse(New System.Drawing.Pen(System.Drawing.Color.Red, 6), 4, 4, A * 2 - 8, B * 2 - 8)
+        Using redPen As New System.Drawing.Pen(System.Drawing.Color.Red, 6)
+            graphics5.DrawEllipse(redPen, 4, 4, A * 2 - 8, B * 2 - 8)
+        End Using
 
         '3内側にもう一回り小さい赤色の枠を描く
-        graphics5.DrawEllipse(New System.Drawing.Pen(System.Drawing.Color.Red, 12), 10, 10, A * 2 - 8 - 12, B * 2 - 8 - 12)
+        Using redPen As New System.Drawing.Pen(System.Drawing.Color.Red, 12)
+            graphics5.DrawEllipse(redPen, 10, 10, A * 2 - 8 - 12, B * 2 - 8 - 12)
+        End Using
+        graphics5.Dispose()
 
         '※各変数を初期化            
+        If OverlayImage IsNot Nothing Then OverlayImage.Dispose()
         OverlayImage = New System.Drawing.Bitmap(256, 256)
         graphics5 = System.Drawing.Graphics.FromImage(OverlayImage)
 
@@ -437,9 +457,11 @@ Partial Public Class MainForm
         graphics5.DrawImage(GuideImage, DA)
 
         'テクスチャ合成
+        If PreviewImage IsNot Nothing Then PreviewImage.Dispose()
         PreviewImage = OverlayImage.Clone
 
         'テクスチャの描画先を設定
+        graphics5.Dispose()
         graphics5 = System.Drawing.Graphics.FromImage(PreviewImage)
 
         ' The white fill covers everything cloned from OverlayImage. PreviewImage ends up holding
@@ -455,6 +477,7 @@ Partial Public Class MainForm
                 graphics5.DrawImage(GuideImage, DA)
             End If
         End If
+        graphics5.Dispose()
 
         ' The bitmap is filled white first so DetectContentBounds sees only the mask as content.
         ' The clone shown in LogoImage already carries the bound lines.
@@ -465,7 +488,10 @@ Partial Public Class MainForm
             graphics5.FillRectangle(System.Drawing.Brushes.White, 0, 0, 300, 300)
             graphics5.DrawImage(MaskImage, DA)
             Call DetectContentBounds(bitmap5)
+            graphics5.Dispose()
+            If LogoImage.Image IsNot Nothing Then LogoImage.Image.Dispose()
             LogoImage.Image = bitmap5.Clone
+            bitmap5.Dispose()
             LogoImage.Refresh()
         End If
 
@@ -587,6 +613,7 @@ Partial Public Class MainForm
 
         gr.DrawLine(Pens.Blue, right, 0, right, 300)
         gr.DrawLine(Pens.Blue, left, 0, left, 300)
+        gr.Dispose()
 
     End Sub
     ''' <summary>

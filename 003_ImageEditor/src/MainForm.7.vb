@@ -38,13 +38,17 @@ Partial Public Class MainForm
         ' inscribed circle.
         Dim centerY As Single = GuideImage.Width / 2
         '描画する円の半径(円と重なる正方形の中で一番大きいやつを描画してくれるのでsqrt(2)で我慢)
+        Dim ringPen As New System.Drawing.Pen(System.Drawing.Color.Blue, 2)
         For i As Integer = CInt(centerX) To CInt(centerX * Math.Sqrt(2))
             '線の色は青
             '描画する円と重なる正方形の中で一番大きい物を描画
-            canvas.DrawEllipse(New System.Drawing.Pen(System.Drawing.Color.Blue, 2), centerX - i, centerY - i, i + i, i + i)
+            canvas.DrawEllipse(ringPen, centerX - i, centerY - i, i + i, i + i)
         Next
+        ringPen.Dispose()
         '真ん中に赤い線で円を描画
-        canvas.DrawEllipse(New System.Drawing.Pen(System.Drawing.Color.Red, 6), 4, 4, centerX * 2 - 8, centerY * 2 - 8)
+        Using redPen As New System.Drawing.Pen(System.Drawing.Color.Red, 6)
+            canvas.DrawEllipse(redPen, 4, 4, centerX * 2 - 8, centerY * 2 - 8)
+        End Using
         'ちょっと上の奴をぬいぬいする為の関数なのでこういうふうになってます
         '******************************************************************************************************************
 
@@ -52,6 +56,7 @@ Partial Public Class MainForm
         'ちみつな数値が必要な為、浮動小数点を使用
         OverlayImage = New System.Drawing.Bitmap(overlayWidth, overlayHeight)
         'ビットマップの作成
+        canvas.Dispose()
         canvas = System.Drawing.Graphics.FromImage(OverlayImage)
 
 
@@ -105,6 +110,7 @@ Partial Public Class MainForm
 
 
         PreviewImage = New System.Drawing.Bitmap(OverlayImage.Width, OverlayImage.Height)
+        canvas.Dispose()
         canvas = Graphics.FromImage(PreviewImage)
         If _needsRedraw Then
             canvas.DrawImage(Settings.ThumbnailBitmap, points)
@@ -114,6 +120,7 @@ Partial Public Class MainForm
                 canvas.DrawImage(GuideImage, points)
             End If
         End If
+        canvas.Dispose()
 
     End Sub
 
@@ -226,6 +233,7 @@ Partial Public Class MainForm
 
         Dim maskBitmap As New System.Drawing.Bitmap(_sourceImage.Width, _sourceImage.Height)
 
+        maskBitmap.Dispose()
         maskBitmap = CType(_sourceImage.Clone(), System.Drawing.Bitmap)
 
 
@@ -312,6 +320,8 @@ Partial Public Class MainForm
         ' so this must run before it.
         _backupImage = CType(_sourceImage.Clone(), System.Drawing.Bitmap)
         ProcessPixels(_backupImage, maskBitmap)
+        maskGraphics.Dispose()
+        maskBitmap.Dispose()
 
         If Not _isBusy Then
             HoverPictureBox.Refresh()
@@ -361,8 +371,8 @@ Partial Public Class MainForm
         Dim cropRect As Rectangle = New Rectangle(RangeLeft, RangeTop, RangeRight - RangeLeft, RangeBottom - RangeTop)
 
 
-        ' Both clones need the Range edges to lie inside the image, which ClampSelection
-        ' guarantees only on the padded axis.
+        ' Both clones need the Range edges to lie inside the image. ClampSelection clamps them on
+        ' the padded axis and snaps them to cells inside the image on the other.
         RegionImage = _backupImage.Clone(cropRect, PixelFormat.Format32bppArgb)
         _previewClip = _backupBitmap.Clone(cropRect, PixelFormat.Format32bppArgb)
         _previewClip = _sourceImage.Clone(cropRect, PixelFormat.Format32bppArgb)
@@ -466,19 +476,19 @@ Partial Public Class MainForm
                     Else
                         ' A span under 8 pixels becomes exactly one 8-pixel cell. It starts at the
                         ' snapped left edge, or is pinned to 0 or to the image's right edge when
-                        ' the snapped edges reach them.
+                        ' the cell would pass them.
                         Dim lowLimitX, highLimitX As Integer
                         Dim snappedLeft As Integer = CType(Int(selLeft / 8) * 8, Integer)
                         Dim snappedRight As Integer = CType(Int(selRight / 8) * 8, Integer)
                         lowLimitX = 0
                         highLimitX = Int(_sourceImage.Width - 0)
-                        If snappedLeft > lowLimitX And snappedRight < highLimitX Then
+                        If snappedLeft > lowLimitX And snappedLeft + 8 <= highLimitX Then
                             selLeft = snappedLeft
                             selRight = snappedLeft + 8
                         ElseIf snappedLeft <= lowLimitX Then
                             selLeft = lowLimitX
                             selRight = lowLimitX + 8
-                        ElseIf snappedRight >= highLimitX Then
+                        ElseIf snappedLeft + 8 > highLimitX Then
                             selLeft = highLimitX - 8
                             selRight = highLimitX
                         End If
@@ -493,13 +503,13 @@ Partial Public Class MainForm
                         Dim snappedBottom As Integer = CType(Int(selBottom / 8) * 8, Integer)
                         lowLimitY = 0
                         highLimitY = Int(_sourceImage.Height - 0)
-                        If snappedTop > lowLimitY And snappedBottom < highLimitY Then
+                        If snappedTop > lowLimitY And snappedTop + 8 <= highLimitY Then
                             selTop = snappedTop
                             selBottom = snappedTop + 8
                         ElseIf snappedTop <= lowLimitY Then
                             selTop = lowLimitY
                             selBottom = lowLimitY + 8
-                        ElseIf snappedBottom >= highLimitY Then
+                        ElseIf snappedTop + 8 > highLimitY Then
                             selTop = highLimitY - 8
                             selBottom = highLimitY
                         End If
@@ -563,13 +573,13 @@ Partial Public Class MainForm
                         Dim snappedRight As Integer = CType(Int(selRight / 8) * 8, Integer)
                         lowLimitX = 0
                         highLimitX = Int(_sourceImage.Width - 0)
-                        If snappedLeft > lowLimitX And snappedRight < highLimitX Then
+                        If snappedLeft > lowLimitX And snappedLeft + 8 <= highLimitX Then
                             selLeft = snappedLeft
                             selRight = snappedLeft + 8
                         ElseIf snappedLeft <= lowLimitX Then
                             selLeft = lowLimitX
                             selRight = lowLimitX + 8
-                        ElseIf snappedRight >= highLimitX Then
+                        ElseIf snappedLeft + 8 > highLimitX Then
                             selLeft = highLimitX - 8
                             selRight = highLimitX
                         End If
@@ -584,13 +594,13 @@ Partial Public Class MainForm
                         Dim snappedBottom As Integer = CType(Int(selBottom / 8) * 8, Integer)
                         lowLimitY = 0
                         highLimitY = Int(_sourceImage.Height - 0)
-                        If snappedTop > lowLimitY And snappedBottom < highLimitY Then
+                        If snappedTop > lowLimitY And snappedTop + 8 <= highLimitY Then
                             selTop = snappedTop
                             selBottom = snappedTop + 8
                         ElseIf snappedTop <= lowLimitY Then
                             selTop = lowLimitY
                             selBottom = lowLimitY + 8
-                        ElseIf snappedBottom >= highLimitY Then
+                        ElseIf snappedTop + 8 > highLimitY Then
                             selTop = highLimitY - 8
                             selBottom = highLimitY
                         End If

@@ -225,6 +225,38 @@ Public Class ShapeTests
     End Sub
 
     <Fact>
+    Public Sub AStripAtTheEdgeStaysInsideTheNextPhotoWhoseSideIsNoMultipleOf8()
+        If RunsElsewhere() Then Return
+        Dim form = Start()
+        Dim box = form.HoverPictureBox
+        Dim open = Sub(width As Integer, height As Integer)
+                       Dim photo = Path.Combine(Home, width & "x" & height & ".png")
+                       Using b As New Bitmap(width, height), g = Graphics.FromImage(b)
+                           g.Clear(Color.Yellow)
+                           b.Save(photo, Imaging.ImageFormat.Png)
+                       End Using
+                       GetType(MainForm).GetMethod("LoadImage", F).Invoke(form, {photo.Replace("/"c, "\"c)})
+                   End Sub
+        ' Rough: the left edge dragged to the right end leaves the last 8 columns of a 320-wide
+        ' photo. The range is kept in the box's units, so on the next photo, 271 wide, it is again
+        ' the last 8 columns and not a cell reaching past the edge.
+        open(320, 200)
+        Drag(box, 5, 128, 250, 128)
+        Assert.Equal(Rectangle.FromLTRB(312, 0, 320, 200), Range(form))
+        open(271, 200)
+        Assert.Equal(Rectangle.FromLTRB(263, 0, 271, 200), Range(form))
+        Assert.Equal(New Size(8, 200), Cut(form).Size)
+        ' The same with the top edge on tall photos.
+        form.SettingsTabs.SelectedTab = form.AdvancedTab
+        form.ApplyButton2.PerformClick()
+        open(200, 320)
+        Drag(box, 128, 5, 128, 250)
+        Assert.Equal(Rectangle.FromLTRB(0, 312, 200, 320), Range(form))
+        open(200, 271)
+        Assert.Equal(Rectangle.FromLTRB(0, 263, 200, 271), Range(form))
+    End Sub
+
+    <Fact>
     Public Sub TheOptionsAreSavedAndComeBackAtTheNextStart()
         If RunsElsewhere(AddressOf UserMask) Then Return
         Dim form = Start()
