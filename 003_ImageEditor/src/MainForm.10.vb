@@ -356,9 +356,12 @@ Partial Public Class MainForm
         ' intact.
         MainImageBox.Image = canvas.Clone
         PreviewImageBox.Image = canvas.Clone
+        g.Dispose()
+        canvas.Dispose()
         canvas = New Bitmap(newWidth, newHeight)
         g = Graphics.FromImage(canvas)
         g.DrawImage(_backupImage, 0, 0, newWidth, newHeight)
+        g.Dispose()
         HoverPictureBox.Image = canvas.Clone
         canvas.Dispose()
         MainImageBox.Refresh()
@@ -387,9 +390,12 @@ Partial Public Class MainForm
         g.DrawImage(_displayBitmap, 0, 0, newWidth, newHeight)
         MainImageBox.Image = canvas.Clone
         PreviewImageBox.Image = canvas.Clone
+        g.Dispose()
+        canvas.Dispose()
         canvas = New Bitmap(newWidth, newHeight)
         g = Graphics.FromImage(canvas)
         g.DrawImage(overlay, 0, 0, newWidth, newHeight)
+        g.Dispose()
         HoverPictureBox.Image = canvas.Clone
         canvas.Dispose()
         MainImageBox.Refresh()
@@ -450,8 +456,8 @@ Partial Public Class MainForm
             Call UpdatePreview()
             Call ApplyCrop()
             Call CalculateMaskBounds()
-            ' Exact fit also turns off rough dragging; OnRoughDragChanged clears this box the
-            ' other way round, so the two never stay on together.
+            ' Exact fit also turns off minimal crop (ConfirmCheckBox); OnRoughDragChanged clears
+            ' this box the other way round, so the two never stay on together.
             If Settings.AutoFit = True Then ConfirmCheckBox.Checked = False
             If Settings.IsPinned = True Then MuteCheckBox.Checked = False
             LockCheckBox.ForeColor = System.Drawing.Color.Red
@@ -532,6 +538,7 @@ Partial Public Class MainForm
         Settings.MessageFont = Settings.MessageFont
         textForm.ShowDialog()
         SearchTextBox.Text = textForm.InsertTextBox.Text.Clone
+        textForm.Dispose()
         _exportPending = False
         _needsRedraw = True
         Call RenderOverlays()
@@ -660,6 +667,7 @@ Partial Public Class MainForm
         ' the fourth corner follows from the other three.
         Dim destPoints As Point() = {point1, point2, point3}
         g.DrawImage(Settings.ThumbnailBitmap, destPoints)
+        g.Dispose()
     End Sub
     Private Sub OnOverlayRefresh(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CancelButton2.Click
         DrawMaskOverlay()
@@ -744,7 +752,7 @@ Partial Public Class MainForm
                 End If
             End If
         End If
-        ' Turning rough dragging on clears exact fit, keeping the two modes exclusive.
+        ' Turning minimal crop on clears exact fit, keeping the two modes exclusive.
         If Settings.AutoFit = True Then
             If Settings.IsCancelled = True Then LockCheckBox.Checked = False
             Call ClampSelection()
@@ -778,7 +786,9 @@ Partial Public Class MainForm
     End Sub
     Private Sub ApplyFlip()
         ' Always rebuilt from _backupBitmap, so turning the flip off returns the unflipped picture
-        ' instead of flipping again.
+        ' instead of flipping again. Every reader of the old _displayBitmap takes a clone of it, so
+        ' it is disposed here.
+        _displayBitmap.Dispose()
         _displayBitmap = New Bitmap(_backupBitmap.Width, _backupBitmap.Height)
         Dim g As System.Drawing.Graphics = Graphics.FromImage(_displayBitmap)
         If Settings.IsTransparent = False Then
@@ -798,6 +808,7 @@ Partial Public Class MainForm
             Dim destPoints As Point() = {topRight, topLeft, bottomRight}
             g.DrawImage(_backupBitmap, destPoints)
         End If
+        g.Dispose()
     End Sub
     Private Sub OnDeleteMasksClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SubmitButton.Click
         Call SuspendTopMost()

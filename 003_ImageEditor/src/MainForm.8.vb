@@ -194,6 +194,7 @@ Partial Public Class MainForm
         tr = New Bitmap(_baseBitmap.Width, _baseBitmap.Height)
         g = System.Drawing.Graphics.FromImage(tr)
         g.DrawImage(s, 0, 0, tr.Width, tr.Height)
+        g.Dispose()
         ' A clone goes to the picture box, so disposing tr does not affect what it shows.
         ThumbnailBox28.Image = CType(tr.Clone, Image)
         s.Dispose()
@@ -326,6 +327,8 @@ Partial Public Class MainForm
         If p_temp > 6 Then temp_font = temp_font / p_temp
         If temp_font < 12 Then temp_font = 12
 
+        ' ApplyFontStyle only replaces the font it is given, so the first one is done with here.
+        pic_font.Dispose()
         ApplyFontStyle(temp_font, pic_font)
 
         temp2 = temp_font * pic_temp * 1.7
@@ -339,8 +342,13 @@ Partial Public Class MainForm
 
         tempgfx.FillRectangle(Brushes.White, 0, 0, tempbmp.Width, tempbmp.Height)
         tempgfx.DrawString(s2, pic_font, System.Drawing.Brushes.Black, 0, 0)
-        ' A clone goes to ThumbnailBox26, so disposing tempbmp leaves the preview intact.
+        tempgfx.Dispose()
+        pic_font.Dispose()
+        ' A clone goes to ThumbnailBox26, so disposing tempbmp leaves the preview intact. The
+        ' image it replaces is read nowhere else (RefreshPreview clones it), so it is disposed.
+        Dim oldThumbnail As Image = ThumbnailBox26.Image
         ThumbnailBox26.Image = CType(tempbmp.Clone, Image)
+        If oldThumbnail IsNot Nothing Then oldThumbnail.Dispose()
 
         tempbmp.Dispose()
 
@@ -362,7 +370,7 @@ Partial Public Class MainForm
     End Sub
 
     ''' <summary>
-    ''' Repeats the sizing rule of RenderTextPreview, but without the floor of 12.
+    ''' Repeats the sizing rule of RenderTextPreview, with its floor of 12.
     ''' </summary>
     Private Sub MeasureTextSize(ByRef textWidth As Object, ByRef textHeight As Object)
 
@@ -404,9 +412,11 @@ Partial Public Class MainForm
         p_temp = pic_temp + temp + 1
         temp = 1024
         If p_temp > 6 Then temp = CType(temp / p_temp, Integer)
+        If temp < 12 Then temp = 12
 
         pic_font = New Font(Settings.Separator, temp)
 
+        pic_font.Dispose()
         Call ApplyFontStyle(temp, pic_font)
 
 
@@ -418,6 +428,9 @@ Partial Public Class MainForm
         siz = tempgfx.MeasureString(Settings.Word, pic_font)
         textWidth = siz.Width
         textHeight = siz.Height
+        tempgfx.Dispose()
+        tempbmp.Dispose()
+        pic_font.Dispose()
 
     End Sub
 
@@ -493,6 +506,7 @@ Partial Public Class MainForm
         If p_temp > 6 Then temp = CType(temp / p_temp, Integer)
         If temp < 12 Then temp = 12
         pic_font = New Font(Settings.Separator, temp)
+        pic_font.Dispose()
         Call ApplyFontStyle(temp, pic_font)
 
         temp_g = temp * temp3 * 1.7 + 1
@@ -505,8 +519,9 @@ Partial Public Class MainForm
         tempgfx2 = Graphics.FromImage(tempbmp2)
         ' Red fills both cells of both rows. Lime then repaints only the left column, so the scans
         ' can tell the first cell from the second by colour.
-        tempgfx2.DrawString("■■" & vbNewLine & "■■", pic_font, New SolidBrush(System.Drawing.Color.Red), 0, 0)
-        tempgfx2.DrawString("■  " & vbNewLine & "■  ", pic_font, New SolidBrush(System.Drawing.Color.Lime), 0, 0)
+        tempgfx2.DrawString("■■" & vbNewLine & "■■", pic_font, Brushes.Red, 0, 0)
+        tempgfx2.DrawString("■  " & vbNewLine & "■  ", pic_font, Brushes.Lime, 0, 0)
+        tempgfx2.Dispose()
 
         temph = 0
         ' Walks the diagonal to the first red pixel. Its index is used as the row for the row scan
@@ -589,8 +604,8 @@ Partial Public Class MainForm
 
         ' Red markers are drawn first, then the text in blue on top. The probes below read only
         ' the red channel, so blue glyph pixels count as not red.
-        tempgfx.DrawString(temp_a, pic_font, New SolidBrush(System.Drawing.Color.Red), 0, 0)
-        tempgfx.DrawString(s2, pic_font, New SolidBrush(System.Drawing.Color.Blue), 0, 0)
+        tempgfx.DrawString(temp_a, pic_font, Brushes.Red, 0, 0)
+        tempgfx.DrawString(s2, pic_font, Brushes.Blue, 0, 0)
 
         ReDim tempr(pic_temp + 1 + 1)
         ReDim tempt(pic_temp + 1 + 1)
@@ -628,7 +643,9 @@ Partial Public Class MainForm
         Next
         textHeight = temp_i + temp_j * temp_c
 
-        tempgfx.DrawLine(New Pen(System.Drawing.Color.Black, 24), 0, textHeight, temp_l + temp_k, textHeight)
+        Dim markPen As New Pen(System.Drawing.Color.Black, 24)
+        tempgfx.DrawLine(markPen, 0, textHeight, temp_l + temp_k, textHeight)
+        markPen.Dispose()
         For tempe = 0 To pic_temp + 1
             tempg = 0
             ' Scans each line leftwards from temp3 * temp_l + temp for the first pixel with no red
@@ -666,13 +683,19 @@ here1:
 
         tempgfx.DrawString("#", pic_font, Brushes.Black, temp_e, temp_d)
 
-        tempgfx.FillRectangle(New SolidBrush(System.Drawing.Color.FromArgb(100, 255, 0, 0)), 0, 0, textWidth, textHeight)
+        Dim shade As New SolidBrush(System.Drawing.Color.FromArgb(100, 255, 0, 0))
+        tempgfx.FillRectangle(shade, 0, 0, textWidth, textHeight)
+        shade.Dispose()
+        tempgfx.Dispose()
+        pic_font.Dispose()
 
+        tempbmp.Dispose()
         tempbmp = CType(tempbmp3.Clone, Bitmap)
 
         tempbmp2.Dispose()
 
         tempbmp3.Dispose()
+        tempbmp.Dispose()
 
     End Sub
 

@@ -23,16 +23,17 @@ Partial Public Class MainForm
             ' The font is rescaled so the caption spans 80% of PreviewImageBox's width. Example: a
             ' caption 100 pixels wide at 16 points in a 300-pixel box gives 38.4 points.
             fontsize = fontsize / size.Width * 0.8 * PreviewImageBox.Width
+            sf.Dispose()
             sf = New Font(Control.DefaultFont.Name, fontsize, FontStyle.Bold)
             size = e.Graphics.MeasureString(drawStr, sf)
             Dim x As Integer = (PreviewImageBox.Width - size.Width) / 2
             Dim y As Integer = (PreviewImageBox.Height - size.Height) / 2
-            Dim outer_color As Brush = New SolidBrush(Color.Yellow)
-            Dim bodercolor As Brush = New SolidBrush(Color.Red)
+            Dim outer_color As Brush = Brushes.Yellow
+            Dim bodercolor As Brush = Brushes.Red
             If Settings.AutoFit Then
-                bodercolor = New SolidBrush(Color.Blue)
+                bodercolor = Brushes.Blue
             ElseIf Settings.IsPinned Then
-                bodercolor = New SolidBrush(Color.DarkBlue)
+                bodercolor = Brushes.DarkBlue
             End If
             ' Eight yellow copies offset by 1 and 2 pixels form an outline under the coloured
             ' caption, which is drawn last.
@@ -45,13 +46,14 @@ Partial Public Class MainForm
             e.Graphics.DrawString(drawStr, sf, outer_color, x - 0, y - 2)
             e.Graphics.DrawString(drawStr, sf, outer_color, x - 0, y + 2)
             e.Graphics.DrawString(drawStr, sf, bodercolor, x, y)
+            sf.Dispose()
 
             ' The regular-weight tick is drawn at the same origin over the leading □, so the box
             ' shows as ticked. Its outline is blue for AutoFit and red otherwise.
             sf = New Font(Control.DefaultFont.Name, fontsize)
-            outer_color = New SolidBrush(Color.Red)
+            outer_color = Brushes.Red
             If Settings.AutoFit Then
-                outer_color = New SolidBrush(Color.Blue)
+                outer_color = Brushes.Blue
             End If
             drawStr = "✔"
             e.Graphics.DrawString(drawStr, sf, outer_color, x - 1, y - 0)
@@ -59,6 +61,7 @@ Partial Public Class MainForm
             e.Graphics.DrawString(drawStr, sf, outer_color, x - 0, y - 1)
             e.Graphics.DrawString(drawStr, sf, outer_color, x - 0, y + 1)
             e.Graphics.DrawString(drawStr, sf, Brushes.White, x, y)
+            sf.Dispose()
 
             Exit Sub
         End If
@@ -140,8 +143,10 @@ Partial Public Class MainForm
             End Select
             ' A 3-pixel white ring under a 1-pixel black ring keeps the handle dot visible on both
             ' dark and light images.
-            e.Graphics.DrawEllipse(New Pen(Color.White, 3), dx - 3, dy - 3, 6, 6)
-            e.Graphics.DrawEllipse(New Pen(Color.Black), dx - 3, dy - 3, 6, 6)
+            Dim ring As New Pen(Color.White, 3)
+            e.Graphics.DrawEllipse(ring, dx - 3, dy - 3, 6, 6)
+            ring.Dispose()
+            e.Graphics.DrawEllipse(Pens.Black, dx - 3, dy - 3, 6, 6)
         End If
     End Sub
 
@@ -192,8 +197,8 @@ Partial Public Class MainForm
         Else
 
             SkipFontFit = True
-            ' On release, the press point is compared with _lastMouseX/_lastMouseY, which only
-            ' HandleSourceMouseMove records.
+            ' On release, the press point is compared with _lastMouseX/_lastMouseY, which
+            ' OnCanvasMouseMove records on every move over this box.
             _mouseDownX = e.X
             _mouseDownY = e.Y
             EditContextMenu.Visible = False
@@ -540,7 +545,7 @@ Partial Public Class MainForm
     Private Sub HandleSourceMouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles PreviewPicture.MouseMove
 
         ' The position is recorded before the enabled check, so the click test in
-        ' HandlePreviewMouseUp still sees the last position.
+        ' OnPreviewMouseUp still sees the last position.
         _lastMouseX = e.X
         _lastMouseY = e.Y
 
@@ -645,12 +650,13 @@ Partial Public Class MainForm
             Dim drawStr As String = "□ 完全一致"
             Dim size As SizeF = e.Graphics.MeasureString(drawStr, sf)
             fontsize = fontsize / size.Width * 0.8 * PreviewImageBox.Width
+            sf.Dispose()
             sf = New Font(Control.DefaultFont.Name, fontsize, FontStyle.Bold)
             size = e.Graphics.MeasureString(drawStr, sf)
             Dim x As Integer = (PreviewImageBox.Width - size.Width) / 2
             Dim y As Integer = (PreviewImageBox.Height - size.Height) / 2
-            Dim outer_color As Brush = New SolidBrush(Color.Yellow)
-            Dim bodercolor As Brush = New SolidBrush(Color.Red)
+            Dim outer_color As Brush = Brushes.Yellow
+            Dim bodercolor As Brush = Brushes.Red
             e.Graphics.DrawString(drawStr, sf, outer_color, x - 1, y - 0)
             e.Graphics.DrawString(drawStr, sf, outer_color, x + 1, y - 0)
             e.Graphics.DrawString(drawStr, sf, outer_color, x - 0, y - 1)
@@ -660,15 +666,17 @@ Partial Public Class MainForm
             e.Graphics.DrawString(drawStr, sf, outer_color, x - 0, y - 2)
             e.Graphics.DrawString(drawStr, sf, outer_color, x - 0, y + 2)
             e.Graphics.DrawString(drawStr, sf, bodercolor, x, y)
+            sf.Dispose()
 
             sf = New Font(Control.DefaultFont.Name, fontsize)
-            outer_color = New SolidBrush(Color.Red)
+            outer_color = Brushes.Red
             drawStr = "✔"
             e.Graphics.DrawString(drawStr, sf, outer_color, x - 1, y - 0)
             e.Graphics.DrawString(drawStr, sf, outer_color, x + 1, y - 0)
             e.Graphics.DrawString(drawStr, sf, outer_color, x - 0, y - 1)
             e.Graphics.DrawString(drawStr, sf, outer_color, x - 0, y + 1)
             e.Graphics.DrawString(drawStr, sf, Brushes.White, x, y)
+            sf.Dispose()
 
             Exit Sub
         End If
@@ -736,6 +744,7 @@ Partial Public Class MainForm
             ' PreviewImage is stretched from 256-space to control pixels. With a 512-pixel box,
             ' unzoomscl is 2, so 256 becomes 512.
             e.Graphics.DrawImage(PreviewImage, desc, 0, 0, bw1, bh1, GraphicsUnit.Pixel, ia)
+            ia.Dispose()
             desc = New Rectangle(0, 0, Bw, Bh)
         End If
     End Sub
