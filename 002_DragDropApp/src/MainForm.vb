@@ -352,12 +352,13 @@ ExeFound:
         FileDialog.Filter = "実行ファイル (*.exe)|*.exe"
 
         '----- ダイアログを表示する
-        ' A cancelled dialog puts back the program set before it (also after a refused choice), so
-        ' the run button keeps it; at the first start that is still a name that the caller's
-        ' existence check counts as a failure.
+        ' The name is reset while the dialog is open. A cancelled dialog puts back the program set
+        ' before it (also after a refused choice), so the run button keeps it; at the first start
+        ' that is still a name that the caller's existence check counts as a failure.
         Dim OldSettei As String = mySettei
         Dim OldFolder As String = StoreFolder
 TryNext:
+        mySettei = "aaa.exe"
         If FileDialog.ShowDialog() = System.Windows.Forms.DialogResult.Cancel Then
             mySettei = OldSettei
             StoreFolder = OldFolder

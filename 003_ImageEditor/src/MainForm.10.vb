@@ -858,7 +858,7 @@ ShowEditor: Me.Hide()
             System.Diagnostics.Process.Start(helpPath)
         Else
             helpPath = Application.StartupPath & "\説明書\" & fileName
-            helpPath = FindDataFile(fileName, found)
+            If System.IO.File.Exists(helpPath) = False Then helpPath = FindDataFile(fileName, found)
             If System.IO.File.Exists(helpPath) = True Then
                 System.Diagnostics.Process.Start(helpPath)
             Else
