@@ -201,11 +201,10 @@ Partial Public Class MainForm
             vaTextSize = e.Graphics.MeasureString(vaS, vaFont)
             Dim vaX As Integer = (PreviewImageBox.Width - vaTextSize.Width) / 2
             Dim vaY As Integer = (PreviewImageBox.Height - vaTextSize.Height) / 2
-            Dim vaBrush1 As New SolidBrush(Color.Yellow)
-            Dim vaBrush2 As New SolidBrush(Color.Red)
+            Dim vaBrush1 As Brush = Brushes.Yellow
+            Dim vaBrush2 As Brush = Brushes.Red
             If Settings.IsPinned Then
-                vaBrush2.Dispose()
-                vaBrush2 = New SolidBrush(Color.DarkBlue)
+                vaBrush2 = Brushes.DarkBlue
             End If
             ' Yellow copies offset by ±1 and ±2 pixels form an outline. The coloured text is drawn
             ' last so it sits on top.
@@ -222,8 +221,7 @@ Partial Public Class MainForm
             '小さなチェック
             vaFont.Dispose()
             vaFont = New Font(Control.DefaultFont.Name, vaFontSize)
-            vaBrush1.Dispose()
-            vaBrush1 = New SolidBrush(Color.Red)
+            vaBrush1 = Brushes.Red
             vaS = "✔"
             e.Graphics.DrawString(vaS, vaFont, vaBrush1, vaX - 1, vaY - 0)
             e.Graphics.DrawString(vaS, vaFont, vaBrush1, vaX + 1, vaY - 0)
@@ -231,8 +229,6 @@ Partial Public Class MainForm
             e.Graphics.DrawString(vaS, vaFont, vaBrush1, vaX - 0, vaY + 1)
             e.Graphics.DrawString(vaS, vaFont, System.Drawing.Brushes.White, vaX, vaY)
             vaFont.Dispose()
-            vaBrush1.Dispose()
-            vaBrush2.Dispose()
 
             Return
         End If

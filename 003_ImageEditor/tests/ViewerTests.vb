@@ -14,6 +14,15 @@ Public Class ViewerTests
         Return If(line.Contains("半透明Viewer2.exe") AndAlso line.Contains(Home), line, "")
     End Function
 
+    ' Opens a photo through the load button's file dialog (job 1) and returns its path.
+    Private Shared Function OpenPhoto(ByVal form As MainForm) As String
+        Dim photo = LoadSaveTests.Picture("photo.png", 40, 30)
+        Using typing = TypeInFileDialog(form.OpenImageDialog, photo)
+            form.DropButton.PerformClick()
+        End Using
+        Return photo
+    End Function
+
     <Fact>
     Public Sub TheViewerButtonShowsTheCutOutInTheViewerAndThenRemovesTheTemporaryFile()
         If RunsElsewhere() Then Return
@@ -47,9 +56,7 @@ Public Class ViewerTests
         If RunsElsewhere(check:=Sub(output) Assert.Matches("explorer: opens /\S+ selecting /\S+/cut\.png", output)) Then Return
         Dim form = ShowMainForm()
         Assert.True(form.ReadOnlyCheckBox.Checked)
-        Using typing = TypeInFileDialog(form.OpenImageDialog, LoadSaveTests.Picture("photo.png", 40, 30))
-            form.DropButton.PerformClick()
-        End Using
+        OpenPhoto(form)
         Dim saved = Path.Combine(Home, "cut.png")
         Using typing = TypeInFileDialog(form.SaveImageDialog, saved), boxes As New MessageBoxes()
             form.SettingsTabs.SelectedTab = form.ThemeTab
@@ -103,11 +110,7 @@ Public Class ViewerTests
         File.Move(viewer, viewer & ".away")
         Try
             Dim form = ShowMainForm()
-            Dim photo = LoadSaveTests.Picture("photo.png", 40, 30)
-            Using typing = TypeInFileDialog(form.OpenImageDialog, photo)
-                form.DropButton.PerformClick()
-            End Using
-            Assert.Equal(photo, form.HintLabel.Text)
+            Assert.Equal(OpenPhoto(form), form.HintLabel.Text)
             Assert.Equal("", form.SelectedViewerPath)
         Finally
             File.Move(viewer & ".away", viewer)
@@ -121,11 +124,7 @@ Public Class ViewerTests
         If RunsElsewhere() Then Return
         Directory.CreateDirectory(Path.Combine(Home, ".config", "Galrero", "起動時刻管理_"))
         Dim form = ShowMainForm()
-        Dim photo = LoadSaveTests.Picture("photo.png", 40, 30)
-        Using typing = TypeInFileDialog(form.OpenImageDialog, photo)
-            form.DropButton.PerformClick()
-        End Using
-        Assert.Equal(photo, form.HintLabel.Text)
+        Assert.Equal(OpenPhoto(form), form.HintLabel.Text)
         Assert.EndsWith("半透明Viewer2.exe", form.SelectedViewerPath)
     End Sub
 End Class
