@@ -2,7 +2,7 @@
 Public Class ExtensionCatalog
 
     ' Reads 使用拡張子一覧.dat beside the exe, one extension per line such as ".jpg", into
-    ' ExtensionList from index 1 on, in lower case as SuperCall compares them. HasChanged is set
+    ' ExtensionList from index 1 on, in lower case as ExtensionMatches compares them. HasExtensionList is set
     ' only when the file was read; without it every file is taken.
     Public Sub LoadExtensions()
 
@@ -21,7 +21,7 @@ Public Class ExtensionCatalog
         Loop
         FileClose(BufNo)
 
-        LinkTrackerModule.HasChanged = True
+        LinkTrackerModule.HasExtensionList = True
 
     End Sub
 

@@ -32,15 +32,15 @@ Module LinkTrackerModule
     Public QueueItems(1) As QueueItem
     Public FileRecords(1) As FileRecord
 
-    Public TrackingLabel As String = "リンク追跡", TempText1 As String = "", TempText2 As String = "", TempText3 As String = "", TempText4 As String = ""
+    Public TrackingLabel As String = "リンク追跡", NoMatchMessage As String = "", TempText2 As String = "", TempText3 As String = "", TempText4 As String = ""
     ''' <summary>
     ''' Read once, when the module is first used, so later working-directory changes do not alter
     ''' it.
     ''' </summary>
     Public AppFolder As String = Application.StartupPath, ScanIndex As Integer = 0, ItemCount As Integer = 0
-    Public IsRunning As Boolean = False, HasChanged As Boolean = False
+    Public IsRunning As Boolean = False, HasExtensionList As Boolean = False
     ''' <summary>
     ''' ExtensionList(0) likewise holds one element.
     ''' </summary>
-    Public ExtensionList(0) As String, ExtensionListFile As String = "使用拡張子一覧.dat", IsLoaded As Boolean = False, IsDirty As Boolean = False, StatusCode As Integer = 0
+    Public ExtensionList(0) As String, ExtensionListFile As String = "使用拡張子一覧.dat", IsLoaded As Boolean = False, NoMatchingFile As Boolean = False, StatusCode As Integer = 0
 End Module

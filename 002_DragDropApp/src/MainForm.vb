@@ -235,15 +235,15 @@ ExeFound:
 
         '----- 存在チェック
         Dim ErrFlg As Boolean
-        ErrFlg = SuperCall(LoopFile)
+        ErrFlg = ExtensionMatches(LoopFile)
 
         '----- なかった
         If ErrFlg = False Then
-            LinkTrackerModule.TempText1 = "該当ファイルなし"
-            LinkTrackerModule.IsDirty = True
+            LinkTrackerModule.NoMatchMessage = "該当ファイルなし"
+            LinkTrackerModule.NoMatchingFile = True
             ' The pause keeps the process alive for about ten 300 ms timer ticks so ScanTimer_Tick
-            ' can show TempText1. This only works while IsLoaded is still False, because the timer
-            ' checks IsDirty only in that branch.
+            ' can show NoMatchMessage. This only works while IsLoaded is still False, because the timer
+            ' checks NoMatchingFile only in that branch.
             System.Threading.Thread.Sleep(3000)
             End
         End If
@@ -297,7 +297,7 @@ ExeFound:
         LoopCounter = 0
         For Loop1 = 0 To FileName.Length - 1
             CheckFile = FileName(Loop1)
-            If SuperCall(CheckFile) = True Then
+            If ExtensionMatches(CheckFile) = True Then
                 FileFlag(Loop1) = True
                 LoopCounter = LoopCounter + 1
             End If
@@ -320,8 +320,8 @@ ExeFound:
 
         '----- 該当ファイルなし
         If LoopCounter = 0 Then
-            LinkTrackerModule.TempText1 = "フォルダに該当ファイルなし"
-            LinkTrackerModule.IsDirty = True
+            LinkTrackerModule.NoMatchMessage = "フォルダに該当ファイルなし"
+            LinkTrackerModule.NoMatchingFile = True
             System.Threading.Thread.Sleep(3000)
             End
         End If
@@ -425,7 +425,7 @@ TryNext:
     End Sub
 
     '<----------------- 拡張子チェック ----------------->
-    Private Function SuperCall(ByVal CheckFile As String) As Boolean
+    Private Function ExtensionMatches(ByVal CheckFile As String) As Boolean
 
         Dim Ext As String = System.IO.Path.GetExtension(CheckFile).ToLower()
         Dim Catalog As ExtensionCatalog
@@ -441,9 +441,9 @@ TryNext:
             Catalog.LoadExtensions()
         End If
 
-        ' When HasChanged is False, every file is accepted. Index 0 of ExtensionList is never
+        ' When HasExtensionList is False, every file is accepted. Index 0 of ExtensionList is never
         ' compared.
-        If LinkTrackerModule.HasChanged Then
+        If LinkTrackerModule.HasExtensionList Then
             For i = 1 To LinkTrackerModule.ExtensionList.Length - 1
                 If Ext = LinkTrackerModule.ExtensionList(i) Then
                     Return True
@@ -518,8 +518,8 @@ TryNext:
             End Select
 
             '----- 該当ファイルなし
-            If LinkTrackerModule.IsDirty Then
-                MessageLabel.Text = LinkTrackerModule.TempText1
+            If LinkTrackerModule.NoMatchingFile Then
+                MessageLabel.Text = LinkTrackerModule.NoMatchMessage
                 MessageLabel.Refresh()
                 Me.Text = "該当なし"
 
