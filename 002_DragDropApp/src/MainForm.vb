@@ -7,7 +7,7 @@ Partial Public Class MainForm
     '----------------------------------------
     Private myFolder As String = "Same"
     '----------------------------------------
-    Private Dragged As Boolean = False
+    Private FolderGiven As Boolean = False
     '----------------------------------------
     Private LoopCounter As Integer
     Private LoopMax As Integer
@@ -15,7 +15,7 @@ Partial Public Class MainForm
     Private LoopFile As String
     Private CurrentFile As String
     '----------------------------------------
-    Private KeyFlg As Boolean = False
+    Private AllDone As Boolean = False
 
     '<------------------------------------------------------------------------------------->
 
@@ -53,14 +53,14 @@ Partial Public Class MainForm
         End If
 
         If IsFile = True Then
-            Dragged = False
+            FolderGiven = False
         End If
 
         If IsFolder = True Then
-            Dragged = True
+            FolderGiven = True
         End If
 
-        MainForm_Shown()
+        StartWorker()
         ScanTimer.Enabled = True
 
     End Sub
@@ -156,10 +156,10 @@ ExeFound:
             Me.WindowState = FormWindowState.Minimized '<--- ウインドウを最小化
             Me.Show()                                  '<--- 最小化して表示
 
-            If IsFile = True Then Dragged = False
-            If IsFolder = True Then Dragged = True
+            If IsFile = True Then FolderGiven = False
+            If IsFolder = True Then FolderGiven = True
 
-            MainForm_Shown()
+            StartWorker()
         End If
 
         '----- 使用するフォルダ、ファイルを表示
@@ -234,11 +234,11 @@ ExeFound:
     Private Sub ExeRun(ByVal LoopFile As String)
 
         '----- 存在チェック
-        Dim ErrFlg As Boolean
-        ErrFlg = ExtensionMatches(LoopFile)
+        Dim Matched As Boolean
+        Matched = ExtensionMatches(LoopFile)
 
         '----- なかった
-        If ErrFlg = False Then
+        If Matched = False Then
             LinkTrackerModule.NoMatchMessage = "該当ファイルなし"
             LinkTrackerModule.NoMatchingFile = True
             ' The pause keeps the process alive for about ten 300 ms timer ticks so ScanTimer_Tick
@@ -289,8 +289,8 @@ ExeFound:
         Dim FileFlag() As Boolean
         ReDim FileFlag(0 To FileName.Length - 1)
 
-        Dim LoopFile2() As String
-        ReDim LoopFile2(0)
+        Dim MatchedFiles() As String
+        ReDim MatchedFiles(0)
 
         Dim CheckFile As String
         Dim Loop1 As Integer
@@ -308,11 +308,11 @@ ExeFound:
             Dim Loop2 As Integer
             Loop2 = 0
             ' The first pass counts matches and the second fills an array of exactly that size;
-            ' for example, 5 files with 2 matches give LoopFile2 a length of 2.
-            ReDim LoopFile2(0 To LoopCounter - 1)
+            ' for example, 5 files with 2 matches give MatchedFiles a length of 2.
+            ReDim MatchedFiles(0 To LoopCounter - 1)
             For Loop1 = 0 To FileName.Length - 1
                 If FileFlag(Loop1) = True Then
-                    LoopFile2(Loop2) = FileName(Loop1)
+                    MatchedFiles(Loop2) = FileName(Loop1)
                     Loop2 = Loop2 + 1
                 End If
             Next Loop1
@@ -331,13 +331,13 @@ ExeFound:
         LinkTrackerModule.IsLoaded = True
 
         LoopCounter = 0
-        For Loop1 = 0 To LoopFile2.Length - 1
-            LoopMax = LoopFile2.Length
+        For Loop1 = 0 To MatchedFiles.Length - 1
+            LoopMax = MatchedFiles.Length
             ' The counter is 1-based for display, so the third of 5 files shows "3/5".
             LoopCounter = Loop1 + 1
-            CurrentFile = LoopFile2(Loop1)
+            CurrentFile = MatchedFiles(Loop1)
             Dim MyCmd As String
-            MyCmd = StoreFolder & "\" & mySettei & " " & Chr(34) & LoopFile2(Loop1) & Chr(34)
+            MyCmd = StoreFolder & "\" & mySettei & " " & Chr(34) & MatchedFiles(Loop1) & Chr(34)
             ' Waiting for exit runs the files strictly one after another, and the worker thread
             ' blocks until each program ends.
             Shell(MyCmd, AppWinStyle.MinimizedFocus, True)
@@ -368,22 +368,22 @@ TryNext:
 
         Dim ExePath As String
         ExePath = FileDialog.FileName
-        Dim LoopCount As Integer = 0
-        Dim LoopPath As String = ""
+        Dim LastSeparator As Integer = 0
+        Dim Letter As String = ""
         Dim i As Integer
         ' Scans back to the last backslash (or the platform's separator), and setting i to 1 stops
-        ' the loop. For "C:\tools\x.exe", LoopCount is 9, mySettei is "x.exe" and StoreFolder is
+        ' the loop. For "C:\tools\x.exe", LastSeparator is 9, mySettei is "x.exe" and StoreFolder is
         ' "C:\tools".
         For i = Len(ExePath) To 1 Step -1
-            LoopPath = Mid(ExePath, i, 1)
-            If LoopPath = "\" Or LoopPath = IO.Path.DirectorySeparatorChar Then
-                LoopCount = i
+            Letter = Mid(ExePath, i, 1)
+            If Letter = "\" Or Letter = IO.Path.DirectorySeparatorChar Then
+                LastSeparator = i
                 i = 1
             End If
         Next i
 
-        mySettei = Mid(ExePath, LoopCount + 1, Len(ExePath) - LoopCount)
-        StoreFolder = Mid(ExePath, 1, LoopCount - 1)
+        mySettei = Mid(ExePath, LastSeparator + 1, Len(ExePath) - LastSeparator)
+        StoreFolder = Mid(ExePath, 1, LastSeparator - 1)
 
         StatusLabel.Text = "格納フォルダ　:　" & StoreFolder
         FileNameLabel.Text = "ファイル名　　:　" & mySettei
@@ -460,7 +460,7 @@ TryNext:
     ''' This is a plain method, not the Shown event handler. RunWorkerAsync fails if Worker is
     ''' already busy, so drops are switched off here until the process ends.
     ''' </summary>
-    Private Sub MainForm_Shown()
+    Private Sub StartWorker()
         ScanTimer.Interval = 300
         ScanTimer.Enabled = True
 
@@ -482,7 +482,7 @@ TryNext:
         CurrentFile = LoopFile
 
         '----- フオルダの場合は中のファイルを順に実行
-        If Dragged = True Then
+        If FolderGiven = True Then
             SonzaiChk(LoopFile)
         Else
             '------ ファイルの場合は1回だけ実行
@@ -492,7 +492,7 @@ TryNext:
 
         ' The flag is set before the message box, so the timer's close countdown runs while the
         ' box is still open.
-        KeyFlg = True
+        AllDone = True
 
         MsgBox("全て終了しました")
 
@@ -545,7 +545,7 @@ TryNext:
             MessageLabel.Refresh()
         End If
 
-        If KeyFlg = True Then
+        If AllDone = True Then
             MessageLabel.Text = "全て終了しました"
             ' The Static counter survives between ticks; at 300 ms, 10 ticks close the program
             ' after about 3 seconds.
