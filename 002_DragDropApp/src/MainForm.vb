@@ -457,8 +457,8 @@ TryNext:
     End Function
 
     ''' <summary>
-    ''' This is a plain method, not the Shown event handler. RunWorkerAsync fails if Worker is
-    ''' already busy, so drops are switched off here until the process ends.
+    ''' RunWorkerAsync fails if Worker is already busy, so drops are switched off here until the
+    ''' process ends.
     ''' </summary>
     Private Sub StartWorker()
         ScanTimer.Interval = 300
