@@ -40,9 +40,7 @@ Partial Public Class MainForm
         ' for example "C:\a" becomes "C:\a" & vbCrLf (6 chars) and Mid keeps 4. Any other dropped
         ' items are ignored.
         s = DragFile(0) & vbCrLf
-        Dim DropName As String = Mid(s, 1, Len(s) - 2)
-
-        LoopFile = DropName
+        LoopFile = Mid(s, 1, Len(s) - 2)
 
         If System.IO.File.Exists(LoopFile) = True Then
             IsFile = True
