@@ -1,5 +1,4 @@
 using System;
-using Microsoft.VisualBasic.CompilerServices;
 using System.Runtime.CompilerServices;
 using System.Windows.Forms;
 
