@@ -54,26 +54,26 @@ namespace ImageEditor
             }
         }
 
-        internal virtual System.Windows.Forms.Button BrowseButton
+        internal virtual System.Windows.Forms.Button OpenMaskButton
         {
             get
             {
-                return _BrowseButton;
+                return _OpenMaskButton;
             }
 
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler __BrowseButton_Click = new EventHandler(BrowseButton_Click);
-                if (_BrowseButton != null)
+                EventHandler __OpenMaskButton_Click = new EventHandler(OpenMaskButton_Click);
+                if (_OpenMaskButton != null)
                 {
-                    _BrowseButton.Click -= __BrowseButton_Click;
+                    _OpenMaskButton.Click -= __OpenMaskButton_Click;
                 }
 
-                _BrowseButton = value;
-                if (_BrowseButton != null)
+                _OpenMaskButton = value;
+                if (_OpenMaskButton != null)
                 {
-                    _BrowseButton.Click += __BrowseButton_Click;
+                    _OpenMaskButton.Click += __OpenMaskButton_Click;
                 }
             }
         }
@@ -126,17 +126,17 @@ namespace ImageEditor
             }
         }
 
-        internal virtual System.Windows.Forms.Label InfoLabel
+        internal virtual System.Windows.Forms.Label SaveFolderLabel
         {
             get
             {
-                return _InfoLabel;
+                return _SaveFolderLabel;
             }
 
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                _InfoLabel = value;
+                _SaveFolderLabel = value;
             }
         }
 
@@ -500,17 +500,17 @@ namespace ImageEditor
             }
         }
 
-        internal virtual System.Windows.Forms.Label CaptionLabel
+        internal virtual System.Windows.Forms.Label FilterLabel
         {
             get
             {
-                return _CaptionLabel;
+                return _FilterLabel;
             }
 
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                _CaptionLabel = value;
+                _FilterLabel = value;
             }
         }
 
@@ -558,26 +558,26 @@ namespace ImageEditor
             }
         }
 
-        internal virtual System.Windows.Forms.Button ToggleButton
+        internal virtual System.Windows.Forms.Button ModeButton
         {
             get
             {
-                return _ToggleButton;
+                return _ModeButton;
             }
 
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler __ToggleButton_Click = new EventHandler(ToggleButton_Click);
-                if (_ToggleButton != null)
+                EventHandler __ModeButton_Click = new EventHandler(ModeButton_Click);
+                if (_ModeButton != null)
                 {
-                    _ToggleButton.Click -= __ToggleButton_Click;
+                    _ModeButton.Click -= __ModeButton_Click;
                 }
 
-                _ToggleButton = value;
-                if (_ToggleButton != null)
+                _ModeButton = value;
+                if (_ModeButton != null)
                 {
-                    _ToggleButton.Click += __ToggleButton_Click;
+                    _ModeButton.Click += __ModeButton_Click;
                 }
             }
         }
@@ -740,26 +740,26 @@ namespace ImageEditor
             }
         }
 
-        internal virtual System.Windows.Forms.Timer RefreshTimer
+        internal virtual System.Windows.Forms.Timer SlideshowTimer
         {
             get
             {
-                return _RefreshTimer;
+                return _SlideshowTimer;
             }
 
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler __RefreshTimer_Tick = new EventHandler(RefreshTimer_Tick);
-                if (_RefreshTimer != null)
+                EventHandler __SlideshowTimer_Tick = new EventHandler(SlideshowTimer_Tick);
+                if (_SlideshowTimer != null)
                 {
-                    _RefreshTimer.Tick -= __RefreshTimer_Tick;
+                    _SlideshowTimer.Tick -= __SlideshowTimer_Tick;
                 }
 
-                _RefreshTimer = value;
-                if (_RefreshTimer != null)
+                _SlideshowTimer = value;
+                if (_SlideshowTimer != null)
                 {
-                    _RefreshTimer.Tick += __RefreshTimer_Tick;
+                    _SlideshowTimer.Tick += __SlideshowTimer_Tick;
                 }
             }
         }
@@ -936,26 +936,26 @@ namespace ImageEditor
             }
         }
 
-        internal virtual System.Windows.Forms.Button CancelButton
+        internal virtual System.Windows.Forms.Button CancelAdjustmentButton
         {
             get
             {
-                return _CancelButton;
+                return _CancelAdjustmentButton;
             }
 
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler __CancelButton_Click = new EventHandler(CancelButton_Click);
-                if (_CancelButton != null)
+                EventHandler __CancelAdjustmentButton_Click = new EventHandler(CancelAdjustmentButton_Click);
+                if (_CancelAdjustmentButton != null)
                 {
-                    _CancelButton.Click -= __CancelButton_Click;
+                    _CancelAdjustmentButton.Click -= __CancelAdjustmentButton_Click;
                 }
 
-                _CancelButton = value;
-                if (_CancelButton != null)
+                _CancelAdjustmentButton = value;
+                if (_CancelAdjustmentButton != null)
                 {
-                    _CancelButton.Click += __CancelButton_Click;
+                    _CancelAdjustmentButton.Click += __CancelAdjustmentButton_Click;
                 }
             }
         }
@@ -987,77 +987,77 @@ namespace ImageEditor
             }
         }
 
-        internal virtual System.Windows.Forms.TabPage FirstTab
+        internal virtual System.Windows.Forms.TabPage BrightnessTab
         {
             get
             {
-                return _FirstTab;
+                return _BrightnessTab;
             }
 
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler __FirstTab_MouseEnter = new EventHandler(Control_MouseEnter);
-                EventHandler __FirstTab_MouseEnterAgain = new EventHandler(Control_MouseEnter);
-                if (_FirstTab != null)
+                EventHandler __BrightnessTab_MouseEnter = new EventHandler(Control_MouseEnter);
+                EventHandler __BrightnessTab_MouseEnterAgain = new EventHandler(Control_MouseEnter);
+                if (_BrightnessTab != null)
                 {
-                    _FirstTab.MouseEnter -= __FirstTab_MouseEnter;
-                    _FirstTab.MouseEnter -= __FirstTab_MouseEnterAgain;
+                    _BrightnessTab.MouseEnter -= __BrightnessTab_MouseEnter;
+                    _BrightnessTab.MouseEnter -= __BrightnessTab_MouseEnterAgain;
                 }
 
-                _FirstTab = value;
-                if (_FirstTab != null)
+                _BrightnessTab = value;
+                if (_BrightnessTab != null)
                 {
-                    _FirstTab.MouseEnter += __FirstTab_MouseEnter;
-                    _FirstTab.MouseEnter += __FirstTab_MouseEnterAgain;
+                    _BrightnessTab.MouseEnter += __BrightnessTab_MouseEnter;
+                    _BrightnessTab.MouseEnter += __BrightnessTab_MouseEnterAgain;
                 }
             }
         }
 
-        internal virtual System.Windows.Forms.TabPage SecondTab
+        internal virtual System.Windows.Forms.TabPage ColorTab
         {
             get
             {
-                return _SecondTab;
+                return _ColorTab;
             }
 
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler __SecondTab_MouseEnter = new EventHandler(Control_MouseEnter);
-                if (_SecondTab != null)
+                EventHandler __ColorTab_MouseEnter = new EventHandler(Control_MouseEnter);
+                if (_ColorTab != null)
                 {
-                    _SecondTab.MouseEnter -= __SecondTab_MouseEnter;
+                    _ColorTab.MouseEnter -= __ColorTab_MouseEnter;
                 }
 
-                _SecondTab = value;
-                if (_SecondTab != null)
+                _ColorTab = value;
+                if (_ColorTab != null)
                 {
-                    _SecondTab.MouseEnter += __SecondTab_MouseEnter;
+                    _ColorTab.MouseEnter += __ColorTab_MouseEnter;
                 }
             }
         }
 
-        internal virtual System.Windows.Forms.TabPage ThirdTab
+        internal virtual System.Windows.Forms.TabPage OpacityTab
         {
             get
             {
-                return _ThirdTab;
+                return _OpacityTab;
             }
 
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler __ThirdTab_MouseEnter = new EventHandler(Control_MouseEnter);
-                if (_ThirdTab != null)
+                EventHandler __OpacityTab_MouseEnter = new EventHandler(Control_MouseEnter);
+                if (_OpacityTab != null)
                 {
-                    _ThirdTab.MouseEnter -= __ThirdTab_MouseEnter;
+                    _OpacityTab.MouseEnter -= __OpacityTab_MouseEnter;
                 }
 
-                _ThirdTab = value;
-                if (_ThirdTab != null)
+                _OpacityTab = value;
+                if (_OpacityTab != null)
                 {
-                    _ThirdTab.MouseEnter += __ThirdTab_MouseEnter;
+                    _OpacityTab.MouseEnter += __OpacityTab_MouseEnter;
                 }
             }
         }
@@ -1224,26 +1224,26 @@ namespace ImageEditor
             }
         }
 
-        internal virtual System.Windows.Forms.TabPage FourthTab
+        internal virtual System.Windows.Forms.TabPage BlurTab
         {
             get
             {
-                return _FourthTab;
+                return _BlurTab;
             }
 
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler __FourthTab_MouseEnter = new EventHandler(Control_MouseEnter);
-                if (_FourthTab != null)
+                EventHandler __BlurTab_MouseEnter = new EventHandler(Control_MouseEnter);
+                if (_BlurTab != null)
                 {
-                    _FourthTab.MouseEnter -= __FourthTab_MouseEnter;
+                    _BlurTab.MouseEnter -= __BlurTab_MouseEnter;
                 }
 
-                _FourthTab = value;
-                if (_FourthTab != null)
+                _BlurTab = value;
+                if (_BlurTab != null)
                 {
-                    _FourthTab.MouseEnter += __FourthTab_MouseEnter;
+                    _BlurTab.MouseEnter += __BlurTab_MouseEnter;
                 }
             }
         }
@@ -1386,55 +1386,55 @@ namespace ImageEditor
             }
         }
 
-        internal virtual System.Windows.Forms.Label NameLabel
+        internal virtual System.Windows.Forms.Label BrightnessLabel
         {
             get
             {
-                return _NameLabel;
+                return _BrightnessLabel;
             }
 
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler __NameLabel_Click = new EventHandler(NameLabel_Click);
-                if (_NameLabel != null)
+                EventHandler __BrightnessLabel_Click = new EventHandler(BrightnessLabel_Click);
+                if (_BrightnessLabel != null)
                 {
-                    _NameLabel.Click -= __NameLabel_Click;
+                    _BrightnessLabel.Click -= __BrightnessLabel_Click;
                 }
 
-                _NameLabel = value;
-                if (_NameLabel != null)
+                _BrightnessLabel = value;
+                if (_BrightnessLabel != null)
                 {
-                    _NameLabel.Click += __NameLabel_Click;
+                    _BrightnessLabel.Click += __BrightnessLabel_Click;
                 }
             }
         }
 
-        internal virtual System.Windows.Forms.Label DetailLabel
+        internal virtual System.Windows.Forms.Label ContrastLabel
         {
             get
             {
-                return _DetailLabel;
+                return _ContrastLabel;
             }
 
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                _DetailLabel = value;
+                _ContrastLabel = value;
             }
         }
 
-        internal virtual System.Windows.Forms.Label NoteLabel
+        internal virtual System.Windows.Forms.Label SaturationLabel
         {
             get
             {
-                return _NoteLabel;
+                return _SaturationLabel;
             }
 
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                _NoteLabel = value;
+                _SaturationLabel = value;
             }
         }
 
@@ -1486,17 +1486,17 @@ namespace ImageEditor
             }
         }
 
-        internal virtual System.Windows.Forms.Label ThresholdLabel
+        internal virtual System.Windows.Forms.Label OpacityLabel
         {
             get
             {
-                return _ThresholdLabel;
+                return _OpacityLabel;
             }
 
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                _ThresholdLabel = value;
+                _OpacityLabel = value;
             }
         }
 
@@ -1524,26 +1524,26 @@ namespace ImageEditor
             }
         }
 
-        internal virtual System.Windows.Forms.Label FooterLabel
+        internal virtual System.Windows.Forms.Label BlurLabel
         {
             get
             {
-                return _FooterLabel;
+                return _BlurLabel;
             }
 
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler __FooterLabel_Click = new EventHandler(FooterLabel_Click);
-                if (_FooterLabel != null)
+                EventHandler __BlurLabel_Click = new EventHandler(BlurLabel_Click);
+                if (_BlurLabel != null)
                 {
-                    _FooterLabel.Click -= __FooterLabel_Click;
+                    _BlurLabel.Click -= __BlurLabel_Click;
                 }
 
-                _FooterLabel = value;
-                if (_FooterLabel != null)
+                _BlurLabel = value;
+                if (_BlurLabel != null)
                 {
-                    _FooterLabel.Click += __FooterLabel_Click;
+                    _BlurLabel.Click += __BlurLabel_Click;
                 }
             }
         }
@@ -1562,17 +1562,17 @@ namespace ImageEditor
             }
         }
 
-        internal virtual System.Windows.Forms.Label LegendLabel
+        internal virtual System.Windows.Forms.Label HueLabel
         {
             get
             {
-                return _LegendLabel;
+                return _HueLabel;
             }
 
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                _LegendLabel = value;
+                _HueLabel = value;
             }
         }
     }

@@ -17,22 +17,22 @@ namespace ImageEditor
     {
         private System.ComponentModel.IContainer components;
         private PictureBox _ImageBox;
-        private Button _BrowseButton, _ZoomInButton, _ZoomOutButton, _RotateButton, _SaveButton, _OpenButton, _ResetButton,
-            _PrintButton, _NextButton, _PreviousButton, _DeleteButton, _ToggleButton, _CopyButton, _PasteButton, _CropButton,
-            _FlipButton, _ApplyButton, _UndoButton, _RedoButton, _ClearButton, _ExportButton, _ImportButton, _CancelButton,
+        private Button _OpenMaskButton, _ZoomInButton, _ZoomOutButton, _RotateButton, _SaveButton, _OpenButton, _ResetButton,
+            _PrintButton, _NextButton, _PreviousButton, _DeleteButton, _ModeButton, _CopyButton, _PasteButton, _CropButton,
+            _FlipButton, _ApplyButton, _UndoButton, _RedoButton, _ClearButton, _ExportButton, _ImportButton, _CancelAdjustmentButton,
             _StartButton, _StopButton, _PlayButton, _HelpButton, _ExitButton;
-        private Label _InfoLabel, _StatusLabel, _HintLabel, _TitleLabel, _CaptionLabel, _PreviewLabel, _SizeLabel, _WidthLabel,
+        private Label _SaveFolderLabel, _StatusLabel, _HintLabel, _TitleLabel, _FilterLabel, _PreviewLabel, _SizeLabel, _WidthLabel,
             _FileNameLabel, _HeightLabel, _PositionLabel, _XLabel, _YLabel, _ScaleLabel, _ValueLabel, _MinLabel, _MaxLabel,
-            _NameLabel, _DetailLabel, _NoteLabel, _ThresholdLabel, _FooterLabel, _ModeLabel, _LegendLabel;
+            _BrightnessLabel, _ContrastLabel, _SaturationLabel, _OpacityLabel, _BlurLabel, _ModeLabel, _HueLabel;
         private HScrollBar _ZoomScrollBar, _BrightnessScrollBar, _ContrastScrollBar, _SaturationScrollBar, _HueScrollBar,
             _OpacityScrollBar, _BlurScrollBar;
         private OpenFileDialog _OpenImageDialog;
         private SaveFileDialog _SaveImageDialog;
         private ComboBox _FilterComboBox, _SizeComboBox;
         private ToolTip _HelpToolTip;
-        private Timer _RefreshTimer;
+        private Timer _SlideshowTimer;
         private TabControl _MainTabs;
-        private TabPage _FirstTab, _SecondTab, _ThirdTab, _FourthTab;
+        private TabPage _BrightnessTab, _ColorTab, _OpacityTab, _BlurTab;
 
         // 003's Settings.MaskFolder (Pictures\切り抜き\マスク), built with Path.Combine because
         // System.Drawing opens and saves files natively, where Mono's MONO_IOMAP does not map "\".
@@ -61,7 +61,7 @@ namespace ImageEditor
         {
             components = new System.ComponentModel.Container();
             HelpToolTip = new ToolTip(components);
-            RefreshTimer = new Timer(components) { Interval = 1000 };
+            SlideshowTimer = new Timer(components) { Interval = 1000 };
             OpenImageDialog = new OpenFileDialog { Filter = "画像|*.png;*.jpg;*.jpeg;*.bmp;*.gif;*.tif;*.tiff" };
             SaveImageDialog = new SaveFileDialog();
             Text = "マスク画像編集";
@@ -77,13 +77,13 @@ namespace ImageEditor
             HeightLabel = Put(this, new Label(), "", 380, 522, 90);
             PositionLabel = Put(this, new Label(), "", 470, 522, 100);
             FileNameLabel = Put(this, new Label(), "", 10, 548, 250);
-            InfoLabel = Put(this, new Label(), "保存先: " + _maskFolder, 260, 548, 310);
+            SaveFolderLabel = Put(this, new Label(), "保存先: " + _maskFolder, 260, 548, 310);
             HintLabel = Put(this, new Label(), "", 10, 574, 560, "ここにヒントが出ます");
             StatusLabel = Put(this, new Label(), "", 10, 600, 560);
 
             OpenButton = Btn("開く", 0, 0);
             OpenButton.AllowDrop = true;
-            BrowseButton = Btn("マスクを開く", 1, 0);
+            OpenMaskButton = Btn("マスクを開く", 1, 0);
             SaveButton = Btn("保存", 2, 0);
             SaveButton.AllowDrop = true;
             ExportButton = Btn("書き出し", 0, 1);
@@ -93,7 +93,7 @@ namespace ImageEditor
             ZoomOutButton = Btn("縮小", 1, 2);
             RotateButton = Btn("回転", 2, 2);
             FlipButton = Btn("左右反転", 0, 3);
-            ToggleButton = Btn("描画/範囲", 1, 3);
+            ModeButton = Btn("描画/範囲", 1, 3);
             CropButton = Btn("切り抜き", 2, 3);
             UndoButton = Btn("元に戻す", 0, 4);
             RedoButton = Btn("やり直し", 1, 4);
@@ -112,7 +112,7 @@ namespace ImageEditor
 
             ZoomScrollBar = Put(this, new HScrollBar { Minimum = 10, Maximum = 400, LargeChange = 1, Value = 100 }, "", 585, 294, 200, "表示倍率");
             ScaleLabel = Put(this, new Label(), "100%", 789, 292, 98);
-            CaptionLabel = Put(this, new Label(), "フィルタ", 585, 322, 98);
+            FilterLabel = Put(this, new Label(), "フィルタ", 585, 322, 98);
             FilterComboBox = Put(this, new ComboBox { DropDownStyle = ComboBoxStyle.DropDownList }, "", 687, 320, 200, "画像にフィルタをかけます");
             FilterComboBox.Items.AddRange(new object[] { "なし", "グレースケール", "白黒", "反転", "セピア" });
             SizeLabel = Put(this, new Label(), "サイズ", 585, 350, 98);
@@ -121,29 +121,29 @@ namespace ImageEditor
 
             MainTabs = Put(this, new TabControl(), "", 585, 380, 302, "調整はプレビューされ、適用で確定します");
             MainTabs.Height = 150;
-            FirstTab = Tab("明るさ", "明るさとコントラスト");
-            SecondTab = Tab("色", "彩度と色相");
-            ThirdTab = Tab("透明度", "不透明度");
-            FourthTab = Tab("ぼかし", "ぼかし");
-            NameLabel = Put(FirstTab, new Label(), "明るさ", 6, 6, 280, "明るさ (-100〜100)");
-            BrightnessScrollBar = Bar(FirstTab, 0, -100, 100, 0);
-            DetailLabel = Put(FirstTab, new Label(), "コントラスト", 6, 56, 280);
-            ContrastScrollBar = Bar(FirstTab, 1, -100, 100, 0);
-            NoteLabel = Put(SecondTab, new Label(), "彩度", 6, 6, 280);
-            SaturationScrollBar = Bar(SecondTab, 0, -100, 100, 0);
-            LegendLabel = Put(SecondTab, new Label(), "色相", 6, 56, 280);
-            HueScrollBar = Bar(SecondTab, 1, 0, 359, 0);
-            ThresholdLabel = Put(ThirdTab, new Label(), "不透明度", 6, 6, 280);
-            OpacityScrollBar = Bar(ThirdTab, 0, 0, 100, 100);
-            FooterLabel = Put(FourthTab, new Label(), "ぼかし", 6, 6, 280, "ぼかしの強さ (0〜10)");
-            BlurScrollBar = Bar(FourthTab, 0, 0, 10, 0);
+            BrightnessTab = Tab("明るさ", "明るさとコントラスト");
+            ColorTab = Tab("色", "彩度と色相");
+            OpacityTab = Tab("透明度", "不透明度");
+            BlurTab = Tab("ぼかし", "ぼかし");
+            BrightnessLabel = Put(BrightnessTab, new Label(), "明るさ", 6, 6, 280, "明るさ (-100〜100)");
+            BrightnessScrollBar = Bar(BrightnessTab, 0, -100, 100, 0);
+            ContrastLabel = Put(BrightnessTab, new Label(), "コントラスト", 6, 56, 280);
+            ContrastScrollBar = Bar(BrightnessTab, 1, -100, 100, 0);
+            SaturationLabel = Put(ColorTab, new Label(), "彩度", 6, 6, 280);
+            SaturationScrollBar = Bar(ColorTab, 0, -100, 100, 0);
+            HueLabel = Put(ColorTab, new Label(), "色相", 6, 56, 280);
+            HueScrollBar = Bar(ColorTab, 1, 0, 359, 0);
+            OpacityLabel = Put(OpacityTab, new Label(), "不透明度", 6, 6, 280);
+            OpacityScrollBar = Bar(OpacityTab, 0, 0, 100, 100);
+            BlurLabel = Put(BlurTab, new Label(), "ぼかし", 6, 6, 280, "ぼかしの強さ (0〜10)");
+            BlurScrollBar = Bar(BlurTab, 0, 0, 10, 0);
 
             ValueLabel = Put(this, new Label(), "", 585, 538, 98);
             MinLabel = Put(this, new Label(), "", 687, 538, 98);
             MaxLabel = Put(this, new Label(), "", 789, 538, 98, "バーの最大値");
             PreviewLabel = Put(this, new Label(), "プレビュー", 585, 568, 98, "バーを動かすとプレビューされます");
             ApplyButton = Put(this, new Button(), "適用", 687, 566, 98);
-            CancelButton = Put(this, new Button(), "取り消し", 789, 566, 98);
+            CancelAdjustmentButton = Put(this, new Button(), "取り消し", 789, 566, 98);
         }
 
         private T Put<T>(Control parent, T control, string text, int x, int y, int width, string hint = null) where T : Control
@@ -223,9 +223,9 @@ namespace ImageEditor
         // Open, browse, drop
         private void OpenButton_Click(object sender, EventArgs e) => OpenWithDialog(Environment.GetFolderPath(Environment.SpecialFolder.MyPictures));
 
-        private void BrowseButton_Click(object sender, EventArgs e) => OpenWithDialog(_maskFolder);
+        private void OpenMaskButton_Click(object sender, EventArgs e) => OpenWithDialog(_maskFolder);
 
-        private void ImageBox_DoubleClick(object sender, EventArgs e) => BrowseButton_Click(sender, e);
+        private void ImageBox_DoubleClick(object sender, EventArgs e) => OpenMaskButton_Click(sender, e);
 
         private void OpenWithDialog(string folder)
         {
@@ -293,7 +293,7 @@ namespace ImageEditor
 
         private void ImageBox_MouseLeave(object sender, EventArgs e) => HintLabel.Text = XLabel.Text = YLabel.Text = "";
 
-        private void ToggleButton_Click(object sender, EventArgs e)
+        private void ModeButton_Click(object sender, EventArgs e)
         {
             _selecting = !_selecting;
             ModeLabel.Text = _selecting ? "モード: 範囲選択" : "モード: 描画";
@@ -488,7 +488,7 @@ namespace ImageEditor
             Commit(adjusted);
         }
 
-        private void CancelButton_Click(object sender, EventArgs e) => ResetBars();
+        private void CancelAdjustmentButton_Click(object sender, EventArgs e) => ResetBars();
 
         // Filter and size choices
         private void FilterComboBox_SelectedIndexChanged(object sender, EventArgs e)
@@ -558,14 +558,14 @@ namespace ImageEditor
         private void StartButton_Click(object sender, EventArgs e)
         {
             ShowMask(0);
-            RefreshTimer.Start();
+            SlideshowTimer.Start();
         }
 
-        private void StopButton_Click(object sender, EventArgs e) => RefreshTimer.Stop();
+        private void StopButton_Click(object sender, EventArgs e) => SlideshowTimer.Stop();
 
-        private void PlayButton_Click(object sender, EventArgs e) => RefreshTimer.Start();
+        private void PlayButton_Click(object sender, EventArgs e) => SlideshowTimer.Start();
 
-        private void RefreshTimer_Tick(object sender, EventArgs e) => NextButton_Click(sender, e);
+        private void SlideshowTimer_Tick(object sender, EventArgs e) => NextButton_Click(sender, e);
 
         // Save, export, import, print
         private void SaveButton_Click(object sender, EventArgs e)
@@ -623,7 +623,7 @@ namespace ImageEditor
 
         private void ExitButton_Click(object sender, EventArgs e)
         {
-            RefreshTimer.Stop();
+            SlideshowTimer.Stop();
             Close();
         }
 
@@ -639,10 +639,10 @@ namespace ImageEditor
 
         private void FileNameLabel_Click(object sender, EventArgs e) => Control_MouseEnter(sender, e);
 
-        private void NameLabel_Click(object sender, EventArgs e) => Control_MouseEnter(sender, e);
+        private void BrightnessLabel_Click(object sender, EventArgs e) => Control_MouseEnter(sender, e);
 
         private void MaxLabel_Click(object sender, EventArgs e) => Control_MouseEnter(sender, e);
 
-        private void FooterLabel_Click(object sender, EventArgs e) => Control_MouseEnter(sender, e);
+        private void BlurLabel_Click(object sender, EventArgs e) => Control_MouseEnter(sender, e);
     }
 }

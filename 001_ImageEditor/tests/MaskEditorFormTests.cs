@@ -119,7 +119,7 @@ public class MaskEditorFormTests : IDisposable
         Assert.Equal(Color.Red.ToArgb(), Picture.GetPixel(29, 0).ToArgb());
         _form.FlipButton.PerformClick();
         Assert.Equal(Color.Red.ToArgb(), Picture.GetPixel(0, 0).ToArgb());
-        _form.ToggleButton.PerformClick();
+        _form.ModeButton.PerformClick();
         Drag(2, 2, 12, 22);
         _form.CropButton.PerformClick();
         Assert.Equal(new Size(10, 20), Picture.Size);
@@ -149,7 +149,7 @@ public class MaskEditorFormTests : IDisposable
         Drop(MakeImage(Path.Combine(_pictures, "photo.png")));
         Scroll(_form.BrightnessScrollBar, "BrightnessScrollBar_Scroll", -100);
         Assert.Equal(Color.White.ToArgb(), Picture.GetPixel(5, 5).ToArgb());
-        _form.CancelButton.PerformClick();
+        _form.CancelAdjustmentButton.PerformClick();
         Assert.Equal(0, _form.BrightnessScrollBar.Value);
         _form.ApplyButton.PerformClick();
         Assert.Equal("調整がありません", _form.StatusLabel.Text);
@@ -203,13 +203,13 @@ public class MaskEditorFormTests : IDisposable
 
         _form.StartButton.PerformClick();
         Assert.Equal("a.png", _form.FileNameLabel.Text);
-        Assert.True(_form.RefreshTimer.Enabled);
-        Raise("RefreshTimer_Tick", _form.RefreshTimer, EventArgs.Empty);
+        Assert.True(_form.SlideshowTimer.Enabled);
+        Raise("SlideshowTimer_Tick", _form.SlideshowTimer, EventArgs.Empty);
         Assert.Equal("b.jpg", _form.FileNameLabel.Text);
         _form.StopButton.PerformClick();
-        Assert.False(_form.RefreshTimer.Enabled);
+        Assert.False(_form.SlideshowTimer.Enabled);
         _form.PlayButton.PerformClick();
-        Assert.True(_form.RefreshTimer.Enabled);
+        Assert.True(_form.SlideshowTimer.Enabled);
     }
 
     [Fact]
@@ -236,7 +236,7 @@ public class MaskEditorFormTests : IDisposable
             editor.ShowDialog();
             timer.Stop();
             Assert.False(stillOpen);
-            Assert.False(editor.RefreshTimer.Enabled);
+            Assert.False(editor.SlideshowTimer.Enabled);
         }
     }
 
@@ -268,7 +268,7 @@ public class MaskEditorFormTests : IDisposable
     [Fact]
     public void HintsShowTheControlsToolTip()
     {
-        Raise("Control_MouseEnter", _form.FirstTab, EventArgs.Empty);
+        Raise("Control_MouseEnter", _form.BrightnessTab, EventArgs.Empty);
         Assert.Equal("明るさとコントラスト", _form.HintLabel.Text);
         Raise("ComboBox_DropDownClosed", _form.FilterComboBox, EventArgs.Empty);
         Assert.Equal("", _form.HintLabel.Text);
