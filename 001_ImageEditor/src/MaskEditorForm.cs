@@ -220,7 +220,7 @@ namespace ImageEditor
             return true;
         }
 
-        // Open, browse, drop
+        // Open (from Pictures or the mask folder), drop
         private void OpenButton_Click(object sender, EventArgs e) => OpenWithDialog(Environment.GetFolderPath(Environment.SpecialFolder.MyPictures));
 
         private void OpenMaskButton_Click(object sender, EventArgs e) => OpenWithDialog(_maskFolder);
