@@ -408,8 +408,8 @@ Partial Public Class MainForm
     Private Sub OnStatusClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ResetButton2.Click
         Dim verified As Boolean
         Dim sample As String = "########" & vbNewLine & "AAAAAA"
-        _engine.VerifyRoundTrip(sample, verified)
-        _engine.VerifyRoundTrip(Settings.Word, verified)
+        _settingsFile.VerifyRoundTrip(sample, verified)
+        _settingsFile.VerifyRoundTrip(Settings.Word, verified)
     End Sub
     Private Sub OnPreviewPaint2(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles MyBase.Paint
         Dim x, y, w, h As Integer
@@ -449,7 +449,7 @@ Partial Public Class MainForm
             End If
         End If
         ' During initialization only the setting and menu sync run, with no recomputation.
-        If _isInitializing = True Then Exit Sub
+        If _isAutoProcessing = True Then Exit Sub
         If Settings.IsCancelled = True Then
             Call ComputeCanvasLayout()
             Call ComputeSelectionRect()
@@ -526,12 +526,12 @@ Partial Public Class MainForm
         NoteLabel2.Text = "挿入文字の設定をします"
         Call SuspendTopMost()
         Settings.ShowMessage = False
-        _exportPending = True
+        _isTextDialogOpen = True
         _closingAfterSave = False
         Dim textForm As InsertTextForm
         textForm = New InsertTextForm
         ' The text is copied into the dialog and back out after it closes; ShowDialog blocks, so
-        ' _exportPending is true only while the dialog is open.
+        ' _isTextDialogOpen is true only while the dialog is open.
         textForm.InsertTextBox.Text = SearchTextBox.Text.Clone
         ' The grid background is shown only when EnableCheckBox is checked.
         If EnableCheckBox.Checked = True Then textForm.PreviewBox.BackgroundImage = _gridBitmap.Clone
@@ -539,7 +539,7 @@ Partial Public Class MainForm
         textForm.ShowDialog()
         SearchTextBox.Text = textForm.InsertTextBox.Text.Clone
         textForm.Dispose()
-        _exportPending = False
+        _isTextDialogOpen = False
         _needsRedraw = True
         Call RenderOverlays()
         Call UpdatePreview()
@@ -568,18 +568,18 @@ Partial Public Class MainForm
     End Sub
     Public Sub SuspendTopMost()
         ' The pinned state is copied before the early exits, so RestoreTopMost copies back the
-        ' same value even while loading. TopMost changes only when not loading and _invertMask is
+        ' same value even while loading. TopMost changes only when not loading and _startupDone is
         ' set.
-        _keepAspect = _isPinnedBack
+        _savedKeepOnTop = _keepOnTop
         If _isLoading = True Then Exit Sub
-        If _invertMask = False Then Exit Sub
+        If _startupDone = False Then Exit Sub
         TopMost = False
     End Sub
     Public Sub RestoreTopMost()
-        _isPinnedBack = _keepAspect
+        _keepOnTop = _savedKeepOnTop
         If _isLoading = True Then Exit Sub
-        If _invertMask = False Then Exit Sub
-        TopMost = _isPinnedBack
+        If _startupDone = False Then Exit Sub
+        TopMost = _keepOnTop
     End Sub
     Private Sub DrawMaskOverlay() '完全一致
         ' Does nothing unless text insertion is on.
@@ -620,19 +620,19 @@ Partial Public Class MainForm
             sizeY2 = sizeY2 * srcWidth / PreviewImageBox.Width / scale
             sizeY = sizeY - (srcWidth - srcHeight) / 2
             'マスク座標
-            maskX1 = _brushScale * srcWidth / PreviewImageBox.Width / scale
-            maskX2 = _brushRotation * srcWidth / PreviewImageBox.Width / scale
-            maskX3 = _anchorX * srcWidth / PreviewImageBox.Width / scale
-            maskX4 = _anchorY * srcWidth / PreviewImageBox.Width / scale
+            maskX1 = _cornerX1 * srcWidth / PreviewImageBox.Width / scale
+            maskX2 = _cornerX2 * srcWidth / PreviewImageBox.Width / scale
+            maskX3 = _cornerX3 * srcWidth / PreviewImageBox.Width / scale
+            maskX4 = _cornerX4 * srcWidth / PreviewImageBox.Width / scale
             ' In the wide branch every coordinate is scaled by srcWidth over the preview width,
             ' and y is shifted up by half the width-height difference so the image sits centered
             ' in the square preview. Example: RegionImage 1000x600 with both previews 256 wide
             ' gives scale 1 and factor 3.90625; a handle at y 128 maps to 128*3.90625-200 = 300,
             ' the middle row.
-            maskY1 = _handle1Y * srcWidth / PreviewImageBox.Width / scale - (srcWidth - srcHeight) / 2
-            maskY2 = _handle2Y * srcWidth / PreviewImageBox.Width / scale - (srcWidth - srcHeight) / 2
-            maskY3 = _glowRadius * srcWidth / PreviewImageBox.Width / scale - (srcWidth - srcHeight) / 2
-            maskY4 = _glowIntensity * srcWidth / PreviewImageBox.Width / scale - (srcWidth - srcHeight) / 2
+            maskY1 = _cornerY1 * srcWidth / PreviewImageBox.Width / scale - (srcWidth - srcHeight) / 2
+            maskY2 = _cornerY2 * srcWidth / PreviewImageBox.Width / scale - (srcWidth - srcHeight) / 2
+            maskY3 = _cornerY3 * srcWidth / PreviewImageBox.Width / scale - (srcWidth - srcHeight) / 2
+            maskY4 = _cornerY4 * srcWidth / PreviewImageBox.Width / scale - (srcWidth - srcHeight) / 2
         Else
             '長方形
             sizeX = typeX
@@ -646,14 +646,14 @@ Partial Public Class MainForm
             sizeY2 = sizeY2 * srcHeight / PreviewImageBox.Height / scale
             sizeX = sizeX - (srcHeight - srcWidth) / 2
             'マスク座標
-            maskX1 = _brushScale * srcHeight / PreviewImageBox.Height / scale - (srcHeight - srcWidth) / 2
-            maskX2 = _brushRotation * srcHeight / PreviewImageBox.Height / scale - (srcHeight - srcWidth) / 2
-            maskX3 = _anchorX * srcHeight / PreviewImageBox.Height / scale - (srcHeight - srcWidth) / 2
-            maskX4 = _anchorY * srcHeight / PreviewImageBox.Height / scale - (srcHeight - srcWidth) / 2
-            maskY1 = _handle1Y * srcHeight / PreviewImageBox.Height / scale
-            maskY2 = _handle2Y * srcHeight / PreviewImageBox.Height / scale
-            maskY3 = _glowRadius * srcHeight / PreviewImageBox.Height / scale
-            maskY4 = _glowIntensity * srcHeight / PreviewImageBox.Height / scale
+            maskX1 = _cornerX1 * srcHeight / PreviewImageBox.Height / scale - (srcHeight - srcWidth) / 2
+            maskX2 = _cornerX2 * srcHeight / PreviewImageBox.Height / scale - (srcHeight - srcWidth) / 2
+            maskX3 = _cornerX3 * srcHeight / PreviewImageBox.Height / scale - (srcHeight - srcWidth) / 2
+            maskX4 = _cornerX4 * srcHeight / PreviewImageBox.Height / scale - (srcHeight - srcWidth) / 2
+            maskY1 = _cornerY1 * srcHeight / PreviewImageBox.Height / scale
+            maskY2 = _cornerY2 * srcHeight / PreviewImageBox.Height / scale
+            maskY3 = _cornerY3 * srcHeight / PreviewImageBox.Height / scale
+            maskY4 = _cornerY4 * srcHeight / PreviewImageBox.Height / scale
         End If
         ' Draws in place onto RegionImage; each call adds to what is already there.
         Dim g As Graphics = Graphics.FromImage(RegionImage)
@@ -842,7 +842,7 @@ ShowEditor: Me.Hide()
         Me.Show()
         Call LoadMaterialImages()
         Settings.Quality = 0
-        Call RefreshPreview()
+        Call LoadSelectedMask()
         ShowGridCheckBox.Checked = Settings.AllowPaste
         Call RestoreTopMost()
     End Sub

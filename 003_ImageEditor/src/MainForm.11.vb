@@ -144,7 +144,7 @@ Partial Public Class MainForm
                 Catch ex As Exception
                 End Try
                 Try
-                    _engine.RewriteSettings()
+                    _settingsFile.RewriteSettings()
                 Catch ex As Exception
                 End Try
                 End
@@ -177,12 +177,12 @@ Partial Public Class MainForm
         UpdateStepInstructions()
     End Sub
     Private Sub OnBeginClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles BrowseButton2.Click
-        _engine.ResetDefaults()
+        _settingsFile.ResetDefaults()
         InitializeWorkspace()
     End Sub
     Private Sub OnResetClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles HelpButton2.Click
         Settings.Quality = 1
-        RefreshPreview()
+        LoadSelectedMask()
         Settings.DefaultZoom = 1
         Settings.ZoomStep = 0
         ' The scroll bars hold 0 to 255 while DefaultZoom and ZoomStep are fractions, so 1 maps to
@@ -207,7 +207,7 @@ Partial Public Class MainForm
         ArchiveCheckBox.Checked = False
         Settings.IsPinned = True
         Settings.Quality = 1
-        RefreshPreview()
+        LoadSelectedMask()
         AutoSaveCheckBox.Checked = True
         SettingsTabs.SelectedTab = ThemeTab
         PreviewPicture.Refresh()
@@ -219,7 +219,7 @@ Partial Public Class MainForm
             Settings.ShowDialogMessage("透かしを入れたい画像を読み込んで下さい")
             OnOpenClick(sender, e)
             _hasSourceImage = False
-            _autoScroll = False
+            _watermarkAfterOpen = False
             MuteCheckBox.Checked = True
         End If
         LockCheckBox.Checked = False
@@ -302,7 +302,7 @@ Partial Public Class MainForm
         ZoomScrollBar.Value = Settings.HighlightAlpha
         _isLoading = False
         MainImageBox.AllowDrop = True
-        RefreshPreview()
+        LoadSelectedMask()
         ' Int truncates before assignment: a zoom of 0.5 gives 127, where a rounded assignment
         ' would give 128.
         VolumeScrollBar.Value = Int(Settings.DefaultZoom * 255)
@@ -459,8 +459,8 @@ Partial Public Class MainForm
         End Try
     End Sub
     Private Sub OnTopMostChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles AutoSaveCheckBox2.CheckedChanged
-        _isPinnedBack = AutoSaveCheckBox2.Checked
-        Me.TopMost = _isPinnedBack
+        _keepOnTop = AutoSaveCheckBox2.Checked
+        Me.TopMost = _keepOnTop
         Me.Refresh()
     End Sub
     Private Sub OnSettingsClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles EditMenuItem.Click

@@ -7,8 +7,8 @@ Partial Public Class MainForm
     '表示しているサイズ　の大きさに合わせて　本来の大きさを計算するのに使う。
 
     Private Sub FitWindowToScreen()
-        BaseWidth = _batchSize
-        BaseHeight = _batchIndex
+        BaseWidth = _designClientWidth
+        BaseHeight = _designClientHeight
 
         '▼タイトルバーの大きさの差を見つけます。▼
         Settings.MinScale = 1
@@ -17,11 +17,11 @@ Partial Public Class MainForm
             ' base size at scale 1 and no fitting is done.
             If Command() <> "" Then
                 Settings.MinScale = 1
-                Me.ClientSize = New Size(_batchSize * Settings.MinScale, _batchIndex * Settings.MinScale)
+                Me.ClientSize = New Size(_designClientWidth * Settings.MinScale, _designClientHeight * Settings.MinScale)
                 MaximumSize = Size
                 MinimumSize = Size
-                _fontSize = Me.ClientSize.Width
-                _lineSpacing = Me.ClientSize.Height
+                _maxClientWidth = Me.ClientSize.Width
+                _maxClientHeight = Me.ClientSize.Height
                 Exit Sub
             End If
         End If
@@ -43,8 +43,8 @@ Partial Public Class MainForm
         _chromeWidth = my_Width
         _chromeHeight = my_Height
         '▲タイトルバーの大きさの差を見つけます。▲
-        BaseWidth = _batchSize
-        BaseHeight = _batchIndex
+        BaseWidth = _designClientWidth
+        BaseHeight = _designClientHeight
         Me.ClientSize = New Point(BaseWidth, BaseHeight)
         Settings.MinScale = 1
         With My.Computer.Screen.WorkingArea 'タスクバーを含まないデスクトップ領域
@@ -53,7 +53,7 @@ Partial Public Class MainForm
 
             '▼最小の大きさを指定する
             Me.MinimumSize = New Point(Me.Width * 0.5, Me.Height * 0.5)
-            Settings.MinScale = 320 / _batchSize
+            Settings.MinScale = 320 / _designClientWidth
             Settings.MinScale = 0.5
             Dim ctmp1 As Integer = Me.Width * Settings.MinScale
             Dim ctmp12 As Integer = Me.Height * Settings.MinScale
@@ -66,7 +66,7 @@ Partial Public Class MainForm
             Do
                 ' Shrink by 0.05 steps until the whole window fits the working area. Below 0.1 the
                 ' window is left larger than the screen.
-                Me.ClientSize = New Size(_batchSize * Settings.MinScale, _batchIndex * Settings.MinScale)
+                Me.ClientSize = New Size(_designClientWidth * Settings.MinScale, _designClientHeight * Settings.MinScale)
                 Me.MinimumSize = Size
                 If Me.Width > wax1 Or Me.Height > hax1 Then
                     If Settings.MinScale > 0.1 Then
@@ -83,16 +83,16 @@ Partial Public Class MainForm
             ' Fill the working-area width and derive the height from the base aspect. Example:
             ' area 1920x1040, chrome 16x39, base 983x595. Width 1904 gives height 1152, and
             ' 1152+39 exceeds 1040, so height becomes 1001 and width becomes 1654.
-            Dim hax21 As Integer = wax21 / _batchSize * _batchIndex
+            Dim hax21 As Integer = wax21 / _designClientWidth * _designClientHeight
             If hax21 + my_Height > hax1 Then
                 hax21 = hax1 - my_Height 'プライマリーディスプレイ　有効画面
-                wax21 = hax21 / _batchIndex * _batchSize
+                wax21 = hax21 / _designClientHeight * _designClientWidth
             End If
 
-            ' _fontSize and _lineSpacing hold the largest client size and act as the upper clamp
+            ' _maxClientWidth and _maxClientHeight hold the largest client size and act as the upper clamp
             ' in UpdateScale.
-            _fontSize = wax21
-            _lineSpacing = hax21
+            _maxClientWidth = wax21
+            _maxClientHeight = hax21
             wax21 = wax21 + my_Width
             hax21 = hax21 + my_Height
             MaximumSize = New Size(wax21, hax21)
@@ -115,14 +115,14 @@ Partial Public Class MainForm
     Private Sub UpdateScale()
         If Me.WindowState = FormWindowState.Minimized Then Exit Sub
         ' Guard against re-entry while the scale is being recomputed.
-        If _fontItalic Then Exit Sub
-        _fontItalic = True
+        If _isRescaling Then Exit Sub
+        _isRescaling = True
         Dim Width As Integer = ClientSize.Width
         Dim Height As Integer = ClientSize.Height
 
-        If Width > _fontSize Or Height > _lineSpacing Then
-            Width = _fontSize
-            Height = _lineSpacing
+        If Width > _maxClientWidth Or Height > _maxClientHeight Then
+            Width = _maxClientWidth
+            Height = _maxClientHeight
         End If
 
         Dim aql_a As Single = Width / BaseWidth
@@ -138,17 +138,17 @@ Partial Public Class MainForm
         Else
             Settings.MinScale = bgd_a
         End If
-        If BaseWidth * Settings.MinScale > _fontSize Then
-            Settings.MinScale = _fontSize / BaseWidth
+        If BaseWidth * Settings.MinScale > _maxClientWidth Then
+            Settings.MinScale = _maxClientWidth / BaseWidth
         End If
-        If BaseHeight * Settings.MinScale > _lineSpacing Then
-            Settings.MinScale = _lineSpacing / BaseHeight
+        If BaseHeight * Settings.MinScale > _maxClientHeight Then
+            Settings.MinScale = _maxClientHeight / BaseHeight
         End If
 
         Dim Width1 As Integer = (BaseWidth) * Settings.MinScale
         Dim Height1 As Integer = (BaseHeight) * Settings.MinScale
 
-        _fontItalic = False
+        _isRescaling = False
 
     End Sub
 
@@ -258,7 +258,7 @@ Partial Public Class MainForm
             _lastInput = SearchTextBox.Text
             ' Only records the change. The viewers are updated elsewhere, from
             ' _hasPendingTextChange and the time stamp.
-            _lastActionTime2 = Now
+            _lastTextChangeTime = Now
             _hasPendingTextChange = True
         End If
     End Sub

@@ -11,13 +11,13 @@ Partial Public Class MainForm
     ''' font becomes 20 * 0.8 * 1.5 = 24 pt.
     ''' </summary>
     Private Sub ApplyScaledLayout()
-        ' _fontItalic is the busy flag. Setting ClientSize and control bounds raises Resize and
+        ' _isRescaling is the busy flag. Setting ClientSize and control bounds raises Resize and
         ' Layout events synchronously. A handler that calls back in here returns at once instead
         ' of starting a nested pass over the same controls.
-        If _fontItalic Then Exit Sub
+        If _isRescaling Then Exit Sub
         ' Set before the first control is touched, so the guard already holds when the first
         ' Resize or Layout event fires.
-        _fontItalic = True
+        _isRescaling = True
 
         '画面の大きさを決める
         Me.ClientSize = New Size(1008 * Settings.MinScale, 595 * Settings.MinScale)
@@ -674,7 +674,7 @@ Partial Public Class MainForm
 
         ' The flag is only cleared on normal completion. There is no Try/Finally, so an exception
         ' anywhere above leaves it True, and every later call returns without doing anything.
-        _fontItalic = False
+        _isRescaling = False
     End Sub
 End Class
 End Namespace

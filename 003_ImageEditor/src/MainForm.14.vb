@@ -118,7 +118,7 @@ Partial Public Class MainForm
     End Sub
 
     ''' <summary>
-    ''' Unchecking also disables the box. While loading, clearing the pin leaves _autoScroll and
+    ''' Unchecking also disables the box. While loading, clearing the pin leaves _watermarkAfterOpen and
     ''' _currentStep alone. Otherwise step 21 falls back to 1.
     ''' </summary>
     Private Sub OnEnableCheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MuteCheckBox.CheckedChanged
@@ -127,7 +127,7 @@ Partial Public Class MainForm
         MuteCheckBox.Enabled = MuteCheckBox.Checked
         MuteCheckBox.Refresh()
         If Me._isLoading = False AndAlso Settings.IsPinned = False Then
-            Me._autoScroll = False
+            Me._watermarkAfterOpen = False
             If Me._currentStep = 21 Then Me._currentStep = 1
         End If
     End Sub

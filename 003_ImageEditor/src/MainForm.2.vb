@@ -19,7 +19,7 @@ Partial Public Class MainForm
     Private Sub HandleFormClosed(sender As Object, e As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
         _autoSaveEnabled = False  'アプリケーション終了
         ReservedCloseHook()
-        _engine.RewriteSettings()
+        _settingsFile.RewriteSettings()
 
         'サウンドでタスクの完了を明示します
         My.Computer.Audio.PlaySystemSound(System.Media.SystemSounds.Exclamation)
@@ -52,16 +52,16 @@ Partial Public Class MainForm
         End If
 
         If Settings.ShowOutline = True Then
-            ' True when _fullPath is not empty. VB string comparison treats Nothing as equal to
+            ' True when _savedFilePath is not empty. VB string comparison treats Nothing as equal to
             ' "", so a null path is skipped as well.
-            If _fullPath = "" = False Then
-                If System.IO.File.Exists(_fullPath) Then
-                    Process.Start("explorer", "/Select,""" & _fullPath & """")
+            If _savedFilePath = "" = False Then
+                If System.IO.File.Exists(_savedFilePath) Then
+                    Process.Start("explorer", "/Select,""" & _savedFilePath & """")
                     If SelectedViewerPath = "" Then
-                        Process.Start(_fullPath)
+                        Process.Start(_savedFilePath)
                     Else
                         Dim viewerExe As String = Application.StartupPath & "\半透明Viewer2.exe"
-                        Process.Start(SelectedViewerPath, " /j7 """ & _fullPath & """")
+                        Process.Start(SelectedViewerPath, " /j7 """ & _savedFilePath & """")
                     End If
                 End If
             End If
@@ -79,13 +79,13 @@ Partial Public Class MainForm
         End If
         Settings.DetectWebpSupport()
         If Settings.IsWebpSupported = True Then
-            FilterLabel &= "*.Webp;"
-            Dim length As Integer = _exportFiles.Length
+            ImageFilterPattern &= "*.Webp;"
+            Dim length As Integer = _imageExtensions.Length
             ' ReDim Preserve with the old length as upper bound adds exactly one slot: 3 entries
-            ' become 4, and ".webp" goes in index 3. _exportFiles must already be assigned, or
+            ' become 4, and ".webp" goes in index 3. _imageExtensions must already be assigned, or
             ' .Length throws.
-            ReDim Preserve Me._exportFiles(length)
-            _exportFiles(length) = ".webp"
+            ReDim Preserve Me._imageExtensions(length)
+            _imageExtensions(length) = ".webp"
         End If
 
         ' Leaves the maximized state before _originalSize and _baseClientSize are captured, so
@@ -96,8 +96,8 @@ Partial Public Class MainForm
         _originalSize = Size
         _baseClientSize = ClientSize
         FitCaptionFont()
-        _engine.Initialize()
-        _engine.ReadSettings()
+        _settingsFile.Initialize()
+        _settingsFile.ReadSettings()
         ' Built after ReadSettings so the stored components are used. Color.FromArgb throws if any
         ' component is outside 0..255.
         Settings.HighlightColor = Color.FromArgb(Settings.HighlightRed, Settings.HighlightGreen, Settings.HighlightBlue)
@@ -105,8 +105,8 @@ Partial Public Class MainForm
         If Directory.Exists(ImageFolder) = False Then
             Directory.CreateDirectory(ImageFolder)
         End If
-        If Directory.Exists(_baseName) = False Then
-            Directory.CreateDirectory(_baseName)
+        If Directory.Exists(_outputBaseFolder) = False Then
+            Directory.CreateDirectory(_outputBaseFolder)
         End If
 
         CreateDefaultFont()
@@ -114,7 +114,7 @@ Partial Public Class MainForm
 
         ReadBatchFromFile()
 
-        OnFormLoad(sender, e)
+        ProcessCommandLineImage(sender, e)
 
         If Settings.IsCropping = False Then
             _isLoading2 = False
@@ -125,12 +125,12 @@ Partial Public Class MainForm
 
         DrawRadialPattern()
         FilterTextBox.Text = Settings.Word
-        If _activeToken = "" = False Then
+        If _sourcePath = "" = False Then
 
-            If System.IO.File.Exists(_activeToken) Then
-                If _activeToken = Settings.BeforeCutPath Then
+            If System.IO.File.Exists(_sourcePath) Then
+                If _sourcePath = Settings.BeforeCutPath Then
                     Try
-                        LoadImage(_activeToken)
+                        LoadImage(_sourcePath)
                         DropButton.Enabled = False
                         ApplyButton.Enabled = False
                         DropButton.Visible = False
@@ -221,7 +221,7 @@ Partial Public Class MainForm
         MuteCheckBox.Checked = Settings.IsPinned
         MuteCheckBox.Enabled = Settings.IsPinned
 
-        _autoScroll = Settings.IsPinned
+        _watermarkAfterOpen = Settings.IsPinned
         NotifyCheckBox.Checked = Settings.IsInverted
         ReminderCheckBox.Checked = Settings.AutoSave
         ConfirmCheckBox.Checked = Settings.AutoFit
@@ -229,10 +229,10 @@ Partial Public Class MainForm
         ZoomScrollBar.Value = Settings.HighlightAlpha
         ReadOnlyCheckBox.Checked = Settings.ShowOutline
         ConfirmCheckBox2.Checked = Settings.ShowHint
-        AutoSaveCheckBox2.Checked = _isPinnedBack
+        AutoSaveCheckBox2.Checked = _keepOnTop
 
         MainImageBox.AllowDrop = True
-        RefreshPreview()
+        LoadSelectedMask()
         IsAlphaMode = False
         _needsRedraw = True
         ShowHintCheckBox.Checked = Settings.IsEnabled
@@ -291,7 +291,7 @@ Partial Public Class MainForm
 
         _currentStep = 1
         _isLoading2 = False
-        If _activeToken = Settings.BeforeCutPath Then
+        If _sourcePath = Settings.BeforeCutPath Then
             LoadImage(Settings.BeforeCutPath)
             UpdateStepInstructions()
             OnStateTimerTick(sender, e)
@@ -306,7 +306,7 @@ Partial Public Class MainForm
         MyBase.Show()
         Application.DoEvents()
 
-        If _isPinnedBack Then
+        If _keepOnTop Then
             Me.SendToBack()     '背面に移動
         End If
 
@@ -319,14 +319,14 @@ Partial Public Class MainForm
         MyBase.Opacity = 1 'ガタツキ防止
 
 
-        _invertMask = True
+        _startupDone = True
 
         ' Settings are read a second time here, so values changed during loading are replaced from
         ' the file before the checkbox is refreshed. Cropping mode then forces IsReserved off and
         ' locks its controls.
         If Settings.IsCropping Then
-            _activeToken = ""
-            _engine.ReadSettings()
+            _sourcePath = ""
+            _settingsFile.ReadSettings()
             ShowHintCheckBox.Checked = Settings.IsEnabled
             Settings.IsReserved = False
             AutoSaveCheckBox.Checked = Settings.IsReserved
@@ -358,7 +358,7 @@ Partial Public Class MainForm
 
         ' Parsed as (WindowState = Minimized) = False Or ..., so the refresh is skipped only while
         ' the form is minimized and still initializing.
-        If WindowState = FormWindowState.Minimized = False Or _isInitializing = False Then
+        If WindowState = FormWindowState.Minimized = False Or _isAutoProcessing = False Then
             ResizeImagePreviews()
             Me.Refresh()
         End If
@@ -373,7 +373,7 @@ Partial Public Class MainForm
         End If
         Dim ax As Long
         If _hasPendingTextChange Then
-            ax = DateAndTime.DateDiff(DateInterval.Second, _lastActionTime2, Now())
+            ax = DateAndTime.DateDiff(DateInterval.Second, _lastTextChangeTime, Now())
             ' The typed text is applied only when the last edit is 2 to 4 whole seconds old;
             ' DateDiff counts second boundaries crossed. ReadOnly blocks typing while the viewers
             ' update.
@@ -432,7 +432,7 @@ Partial Public Class MainForm
             ' At 500 ms each colour shows for half a second.
             _blinkToggle = _blinkToggle = False
             If _confirmOverwrite Then
-                If _exportPending Or Settings.AllowPaste = False Then
+                If _isTextDialogOpen Or Settings.AllowPaste = False Then
                     DetailLabel.BackColor = System.Windows.Forms.Control.DefaultBackColor
                     CancelButton3.ForeColor = System.Windows.Forms.Control.DefaultForeColor
                 Else
@@ -444,7 +444,7 @@ Partial Public Class MainForm
                     End If
                 End If
             Else
-                If _exportPending Or Settings.AllowPaste = False Then
+                If _isTextDialogOpen Or Settings.AllowPaste = False Then
                     DetailLabel.BackColor = System.Windows.Forms.Control.DefaultBackColor
                     StatusLabel3.BackColor = System.Windows.Forms.Control.DefaultBackColor
                     CancelButton3.BackColor = System.Windows.Forms.Control.DefaultBackColor
@@ -612,7 +612,7 @@ limitCheck:
         ' gives a label at (44,34) sized 112x42.
         Dim dx As Integer = 6
         Dim dy As Integer = 6
-        If _fontBold = False Then
+        If _hasUnsavedImage = False Then
             DetailLabel.Visible = True
             DetailLabel.Top = DropButton.Top - dy
             DetailLabel.Left = DropButton.Left - dx
@@ -634,8 +634,8 @@ limitCheck:
     Private Sub ReservedCloseHook()
     End Sub
 
-    Private Sub RenderSourceWithOverlay()
-        If _isInitializing = False Then
+    Private Sub RedrawDisplayFromSource()
+        If _isAutoProcessing = False Then
             _displayBitmap = New Bitmap(_sourceImage.Width, _sourceImage.Height)
         End If
         _displayBitmap.Dispose()
@@ -658,7 +658,7 @@ limitCheck:
         nr = New Rectangle(0, 0, nw, nh)
 
         gr.DrawImage(_sourceImage, nr, 0, 0, nw, nh, GraphicsUnit.Pixel, ia)
-        If WindowState = FormWindowState.Minimized = False Or _isInitializing = False Then
+        If WindowState = FormWindowState.Minimized = False Or _isAutoProcessing = False Then
             ResizeImagePreviews()
             Me.Refresh()
         End If

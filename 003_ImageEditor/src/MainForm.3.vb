@@ -420,7 +420,7 @@ Partial Public Class MainForm
         Dim o2 As Bitmap
         ' During initialization the boxes are left alone. The selected material and page folder
         ' are still resolved.
-        If _isInitializing Then GoTo jp1
+        If _isAutoProcessing Then GoTo jp1
 
         For i = 0 To _materialFiles.Length - 1
             f = _materialFiles(i)
@@ -564,7 +564,7 @@ jp1:
 
         ' On the initializing pass the six slots keep their current images. Otherwise they are
         ' reset to disabled 56x56 placeholders before the folder is read.
-        If _isInitializing Then GoTo jp1
+        If _isAutoProcessing Then GoTo jp1
 
         pmf = New Bitmap(56, 56)
         bmg3 = Graphics.FromImage(pmf)
@@ -607,7 +607,7 @@ jp1:
 
     ''' <summary>
     ''' dx counts only accepted files, and the slots fill in reverse, so file 1 goes to
-    ''' ThumbnailSix. When _isInitializing is set, paths are recorded without loading images.
+    ''' ThumbnailSix. When _isAutoProcessing is set, paths are recorded without loading images.
     ''' _pageFilePaths is indexed 1 to 6, so it needs at least seven elements.
     ''' </summary>
     Private Sub AddPageThumbnail(ByRef source As String, ByRef thumb As Bitmap, ByRef dx As Integer)
@@ -628,7 +628,7 @@ jp1:
 
         dx += 1
 
-        If _isInitializing Then GoTo jp1
+        If _isAutoProcessing Then GoTo jp1
 
         i2 = Image.FromFile(filePath.Replace("\"c, IO.Path.DirectorySeparatorChar))
         thumb = New Bitmap(ThumbnailBox1.Width, ThumbnailBox1.Height)
@@ -680,7 +680,7 @@ jp1:
 
         If Not System.IO.File.Exists(_pageFilePaths(ii)) Then
             Settings.Quality = 2
-            RefreshPreview()
+            LoadSelectedMask()
             Exit Sub
         End If
 
@@ -700,7 +700,7 @@ jp1:
         MaskImage = o3.Clone
         o3.Dispose()
 
-        If _isInitializing Then GoTo jp1
+        If _isAutoProcessing Then GoTo jp1
         IsAlphaMode = False
         _needsRedraw = True
 
@@ -721,7 +721,7 @@ jp1:
 
     End Sub
     Public Sub RedrawView()
-        RenderSourceWithOverlay()
+        RedrawDisplayFromSource()
     End Sub
     Public Sub OnViewActivated()
         RedrawView()

@@ -10,7 +10,7 @@ Partial Public Class MainForm
     Private Sub OnOpenClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FileMenuItem.Click, DropButton.Click
         OpenImageDialog.InitialDirectory = Environment.GetFolderPath(Environment.SpecialFolder.MyPictures)
         OpenImageDialog.FileName = _currentFilePath
-        OpenImageDialog.Filter = "イメージ|" & FilterLabel & "|JPEG形式|*.jpg;*.jpeg;*.jpe;*.jfif;|PNG形式|*.png;|BMP形式|*.bmp;*.dib;|TIFF形式|*.tiff;*.tif;|GIF形式|*.gif"
+        OpenImageDialog.Filter = "イメージ|" & ImageFilterPattern & "|JPEG形式|*.jpg;*.jpeg;*.jpe;*.jfif;|PNG形式|*.png;|BMP形式|*.bmp;*.dib;|TIFF形式|*.tiff;*.tif;|GIF形式|*.gif"
         If Settings.IsWebpSupported Then
             OpenImageDialog.Filter &= ";|Webp形式|*.webp"
         End If
@@ -21,11 +21,11 @@ Partial Public Class MainForm
         End If
         Dim filerr As String = OpenImageDialog.FileName
         LoadImage((filerr))
-        If _autoScroll Then
+        If _watermarkAfterOpen Then
             _hasSourceImage = True
             OnResetClick((sender), (e))
             _hasSourceImage = False
-            _autoScroll = False
+            _watermarkAfterOpen = False
         End If
         RestoreTopMost()
     End Sub
@@ -116,8 +116,8 @@ Partial Public Class MainForm
         RenderOverlays()
         UpdatePreview()
         ResizeImagePreviews()
-        RenderSourceWithOverlay()
-        _fontBold = True
+        RedrawDisplayFromSource()
+        _hasUnsavedImage = True
         UpdatePreview()
         ApplyCrop()
         RenderOverlays()
@@ -137,11 +137,11 @@ Partial Public Class MainForm
             SaveImageDialog.InitialDirectory = Environment.GetFolderPath(Environment.SpecialFolder.MyPictures)
             SaveImageDialog.FileName = _currentFilePath
         Else
-            ' BuildOutputPath reads the path from _activeToken, so the current file is put there
-            ' first. The generated file name comes back in _fontName.
-            _activeToken = _currentFilePath
+            ' BuildOutputPath reads the path from _sourcePath, so the current file is put there
+            ' first. The generated file name comes back in _outputFileName.
+            _sourcePath = _currentFilePath
             BuildOutputPath()
-            SaveImageDialog.FileName = _fontName
+            SaveImageDialog.FileName = _outputFileName
 
             Select Case Settings.StepCount
                 Case 0
@@ -213,7 +213,7 @@ Partial Public Class MainForm
             savedBitmap.Dispose()
             SetPathParts(SaveName_p)
             Settings.ShowDialogMessage("変更後の画像を保存しました")
-            _fontBold = False
+            _hasUnsavedImage = False
             RestoreTopMost()
             Exit Do
         Loop
@@ -229,7 +229,7 @@ Partial Public Class MainForm
     ''' empty directory.
     ''' </summary>
     Private Sub SetPathParts(ByVal f1Name As Object)
-        _directoryPath = ""
+        _savedFolder = ""
         Dim File_f As Integer
         Dim File_g As String = ""
         File_f = 0
@@ -240,12 +240,12 @@ Partial Public Class MainForm
                 File_h = 1
             End If
         Next
-        _directoryPath = Mid(CStr(f1Name), 1, File_f)
-        _fullPath = CStr(f1Name)
+        _savedFolder = Mid(CStr(f1Name), 1, File_f)
+        _savedFilePath = CStr(f1Name)
     End Sub
 #End Region
 #Region "起動"
-    Private Sub OnFormLoad(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ProcessCommandLineImage(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Dim KariSaveName As String
         Dim kariio As Boolean
         Dim fro As String
@@ -259,48 +259,48 @@ Partial Public Class MainForm
 
         ' Command() returns the whole argument string. One leading and one trailing quote are
         ' removed, so a quoted path with spaces compares as a plain path.
-        _activeToken = Command()
+        _sourcePath = Command()
 
-        If _activeToken = "" Then
-            _isInitializing = False
+        If _sourcePath = "" Then
+            _isAutoProcessing = False
             Exit Sub
         End If
         Dim filepath6 As String
-        filepath6 = Mid(_activeToken, 1, 1)
+        filepath6 = Mid(_sourcePath, 1, 1)
         If (filepath6 = Chr(34)) Then
-            _activeToken = Mid(_activeToken, 2, Len(_activeToken) - 1)
+            _sourcePath = Mid(_sourcePath, 2, Len(_sourcePath) - 1)
 
         End If
-        filepath6 = Microsoft.VisualBasic.Right(_activeToken, 1)
+        filepath6 = Microsoft.VisualBasic.Right(_sourcePath, 1)
 
         If (filepath6 = Chr(34)) Then
-            _activeToken = Microsoft.VisualBasic.Left(_activeToken, Len(_activeToken) - 1)
+            _sourcePath = Microsoft.VisualBasic.Left(_sourcePath, Len(_sourcePath) - 1)
         End If
         Me.Opacity = 1
 
         ' A folder argument ends the process after the message.
-        If IO.Directory.Exists(_activeToken) Then
+        If IO.Directory.Exists(_sourcePath) Then
             Settings.ShowDialogMessage("このプログラムでは起動時にフォルダを直接指定することはできません" & vbCrLf & _
                "「フォルダ毎DragDrop.exe」や「DragDrop機能拡張ランチャ」などを介して行って下さい")
             End
         End If
-        If _activeToken <> Settings.BeforeCutPath Then
+        If _sourcePath <> Settings.BeforeCutPath Then
             Settings.IsCropping = False
             _isLoading2 = False
         End If
         'ショートカットならリンク先のファイルを使う
         Dim Fileext As String
-        Fileext = Microsoft.VisualBasic.Right(_activeToken, 4)
+        Fileext = Microsoft.VisualBasic.Right(_sourcePath, 4)
         ' A shortcut is replaced by its target, and the extension test is repeated on the target.
         If Fileext.ToLower() = ".lnk" Then
-            ResolveShortcut(_activeToken, fro, frofol, shortcutFlag)
-            _activeToken = fro
-            If Not IO.File.Exists(_activeToken) Then
+            ResolveShortcut(_sourcePath, fro, frofol, shortcutFlag)
+            _sourcePath = fro
+            If Not IO.File.Exists(_sourcePath) Then
                 RefreshTimer.Enabled = True
                 Settings.ShowDialogMessage("画像ファイルが見つかりません")
                 End
             End If
-            Fileext = Microsoft.VisualBasic.Right(_activeToken, 4)
+            Fileext = Microsoft.VisualBasic.Right(_sourcePath, 4)
         End If
         ' The last four characters decide the format, and "TIFF" covers ".tiff". Anything else
         ' enables RefreshTimer, whose Tick handler ends the process.
@@ -327,10 +327,10 @@ Partial Public Class MainForm
             My.Forms.CaptionForm.SetCaption(Settings.MessageTitle)
             My.Forms.CaptionForm.CaptionBox.Text = Settings.MessageTitle
             My.Forms.CaptionForm.ApplyCaption()
-            _isInitializing = True
+            _isAutoProcessing = True
             LoadMaterialImages()
-            _isInitializing = True
-            KariSaveName = _activeToken
+            _isAutoProcessing = True
+            KariSaveName = _sourcePath
 
             ' This Static is separate from the one in LoadImage, so each of the two methods
             ' registers at most once.
@@ -353,7 +353,7 @@ Partial Public Class MainForm
                 Settings.ZoomStep = OpacityScrollBar.Value / 255
                 Settings.DefaultZoom = VolumeScrollBar.Value / 255
                 Settings.IsCropping = True
-                _isInitializing = False
+                _isAutoProcessing = False
                 Exit Sub
             End If
 
@@ -400,7 +400,7 @@ Partial Public Class MainForm
             RefreshLabels()
             PreviewPicture.Refresh()
             Settings.IsEnabled = False
-            RefreshPreview()
+            LoadSelectedMask()
             UpdatePreview()
             ApplyCrop()
             BuildOutputPath()
@@ -429,7 +429,7 @@ Partial Public Class MainForm
             End If
 
             End
-            _isInitializing = False
+            _isAutoProcessing = False
         End If
     End Sub
 #End Region
@@ -443,8 +443,8 @@ Partial Public Class MainForm
         ' Scanning from the end, the first dot met is the last one, so only the final extension is
         ' dropped. Setting i to 1 stops the scan at the last backslash, so dots in folder names
         ' are ignored.
-        For i As Integer = Len(_activeToken) To 1 Step -1
-            Dim ch As String = Mid(_activeToken, i, 1)
+        For i As Integer = Len(_sourcePath) To 1 Step -1
+            Dim ch As String = Mid(_sourcePath, i, 1)
             If ch = "\" Or ch = IO.Path.DirectorySeparatorChar Then
                 sepPos = i
                 i = 1
@@ -459,15 +459,15 @@ Partial Public Class MainForm
         ' Example: "C:\pics\a.b.jpg" gives sepPos 8 and dotPos 12, so baseName is "a.b" and folder
         ' is "C:\pics\" with its trailing backslash. The name needs an extension after the last
         ' backslash, because dotPos stays 0 without one.
-        baseName = Mid(_activeToken, sepPos + 1, dotPos - sepPos - 1)
-        folder = Mid(_activeToken, 1, sepPos)
+        baseName = Mid(_sourcePath, sepPos + 1, dotPos - sepPos - 1)
+        folder = Mid(_sourcePath, 1, sepPos)
         If Settings.StepCount = 0 Then
             folder = Environment.GetFolderPath(Environment.SpecialFolder.Desktop) & "\"
             Dim cropFolder As String = folder & "切り抜き\" & _cropFolderName
             ' An existing crop folder is always used. A missing one is created only during
-            ' command-line startup, when _isInitializing is True. When run interactively, the file
+            ' command-line startup, when _isAutoProcessing is True. When run interactively, the file
             ' goes straight onto the desktop instead.
-            If Directory.Exists(cropFolder) Or _isInitializing Then
+            If Directory.Exists(cropFolder) Or _isAutoProcessing Then
                 folder = cropFolder & "\"
                 If Not Directory.Exists(cropFolder) Then
                     Directory.CreateDirectory(cropFolder)
@@ -481,7 +481,7 @@ Partial Public Class MainForm
         If Settings.IsInverted Then
             outPath = folder & baseName & ".png"
             _outputPath = outPath
-            _fontName = baseName & ".png"
+            _outputFileName = baseName & ".png"
         Else
             ' This counts up from 1 to the first unused name. For example, with a_1.png and
             ' a_2.png present, the output is a_3.png. The extension is always .png, whatever the
@@ -492,7 +492,7 @@ Partial Public Class MainForm
                 outPath = folder & baseName & "_" & number & ".png"
             Loop While File.Exists(outPath)
             _outputPath = outPath
-            _fontName = baseName & "_" & CStr(number) & ".png"
+            _outputFileName = baseName & "_" & CStr(number) & ".png"
         End If
     End Sub
 #End Region
@@ -558,31 +558,31 @@ Partial Public Class MainForm
         Dim fileou As Integer
         Dim filepath3 As String
 
-        _activeToken = Command()
-        If _activeToken = "" Then
-            _isInitializing = False
+        _sourcePath = Command()
+        If _sourcePath = "" Then
+            _isAutoProcessing = False
             Exit Sub
         End If
-        filepath3 = Mid(_activeToken, 1, 1)
+        filepath3 = Mid(_sourcePath, 1, 1)
         If filepath3 = Chr(34) Then
-            _activeToken = Mid(_activeToken, 2, Len(_activeToken) - 1)
+            _sourcePath = Mid(_sourcePath, 2, Len(_sourcePath) - 1)
         End If
 
-        filepath3 = Microsoft.VisualBasic.Right(_activeToken, 1)
+        filepath3 = Microsoft.VisualBasic.Right(_sourcePath, 1)
         If filepath3 = Chr(34) Then
-            _activeToken = Microsoft.VisualBasic.Left(_activeToken, Len(_activeToken) - 1)
+            _sourcePath = Microsoft.VisualBasic.Left(_sourcePath, Len(_sourcePath) - 1)
         End If
 
         ' "/I" means the file list comes from BatchListPath.
-        If _activeToken = "/I" Then
+        If _sourcePath = "/I" Then
             Me.Opacity = 1
             'リストファイルが存在しないとき
             If Not System.IO.File.Exists(BatchListPath) Then
-                _isDragging = False
+                _isBatchRun = False
                 Exit Sub
             End If
-            _isDragging = True
-            _dragStartX = 0
+            _isBatchRun = True
+            _batchCount = 0
             Dim appsousai As String
             appsousai = ""
             fileou = FreeFile()
@@ -593,11 +593,11 @@ Do_1:
             ' with "END", followed by the pending count.
             Input(fileou, appsousai)
             If System.IO.File.Exists(appsousai) Then
-                _dragStartX = _dragStartX + 1
-                ' _fileList is filled from index 1. Index 0 stays unused, and _dragStartX holds
+                _batchCount = _batchCount + 1
+                ' _batchFiles is filled from index 1. Index 0 stays unused, and _batchCount holds
                 ' the count.
-                ReDim Preserve _fileList(_dragStartX)
-                _fileList(_dragStartX) = appsousai
+                ReDim Preserve _batchFiles(_batchCount)
+                _batchFiles(_batchCount) = appsousai
             End If
 
             If appsousai <> "END" Then
@@ -606,11 +606,11 @@ Do_1:
             Input(fileou, Settings.PendingCount)
 
             FileClose(fileou)
-            If _dragStartX = 0 Then
-                _isDragging = False
+            If _batchCount = 0 Then
+                _isBatchRun = False
             End If
             ' The process ends once the batch is done.
-            If _isDragging Then
+            If _isBatchRun Then
                 ProcessImageBatch()
                 End
             End If
@@ -621,32 +621,32 @@ Do_1:
 #Region "複数ﾌｧｲﾙ選択から開いた場合 ファイルリストを読み込む"
     Private Sub ReadBatchFromFile()
         Dim filepath4 As String
-        _activeToken = Command()
-        If _activeToken = "" Then
-            _isInitializing = False
+        _sourcePath = Command()
+        If _sourcePath = "" Then
+            _isAutoProcessing = False
             Exit Sub
         End If
-        filepath4 = Mid(_activeToken, 1, 1)
+        filepath4 = Mid(_sourcePath, 1, 1)
         If filepath4 = Chr(34) Then
-            _activeToken = Mid(_activeToken, 2, Len(_activeToken) - 1)
+            _sourcePath = Mid(_sourcePath, 2, Len(_sourcePath) - 1)
         End If
 
-        filepath4 = Microsoft.VisualBasic.Right(_activeToken, 1)
+        filepath4 = Microsoft.VisualBasic.Right(_sourcePath, 1)
 
         If filepath4 = Chr(34) Then
-            _activeToken = Microsoft.VisualBasic.Left(_activeToken, Len(_activeToken) - 1)
+            _sourcePath = Microsoft.VisualBasic.Left(_sourcePath, Len(_sourcePath) - 1)
         End If
 
 
-        If _activeToken = "/I" Then
+        If _sourcePath = "/I" Then
             'リストファイルが存在しないとき
             If Not System.IO.File.Exists(BatchListFile) Then
-                _isDragging = False
+                _isBatchRun = False
                 Exit Sub
             End If
 
-            _isDragging = True
-            _dragStartX = 0
+            _isBatchRun = True
+            _batchCount = 0
             Dim appsousai As String
             appsousai = ""
             Dim file As System.IO.StreamReader
@@ -657,9 +657,9 @@ Do_1:
 Do_1:
             appsousai = file.ReadLine
             If System.IO.File.Exists(appsousai) Then
-                _dragStartX = _dragStartX + 1
-                ReDim Preserve _fileList(_dragStartX)
-                _fileList(_dragStartX) = appsousai
+                _batchCount = _batchCount + 1
+                ReDim Preserve _batchFiles(_batchCount)
+                _batchFiles(_batchCount) = appsousai
             End If
             If appsousai <> "END" Then
                 GoTo Do_1
@@ -668,10 +668,10 @@ Do_1:
             ' Val takes the leading number of the line, and text without one gives 0.
             Settings.PendingCount = Val(appsousai)
             file.Close()
-            If _dragStartX = 0 Then
-                _isDragging = False
+            If _batchCount = 0 Then
+                _isBatchRun = False
             End If
-            If _isDragging Then
+            If _isBatchRun Then
                 ProcessImageBatch()
                 End
             End If

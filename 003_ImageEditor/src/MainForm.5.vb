@@ -10,7 +10,7 @@ Partial Public Class MainForm
     '変数初期化
     Private Sub ProcessImageBatch()
 
-        ' Each image entry of _fileList is loaded, optionally shrunk, masked with the current
+        ' Each image entry of _batchFiles is loaded, optionally shrunk, masked with the current
         ' settings, and saved to _outputPath. Input controls are disabled first.
         _isBusy = True
 
@@ -64,7 +64,7 @@ Partial Public Class MainForm
         ix = Settings.BoxY
         iy = Settings.BoxHeight
 
-        _isInitializing = True
+        _isAutoProcessing = True
 
         Settings.IsEnabled = False
 
@@ -94,7 +94,7 @@ Partial Public Class MainForm
         EnableCheckBox2.Checked = Settings.IsSelecting
         LockCheckBox.Checked = Settings.IsCancelled
         AutoSaveCheckBox.Checked = Settings.IsReserved
-        _previewView.Show()
+        _progressForm.Show()
 
         Dim c, d As Integer
 
@@ -112,13 +112,13 @@ Partial Public Class MainForm
         Dim s As String
         Dim bm1 As Bitmap
 
-        ' Entries 1 through _dragStartX of _fileList are processed; index 0 is not read here.
-        For i = 1 To _dragStartX
+        ' Entries 1 through _batchCount of _batchFiles are processed; index 0 is not read here.
+        For i = 1 To _batchCount
 
 
             ' _isBusy becomes False the first time the window is found not minimized and stays
             ' False for the rest of the run. Until then, preview resizing here and the refresh in
-            ' RefreshPreview are skipped.
+            ' LoadSelectedMask are skipped.
             If WindowState <> FormWindowState.Minimized Then
                 _isBusy = False
             End If
@@ -134,14 +134,14 @@ Partial Public Class MainForm
 
             ' Must be set before VerifyRequiredFiles, which ends the program if this path no
             ' longer exists.
-            _activeToken = _fileList(i)
+            _sourcePath = _batchFiles(i)
             Settings.MaxRetries = i
-            Settings.RetryCount = _dragStartX
-            _previewView.UpdateProgressTitle()
+            Settings.RetryCount = _batchCount
+            _progressForm.UpdateProgressTitle()
             VerifyRequiredFiles()
 
             '不正拡張子を間引く
-            s = Microsoft.VisualBasic.Right(_activeToken, 4)
+            s = Microsoft.VisualBasic.Right(_sourcePath, 4)
             Select Case s.ToLower()
                 Case ".bmp"
                     isImage = True
@@ -173,20 +173,20 @@ Partial Public Class MainForm
                     isImage = True
 
                 Case Else
-                    _isInitializing = False
+                    _isAutoProcessing = False
                     isImage = False
                     d = d + 1
             End Select
 
             If isImage = True Then
 
-                _isInitializing = True
+                _isAutoProcessing = True
                 LoadMaterialImages()
 
                 Try
                     ' A file that cannot be converted is skipped and counted neither as saved nor
                     ' as rejected.
-                    bm1 = Settings.ConvertToBitmap(_activeToken)
+                    bm1 = Settings.ConvertToBitmap(_sourcePath)
                 Catch ex As Exception
                     Continue For
                 End Try
@@ -240,14 +240,14 @@ Partial Public Class MainForm
                 ApplyFlip()
 
 
-                HintLabel.Text = "" + _activeToken
+                HintLabel.Text = "" + _sourcePath
 
                 ' Taken after ApplyFlip, unlike _backupBitmap.
                 If _sourceImage IsNot Nothing Then _sourceImage.Dispose()
                 _sourceImage = CType(_displayBitmap.Clone, Bitmap)
-                ' _isInitializing is True here, so RefreshPreview only rebuilds MaskImage and
+                ' _isAutoProcessing is True here, so LoadSelectedMask only rebuilds MaskImage and
                 ' returns before drawing overlays.
-                RefreshPreview()
+                LoadSelectedMask()
                 UpdatePreview()
                 ApplyCrop()
                 BuildOutputPath()
@@ -268,7 +268,7 @@ Partial Public Class MainForm
                 size = CInt(w2 * h2 * 4 / 1000)
                 c = c + 1
 
-                _isInitializing = False
+                _isAutoProcessing = False
             End If
         Next
 
@@ -286,7 +286,7 @@ Partial Public Class MainForm
 
         ' Each check sets Aborted, shows a message, and then calls End. End stops the whole
         ' process at once, without running form closing events.
-        If System.IO.File.Exists(_cgFolder) = True Then
+        If System.IO.File.Exists(_abortFlagFile) = True Then
             Aborted = True
             Settings.ShowDialogMessage("強制終了します")
             End
@@ -299,7 +299,7 @@ Partial Public Class MainForm
         End If
 
 
-        If System.IO.File.Exists(_activeToken) = False Then
+        If System.IO.File.Exists(_sourcePath) = False Then
             Aborted = True
             Settings.ShowDialogMessage("ファイルが消去された形跡があるので強制終了します")
             End
@@ -434,7 +434,7 @@ Partial Public Class MainForm
 
             ResizeImagePreviews()
 
-            _fontBold = True
+            _hasUnsavedImage = True
 
 
             ' The layout is recomputed here only while IsCancelled is set.
@@ -465,7 +465,7 @@ Partial Public Class MainForm
             PreviewImageBox.Refresh()
 
 
-            ' Step 2 marks a loaded image; RefreshPreview moves it to 3 on the next mask pick.
+            ' Step 2 marks a loaded image; LoadSelectedMask moves it to 3 on the next mask pick.
             _currentStep = 2
             HideResultPanels()
 
@@ -484,9 +484,9 @@ Partial Public Class MainForm
         End If
 
         Dim i As Integer
-        ' The loop starts at 1, so _exportFiles(0) is never matched. The comparison ignores case.
-        For i = 1 To _exportFiles.Length - 1
-            If _exportFiles(i).ToLower() = s.tolower() Then
+        ' The loop starts at 1, so _imageExtensions(0) is never matched. The comparison ignores case.
+        For i = 1 To _imageExtensions.Length - 1
+            If _imageExtensions(i).ToLower() = s.tolower() Then
                 Return True
             End If
         Next
@@ -521,248 +521,248 @@ Partial Public Class MainForm
     Private Sub SelectPreset0(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox28.MouseDown
 
         Settings.Quality = 0
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
     Private Sub SelectPreset1(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox1.MouseDown
         Settings.Quality = 1
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
     Private Sub SelectPreset2(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox2.MouseDown
         Settings.Quality = 2
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
     Private Sub SelectPreset3(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox3.MouseDown
         Settings.Quality = 3
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
     Private Sub SelectPreset4(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox4.MouseDown
         Settings.Quality = 4
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
     Private Sub SelectPreset5(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox5.MouseUp
         Settings.Quality = 5
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
     Private Sub SelectPreset6(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox6.MouseUp
         Settings.Quality = 6
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
     Private Sub SelectPreset7(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox7.MouseUp
         Settings.Quality = 7
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
     Private Sub SelectPreset8(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox8.MouseUp
         Settings.Quality = 8
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
     Private Sub SelectPreset9(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox14.MouseUp
         Settings.Quality = 9
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
     Private Sub SelectPreset10(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox13.MouseUp
         Settings.Quality = 10
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
     Private Sub SelectPreset11(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox12.MouseUp
         Settings.Quality = 11
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
     Private Sub SelectPreset12(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox11.MouseUp
         Settings.Quality = 12
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
     Private Sub SelectPreset13(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox10.MouseUp
         Settings.Quality = 13
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
     Private Sub SelectPreset14(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox9.MouseUp
         Settings.Quality = 14
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
     Private Sub SelectPreset15(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox25.MouseUp
         Settings.Quality = 15
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
     Private Sub SelectPreset16(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox24.MouseUp
         Settings.Quality = 16
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
     Private Sub SelectPreset17(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox23.MouseUp
         Settings.Quality = 17
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
     Private Sub SelectPreset18(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox22.MouseUp
         Settings.Quality = 18
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
     Private Sub SelectPreset19(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox21.MouseUp
         Settings.Quality = 19
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
     Private Sub SelectPreset20(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox20.MouseUp
         Settings.Quality = 20
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
     Private Sub SelectPreset21(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox19.MouseUp
         Settings.Quality = 21
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
     Private Sub SelectPreset22(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox18.MouseUp
         Settings.Quality = 22
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
     Private Sub SelectPreset23(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox17.MouseUp
         Settings.Quality = 23
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
     Private Sub SelectPreset24(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox16.MouseUp
         Settings.Quality = 24
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
     Private Sub SelectPreset25(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox15.MouseUp
         Settings.Quality = 25
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
     Private Sub SelectPreset26(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox27.MouseUp
         Settings.Quality = 26
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
     Private Sub SelectPreset27(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureTwo.MouseUp
         Settings.Quality = 27
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
     Private Sub SelectPreset28(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureOne.MouseUp
         Settings.Quality = 28
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
     Private Sub SelectPreset29(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureFive.MouseUp
         Settings.Quality = 29
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
     Private Sub SelectPreset30(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureFour.MouseUp
         Settings.Quality = 30
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
     Private Sub SelectPreset31(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureThree.MouseUp
         Settings.Quality = 31
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
     Private Sub SelectPreset32(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureEight.MouseUp
         Settings.Quality = 32
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
     Private Sub SelectPreset33(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureSeven.MouseUp
         Settings.Quality = 33
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
     Private Sub SelectPreset34(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureSix.MouseUp
         Settings.Quality = 34
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
     Private Sub SelectPreset35(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureEleven.MouseUp
         Settings.Quality = 35
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
     Private Sub SelectPreset36(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureTen.MouseUp
         Settings.Quality = 36
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
     Private Sub SelectPreset37(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureNine.MouseUp
         Settings.Quality = 37
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
     Private Sub SelectPreset38(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailPicture.MouseUp
         Settings.Quality = 38
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
     Private Sub SelectPreset39(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles EmblemPicture.MouseUp
         Settings.Quality = 39
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
     Private Sub SelectPreset40(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles FramePicture.MouseUp
         Settings.Quality = 40
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
     Private Sub SelectPreset41(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles CoverPicture.MouseUp
         Settings.Quality = 41
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
     Private Sub SelectPreset42(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles BadgePicture.MouseUp
         Settings.Quality = 42
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
     Private Sub SelectPreset43(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles AvatarPicture.MouseUp
         Settings.Quality = 43
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
     Private Sub SelectPreset44(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles LogoPicture.MouseUp
         Settings.Quality = 44
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
     Private Sub SelectPreset45(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles BannerPicture.MouseUp
         Settings.Quality = 45
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
     Private Sub SelectPreset46(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles IconPicture.MouseUp
         Settings.Quality = 46
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
     Private Sub ResetToOriginal(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox26.MouseDown
         _fadeSteps = 0
         ' 100 makes the ThumbnailBox26 image the mask.
         Settings.Quality = 100
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
 
-    Private Sub RefreshPreview()
+    Private Sub LoadSelectedMask()
         ' While IsPinned is set, any chosen preset is replaced by 1.
         If Settings.IsPinned = True Then
             Settings.Quality = 1
@@ -817,7 +817,7 @@ Partial Public Class MainForm
             bm.Dispose()
         End If
         ' During batch loading only MaskImage is rebuilt; overlay drawing and crop are skipped.
-        If _isInitializing = True Then Exit Sub
+        If _isAutoProcessing = True Then Exit Sub
 
         IsAlphaMode = False
         _needsRedraw = True

@@ -95,14 +95,14 @@ Partial Public Class MainForm
         ' A three-point DrawImage maps the image's upper-left, upper-right and lower-left corners
         ' to these points, so their order sets rotation and mirroring.
         Dim points As System.Drawing.Point() = New System.Drawing.Point(2) {q2, q3, q1}
-        _brushScale = (x1) + (originX)
-        _handle1Y = (y1) + (originY)
-        _brushRotation = (x2) + (originX)
-        _handle2Y = (y2) + (originY)
-        _anchorX = (x3) + (originX)
-        _glowRadius = (y3) + (originY)
-        _anchorY = (x4) + (originX)
-        _glowIntensity = (y4) + (originY)
+        _cornerX1 = (x1) + (originX)
+        _cornerY1 = (y1) + (originY)
+        _cornerX2 = (x2) + (originX)
+        _cornerY2 = (y2) + (originY)
+        _cornerX3 = (x3) + (originX)
+        _cornerY3 = (y3) + (originY)
+        _cornerX4 = (x4) + (originX)
+        _cornerY4 = (y4) + (originY)
 
         canvas.DrawImage(GuideImage, points)
 
@@ -427,7 +427,7 @@ Partial Public Class MainForm
 
         ' A non-empty token switches snapping off in Settings itself, so it stays off for later
         ' calls too.
-        If _activeToken <> "" Then
+        If _sourcePath <> "" Then
             Settings.IsEnabled = False
         End If
         If Settings.BoxX < 0 Then
@@ -465,7 +465,7 @@ Partial Public Class MainForm
             selTop -= (_sourceImage.Width - _sourceImage.Height) / 2
             selBottom -= (_sourceImage.Width - _sourceImage.Height) / 2
 
-            If Not (_isBackupMode Or _hasError Or Settings.IsCancelled Or Settings.IsPinned) Then
+            If Not (_isBackupMode Or _isRebuildingLayout Or Settings.IsCancelled Or Settings.IsPinned) Then
                 If Settings.IsEnabled Then
                     ' Snapping runs only when none of the blocking flags is set and IsEnabled is
                     ' on. Int floors, so left 13 and right 70 become 8 and 64.
@@ -561,7 +561,7 @@ Partial Public Class MainForm
             selLeft -= (_sourceImage.Height - _sourceImage.Width) / 2
 
 
-            If Not (_isBackupMode Or _hasError Or Settings.IsCancelled Or Settings.IsPinned) Then
+            If Not (_isBackupMode Or _isRebuildingLayout Or Settings.IsCancelled Or Settings.IsPinned) Then
                 If Settings.IsEnabled Then
                     If Math.Abs(selRight - selLeft) >= 8 Then
 

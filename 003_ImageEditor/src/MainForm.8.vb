@@ -88,14 +88,14 @@ Partial Public Class MainForm
 
     Private Sub RefreshEditorLayout(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ResetButton.Click
 
-        ' _hasError stays True for the whole rebuild and is cleared before the labels are
+        ' _isRebuildingLayout stays True for the whole rebuild and is cleared before the labels are
         ' refreshed.
-        _hasError = True
+        _isRebuildingLayout = True
         RenderOverlays()
 
         ComputeCanvasLayout()
 
-        RefreshPreview()
+        LoadSelectedMask()
 
         RenderOverlays()
         UpdatePreview()
@@ -107,7 +107,7 @@ Partial Public Class MainForm
 
         ResizeImagePreviews()
 
-        _hasError = False
+        _isRebuildingLayout = False
         RefreshLabels()
 
     End Sub
@@ -169,7 +169,7 @@ Partial Public Class MainForm
             LoadImageDialog.InitialDirectory = ImageFolder
         End If
 
-        LoadImageDialog.Filter = "イメージ|" & FilterLabel & "|JPEG形式|*.jpg;*.jpeg;*.jpe;*.jfif;|PNG形式|*.png;|BMP形式|*.bmp;*.dib;|TIFF形式|*.tiff;*.tif;|GIF形式|*.gif"
+        LoadImageDialog.Filter = "イメージ|" & ImageFilterPattern & "|JPEG形式|*.jpg;*.jpeg;*.jpe;*.jfif;|PNG形式|*.png;|BMP形式|*.bmp;*.dib;|TIFF形式|*.tiff;*.tif;|GIF形式|*.gif"
         If Settings.IsWebpSupported = True Then LoadImageDialog.Filter += ";|Webp形式|*.webp"
 
         If LoadImageDialog.ShowDialog() = DialogResult.Cancel Then
@@ -180,7 +180,7 @@ Partial Public Class MainForm
         iz = LoadImageDialog.FileName
 
         pr = False
-        _engine.VerifyRoundTrip(iz, pr)
+        _settingsFile.VerifyRoundTrip(iz, pr)
         If pr = False Then
             Settings.ShowDialogMessage("このファイルはマスク画像には使えません")
             RestoreTopMost()
@@ -226,7 +226,7 @@ Partial Public Class MainForm
             StatusBarMenuItem.Checked = Settings.IsPreviewing
         End If
 
-        If _isInitializing = True Then Exit Sub
+        If _isAutoProcessing = True Then Exit Sub
 
         UpdatePreview()
 
@@ -247,7 +247,7 @@ Partial Public Class MainForm
         i = FilterTextBox.Text
 
         j = False
-        _engine.VerifyRoundTrip(i, j)
+        _settingsFile.VerifyRoundTrip(i, j)
         If j = False Then
             Settings.ShowDialogMessage("この文字は使えません")
             ' Restoring the last accepted word raises TextChanged again, which validates and
@@ -286,7 +286,7 @@ Partial Public Class MainForm
         Dim temp_b As Integer
 
         ' Skipped only while initialising and busy, unless Quality is 100.
-        If _isInitializing = True Then
+        If _isAutoProcessing = True Then
             If _isBusy = True Then
                 If Settings.Quality <> 100 Then Exit Sub
             End If
@@ -345,14 +345,14 @@ Partial Public Class MainForm
         tempgfx.Dispose()
         pic_font.Dispose()
         ' A clone goes to ThumbnailBox26, so disposing tempbmp leaves the preview intact. The
-        ' image it replaces is read nowhere else (RefreshPreview clones it), so it is disposed.
+        ' image it replaces is read nowhere else (LoadSelectedMask clones it), so it is disposed.
         Dim oldThumbnail As Image = ThumbnailBox26.Image
         ThumbnailBox26.Image = CType(tempbmp.Clone, Image)
         If oldThumbnail IsNot Nothing Then oldThumbnail.Dispose()
 
         tempbmp.Dispose()
 
-        If Settings.Quality = 100 Then RefreshPreview()
+        If Settings.Quality = 100 Then LoadSelectedMask()
 
         temp_cr = ThumbnailBox26.Left
         temp_row = ThumbnailBox26.Top

@@ -353,7 +353,7 @@ Partial Public Class MainForm
             ToolBarMenuItem.Checked = Settings.IsSelecting
         End If
         ' During initialization the setting is stored, but nothing is re-rendered.
-        If _isInitializing Then
+        If _isAutoProcessing Then
             Exit Sub
         End If
 
@@ -377,7 +377,7 @@ Partial Public Class MainForm
             Else
                 Settings.SelectedIndex = 3
             End If
-            If _isInitializing Then
+            If _isAutoProcessing Then
                 Exit Sub
             End If
             RenderOverlays()
@@ -405,7 +405,7 @@ Partial Public Class MainForm
             OpacityScrollBar.Enabled = True
         End If
         EnableCheckBox3.Enabled = QuaternaryRadio.Checked
-        If _isInitializing Then
+        If _isAutoProcessing Then
             Exit Sub
         End If
 
@@ -423,7 +423,7 @@ Partial Public Class MainForm
     Private Sub HandleModeTwoChanged(sender As System.Object, e As System.EventArgs) Handles SecondaryRadio.CheckedChanged
         ' The index is written before the checks, so unchecking this radio also stores 2.
         Settings.SelectedIndex = 2
-        If _isInitializing Then
+        If _isAutoProcessing Then
             Exit Sub
         End If
         If SecondaryRadio.Checked = False Then
@@ -443,7 +443,7 @@ Partial Public Class MainForm
 
     Private Sub HandleModeZeroChanged(sender As System.Object, e As System.EventArgs) Handles TertiaryRadio.CheckedChanged
         Settings.SelectedIndex = 0
-        If _isInitializing Then
+        If _isAutoProcessing Then
             Exit Sub
         End If
         If TertiaryRadio.Checked = False Then

@@ -597,23 +597,23 @@ Partial Class MainForm
     Private OverlayAlpha As Integer
     Private _currentFilePath As String
     Private _isLoading As Boolean = True
-    Private _activeToken As String
-    Private _isInitializing As Boolean
+    Private _sourcePath As String
+    Private _isAutoProcessing As Boolean
     Private _outputPath As String
-    Private _fontName As String
-    Private _fontBold As Boolean
+    Private _outputFileName As String
+    Private _hasUnsavedImage As Boolean
     Private _currentDirectory As String
-    Public _engine As New CutoutSettingsFile
-    Public _previewView As New LoadingForm
-    Private _dragStartX As Integer
+    Public _settingsFile As New CutoutSettingsFile
+    Public _progressForm As New LoadingForm
+    Private _batchCount As Integer
     Private _dragStartY As Integer
-    Private _isDragging As Boolean
-    Private _fileList As String()
+    Private _isBatchRun As Boolean
+    Private _batchFiles As String()
     Public BatchListPath As String
     Public Aborted As Boolean
-    Public _cgFolder As String = Settings.DragDropFolder & "\強制終了.dat"
+    Public _abortFlagFile As String = Settings.DragDropFolder & "\強制終了.dat"
     Private _outputFolder As String = Environment.GetFolderPath(Environment.SpecialFolder.MyPictures) & "\切り抜き\素材"
-    Private _baseName As String = _outputFolder
+    Private _outputBaseFolder As String = _outputFolder
     Public ImageFolder As String = Settings.MaskFolder
     Private _maskWidth As Integer
     Private _canvasWidth As Integer = 200
@@ -653,26 +653,26 @@ Partial Class MainForm
     Private _isBusy As Boolean
     Private _currentStep As Integer
     Private _fadeSteps As Integer
-    Private _directoryPath As String
+    Private _savedFolder As String
     Private _isBackupMode As Boolean
-    Private _hasError As Boolean
-    Private _fullPath As String
+    Private _isRebuildingLayout As Boolean
+    Private _savedFilePath As String
     Public BatchListFile As String = Settings.DragDropFolder & "\ファイル一覧.dat"
     Public _importPath As String
-    Public _exportFiles As String() = {"", ".jpg", ".jpeg", ".jpe", ".jfif", ".png", ".bmp", ".dib", ".tiff", ".tif", ".gif"}
-    Public FilterLabel As Object = "*.jpg;*.jpeg;*.jpe;*.jfif;*.png;*.bmp;*.dib;*.tiff;*.tif;*.gif;"
+    Public _imageExtensions As String() = {"", ".jpg", ".jpeg", ".jpe", ".jfif", ".png", ".bmp", ".dib", ".tiff", ".tif", ".gif"}
+    Public ImageFilterPattern As Object = "*.jpg;*.jpeg;*.jpe;*.jfif;*.png;*.bmp;*.dib;*.tiff;*.tif;*.gif;"
     Private _dragMode3 As Integer
     Private _exportBitmap As System.Drawing.Bitmap
-    Private _exportPending As Boolean
+    Private _isTextDialogOpen As Boolean
     Private _pageFilePaths(6) As String
-    Private _brushScale As Single
-    Private _brushRotation As Single
-    Private _anchorX As Single
-    Private _anchorY As Single
-    Private _handle1Y As Single
-    Private _handle2Y As Single
-    Private _glowRadius As Single
-    Private _glowIntensity As Single
+    Private _cornerX1 As Single
+    Private _cornerX2 As Single
+    Private _cornerX3 As Single
+    Private _cornerX4 As Single
+    Private _cornerY1 As Single
+    Private _cornerY2 As Single
+    Private _cornerY3 As Single
+    Private _cornerY4 As Single
     Private _histogramBins As Integer
     Private _redThreshold As Integer
     Private _greenThreshold As Integer
@@ -692,8 +692,8 @@ Partial Class MainForm
     Private _baseClientSize As System.Drawing.Size
     Private _chromeWidth As Integer
     Private _chromeHeight As Integer
-    Private _isPinnedBack As Boolean
-    Private _autoScroll As Boolean
+    Private _keepOnTop As Boolean
+    Private _watermarkAfterOpen As Boolean
     Private _hasSourceImage As Boolean
     Private _cropFolderName As String
     Private _isLoading2 As Boolean = True
@@ -704,8 +704,8 @@ Partial Class MainForm
     Private TrimRight As Integer
     Private _isRendering As Boolean
     Private _confirmOverwrite As Boolean
-    Private _keepAspect As Boolean
-    Private _invertMask As Boolean
+    Private _savedKeepOnTop As Boolean
+    Private _startupDone As Boolean
     Private _isDisplayOnly As Boolean
     Private _closingAfterSave As Boolean
     Public BaseWidth As Integer
@@ -713,15 +713,15 @@ Partial Class MainForm
     Public _clientWidth As Integer
     Public _clientHeight As Integer
     Public _defaultFont As System.Drawing.Font
-    Private _fontSize As Integer
-    Private _lineSpacing As Integer
-    Private _fontItalic As Boolean
-    Private _lastActionTime2 As Date
+    Private _maxClientWidth As Integer
+    Private _maxClientHeight As Integer
+    Private _isRescaling As Boolean
+    Private _lastTextChangeTime As Date
     Private _hasPendingTextChange As Boolean
     Public SelectedViewerPath As String
     Public ViewerPaths As String() = {}
-    Private _batchSize As Integer = 1008
-    Private _batchIndex As Integer = 595
+    Private _designClientWidth As Integer = 1008
+    Private _designClientHeight As Integer = 595
     Private _scrollOffsetX As Single
     Private _scrollOffsetY As Single
     Private BaseFont As New System.Drawing.Font(Control.DefaultFont.Name, 9)
