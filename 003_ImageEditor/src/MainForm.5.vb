@@ -192,8 +192,8 @@ Partial Public Class MainForm
                 End Try
 
                 Dim w, h As Integer
-                w = CInt(bm1.Width)
-                h = CInt(bm1.Height)
+                w = bm1.Width
+                h = bm1.Height
 
                 If Settings.AutoSave Then
                     '大きい画像は、800 にする。
@@ -205,12 +205,12 @@ Partial Public Class MainForm
                     If w >= h Then
                         If w > 800 Then
                             w = 800
-                            h = CInt(CSng(w * r))
+                            h = CInt(w * r)
                         End If
                     Else
                         If h > 800 Then
                             h = 800
-                            w = CInt(CSng(h / r))
+                            w = CInt(h / r)
                         End If
                     End If
 
@@ -369,8 +369,8 @@ Partial Public Class MainForm
             img_tmp = Settings.ConvertToBitmap(ss)
 
             Dim w, h As Integer
-            w = CInt(img_tmp.Width)
-            h = CInt(img_tmp.Height)
+            w = img_tmp.Width
+            h = img_tmp.Height
 
             '640*480（30MB確保）で後固まる可能性（600*500はOK）
             If Settings.AutoSave = False Then
@@ -397,12 +397,12 @@ Partial Public Class MainForm
                 If w >= h Then
                     If w > 800 Then
                         w = 800
-                        h = CInt(CSng(w * r))
+                        h = CInt(w * r)
                     End If
                 Else
                     If h > 800 Then
                         h = 800
-                        w = CInt(CSng(h / r))
+                        w = CInt(h / r)
                     End If
                 End If
 
