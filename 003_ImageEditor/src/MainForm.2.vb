@@ -73,8 +73,8 @@ Partial Public Class MainForm
         MyBase.Opacity = 0.01
         GetWindowsVersionName()
         BuildDateFolder()
-        Dim ax As String = Command()
-        If ax = "" = False Then
+        Dim commandLine As String = Command()
+        If commandLine = "" = False Then
             _isLoading2 = False
         End If
         Settings.DetectWebpSupport()
@@ -244,13 +244,13 @@ Partial Public Class MainForm
 
         If WindowState = FormWindowState.Normal Then
             '次のFormStartPositionと同じ意味。    CenterScreen
-            Dim sz As System.Drawing.Rectangle
-            sz = My.Computer.Screen.WorkingArea
+            Dim workArea As System.Drawing.Rectangle
+            workArea = My.Computer.Screen.WorkingArea
             Dim formSize As Size = Me.Size  'フォームのサイズの取得
             ' Assigning to Integer rounds half to even: a work area 1920 wide and a form 805 wide
             ' give 557.5, stored as 558.
-            Dim x As Integer = (sz.Width - formSize.Width) / 2
-            Dim y As Integer = (sz.Height - formSize.Height) / 2
+            Dim x As Integer = (workArea.Width - formSize.Width) / 2
+            Dim y As Integer = (workArea.Height - formSize.Height) / 2
             Me.Location = New Point(x, y)
         End If
 
@@ -341,12 +341,12 @@ Partial Public Class MainForm
     Private Sub BuildDateFolder()
 
         'フォルダ関連の設定
-        Dim pp As System.DateTime = DateAndTime.Now
+        Dim currentDate As System.DateTime = DateAndTime.Now
         ' Each part is padded with zeros and cut to its last two digits: month 3 becomes "03", and
         ' the year keeps its last two digits, giving yy-MM-dd.
-        _cropFolderName = Strings.Right("00" & CStr(pp.Year), 2) _
-        & "-" & Strings.Right("00" & CStr(pp.Month), 2) _
-        & "-" & Strings.Right("00" & CStr(pp.Day), 2)
+        _cropFolderName = Strings.Right("00" & CStr(currentDate.Year), 2) _
+        & "-" & Strings.Right("00" & CStr(currentDate.Month), 2) _
+        & "-" & Strings.Right("00" & CStr(currentDate.Day), 2)
 
         ' Appends to whatever _outputFolder already holds, so every call nests one more date
         ' folder. Load calls it once.
@@ -371,13 +371,13 @@ Partial Public Class MainForm
         If Opacity > 0 Then
             Opacity = Opacity - 1
         End If
-        Dim ax As Long
+        Dim secondsSinceEdit As Long
         If _hasPendingTextChange Then
-            ax = DateAndTime.DateDiff(DateInterval.Second, _lastTextChangeTime, Now())
+            secondsSinceEdit = DateAndTime.DateDiff(DateInterval.Second, _lastTextChangeTime, Now())
             ' The typed text is applied only when the last edit is 2 to 4 whole seconds old;
             ' DateDiff counts second boundaries crossed. ReadOnly blocks typing while the viewers
             ' update.
-            If 2 <= ax And ax <= 4 Then
+            If 2 <= secondsSinceEdit And secondsSinceEdit <= 4 Then
                 SearchTextBox.ReadOnly = True
                 ApplyTextToViewers()
                 SearchTextBox.ReadOnly = False

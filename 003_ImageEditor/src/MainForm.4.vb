@@ -29,7 +29,7 @@ Partial Public Class MainForm
         End If
         RestoreTopMost()
     End Sub
-    Private Sub LoadImage(ByVal File_f As Object)
+    Private Sub LoadImage(ByVal imagePath As Object)
         ' The static flag makes the registration run once per process, however many images are
         ' opened.
         Static once As Boolean = False
@@ -37,17 +37,17 @@ Partial Public Class MainForm
             once = True
             Settings.Cache.LocateColumns(Application.ExecutablePath)
         End If
-        Dim crappyBitmap As New Bitmap(10, 10)
-        If Not TryLoadBitmap(CStr(File_f), crappyBitmap) Then Return
-        Dim File_v As Integer = crappyBitmap.Width
-        Dim File_w As Integer = crappyBitmap.Height
+        Dim loadedBitmap As New Bitmap(10, 10)
+        If Not TryLoadBitmap(CStr(imagePath), loadedBitmap) Then Return
+        Dim imageWidth As Integer = loadedBitmap.Width
+        Dim imageHeight As Integer = loadedBitmap.Height
         Const large_size_comfirm As String = "画像サイズが大きいので、メモリ不足により固まる可能性があります" & vbCrLf & "それでもこの画像を読み込みますか？"
         If Not Settings.AutoSave Then
             ' The prompt appears only when the image is both wider than 3000 and taller than 2000.
             ' AndAlso keeps the message box from showing in any other case. AutoSave skips the
             ' prompt because the image is shrunk anyway.
-            If File_v > 3000 And File_w > 2000 AndAlso Settings.ShowDialogMessage(large_size_comfirm, MsgBoxStyle.YesNo) = MsgBoxResult.No Then
-                crappyBitmap.Dispose()
+            If imageWidth > 3000 And imageHeight > 2000 AndAlso Settings.ShowDialogMessage(large_size_comfirm, MsgBoxStyle.YesNo) = MsgBoxResult.No Then
+                loadedBitmap.Dispose()
                 Return
             End If
         End If
@@ -57,61 +57,61 @@ Partial Public Class MainForm
             ' Example: 4000x3000 gives a ratio of 0.75, so the result is 800x600. A 2000x4000
             ' portrait gives a ratio of 2, so the result is 400x800. The Single result is rounded
             ' when it is stored back into the Integer.
-            Dim File_x As Single = File_w / File_v
-            If File_v >= File_w Then
-                If File_v > 800 Then
-                    File_v = 800
-                    File_w = File_v * File_x
+            Dim ratio As Single = imageHeight / imageWidth
+            If imageWidth >= imageHeight Then
+                If imageWidth > 800 Then
+                    imageWidth = 800
+                    imageHeight = imageWidth * ratio
                 End If
             Else
-                If File_w > 800 Then
-                    File_w = 800
-                    File_v = File_w / File_x
+                If imageHeight > 800 Then
+                    imageHeight = 800
+                    imageWidth = imageHeight / ratio
                 End If
             End If
-            _displayBitmap = New Bitmap(File_v, File_w)
-            Dim File_y As Graphics = Graphics.FromImage(_displayBitmap)
-            File_y.DrawImage(crappyBitmap, 0, 0, File_v, File_w)
-            File_y.Dispose()
-            crappyBitmap.Dispose()
+            _displayBitmap = New Bitmap(imageWidth, imageHeight)
+            Dim g As Graphics = Graphics.FromImage(_displayBitmap)
+            g.DrawImage(loadedBitmap, 0, 0, imageWidth, imageHeight)
+            g.Dispose()
+            loadedBitmap.Dispose()
         Else
-            _displayBitmap = New Bitmap(crappyBitmap.Width, crappyBitmap.Height)
-            Dim File_z As Graphics = Graphics.FromImage(_displayBitmap)
-            File_z.DrawImage(crappyBitmap, 0, 0, crappyBitmap.Width, crappyBitmap.Height)
-            File_z.Dispose()
-            crappyBitmap.Dispose()
+            _displayBitmap = New Bitmap(loadedBitmap.Width, loadedBitmap.Height)
+            Dim g As Graphics = Graphics.FromImage(_displayBitmap)
+            g.DrawImage(loadedBitmap, 0, 0, loadedBitmap.Width, loadedBitmap.Height)
+            g.Dispose()
+            loadedBitmap.Dispose()
         End If
         ' This clone is taken before ApplyFlip runs.
         _backupBitmap = DirectCast(_displayBitmap.Clone(), Bitmap)
         ApplyFlip()
         _currentFilePath = ""
         ' This walks back to the last backslash (or the platform's separator) and keeps what
-        ' follows, which is the file name with its extension. Setting File_B to 1 ends the loop
+        ' follows, which is the file name with its extension. Setting i to 1 ends the loop
         ' there.
-        For File_B As Integer = Len(File_f) To 1 Step -1
-            Dim File_C As String = Mid(CStr(File_f), File_B, 1)
-            If File_C = "\" Or File_C = IO.Path.DirectorySeparatorChar Then
-                File_B = 1
+        For i As Integer = Len(imagePath) To 1 Step -1
+            Dim ch As String = Mid(CStr(imagePath), i, 1)
+            If ch = "\" Or ch = IO.Path.DirectorySeparatorChar Then
+                i = 1
             Else
-                _currentFilePath = File_C & _currentFilePath
+                _currentFilePath = ch & _currentFilePath
             End If
         Next
-        Dim hal As String
+        Dim baseName As String
         ' This keeps the characters before the first dot, so "photo.v2.jpg" gives "photo".
         For n As Integer = 1 To Len(_currentFilePath)
-            Dim str As String = Mid(_currentFilePath, n, 1)
-            If str = "." Then
+            Dim ch As String = Mid(_currentFilePath, n, 1)
+            If ch = "." Then
                 n = Len(_currentFilePath)
             Else
-                hal &= str
+                baseName &= ch
             End If
         Next
         ' This is the directory without a trailing backslash. "C:\pics\a.jpg" minus "a.jpg" and
         ' one separator gives "C:\pics".
-        _currentDirectory = Mid(CStr(File_f), 1, Len(File_f) - Len(_currentFilePath) - 1)
-        _currentFilePath = hal & ".PNG"
-        HintLabel.Text = "" & (File_f)
-        _currentFilePath = CStr(File_f)
+        _currentDirectory = Mid(CStr(imagePath), 1, Len(imagePath) - Len(_currentFilePath) - 1)
+        _currentFilePath = baseName & ".PNG"
+        HintLabel.Text = "" & (imagePath)
+        _currentFilePath = CStr(imagePath)
         _sourceImage = DirectCast(_displayBitmap.Clone(), Bitmap)
         RenderOverlays()
         UpdatePreview()
@@ -132,7 +132,7 @@ Partial Public Class MainForm
 #Region "画像名を設定"
     Private Sub OnSaveAsClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ApplyButton.Click
         SuspendTopMost()
-        Dim SaveName_a As String
+        Dim cropFolder As String
         If _currentDirectory = "" Then
             SaveImageDialog.InitialDirectory = Environment.GetFolderPath(Environment.SpecialFolder.MyPictures)
             SaveImageDialog.FileName = _currentFilePath
@@ -147,10 +147,10 @@ Partial Public Class MainForm
                 Case 0
                     Dim desktop As String = Environment.GetFolderPath(Environment.SpecialFolder.Desktop)
                     'フォルダ指定
-                    SaveName_a = desktop & "\切り抜き\" & _cropFolderName
+                    cropFolder = desktop & "\切り抜き\" & _cropFolderName
 
-                    If System.IO.Directory.Exists(SaveName_a) Then
-                        SaveImageDialog.InitialDirectory = SaveName_a
+                    If System.IO.Directory.Exists(cropFolder) Then
+                        SaveImageDialog.InitialDirectory = cropFolder
                     Else
                         SaveImageDialog.InitialDirectory = desktop
                     End If
@@ -182,36 +182,36 @@ Partial Public Class MainForm
             ' BMP, JPEG and GIF are written from this copy with white behind the image. PNG and
             ' TIFF are written straight from RegionImage and keep its alpha.
             Dim savedBitmap As New Bitmap(RegionImage.Width, RegionImage.Height)
-            Dim SaveName_o As Graphics = Graphics.FromImage(savedBitmap)
-            SaveName_o.FillRectangle(Brushes.White, 0, 0, RegionImage.Width, RegionImage.Height)
-            SaveName_o.DrawImage(RegionImage, 0, 0, RegionImage.Width, RegionImage.Height)
-            SaveName_o.Dispose()
-            Dim SaveName_p As String = SaveImageDialog.FileName
+            Dim g As Graphics = Graphics.FromImage(savedBitmap)
+            g.FillRectangle(Brushes.White, 0, 0, RegionImage.Width, RegionImage.Height)
+            g.DrawImage(RegionImage, 0, 0, RegionImage.Width, RegionImage.Height)
+            g.Dispose()
+            Dim savePath As String = SaveImageDialog.FileName
             ' Only the last four characters are compared, so ".tiff" matches as "tiff". Other
             ' casings such as ".JpG", and ".jpeg", fall to Case Else, and the dialog opens again.
-            Dim SaveName_q As String = Strings.Right(SaveName_p, 4)
+            Dim extension As String = Strings.Right(savePath, 4)
             ' An existing file goes to the Recycle Bin only under a name that is saved below.
-            If Settings.IsInverted AndAlso IO.File.Exists(SaveName_p) AndAlso Array.IndexOf({".BMP", ".bmp", ".Bmp", ".JPG", ".jpg", ".Jpg", ".PNG", ".png", ".Png", ".TIF", ".tif", ".Tif", "TIFF", "tiff", "Tiff", ".GIF", ".gif", ".Gif"}, SaveName_q) >= 0 Then
-                My.Computer.FileSystem.DeleteFile(SaveName_p, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.SendToRecycleBin)
+            If Settings.IsInverted AndAlso IO.File.Exists(savePath) AndAlso Array.IndexOf({".BMP", ".bmp", ".Bmp", ".JPG", ".jpg", ".Jpg", ".PNG", ".png", ".Png", ".TIF", ".tif", ".Tif", "TIFF", "tiff", "Tiff", ".GIF", ".gif", ".Gif"}, extension) >= 0 Then
+                My.Computer.FileSystem.DeleteFile(savePath, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.SendToRecycleBin)
             End If
-            Select Case SaveName_q
+            Select Case extension
                 Case ".BMP", ".bmp", ".Bmp"
-                    savedBitmap.Save(SaveName_p, Imaging.ImageFormat.Bmp)
+                    savedBitmap.Save(savePath, Imaging.ImageFormat.Bmp)
                 Case ".JPG", ".jpg", ".Jpg"
-                    savedBitmap.Save(SaveName_p, Imaging.ImageFormat.Jpeg)
+                    savedBitmap.Save(savePath, Imaging.ImageFormat.Jpeg)
                 Case ".PNG", ".png", ".Png"
-                    RegionImage.Save(SaveName_p, Imaging.ImageFormat.Png)
+                    RegionImage.Save(savePath, Imaging.ImageFormat.Png)
                 Case ".TIF", ".tif", ".Tif", "TIFF", "tiff", "Tiff"
-                    RegionImage.Save(SaveName_p, Imaging.ImageFormat.Tiff)
+                    RegionImage.Save(savePath, Imaging.ImageFormat.Tiff)
                 Case ".GIF", ".gif", ".Gif"
-                    savedBitmap.Save(SaveName_p, Imaging.ImageFormat.Gif)
+                    savedBitmap.Save(savePath, Imaging.ImageFormat.Gif)
                 Case Else
                     savedBitmap.Dispose()
                     Settings.ShowDialogMessage("ファイル名が異常です")
                     Continue Do
             End Select
             savedBitmap.Dispose()
-            SetPathParts(SaveName_p)
+            SetPathParts(savePath)
             Settings.ShowDialogMessage("変更後の画像を保存しました")
             _hasUnsavedImage = False
             RestoreTopMost()
@@ -228,28 +228,28 @@ Partial Public Class MainForm
     ''' This keeps the directory without its trailing backslash. A name with no backslash gives an
     ''' empty directory.
     ''' </summary>
-    Private Sub SetPathParts(ByVal f1Name As Object)
+    Private Sub SetPathParts(ByVal savedPath As Object)
         _savedFolder = ""
-        Dim File_f As Integer
-        Dim File_g As String = ""
-        File_f = 0
-        For File_h As Integer = Len(f1Name) To 1 Step -1
-            File_g = Mid(CStr(f1Name), File_h, 1)
-            If File_g = "\" Then
-                File_f = File_h - 1
-                File_h = 1
+        Dim sepPos As Integer
+        Dim ch As String = ""
+        sepPos = 0
+        For i As Integer = Len(savedPath) To 1 Step -1
+            ch = Mid(CStr(savedPath), i, 1)
+            If ch = "\" Then
+                sepPos = i - 1
+                i = 1
             End If
         Next
-        _savedFolder = Mid(CStr(f1Name), 1, File_f)
-        _savedFilePath = CStr(f1Name)
+        _savedFolder = Mid(CStr(savedPath), 1, sepPos)
+        _savedFilePath = CStr(savedPath)
     End Sub
 #End Region
 #Region "起動"
     Private Sub ProcessCommandLineImage(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Dim KariSaveName As String
-        Dim kariio As Boolean
-        Dim fro As String
-        Dim frofol As String
+        Dim imagePath As String
+        Dim isImage As Boolean
+        Dim shortcutTarget As String
+        Dim shortcutIcon As String
         Dim shortcutFlag As Boolean
         Dim myBitmap As Bitmap
 
@@ -265,15 +265,15 @@ Partial Public Class MainForm
             _isAutoProcessing = False
             Exit Sub
         End If
-        Dim filepath6 As String
-        filepath6 = Mid(_sourcePath, 1, 1)
-        If (filepath6 = Chr(34)) Then
+        Dim edgeChar As String
+        edgeChar = Mid(_sourcePath, 1, 1)
+        If (edgeChar = Chr(34)) Then
             _sourcePath = Mid(_sourcePath, 2, Len(_sourcePath) - 1)
 
         End If
-        filepath6 = Microsoft.VisualBasic.Right(_sourcePath, 1)
+        edgeChar = Microsoft.VisualBasic.Right(_sourcePath, 1)
 
-        If (filepath6 = Chr(34)) Then
+        If (edgeChar = Chr(34)) Then
             _sourcePath = Microsoft.VisualBasic.Left(_sourcePath, Len(_sourcePath) - 1)
         End If
         Me.Opacity = 1
@@ -289,39 +289,39 @@ Partial Public Class MainForm
             _isLoading2 = False
         End If
         'ショートカットならリンク先のファイルを使う
-        Dim Fileext As String
-        Fileext = Microsoft.VisualBasic.Right(_sourcePath, 4)
+        Dim extension As String
+        extension = Microsoft.VisualBasic.Right(_sourcePath, 4)
         ' A shortcut is replaced by its target, and the extension test is repeated on the target.
-        If Fileext.ToLower() = ".lnk" Then
-            ResolveShortcut(_sourcePath, fro, frofol, shortcutFlag)
-            _sourcePath = fro
+        If extension.ToLower() = ".lnk" Then
+            ResolveShortcut(_sourcePath, shortcutTarget, shortcutIcon, shortcutFlag)
+            _sourcePath = shortcutTarget
             If Not IO.File.Exists(_sourcePath) Then
                 RefreshTimer.Enabled = True
                 Settings.ShowDialogMessage("画像ファイルが見つかりません")
                 End
             End If
-            Fileext = Microsoft.VisualBasic.Right(_sourcePath, 4)
+            extension = Microsoft.VisualBasic.Right(_sourcePath, 4)
         End If
         ' The last four characters decide the format, and "TIFF" covers ".tiff". Anything else
         ' enables RefreshTimer, whose Tick handler ends the process.
-        Select Case Fileext
+        Select Case extension
             Case ".BMP", ".bmp", ".Bmp"
-                kariio = True
+                isImage = True
             Case ".JPG", ".jpg", ".Jpg"
-                kariio = True
+                isImage = True
             Case ".PNG", ".png", ".Png"
-                kariio = True
+                isImage = True
             Case "TIFF", "tiff", "Tiff"
-                kariio = True
+                isImage = True
             Case ".TIF", ".tif", ".Tif"
-                kariio = True
+                isImage = True
             Case ".GIF", ".gif", ".Gif"
-                kariio = True
+                isImage = True
             Case Else
                 RefreshTimer.Enabled = True
                 Settings.ShowDialogMessage("このﾌｧｲﾙは画像として認識できませんでした")
         End Select
-        If kariio Then
+        If isImage Then
             Settings.HighlightColor = Color.FromArgb(Settings.HighlightRed, Settings.HighlightGreen, Settings.HighlightBlue)
             Settings.AlertColor = Color.FromArgb(Settings.AlertRed, Settings.AlertGreen, Settings.AlertBlue)
             My.Forms.CaptionForm.SetCaption(Settings.MessageTitle)
@@ -330,7 +330,7 @@ Partial Public Class MainForm
             _isAutoProcessing = True
             LoadMaterialImages()
             _isAutoProcessing = True
-            KariSaveName = _sourcePath
+            imagePath = _sourcePath
 
             ' This Static is separate from the one in LoadImage, so each of the two methods
             ' registers at most once.
@@ -339,7 +339,7 @@ Partial Public Class MainForm
                 once = True
                 Settings.Cache.LocateColumns(Application.ExecutablePath)
             End If
-            If Not TryLoadBitmap(KariSaveName, myBitmap) Then
+            If Not TryLoadBitmap(imagePath, myBitmap) Then
                 RefreshTimer.Enabled = True
                 Settings.ShowDialogMessage("画像読み込みに失敗しました")
                 ExitApplication()
@@ -347,7 +347,7 @@ Partial Public Class MainForm
 
             ' When the argument equals Settings.BeforeCutPath, only the sliders and zoom values
             ' are set and nothing is saved. Here 3/255 is about 0.012 and 255/255 is 1.
-            If KariSaveName = Settings.BeforeCutPath Then
+            If imagePath = Settings.BeforeCutPath Then
                 OpacityScrollBar.Value = 3
                 VolumeScrollBar.Value = 255
                 Settings.ZoomStep = OpacityScrollBar.Value / 255
@@ -362,33 +362,33 @@ Partial Public Class MainForm
                 Settings.AutoFit = False
             End If
 
-            Dim File_v As Integer = myBitmap.Width
-            Dim File_w As Integer = myBitmap.Height
+            Dim imageWidth As Integer = myBitmap.Width
+            Dim imageHeight As Integer = myBitmap.Height
             If Settings.AutoSave Then
                 ' This is the same 800-pixel cap as in LoadImage. A 1200x900 image becomes
                 ' 800x600, and images already within 800 keep their size.
-                Dim File_x As Single = File_w / File_v
-                If File_v >= File_w Then
-                    If File_v > 800 Then
-                        File_v = 800
-                        File_w = File_v * File_x
+                Dim ratio As Single = imageHeight / imageWidth
+                If imageWidth >= imageHeight Then
+                    If imageWidth > 800 Then
+                        imageWidth = 800
+                        imageHeight = imageWidth * ratio
                     End If
                 Else
-                    If File_w > 800 Then
-                        File_w = 800
-                        File_v = File_w / File_x
+                    If imageHeight > 800 Then
+                        imageHeight = 800
+                        imageWidth = imageHeight / ratio
                     End If
                 End If
-                _displayBitmap = New Bitmap(File_v, File_w)
-                Dim File_y As Graphics = Graphics.FromImage(_displayBitmap)
-                File_y.DrawImage(myBitmap, 0, 0, File_v, File_w)
+                _displayBitmap = New Bitmap(imageWidth, imageHeight)
+                Dim g As Graphics = Graphics.FromImage(_displayBitmap)
+                g.DrawImage(myBitmap, 0, 0, imageWidth, imageHeight)
                 myBitmap.Dispose()
             Else
                 _displayBitmap = New Bitmap(myBitmap.Width, myBitmap.Height)
-                Dim File_z As Graphics = Graphics.FromImage(_displayBitmap)
-                File_z.DrawImage(myBitmap, 0, 0, myBitmap.Width, myBitmap.Height)
+                Dim g As Graphics = Graphics.FromImage(_displayBitmap)
+                g.DrawImage(myBitmap, 0, 0, myBitmap.Width, myBitmap.Height)
                 myBitmap.Dispose()
-                File_z.Dispose()
+                g.Dispose()
             End If
             _backupBitmap = DirectCast(_displayBitmap.Clone(), Bitmap)
             ApplyFlip()
@@ -404,11 +404,11 @@ Partial Public Class MainForm
             UpdatePreview()
             ApplyCrop()
             BuildOutputPath()
-            Dim KariSaveName_folda As String
-            KariSaveName_folda = System.IO.Path.GetDirectoryName(_outputPath)
+            Dim saveFolder As String
+            saveFolder = System.IO.Path.GetDirectoryName(_outputPath)
 
-            If Not System.IO.Directory.Exists(KariSaveName_folda) Then
-                System.IO.Directory.CreateDirectory(KariSaveName_folda)
+            If Not System.IO.Directory.Exists(saveFolder) Then
+                System.IO.Directory.CreateDirectory(saveFolder)
             End If
 
             ' A file already at the output path is sent to the Recycle Bin before the new one is
@@ -422,8 +422,8 @@ Partial Public Class MainForm
             ' In custom-folder mode, Explorer opens the folder each time its file count is a
             ' multiple of 10. The count includes every file there, not only saved cut-outs.
             If Settings.StepCount = 2 Then
-                Dim file5 As String() = Directory.GetFiles(_outputFolder)
-                If (file5.Length Mod 10) = 0 Then
+                Dim files As String() = Directory.GetFiles(_outputFolder)
+                If (files.Length Mod 10) = 0 Then
                     System.Diagnostics.Process.Start(_outputFolder)
                 End If
             End If
@@ -515,33 +515,33 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub OnOpenFolderClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ResetButton3.Click
-        Dim yjusrr As String = Environment.GetFolderPath(Environment.SpecialFolder.MyPictures)
+        Dim folder As String = Environment.GetFolderPath(Environment.SpecialFolder.MyPictures)
         Select Case Settings.StepCount
             Case 0
-                yjusrr = Environment.GetFolderPath(Environment.SpecialFolder.Desktop)
-                Dim SaveName_a As String = yjusrr & "\切り抜き\" & _cropFolderName
-                If System.IO.Directory.Exists(SaveName_a) Then
-                    yjusrr = SaveName_a
+                folder = Environment.GetFolderPath(Environment.SpecialFolder.Desktop)
+                Dim cropFolder As String = folder & "\切り抜き\" & _cropFolderName
+                If System.IO.Directory.Exists(cropFolder) Then
+                    folder = cropFolder
                 Else
                     ' This falls back to the desktop "切り抜き" folder itself, and then to Pictures if
                     ' that is missing too.
-                    SaveName_a = System.IO.Path.GetDirectoryName(SaveName_a)
-                    If System.IO.Directory.Exists(SaveName_a) Then
-                        yjusrr = SaveName_a
+                    cropFolder = System.IO.Path.GetDirectoryName(cropFolder)
+                    If System.IO.Directory.Exists(cropFolder) Then
+                        folder = cropFolder
                     End If
                 End If
             Case 2
-                yjusrr = _outputFolder
+                folder = _outputFolder
             Case 1
                 ' Mode 1 selects the source file in Explorer, and the quotes keep a path with
                 ' spaces in one argument. If the file is missing, nothing opens.
                 If System.IO.File.Exists(_currentFilePath) Then
-                    yjusrr = System.IO.Path.GetDirectoryName(_currentFilePath)
+                    folder = System.IO.Path.GetDirectoryName(_currentFilePath)
                     System.Diagnostics.Process.Start("explorer", "/Select,""" & _currentFilePath & """")
                 End If
                 Exit Sub
         End Select
-        If System.IO.Directory.Exists(yjusrr) Then System.Diagnostics.Process.Start(yjusrr)
+        If System.IO.Directory.Exists(folder) Then System.Diagnostics.Process.Start(folder)
     End Sub
 #End Region
 #Region "終了"
@@ -555,21 +555,21 @@ Partial Public Class MainForm
 #End Region
 #Region "読み込むファイルのリストを作る"
     Private Sub ReadBatchFromCommandLine()
-        Dim fileou As Integer
-        Dim filepath3 As String
+        Dim fileNumber As Integer
+        Dim edgeChar As String
 
         _sourcePath = Command()
         If _sourcePath = "" Then
             _isAutoProcessing = False
             Exit Sub
         End If
-        filepath3 = Mid(_sourcePath, 1, 1)
-        If filepath3 = Chr(34) Then
+        edgeChar = Mid(_sourcePath, 1, 1)
+        If edgeChar = Chr(34) Then
             _sourcePath = Mid(_sourcePath, 2, Len(_sourcePath) - 1)
         End If
 
-        filepath3 = Microsoft.VisualBasic.Right(_sourcePath, 1)
-        If filepath3 = Chr(34) Then
+        edgeChar = Microsoft.VisualBasic.Right(_sourcePath, 1)
+        If edgeChar = Chr(34) Then
             _sourcePath = Microsoft.VisualBasic.Left(_sourcePath, Len(_sourcePath) - 1)
         End If
 
@@ -583,29 +583,29 @@ Partial Public Class MainForm
             End If
             _isBatchRun = True
             _batchCount = 0
-            Dim appsousai As String
-            appsousai = ""
-            fileou = FreeFile()
-            FileOpen(fileou, BatchListPath, OpenMode.Input)
+            Dim entry As String
+            entry = ""
+            fileNumber = FreeFile()
+            FileOpen(fileNumber, BatchListPath, OpenMode.Input)
             'ファイル読み込み 順次読み込み
 Do_1:
             ' Input reads comma-delimited fields. Only paths that exist are kept. The list ends
             ' with "END", followed by the pending count.
-            Input(fileou, appsousai)
-            If System.IO.File.Exists(appsousai) Then
+            Input(fileNumber, entry)
+            If System.IO.File.Exists(entry) Then
                 _batchCount = _batchCount + 1
                 ' _batchFiles is filled from index 1. Index 0 stays unused, and _batchCount holds
                 ' the count.
                 ReDim Preserve _batchFiles(_batchCount)
-                _batchFiles(_batchCount) = appsousai
+                _batchFiles(_batchCount) = entry
             End If
 
-            If appsousai <> "END" Then
+            If entry <> "END" Then
                 GoTo Do_1
             End If
-            Input(fileou, Settings.PendingCount)
+            Input(fileNumber, Settings.PendingCount)
 
-            FileClose(fileou)
+            FileClose(fileNumber)
             If _batchCount = 0 Then
                 _isBatchRun = False
             End If
@@ -620,20 +620,20 @@ Do_1:
 #End Region
 #Region "複数ﾌｧｲﾙ選択から開いた場合 ファイルリストを読み込む"
     Private Sub ReadBatchFromFile()
-        Dim filepath4 As String
+        Dim edgeChar As String
         _sourcePath = Command()
         If _sourcePath = "" Then
             _isAutoProcessing = False
             Exit Sub
         End If
-        filepath4 = Mid(_sourcePath, 1, 1)
-        If filepath4 = Chr(34) Then
+        edgeChar = Mid(_sourcePath, 1, 1)
+        If edgeChar = Chr(34) Then
             _sourcePath = Mid(_sourcePath, 2, Len(_sourcePath) - 1)
         End If
 
-        filepath4 = Microsoft.VisualBasic.Right(_sourcePath, 1)
+        edgeChar = Microsoft.VisualBasic.Right(_sourcePath, 1)
 
-        If filepath4 = Chr(34) Then
+        If edgeChar = Chr(34) Then
             _sourcePath = Microsoft.VisualBasic.Left(_sourcePath, Len(_sourcePath) - 1)
         End If
 
@@ -647,27 +647,27 @@ Do_1:
 
             _isBatchRun = True
             _batchCount = 0
-            Dim appsousai As String
-            appsousai = ""
-            Dim file As System.IO.StreamReader
+            Dim line As String
+            line = ""
+            Dim reader As System.IO.StreamReader
             ' The list is read as UTF-16 text with one path per line, then an "END" line, then a
             ' line holding the pending count.
-            file = My.Computer.FileSystem.OpenTextFileReader(BatchListFile, System.Text.Encoding.Unicode)
+            reader = My.Computer.FileSystem.OpenTextFileReader(BatchListFile, System.Text.Encoding.Unicode)
             'ファイル読み込み 順次読み込み
 Do_1:
-            appsousai = file.ReadLine
-            If System.IO.File.Exists(appsousai) Then
+            line = reader.ReadLine
+            If System.IO.File.Exists(line) Then
                 _batchCount = _batchCount + 1
                 ReDim Preserve _batchFiles(_batchCount)
-                _batchFiles(_batchCount) = appsousai
+                _batchFiles(_batchCount) = line
             End If
-            If appsousai <> "END" Then
+            If line <> "END" Then
                 GoTo Do_1
             End If
-            appsousai = file.ReadLine
+            line = reader.ReadLine
             ' Val takes the leading number of the line, and text without one gives 0.
-            Settings.PendingCount = Val(appsousai)
-            file.Close()
+            Settings.PendingCount = Val(line)
+            reader.Close()
             If _batchCount = 0 Then
                 _isBatchRun = False
             End If

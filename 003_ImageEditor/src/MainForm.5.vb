@@ -54,15 +54,15 @@ Partial Public Class MainForm
 
         '前回サイズに戻す
         Dim isImage As Boolean
-        Dim fx As Integer
-        Dim fy As Integer
-        Dim ix As Integer
-        Dim iy As Integer
+        Dim boxWidth As Integer
+        Dim boxX As Integer
+        Dim boxY As Integer
+        Dim boxHeight As Integer
         ' Box settings are captured once here and written back at the start of every file.
-        fx = Settings.BoxWidth
-        fy = Settings.BoxX
-        ix = Settings.BoxY
-        iy = Settings.BoxHeight
+        boxWidth = Settings.BoxWidth
+        boxX = Settings.BoxX
+        boxY = Settings.BoxY
+        boxHeight = Settings.BoxHeight
 
         _isAutoProcessing = True
 
@@ -96,10 +96,10 @@ Partial Public Class MainForm
         AutoSaveCheckBox.Checked = Settings.IsReserved
         _progressForm.Show()
 
-        Dim c, d As Integer
+        Dim savedCount, rejectedCount As Integer
 
-        c = 0
-        d = 0
+        savedCount = 0
+        rejectedCount = 0
         ' Color.FromArgb throws if a stored component is outside 0 to 255.
         Settings.HighlightColor = Color.FromArgb(Settings.HighlightRed, Settings.HighlightGreen, Settings.HighlightBlue)
 
@@ -109,7 +109,7 @@ Partial Public Class MainForm
         My.Forms.CaptionForm.ApplyCaption()
 
         Dim i As Integer
-        Dim s As String
+        Dim extension As String
         Dim bm1 As Bitmap
 
         ' Entries 1 through _batchCount of _batchFiles are processed; index 0 is not read here.
@@ -126,10 +126,10 @@ Partial Public Class MainForm
 
             ' Restored on every pass so each file starts from the box values captured before the
             ' loop.
-            Settings.BoxWidth = fx
-            Settings.BoxX = fy
-            Settings.BoxY = ix
-            Settings.BoxHeight = iy
+            Settings.BoxWidth = boxWidth
+            Settings.BoxX = boxX
+            Settings.BoxY = boxY
+            Settings.BoxHeight = boxHeight
 
 
             ' Must be set before VerifyRequiredFiles, which ends the program if this path no
@@ -141,8 +141,8 @@ Partial Public Class MainForm
             VerifyRequiredFiles()
 
             '不正拡張子を間引く
-            s = Microsoft.VisualBasic.Right(_sourcePath, 4)
-            Select Case s.ToLower()
+            extension = Microsoft.VisualBasic.Right(_sourcePath, 4)
+            Select Case extension.ToLower()
                 Case ".bmp"
                     isImage = True
                 Case ".jpg"
@@ -175,7 +175,7 @@ Partial Public Class MainForm
                 Case Else
                     _isAutoProcessing = False
                     isImage = False
-                    d = d + 1
+                    rejectedCount = rejectedCount + 1
             End Select
 
             If isImage = True Then
@@ -266,7 +266,7 @@ Partial Public Class MainForm
                 h2 = _displayBitmap.Height
                 ' Approximate size in thousands of bytes at 4 bytes per pixel; 800x600 gives 1920.
                 size = CInt(w2 * h2 * 4 / 1000)
-                c = c + 1
+                savedCount = savedCount + 1
 
                 _isAutoProcessing = False
             End If
@@ -274,10 +274,10 @@ Partial Public Class MainForm
 
         ' A beep plays when nothing was saved but some names were rejected by extension.
         ' Exclamation plays when at least one file was saved. The two sounds never play together.
-        If c = 0 And d > 0 Then
+        If savedCount = 0 And rejectedCount > 0 Then
             My.Computer.Audio.PlaySystemSound(Media.SystemSounds.Beep)
         End If
-        If c > 0 Then
+        If savedCount > 0 Then
             My.Computer.Audio.PlaySystemSound(Media.SystemSounds.Exclamation)
         End If
     End Sub
@@ -308,16 +308,16 @@ Partial Public Class MainForm
     End Sub
 
     'ドラッグ
-    Private Sub HandleDragEnter(ByVal s As Object, ByVal by As System.Windows.Forms.DragEventArgs) Handles MainImageBox.DragEnter, DropButton.DragEnter
+    Private Sub HandleDragEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles MainImageBox.DragEnter, DropButton.DragEnter
         ' Only file drops are accepted, so HandleDragDrop is reached with file-drop data.
-        If by.Data.GetDataPresent(DataFormats.FileDrop) Then
-            by.Effect = DragDropEffects.Copy
+        If e.Data.GetDataPresent(DataFormats.FileDrop) Then
+            e.Effect = DragDropEffects.Copy
         Else
-            by.Effect = DragDropEffects.None
+            e.Effect = DragDropEffects.None
         End If
     End Sub
     'ドロップ時　ファイル指定
-    Private Sub HandleDragDrop(ByVal s As Object, ByVal by As System.Windows.Forms.DragEventArgs) Handles MainImageBox.DragDrop, DropButton.DragDrop
+    Private Sub HandleDragDrop(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles MainImageBox.DragDrop, DropButton.DragDrop
 
         Dim isValid As Boolean
         Dim st As String
@@ -326,7 +326,7 @@ Partial Public Class MainForm
         Dim s1() As String
         ' Only the first dropped path is used. Appending vbCrLf and then taking Len - 2 characters
         ' gives the same path back.
-        s1 = CType(by.Data.GetData(DataFormats.FileDrop), String())
+        s1 = CType(e.Data.GetData(DataFormats.FileDrop), String())
         st = s1(0) + vbCrLf
         Dim s2 As String
         s2 = Mid(st, 1, Len(st) - 2)
@@ -493,7 +493,7 @@ Partial Public Class MainForm
         Return False
     End Function
     '「背景白」チェックボックスクリック時
-    Private Sub UpdateBackground(ByVal s As System.Object, ByVal by As System.EventArgs) Handles EnableCheckBox.CheckedChanged
+    Private Sub UpdateBackground(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles EnableCheckBox.CheckedChanged
         Dim w As Boolean = EnableCheckBox.Checked
         ' When checked, each box gets its own clone of the grid. When unchecked, all four boxes
         ' share one blank 5x5 bitmap.
@@ -518,243 +518,243 @@ Partial Public Class MainForm
     ''' Presets 0 to 4 react on MouseDown, and presets 5 and above on MouseUp. Quality n from 1
     ''' upward loads _materialFiles(n - 1).
     ''' </summary>
-    Private Sub SelectPreset0(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox28.MouseDown
+    Private Sub SelectPreset0(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox28.MouseDown
 
         Settings.Quality = 0
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset1(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox1.MouseDown
+    Private Sub SelectPreset1(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox1.MouseDown
         Settings.Quality = 1
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset2(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox2.MouseDown
+    Private Sub SelectPreset2(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox2.MouseDown
         Settings.Quality = 2
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset3(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox3.MouseDown
+    Private Sub SelectPreset3(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox3.MouseDown
         Settings.Quality = 3
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset4(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox4.MouseDown
+    Private Sub SelectPreset4(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox4.MouseDown
         Settings.Quality = 4
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset5(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox5.MouseUp
+    Private Sub SelectPreset5(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox5.MouseUp
         Settings.Quality = 5
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset6(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox6.MouseUp
+    Private Sub SelectPreset6(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox6.MouseUp
         Settings.Quality = 6
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset7(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox7.MouseUp
+    Private Sub SelectPreset7(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox7.MouseUp
         Settings.Quality = 7
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset8(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox8.MouseUp
+    Private Sub SelectPreset8(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox8.MouseUp
         Settings.Quality = 8
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset9(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox14.MouseUp
+    Private Sub SelectPreset9(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox14.MouseUp
         Settings.Quality = 9
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset10(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox13.MouseUp
+    Private Sub SelectPreset10(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox13.MouseUp
         Settings.Quality = 10
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset11(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox12.MouseUp
+    Private Sub SelectPreset11(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox12.MouseUp
         Settings.Quality = 11
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset12(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox11.MouseUp
+    Private Sub SelectPreset12(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox11.MouseUp
         Settings.Quality = 12
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset13(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox10.MouseUp
+    Private Sub SelectPreset13(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox10.MouseUp
         Settings.Quality = 13
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset14(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox9.MouseUp
+    Private Sub SelectPreset14(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox9.MouseUp
         Settings.Quality = 14
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset15(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox25.MouseUp
+    Private Sub SelectPreset15(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox25.MouseUp
         Settings.Quality = 15
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset16(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox24.MouseUp
+    Private Sub SelectPreset16(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox24.MouseUp
         Settings.Quality = 16
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset17(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox23.MouseUp
+    Private Sub SelectPreset17(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox23.MouseUp
         Settings.Quality = 17
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset18(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox22.MouseUp
+    Private Sub SelectPreset18(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox22.MouseUp
         Settings.Quality = 18
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset19(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox21.MouseUp
+    Private Sub SelectPreset19(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox21.MouseUp
         Settings.Quality = 19
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset20(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox20.MouseUp
+    Private Sub SelectPreset20(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox20.MouseUp
         Settings.Quality = 20
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset21(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox19.MouseUp
+    Private Sub SelectPreset21(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox19.MouseUp
         Settings.Quality = 21
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset22(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox18.MouseUp
+    Private Sub SelectPreset22(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox18.MouseUp
         Settings.Quality = 22
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset23(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox17.MouseUp
+    Private Sub SelectPreset23(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox17.MouseUp
         Settings.Quality = 23
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset24(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox16.MouseUp
+    Private Sub SelectPreset24(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox16.MouseUp
         Settings.Quality = 24
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset25(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox15.MouseUp
+    Private Sub SelectPreset25(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox15.MouseUp
         Settings.Quality = 25
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset26(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox27.MouseUp
+    Private Sub SelectPreset26(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox27.MouseUp
         Settings.Quality = 26
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset27(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureTwo.MouseUp
+    Private Sub SelectPreset27(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureTwo.MouseUp
         Settings.Quality = 27
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset28(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureOne.MouseUp
+    Private Sub SelectPreset28(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureOne.MouseUp
         Settings.Quality = 28
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset29(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureFive.MouseUp
+    Private Sub SelectPreset29(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureFive.MouseUp
         Settings.Quality = 29
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset30(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureFour.MouseUp
+    Private Sub SelectPreset30(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureFour.MouseUp
         Settings.Quality = 30
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset31(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureThree.MouseUp
+    Private Sub SelectPreset31(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureThree.MouseUp
         Settings.Quality = 31
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset32(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureEight.MouseUp
+    Private Sub SelectPreset32(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureEight.MouseUp
         Settings.Quality = 32
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset33(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureSeven.MouseUp
+    Private Sub SelectPreset33(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureSeven.MouseUp
         Settings.Quality = 33
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset34(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureSix.MouseUp
+    Private Sub SelectPreset34(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureSix.MouseUp
         Settings.Quality = 34
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset35(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureEleven.MouseUp
+    Private Sub SelectPreset35(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureEleven.MouseUp
         Settings.Quality = 35
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset36(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureTen.MouseUp
+    Private Sub SelectPreset36(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureTen.MouseUp
         Settings.Quality = 36
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset37(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureNine.MouseUp
+    Private Sub SelectPreset37(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureNine.MouseUp
         Settings.Quality = 37
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset38(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailPicture.MouseUp
+    Private Sub SelectPreset38(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailPicture.MouseUp
         Settings.Quality = 38
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset39(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles EmblemPicture.MouseUp
+    Private Sub SelectPreset39(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles EmblemPicture.MouseUp
         Settings.Quality = 39
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset40(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles FramePicture.MouseUp
+    Private Sub SelectPreset40(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles FramePicture.MouseUp
         Settings.Quality = 40
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset41(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles CoverPicture.MouseUp
+    Private Sub SelectPreset41(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles CoverPicture.MouseUp
         Settings.Quality = 41
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset42(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles BadgePicture.MouseUp
+    Private Sub SelectPreset42(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles BadgePicture.MouseUp
         Settings.Quality = 42
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset43(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles AvatarPicture.MouseUp
+    Private Sub SelectPreset43(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles AvatarPicture.MouseUp
         Settings.Quality = 43
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset44(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles LogoPicture.MouseUp
+    Private Sub SelectPreset44(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles LogoPicture.MouseUp
         Settings.Quality = 44
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset45(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles BannerPicture.MouseUp
+    Private Sub SelectPreset45(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles BannerPicture.MouseUp
         Settings.Quality = 45
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset46(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles IconPicture.MouseUp
+    Private Sub SelectPreset46(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles IconPicture.MouseUp
         Settings.Quality = 46
         LoadSelectedMask()
 
     End Sub
-    Private Sub ResetToOriginal(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox26.MouseDown
+    Private Sub ResetToOriginal(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox26.MouseDown
         _fadeSteps = 0
         ' 100 makes the ThumbnailBox26 image the mask.
         Settings.Quality = 100
@@ -836,9 +836,9 @@ Partial Public Class MainForm
         End If
 
     End Sub
-    Private Sub HandleMouseDrag(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PreviewImageBox.MouseMove
-        _lastMouseX = by.X
-        _lastMouseY = by.Y
+    Private Sub HandleMouseDrag(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PreviewImageBox.MouseMove
+        _lastMouseX = e.X
+        _lastMouseY = e.Y
         '偶然中央の場合は無視(Clickイベントが同時Fireする為）
         If _mouseDownX = _lastMouseX And _mouseDownY = _lastMouseY Then Exit Sub
 
@@ -847,13 +847,13 @@ Partial Public Class MainForm
             Exit Sub
         End If
 
-        If by.Button() = MouseButtons.None Then
+        If e.Button() = MouseButtons.None Then
             Exit Sub
         End If
 
 
         '右ボタン
-        If by.Button() = MouseButtons.Right Then
+        If e.Button() = MouseButtons.Right Then
             ' Dragging with the right button switches to resize unless IsModified is set.
             If Settings.IsModified = False Then    'パレットが上に無いなら
                 _dragMode = 1
@@ -866,8 +866,8 @@ Partial Public Class MainForm
         ' Maps control pixels to a space 256 units wide. Example: a 512-pixel-wide box gives rt
         ' 0.5, so X 300 becomes 150. The Single product is rounded when stored in an Integer.
         rt = 256 / PreviewImageBox.Width
-        ix = by.X * rt
-        iy = by.Y * rt
+        ix = e.X * rt
+        iy = e.Y * rt
         Select Case _dragMode
             Case 0
                 Settings.PreviewWidth = ix
@@ -944,14 +944,14 @@ Partial Public Class MainForm
         RefreshLabels()
 
     End Sub
-    Private Sub HandleMouseDown(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PreviewImageBox.MouseDown
-        _mouseDownX = by.X
-        _mouseDownY = by.Y
+    Private Sub HandleMouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PreviewImageBox.MouseDown
+        _mouseDownX = e.X
+        _mouseDownY = e.Y
 
         ListContextMenu.Visible = False
 
 
-        If by.Button() = MouseButtons.Right Then
+        If e.Button() = MouseButtons.Right Then
             _isRightButton = True
         Else
             _isRightButton = False
@@ -959,7 +959,7 @@ Partial Public Class MainForm
 
         ' Both prompts apply only to the left button. Answering No leaves every flag as it was and
         ' starts no drag.
-        If Settings.IsCancelled AndAlso by.Button() = MouseButtons.Left Then
+        If Settings.IsCancelled AndAlso e.Button() = MouseButtons.Left Then
             Dim st As String
             st = "完全一致状態を解除しますか"
             Dim ret As Integer
@@ -979,7 +979,7 @@ Partial Public Class MainForm
 
                 Exit Sub
             End If
-        ElseIf Settings.IsPinned AndAlso by.Button() = MouseButtons.Left Then
+        ElseIf Settings.IsPinned AndAlso e.Button() = MouseButtons.Left Then
             Dim st As String
             st = "透かし合成状態を解除しますか"
             Dim ret As Integer
@@ -1001,8 +1001,8 @@ Partial Public Class MainForm
             Dim rt As Single
             Dim ix, iy As Integer
             rt = 256 / PreviewImageBox.Width
-            ix = by.X * rt
-            iy = by.Y * rt
+            ix = e.X * rt
+            iy = e.Y * rt
 
             ' GetPixel throws for coordinates outside the bitmap, so clicks outside it return
             ' before the call.

@@ -12,23 +12,23 @@ Partial Public Class MainForm
     ''' </summary>
     Private Sub RefreshLabels()
 
-        Dim x, y As Single
+        Dim boxY, boxX As Single
 
         '位置を記録する
-        x = Settings.BoxY
-        y = Settings.BoxX
+        boxY = Settings.BoxY
+        boxX = Settings.BoxX
 
         '位置などの表示
-        If x < 0 Then x = 0
+        If boxY < 0 Then boxY = 0
         ' Clamped for display only; Settings keep negative values.
-        If y < 0 Then y = 0
+        If boxX < 0 Then boxX = 0
 
         InfoLabel.Text = "元の画像 (" + CStr(_sourceImage.Width) + "," + CStr(_sourceImage.Height) + ")"
         ' FrameWidth 128 gives 128 / 256 * 200 = 100%; Int rounds down.
         TitleLabel.Text = "切り抜く画像  中心(" + CStr(Settings.PreviewWidth) + "," + CStr(Settings.PreviewHeight) + ")  角" + CStr(Settings.Mode) + "°比(" + CStr(Int(Settings.FrameWidth / 256 * 200)) + "% ," + CStr(Int(Settings.FrameHeight / 256 * 200)) + "%)"
-        ' y holds BoxX and x holds BoxY, so this reads (BoxX, BoxY). BoxWidth and BoxHeight are
+        ' This reads (BoxX, BoxY). BoxWidth and BoxHeight are
         ' exclusive edges, hence the - 1.
-        TitleLabel2.Text = "切抜後の画像 (" + CStr(y) + "," + CStr(x) + ")-(" + CStr(Settings.BoxWidth - 1) + "," + CStr(Settings.BoxHeight - 1) + ")"
+        TitleLabel2.Text = "切抜後の画像 (" + CStr(boxX) + "," + CStr(boxY) + ")-(" + CStr(Settings.BoxWidth - 1) + "," + CStr(Settings.BoxHeight - 1) + ")"
         ' RangeRight and RangeBottom are exclusive, hence the - 1.
         SubtitleLabel.Text = "範囲内の画像 (" + CStr(RangeLeft) + "," + CStr(RangeTop) + ")-(" + CStr(RangeRight - 1) + "," + CStr(RangeBottom - 1) + ") サイズ(" + CStr(RegionImage.Width) + "," + CStr(RegionImage.Height) + ")"
 
