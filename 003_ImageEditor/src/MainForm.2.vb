@@ -60,7 +60,6 @@ Partial Public Class MainForm
                     If SelectedViewerPath = "" Then
                         Process.Start(_savedFilePath)
                     Else
-                        Dim viewerExe As String = Application.StartupPath & "\半透明Viewer2.exe"
                         Process.Start(SelectedViewerPath, " /j7 """ & _savedFilePath & """")
                     End If
                 End If

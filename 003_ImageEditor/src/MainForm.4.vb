@@ -19,8 +19,7 @@ Partial Public Class MainForm
             RestoreTopMost()
             Return
         End If
-        Dim filerr As String = OpenImageDialog.FileName
-        LoadImage((filerr))
+        LoadImage(OpenImageDialog.FileName)
         If _watermarkAfterOpen Then
             _hasSourceImage = True
             OnResetClick((sender), (e))
