@@ -10,7 +10,7 @@ Partial Public Class MainForm
     '変数初期化
     Private Sub ProcessImageBatch()
 
-        ' Each image entry of _fileList is loaded, optionally shrunk, masked with the current
+        ' Each image entry of _batchFiles is loaded, optionally shrunk, masked with the current
         ' settings, and saved to _outputPath. Input controls are disabled first.
         _isBusy = True
 
@@ -54,17 +54,17 @@ Partial Public Class MainForm
 
         '前回サイズに戻す
         Dim isImage As Boolean
-        Dim fx As Integer
-        Dim fy As Integer
-        Dim ix As Integer
-        Dim iy As Integer
+        Dim boxWidth As Integer
+        Dim boxX As Integer
+        Dim boxY As Integer
+        Dim boxHeight As Integer
         ' Box settings are captured once here and written back at the start of every file.
-        fx = Settings.BoxWidth
-        fy = Settings.BoxX
-        ix = Settings.BoxY
-        iy = Settings.BoxHeight
+        boxWidth = Settings.BoxWidth
+        boxX = Settings.BoxX
+        boxY = Settings.BoxY
+        boxHeight = Settings.BoxHeight
 
-        _isInitializing = True
+        _isAutoProcessing = True
 
         Settings.IsEnabled = False
 
@@ -94,12 +94,12 @@ Partial Public Class MainForm
         EnableCheckBox2.Checked = Settings.IsSelecting
         LockCheckBox.Checked = Settings.IsCancelled
         AutoSaveCheckBox.Checked = Settings.IsReserved
-        _previewView.Show()
+        _progressForm.Show()
 
-        Dim c, d As Integer
+        Dim savedCount, rejectedCount As Integer
 
-        c = 0
-        d = 0
+        savedCount = 0
+        rejectedCount = 0
         ' Color.FromArgb throws if a stored component is outside 0 to 255.
         Settings.HighlightColor = Color.FromArgb(Settings.HighlightRed, Settings.HighlightGreen, Settings.HighlightBlue)
 
@@ -109,16 +109,16 @@ Partial Public Class MainForm
         My.Forms.CaptionForm.ApplyCaption()
 
         Dim i As Integer
-        Dim s As String
+        Dim extension As String
         Dim bm1 As Bitmap
 
-        ' Entries 1 through _dragStartX of _fileList are processed; index 0 is not read here.
-        For i = 1 To _dragStartX
+        ' Entries 1 through _batchCount of _batchFiles are processed; index 0 is not read here.
+        For i = 1 To _batchCount
 
 
             ' _isBusy becomes False the first time the window is found not minimized and stays
             ' False for the rest of the run. Until then, preview resizing here and the refresh in
-            ' RefreshPreview are skipped.
+            ' LoadSelectedMask are skipped.
             If WindowState <> FormWindowState.Minimized Then
                 _isBusy = False
             End If
@@ -126,23 +126,23 @@ Partial Public Class MainForm
 
             ' Restored on every pass so each file starts from the box values captured before the
             ' loop.
-            Settings.BoxWidth = fx
-            Settings.BoxX = fy
-            Settings.BoxY = ix
-            Settings.BoxHeight = iy
+            Settings.BoxWidth = boxWidth
+            Settings.BoxX = boxX
+            Settings.BoxY = boxY
+            Settings.BoxHeight = boxHeight
 
 
             ' Must be set before VerifyRequiredFiles, which ends the program if this path no
             ' longer exists.
-            _activeToken = _fileList(i)
+            _sourcePath = _batchFiles(i)
             Settings.MaxRetries = i
-            Settings.RetryCount = _dragStartX
-            _previewView.UpdateProgressTitle()
+            Settings.RetryCount = _batchCount
+            _progressForm.UpdateProgressTitle()
             VerifyRequiredFiles()
 
             '不正拡張子を間引く
-            s = Microsoft.VisualBasic.Right(_activeToken, 4)
-            Select Case s.ToLower()
+            extension = Microsoft.VisualBasic.Right(_sourcePath, 4)
+            Select Case extension.ToLower()
                 Case ".bmp"
                     isImage = True
                 Case ".jpg"
@@ -173,27 +173,27 @@ Partial Public Class MainForm
                     isImage = True
 
                 Case Else
-                    _isInitializing = False
+                    _isAutoProcessing = False
                     isImage = False
-                    d = d + 1
+                    rejectedCount = rejectedCount + 1
             End Select
 
             If isImage = True Then
 
-                _isInitializing = True
+                _isAutoProcessing = True
                 LoadMaterialImages()
 
                 Try
                     ' A file that cannot be converted is skipped and counted neither as saved nor
                     ' as rejected.
-                    bm1 = Settings.ConvertToBitmap(_activeToken)
+                    bm1 = Settings.ConvertToBitmap(_sourcePath)
                 Catch ex As Exception
                     Continue For
                 End Try
 
                 Dim w, h As Integer
-                w = CInt(bm1.Width)
-                h = CInt(bm1.Height)
+                w = bm1.Width
+                h = bm1.Height
 
                 If Settings.AutoSave Then
                     '大きい画像は、800 にする。
@@ -205,12 +205,12 @@ Partial Public Class MainForm
                     If w >= h Then
                         If w > 800 Then
                             w = 800
-                            h = CInt(CSng(w * r))
+                            h = CInt(w * r)
                         End If
                     Else
                         If h > 800 Then
                             h = 800
-                            w = CInt(CSng(h / r))
+                            w = CInt(h / r)
                         End If
                     End If
 
@@ -240,14 +240,14 @@ Partial Public Class MainForm
                 ApplyFlip()
 
 
-                HintLabel.Text = "" + _activeToken
+                HintLabel.Text = "" + _sourcePath
 
                 ' Taken after ApplyFlip, unlike _backupBitmap.
                 If _sourceImage IsNot Nothing Then _sourceImage.Dispose()
                 _sourceImage = CType(_displayBitmap.Clone, Bitmap)
-                ' _isInitializing is True here, so RefreshPreview only rebuilds MaskImage and
+                ' _isAutoProcessing is True here, so LoadSelectedMask only rebuilds MaskImage and
                 ' returns before drawing overlays.
-                RefreshPreview()
+                LoadSelectedMask()
                 UpdatePreview()
                 ApplyCrop()
                 BuildOutputPath()
@@ -266,18 +266,18 @@ Partial Public Class MainForm
                 h2 = _displayBitmap.Height
                 ' Approximate size in thousands of bytes at 4 bytes per pixel; 800x600 gives 1920.
                 size = CInt(w2 * h2 * 4 / 1000)
-                c = c + 1
+                savedCount = savedCount + 1
 
-                _isInitializing = False
+                _isAutoProcessing = False
             End If
         Next
 
         ' A beep plays when nothing was saved but some names were rejected by extension.
         ' Exclamation plays when at least one file was saved. The two sounds never play together.
-        If c = 0 And d > 0 Then
+        If savedCount = 0 And rejectedCount > 0 Then
             My.Computer.Audio.PlaySystemSound(Media.SystemSounds.Beep)
         End If
-        If c > 0 Then
+        If savedCount > 0 Then
             My.Computer.Audio.PlaySystemSound(Media.SystemSounds.Exclamation)
         End If
     End Sub
@@ -286,7 +286,7 @@ Partial Public Class MainForm
 
         ' Each check sets Aborted, shows a message, and then calls End. End stops the whole
         ' process at once, without running form closing events.
-        If System.IO.File.Exists(_cgFolder) = True Then
+        If System.IO.File.Exists(_abortFlagFile) = True Then
             Aborted = True
             Settings.ShowDialogMessage("強制終了します")
             End
@@ -299,7 +299,7 @@ Partial Public Class MainForm
         End If
 
 
-        If System.IO.File.Exists(_activeToken) = False Then
+        If System.IO.File.Exists(_sourcePath) = False Then
             Aborted = True
             Settings.ShowDialogMessage("ファイルが消去された形跡があるので強制終了します")
             End
@@ -308,16 +308,16 @@ Partial Public Class MainForm
     End Sub
 
     'ドラッグ
-    Private Sub HandleDragEnter(ByVal s As Object, ByVal by As System.Windows.Forms.DragEventArgs) Handles MainImageBox.DragEnter, DropButton.DragEnter
+    Private Sub HandleDragEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles MainImageBox.DragEnter, DropButton.DragEnter
         ' Only file drops are accepted, so HandleDragDrop is reached with file-drop data.
-        If by.Data.GetDataPresent(DataFormats.FileDrop) Then
-            by.Effect = DragDropEffects.Copy
+        If e.Data.GetDataPresent(DataFormats.FileDrop) Then
+            e.Effect = DragDropEffects.Copy
         Else
-            by.Effect = DragDropEffects.None
+            e.Effect = DragDropEffects.None
         End If
     End Sub
     'ドロップ時　ファイル指定
-    Private Sub HandleDragDrop(ByVal s As Object, ByVal by As System.Windows.Forms.DragEventArgs) Handles MainImageBox.DragDrop, DropButton.DragDrop
+    Private Sub HandleDragDrop(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles MainImageBox.DragDrop, DropButton.DragDrop
 
         Dim isValid As Boolean
         Dim st As String
@@ -326,7 +326,7 @@ Partial Public Class MainForm
         Dim s1() As String
         ' Only the first dropped path is used. Appending vbCrLf and then taking Len - 2 characters
         ' gives the same path back.
-        s1 = CType(by.Data.GetData(DataFormats.FileDrop), String())
+        s1 = CType(e.Data.GetData(DataFormats.FileDrop), String())
         st = s1(0) + vbCrLf
         Dim s2 As String
         s2 = Mid(st, 1, Len(st) - 2)
@@ -369,8 +369,8 @@ Partial Public Class MainForm
             img_tmp = Settings.ConvertToBitmap(ss)
 
             Dim w, h As Integer
-            w = CInt(img_tmp.Width)
-            h = CInt(img_tmp.Height)
+            w = img_tmp.Width
+            h = img_tmp.Height
 
             '640*480（30MB確保）で後固まる可能性（600*500はOK）
             If Settings.AutoSave = False Then
@@ -397,12 +397,12 @@ Partial Public Class MainForm
                 If w >= h Then
                     If w > 800 Then
                         w = 800
-                        h = CInt(CSng(w * r))
+                        h = CInt(w * r)
                     End If
                 Else
                     If h > 800 Then
                         h = 800
-                        w = CInt(CSng(h / r))
+                        w = CInt(h / r)
                     End If
                 End If
 
@@ -434,7 +434,7 @@ Partial Public Class MainForm
 
             ResizeImagePreviews()
 
-            _fontBold = True
+            _hasUnsavedImage = True
 
 
             ' The layout is recomputed here only while IsCancelled is set.
@@ -465,7 +465,7 @@ Partial Public Class MainForm
             PreviewImageBox.Refresh()
 
 
-            ' Step 2 marks a loaded image; RefreshPreview moves it to 3 on the next mask pick.
+            ' Step 2 marks a loaded image; LoadSelectedMask moves it to 3 on the next mask pick.
             _currentStep = 2
             HideResultPanels()
 
@@ -484,16 +484,16 @@ Partial Public Class MainForm
         End If
 
         Dim i As Integer
-        ' The loop starts at 1, so _exportFiles(0) is never matched. The comparison ignores case.
-        For i = 1 To _exportFiles.Length - 1
-            If _exportFiles(i).ToLower() = s.tolower() Then
+        ' The loop starts at 1, so _imageExtensions(0) is never matched. The comparison ignores case.
+        For i = 1 To _imageExtensions.Length - 1
+            If _imageExtensions(i).ToLower() = s.tolower() Then
                 Return True
             End If
         Next
         Return False
     End Function
     '「背景白」チェックボックスクリック時
-    Private Sub UpdateBackground(ByVal s As System.Object, ByVal by As System.EventArgs) Handles EnableCheckBox.CheckedChanged
+    Private Sub UpdateBackground(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles EnableCheckBox.CheckedChanged
         Dim w As Boolean = EnableCheckBox.Checked
         ' When checked, each box gets its own clone of the grid. When unchecked, all four boxes
         ' share one blank 5x5 bitmap.
@@ -518,251 +518,251 @@ Partial Public Class MainForm
     ''' Presets 0 to 4 react on MouseDown, and presets 5 and above on MouseUp. Quality n from 1
     ''' upward loads _materialFiles(n - 1).
     ''' </summary>
-    Private Sub SelectPreset0(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox28.MouseDown
+    Private Sub SelectPreset0(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox28.MouseDown
 
         Settings.Quality = 0
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset1(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox1.MouseDown
+    Private Sub SelectPreset1(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox1.MouseDown
         Settings.Quality = 1
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset2(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox2.MouseDown
+    Private Sub SelectPreset2(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox2.MouseDown
         Settings.Quality = 2
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset3(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox3.MouseDown
+    Private Sub SelectPreset3(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox3.MouseDown
         Settings.Quality = 3
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset4(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox4.MouseDown
+    Private Sub SelectPreset4(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox4.MouseDown
         Settings.Quality = 4
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset5(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox5.MouseUp
+    Private Sub SelectPreset5(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox5.MouseUp
         Settings.Quality = 5
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset6(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox6.MouseUp
+    Private Sub SelectPreset6(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox6.MouseUp
         Settings.Quality = 6
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset7(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox7.MouseUp
+    Private Sub SelectPreset7(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox7.MouseUp
         Settings.Quality = 7
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset8(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox8.MouseUp
+    Private Sub SelectPreset8(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox8.MouseUp
         Settings.Quality = 8
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset9(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox14.MouseUp
+    Private Sub SelectPreset9(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox14.MouseUp
         Settings.Quality = 9
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset10(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox13.MouseUp
+    Private Sub SelectPreset10(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox13.MouseUp
         Settings.Quality = 10
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset11(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox12.MouseUp
+    Private Sub SelectPreset11(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox12.MouseUp
         Settings.Quality = 11
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset12(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox11.MouseUp
+    Private Sub SelectPreset12(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox11.MouseUp
         Settings.Quality = 12
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset13(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox10.MouseUp
+    Private Sub SelectPreset13(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox10.MouseUp
         Settings.Quality = 13
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset14(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox9.MouseUp
+    Private Sub SelectPreset14(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox9.MouseUp
         Settings.Quality = 14
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset15(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox25.MouseUp
+    Private Sub SelectPreset15(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox25.MouseUp
         Settings.Quality = 15
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset16(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox24.MouseUp
+    Private Sub SelectPreset16(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox24.MouseUp
         Settings.Quality = 16
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset17(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox23.MouseUp
+    Private Sub SelectPreset17(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox23.MouseUp
         Settings.Quality = 17
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset18(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox22.MouseUp
+    Private Sub SelectPreset18(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox22.MouseUp
         Settings.Quality = 18
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset19(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox21.MouseUp
+    Private Sub SelectPreset19(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox21.MouseUp
         Settings.Quality = 19
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset20(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox20.MouseUp
+    Private Sub SelectPreset20(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox20.MouseUp
         Settings.Quality = 20
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset21(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox19.MouseUp
+    Private Sub SelectPreset21(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox19.MouseUp
         Settings.Quality = 21
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset22(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox18.MouseUp
+    Private Sub SelectPreset22(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox18.MouseUp
         Settings.Quality = 22
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset23(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox17.MouseUp
+    Private Sub SelectPreset23(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox17.MouseUp
         Settings.Quality = 23
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset24(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox16.MouseUp
+    Private Sub SelectPreset24(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox16.MouseUp
         Settings.Quality = 24
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset25(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox15.MouseUp
+    Private Sub SelectPreset25(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox15.MouseUp
         Settings.Quality = 25
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset26(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox27.MouseUp
+    Private Sub SelectPreset26(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox27.MouseUp
         Settings.Quality = 26
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset27(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureTwo.MouseUp
+    Private Sub SelectPreset27(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureTwo.MouseUp
         Settings.Quality = 27
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset28(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureOne.MouseUp
+    Private Sub SelectPreset28(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureOne.MouseUp
         Settings.Quality = 28
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset29(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureFive.MouseUp
+    Private Sub SelectPreset29(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureFive.MouseUp
         Settings.Quality = 29
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset30(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureFour.MouseUp
+    Private Sub SelectPreset30(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureFour.MouseUp
         Settings.Quality = 30
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset31(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureThree.MouseUp
+    Private Sub SelectPreset31(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureThree.MouseUp
         Settings.Quality = 31
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset32(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureEight.MouseUp
+    Private Sub SelectPreset32(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureEight.MouseUp
         Settings.Quality = 32
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset33(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureSeven.MouseUp
+    Private Sub SelectPreset33(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureSeven.MouseUp
         Settings.Quality = 33
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset34(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureSix.MouseUp
+    Private Sub SelectPreset34(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureSix.MouseUp
         Settings.Quality = 34
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset35(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureEleven.MouseUp
+    Private Sub SelectPreset35(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureEleven.MouseUp
         Settings.Quality = 35
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset36(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureTen.MouseUp
+    Private Sub SelectPreset36(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureTen.MouseUp
         Settings.Quality = 36
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset37(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureNine.MouseUp
+    Private Sub SelectPreset37(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureNine.MouseUp
         Settings.Quality = 37
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset38(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailPicture.MouseUp
+    Private Sub SelectPreset38(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailPicture.MouseUp
         Settings.Quality = 38
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset39(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles EmblemPicture.MouseUp
+    Private Sub SelectPreset39(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles EmblemPicture.MouseUp
         Settings.Quality = 39
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset40(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles FramePicture.MouseUp
+    Private Sub SelectPreset40(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles FramePicture.MouseUp
         Settings.Quality = 40
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset41(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles CoverPicture.MouseUp
+    Private Sub SelectPreset41(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles CoverPicture.MouseUp
         Settings.Quality = 41
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset42(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles BadgePicture.MouseUp
+    Private Sub SelectPreset42(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles BadgePicture.MouseUp
         Settings.Quality = 42
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset43(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles AvatarPicture.MouseUp
+    Private Sub SelectPreset43(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles AvatarPicture.MouseUp
         Settings.Quality = 43
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset44(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles LogoPicture.MouseUp
+    Private Sub SelectPreset44(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles LogoPicture.MouseUp
         Settings.Quality = 44
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset45(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles BannerPicture.MouseUp
+    Private Sub SelectPreset45(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles BannerPicture.MouseUp
         Settings.Quality = 45
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset46(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles IconPicture.MouseUp
+    Private Sub SelectPreset46(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles IconPicture.MouseUp
         Settings.Quality = 46
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
-    Private Sub ResetToOriginal(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox26.MouseDown
+    Private Sub ResetToOriginal(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox26.MouseDown
         _fadeSteps = 0
         ' 100 makes the ThumbnailBox26 image the mask.
         Settings.Quality = 100
-        RefreshPreview()
+        LoadSelectedMask()
 
     End Sub
 
-    Private Sub RefreshPreview()
+    Private Sub LoadSelectedMask()
         ' While IsPinned is set, any chosen preset is replaced by 1.
         If Settings.IsPinned = True Then
             Settings.Quality = 1
@@ -817,7 +817,7 @@ Partial Public Class MainForm
             bm.Dispose()
         End If
         ' During batch loading only MaskImage is rebuilt; overlay drawing and crop are skipped.
-        If _isInitializing = True Then Exit Sub
+        If _isAutoProcessing = True Then Exit Sub
 
         IsAlphaMode = False
         _needsRedraw = True
@@ -836,9 +836,9 @@ Partial Public Class MainForm
         End If
 
     End Sub
-    Private Sub HandleMouseDrag(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PreviewImageBox.MouseMove
-        _lastMouseX = by.X
-        _lastMouseY = by.Y
+    Private Sub HandleMouseDrag(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PreviewImageBox.MouseMove
+        _lastMouseX = e.X
+        _lastMouseY = e.Y
         '偶然中央の場合は無視(Clickイベントが同時Fireする為）
         If _mouseDownX = _lastMouseX And _mouseDownY = _lastMouseY Then Exit Sub
 
@@ -847,13 +847,13 @@ Partial Public Class MainForm
             Exit Sub
         End If
 
-        If by.Button() = MouseButtons.None Then
+        If e.Button() = MouseButtons.None Then
             Exit Sub
         End If
 
 
         '右ボタン
-        If by.Button() = MouseButtons.Right Then
+        If e.Button() = MouseButtons.Right Then
             ' Dragging with the right button switches to resize unless IsModified is set.
             If Settings.IsModified = False Then    'パレットが上に無いなら
                 _dragMode = 1
@@ -866,8 +866,8 @@ Partial Public Class MainForm
         ' Maps control pixels to a space 256 units wide. Example: a 512-pixel-wide box gives rt
         ' 0.5, so X 300 becomes 150. The Single product is rounded when stored in an Integer.
         rt = 256 / PreviewImageBox.Width
-        ix = by.X * rt
-        iy = by.Y * rt
+        ix = e.X * rt
+        iy = e.Y * rt
         Select Case _dragMode
             Case 0
                 Settings.PreviewWidth = ix
@@ -944,14 +944,14 @@ Partial Public Class MainForm
         RefreshLabels()
 
     End Sub
-    Private Sub HandleMouseDown(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles PreviewImageBox.MouseDown
-        _mouseDownX = by.X
-        _mouseDownY = by.Y
+    Private Sub HandleMouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PreviewImageBox.MouseDown
+        _mouseDownX = e.X
+        _mouseDownY = e.Y
 
         ListContextMenu.Visible = False
 
 
-        If by.Button() = MouseButtons.Right Then
+        If e.Button() = MouseButtons.Right Then
             _isRightButton = True
         Else
             _isRightButton = False
@@ -959,7 +959,7 @@ Partial Public Class MainForm
 
         ' Both prompts apply only to the left button. Answering No leaves every flag as it was and
         ' starts no drag.
-        If Settings.IsCancelled AndAlso by.Button() = MouseButtons.Left Then
+        If Settings.IsCancelled AndAlso e.Button() = MouseButtons.Left Then
             Dim st As String
             st = "完全一致状態を解除しますか"
             Dim ret As Integer
@@ -979,7 +979,7 @@ Partial Public Class MainForm
 
                 Exit Sub
             End If
-        ElseIf Settings.IsPinned AndAlso by.Button() = MouseButtons.Left Then
+        ElseIf Settings.IsPinned AndAlso e.Button() = MouseButtons.Left Then
             Dim st As String
             st = "透かし合成状態を解除しますか"
             Dim ret As Integer
@@ -1001,8 +1001,8 @@ Partial Public Class MainForm
             Dim rt As Single
             Dim ix, iy As Integer
             rt = 256 / PreviewImageBox.Width
-            ix = by.X * rt
-            iy = by.Y * rt
+            ix = e.X * rt
+            iy = e.Y * rt
 
             ' GetPixel throws for coordinates outside the bitmap, so clicks outside it return
             ' before the call.
