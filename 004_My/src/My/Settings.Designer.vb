@@ -6,10 +6,10 @@ Namespace My
   <Global.System.Runtime.CompilerServices.CompilerGenerated(), _
    Global.System.CodeDom.Compiler.GeneratedCodeAttribute("Microsoft.VisualStudio.Editors.SettingsDesigner.SettingsSingleFileGenerator", "10.0.0.0"), _
    Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)> _
-   Partial Friend NotInheritable Class UserSettings
+   Partial Friend NotInheritable Class MySettings
     Inherits Global.System.Configuration.ApplicationSettingsBase
 
-    Private Shared defaultInstance As UserSettings = CType(Global.System.Configuration.ApplicationSettingsBase.Synchronized(New UserSettings), UserSettings)
+    Private Shared defaultInstance As MySettings = CType(Global.System.Configuration.ApplicationSettingsBase.Synchronized(New MySettings), MySettings)
 
 #Region "My.Settings 自動保存機能"
 #If _MyType = "WindowsForms" Then
@@ -26,7 +26,7 @@ Namespace My
 #End If
 #End Region
 
-    Public Shared ReadOnly Property [Default]() As UserSettings
+    Public Shared ReadOnly Property [Default]() As MySettings
       Get
 
 #If _MyType = "WindowsForms" Then
@@ -47,12 +47,12 @@ Namespace My
   <Global.Microsoft.VisualBasic.HideModuleNameAttribute(), _
    Global.System.Diagnostics.DebuggerNonUserCodeAttribute(), _
    Global.System.Runtime.CompilerServices.CompilerGeneratedAttribute()> _
-  Friend Module SettingsAccess
+  Friend Module MySettingsProperty
 
     <Global.System.ComponentModel.Design.HelpKeywordAttribute("My.Settings")> _
-    Friend ReadOnly Property Settings() As Global.My.UserSettings
+    Friend ReadOnly Property Settings() As Global.My.MySettings
       Get
-        Return Global.My.UserSettings.Default
+        Return Global.My.MySettings.Default
       End Get
     End Property
   End Module
