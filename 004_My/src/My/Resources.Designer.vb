@@ -2,7 +2,7 @@ Option Strict On
 Option Explicit On
 
 
-Namespace Resources
+Namespace My.Resources
     '''<summary>
     '''  ローカライズされた文字列などを検索するための、厳密に型指定されたリソース クラスです。
     '''</summary>
