@@ -9,7 +9,7 @@ Namespace My.Resources
   <Global.System.CodeDom.Compiler.GeneratedCodeAttribute("System.Resources.Tools.StronglyTypedResourceBuilder", "4.0.0.0"), _
    Global.System.Diagnostics.DebuggerNonUserCodeAttribute(), _
    Global.Microsoft.VisualBasic.HideModuleNameAttribute()> _
-  Friend Module ResourceAccessor
+  Friend Module Resources
 
     Private resourceMan As Global.System.Resources.ResourceManager
 
@@ -19,10 +19,10 @@ Namespace My.Resources
     '''  このクラスで使用されているキャッシュされた ResourceManager インスタンスを返します。
     '''</summary>
     <Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)> _
-    Friend ReadOnly Property Resources() As Global.System.Resources.ResourceManager
+    Friend ReadOnly Property ResourceManager() As Global.System.Resources.ResourceManager
       Get
         If Object.ReferenceEquals(resourceMan, Nothing) Then
-          Dim temp As Global.System.Resources.ResourceManager = New Global.System.Resources.ResourceManager("即切抜Data消去.Resources", GetType(ResourceAccessor).Assembly)
+          Dim temp As Global.System.Resources.ResourceManager = New Global.System.Resources.ResourceManager("即切抜Data消去.Resources", GetType(Resources).Assembly)
           resourceMan = temp
         End If
         Return resourceMan
