@@ -17,7 +17,7 @@ Public Class ResetForm
     ''' The whole reset runs in Load and finishes with End, so the form never shows; choosing No
     ''' ends the process before anything is changed.
     ''' </summary>
-    Private Sub actionController(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+    Private Sub ResetForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
 
         Dim mess1 As String = "即切抜の保存設定を削除しますか"
         Dim res As MsgBoxResult = MsgBox(mess1, MsgBoxStyle.YesNo)
