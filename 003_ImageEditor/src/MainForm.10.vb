@@ -23,21 +23,21 @@ Partial Public Class MainForm
         End If
         ' Display-only calls restore this tab at the end, so the guide text changes without moving
         ' the user to another tab.
-        Dim savedTabIndex As Integer = SettingsTabs.SelectedIndex
+        Dim savedTabIndex As Integer = MainTabs.SelectedIndex
         If _isDisplayOnly = True Then
             If _confirmOverwrite = False Then
-                CancelButton3.BackColor = System.Windows.Forms.Control.DefaultBackColor
-                CancelButton3.ForeColor = System.Windows.Forms.Control.DefaultForeColor
+                NextButton.BackColor = System.Windows.Forms.Control.DefaultBackColor
+                NextButton.ForeColor = System.Windows.Forms.Control.DefaultForeColor
             End If
         Else
             _confirmOverwrite = False
-            CancelButton3.BackColor = System.Windows.Forms.Control.DefaultBackColor
-            CancelButton3.ForeColor = System.Windows.Forms.Control.DefaultForeColor
+            NextButton.BackColor = System.Windows.Forms.Control.DefaultBackColor
+            NextButton.ForeColor = System.Windows.Forms.Control.DefaultForeColor
         End If
         Dim message As String = ""
-        DetailLabel.Visible = False
-        StatusLabel3.Visible = False
-        NoteLabel.Visible = False
+        HighlightLabel.Visible = False
+        LoadSaveTabHighlightLabel.Visible = False
+        MaskTabHighlightLabel.Visible = False
         ScrollPanel.BackColor = System.Windows.Forms.Control.DefaultBackColor
         ' After these two lines _closingAfterSave is true only for step 9; step 8 sets it again
         ' below.
@@ -45,14 +45,14 @@ Partial Public Class MainForm
         If _currentStep <> 9 Then _closingAfterSave = False
         Select Case _currentStep
             Case 1
-                With StatusLabel3
-                    .Top = DropButton.Top - margin
-                    .Left = DropButton.Left - margin
-                    .Width = DropButton.Width + margin * 2
-                    .Height = DropButton.Height + margin * 2
+                With LoadSaveTabHighlightLabel
+                    .Top = LoadImageButton.Top - margin
+                    .Left = LoadImageButton.Left - margin
+                    .Width = LoadImageButton.Width + margin * 2
+                    .Height = LoadImageButton.Height + margin * 2
                     .Visible = True
                 End With
-                SettingsTabs.SelectedTab = ThemeTab
+                MainTabs.SelectedTab = LoadSaveTab
                 message = "加工する画像を読み込みます"
                 GoTo 6
             Case 3
@@ -67,7 +67,7 @@ Partial Public Class MainForm
                         _dragHintShown = True
                         If Settings.IsCancelled = True Then
                             If Settings.ShowDialogMessage("完全一致を解除しますか", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
-                                LockCheckBox.Checked = False
+                                ExactMatchCheckBox.Checked = False
                             Else
                                 GoTo 8
                             End If
@@ -79,15 +79,15 @@ Partial Public Class MainForm
                     End If
                 End If
             Case 12
-                SettingsTabs.SelectedTab = GeneralTab
-                ShowHiddenCheckBox.Checked = False
+                MainTabs.SelectedTab = MaskTab
+                MaskScaleCheckBox.Checked = False
                 message = "回転のチェックを入れて回転モードにして下さい"
                 GoTo 6
             Case 13
                 message = "画像上のマスク位置をドラッグしてマスクを回転して下さい"
             Case 14
-                SettingsTabs.SelectedTab = GeneralTab
-                WordWrapCheckBox.Checked = False
+                MainTabs.SelectedTab = MaskTab
+                MaskRotateCheckBox.Checked = False
                 message = "拡縮のチェックを入れて拡大縮小モードにして下さい"
                 GoTo 6
             Case 15
@@ -103,16 +103,16 @@ Partial Public Class MainForm
                         _frameHintShown = True
                         If Settings.IsCancelled = True Then
                             If Settings.ShowDialogMessage("完全一致を解除しますか", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
-                                LockCheckBox.Checked = False
+                                ExactMatchCheckBox.Checked = False
                             Else
                                 GoTo 8
                             End If
                         End If
                     End If
-                    WordWrapCheckBox.Checked = False
-                    ShowHiddenCheckBox.Checked = False
+                    MaskRotateCheckBox.Checked = False
+                    MaskScaleCheckBox.Checked = False
                 End If
-                With DetailLabel
+                With HighlightLabel
                     .Top = HoverPictureBox.Top - margin
                     .Left = HoverPictureBox.Left - margin
                     .Width = HoverPictureBox.Width + margin * 2
@@ -122,34 +122,34 @@ Partial Public Class MainForm
                 message = "型で切り抜いた画像の使用する範囲をドラッグして選択して下さい"
                 GoTo 6
             Case 5
-                With StatusLabel3
-                    .Top = ApplyButton.Top - margin
-                    .Left = ApplyButton.Left - margin
-                    .Width = ApplyButton.Width + margin * 2
-                    .Height = ApplyButton.Height + margin * 2
+                With LoadSaveTabHighlightLabel
+                    .Top = SaveImageButton.Top - margin
+                    .Left = SaveImageButton.Left - margin
+                    .Width = SaveImageButton.Width + margin * 2
+                    .Height = SaveImageButton.Height + margin * 2
                     .Visible = True
                 End With
-                SettingsTabs.SelectedTab = ThemeTab
+                MainTabs.SelectedTab = LoadSaveTab
                 message = "完成した画像を名前を付けて保存します"
                 GoTo 6
             Case 6
-                With DetailLabel
-                    .Top = CancelButton3.Top - margin
-                    .Left = CancelButton3.Left - margin
-                    .Width = CancelButton3.Width + margin * 2
-                    .Height = CancelButton3.Height + margin * 2
+                With HighlightLabel
+                    .Top = NextButton.Top - margin
+                    .Left = NextButton.Left - margin
+                    .Width = NextButton.Width + margin * 2
+                    .Height = NextButton.Height + margin * 2
                     .Visible = True
                 End With
-                CancelButton3.Text = "終了"
+                NextButton.Text = "終了"
                 message = "全工程完了しました　終了ボタンでプログラムを終了します　使い方が完全に理解できたなら、□✔ナビ点滅のチェックを外します"
                 GoTo 6
             Case 2
                 If _isDisplayOnly = True Then
                 Else
                     ScrollPanel.BackColor = System.Drawing.Color.Red
-                    SettingsTabs.SelectedTab = GeneralTab
+                    MainTabs.SelectedTab = MaskTab
                 End If
-                With NoteLabel
+                With MaskTabHighlightLabel
                     .Top = ThumbnailBox1.Top - margin
                     .Left = ThumbnailBox1.Left - margin
                     ' The frame spans from ThumbnailBox1 to the far edge of ThumbnailBox4 plus
@@ -165,17 +165,17 @@ Partial Public Class MainForm
 8:              If _isDisplayOnly = True Then
                 Else
                     ' With text insertion on, step 8 continues at label 9 and highlights
-                    ' UndoButton instead of AutoSaveCheckBox.
+                    ' InsertTextButton instead of InsertTextCheckBox.
                     If Settings.IsReserved = True Then GoTo 9
                 End If
-                With StatusLabel3
-                    .Top = AutoSaveCheckBox.Top - margin
-                    .Left = AutoSaveCheckBox.Left - margin
-                    .Width = AutoSaveCheckBox.Width + margin * 2
-                    .Height = AutoSaveCheckBox.Height + margin * 2
+                With LoadSaveTabHighlightLabel
+                    .Top = InsertTextCheckBox.Top - margin
+                    .Left = InsertTextCheckBox.Left - margin
+                    .Width = InsertTextCheckBox.Width + margin * 2
+                    .Height = InsertTextCheckBox.Height + margin * 2
                     .Visible = True
                 End With
-                SettingsTabs.SelectedTab = ThemeTab
+                MainTabs.SelectedTab = LoadSaveTab
                 _closingAfterSave = True
                 message = "切り抜いた画像上に重ねる文字を設定します　文字を合成しないのなら「次へ」をクリックして下さい"
                 GoTo 6
@@ -184,30 +184,30 @@ Partial Public Class MainForm
                 Else
                     _closingAfterSave = True
                 End If
-                With StatusLabel3
-                    .Top = UndoButton.Top - margin
-                    .Left = UndoButton.Left - margin
-                    .Width = UndoButton.Width + margin * 2
-                    .Height = UndoButton.Height + margin * 2
+                With LoadSaveTabHighlightLabel
+                    .Top = InsertTextButton.Top - margin
+                    .Left = InsertTextButton.Left - margin
+                    .Width = InsertTextButton.Width + margin * 2
+                    .Height = InsertTextButton.Height + margin * 2
                     .Visible = True
                 End With
-                SettingsTabs.SelectedTab = ThemeTab
+                MainTabs.SelectedTab = LoadSaveTab
                 message = "切り抜いた画像上に重ねる文字を設定します　文字を合成しないのなら「次へ」をクリックして下さい"
                 GoTo 6
             Case 10
                 ' Step 10 shares the text-drag hint at label 3 and then highlights PreviewPicture.
                 GoTo 3
             Case 16
-                SettingsTabs.SelectedTab = ThemeTab
-                LineNumbersCheckBox.Checked = False
+                MainTabs.SelectedTab = LoadSaveTab
+                TextScaleCheckBox.Checked = False
                 message = "回転のチェックを入れて回転モードにして下さい"
                 GoTo 6
             Case 17
                 message = "画像上の位置をドラッグして挿入文字を回転して下さい"
                 GoTo 4
             Case 18
-                SettingsTabs.SelectedTab = ThemeTab
-                SpellCheckBox.Checked = False
+                MainTabs.SelectedTab = LoadSaveTab
+                TextRotateCheckBox.Checked = False
                 message = "拡縮のチェックを入れて拡大縮小モードにして下さい"
                 GoTo 6
             Case 19
@@ -215,7 +215,7 @@ Partial Public Class MainForm
                 GoTo 4
             Case 11
                 ' Steps 11 and 27 take the opacity hint at label 7, which falls through into the
-                ' TitleLabel3 highlight.
+                ' TextOpacityLabel highlight.
                 GoTo 7
             Case 21
                 message = "挿入する文字の位置ををドラッグして調整して下さい"
@@ -224,18 +224,18 @@ Partial Public Class MainForm
                 message = "画像に重ねる文字の位置をドラッグして文字を移動して下さい"
                 GoTo 4
             Case 23
-                SettingsTabs.SelectedTab = ThemeTab
-                LineNumbersCheckBox.Checked = False
+                MainTabs.SelectedTab = LoadSaveTab
+                TextScaleCheckBox.Checked = False
                 message = "回転のチェックを入れて回転モードにして下さい"
                 GoTo 6
             Case 24
-                SettingsTabs.SelectedTab = ThemeTab
-                LineNumbersCheckBox.Checked = False
+                MainTabs.SelectedTab = LoadSaveTab
+                TextScaleCheckBox.Checked = False
                 message = "画像上の位置をドラッグして挿入文字を回転して下さい"
                 GoTo 4
             Case 25
-                SettingsTabs.SelectedTab = ThemeTab
-                SpellCheckBox.Checked = False
+                MainTabs.SelectedTab = LoadSaveTab
+                TextRotateCheckBox.Checked = False
                 message = "拡縮のチェックを入れて拡大縮小モードにして下さい"
                 GoTo 6
             Case 26
@@ -249,7 +249,7 @@ Partial Public Class MainForm
         End Select
         ' Reached only by steps 3, 13 and 15, which leave the Select without a GoTo; they
         ' highlight PreviewImageBox.
-        With DetailLabel
+        With HighlightLabel
             .Top = PreviewImageBox.Top - margin
             .Left = PreviewImageBox.Left - margin
             .Width = PreviewImageBox.Width + margin * 2
@@ -265,10 +265,10 @@ Partial Public Class MainForm
                 _textHintShown = True
                 If Settings.IsCancelled = True Then
                     If Settings.ShowDialogMessage("完全一致を解除しますか", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
-                        LockCheckBox.Checked = False
+                        ExactMatchCheckBox.Checked = False
                     Else
                         ' Declining the exact-fit question skips the text hint and goes straight
-                        ' to the TitleLabel3 highlight.
+                        ' to the TextOpacityLabel highlight.
                         GoTo 2
                     End If
                 End If
@@ -278,7 +278,7 @@ Partial Public Class MainForm
                 message = "画像に重ねる文字の位置をドラッグして文字を移動して下さい"
             End If
         End If
-4:      With DetailLabel
+4:      With HighlightLabel
             .Top = PreviewPicture.Top - margin
             .Left = PreviewPicture.Left - margin
             .Width = PreviewPicture.Width + margin * 2
@@ -287,48 +287,48 @@ Partial Public Class MainForm
         End With
         GoTo 6
 7:      message = "画像に重ねる挿入文字の透明度を調整して下さい"
-2:      With StatusLabel3
-            .Top = TitleLabel3.Top - margin
-            .Left = TitleLabel3.Left - margin
-            .Width = TitleLabel3.Width + margin * 2
-            .Height = TitleLabel3.Height + margin * 2
+2:      With LoadSaveTabHighlightLabel
+            .Top = TextOpacityLabel.Top - margin
+            .Left = TextOpacityLabel.Left - margin
+            .Width = TextOpacityLabel.Width + margin * 2
+            .Height = TextOpacityLabel.Height + margin * 2
             .Visible = True
         End With
-        SettingsTabs.SelectedTab = ThemeTab
-6:      DetailLabel.Refresh()
-        NoteLabel2.Text = message
-        If _isDisplayOnly = True Then SettingsTabs.SelectedIndex = savedTabIndex
+        MainTabs.SelectedTab = LoadSaveTab
+6:      HighlightLabel.Refresh()
+        GuideLabel.Text = message
+        If _isDisplayOnly = True Then MainTabs.SelectedIndex = savedTabIndex
         If _isDisplayOnly = True Then
             ' In display-only mode with _confirmOverwrite set, every highlight drawn above is
             ' hidden again and only the message is kept.
             If _confirmOverwrite = True Then
-                DetailLabel.Visible = False
-                StatusLabel3.Visible = False
-                NoteLabel.Visible = False
+                HighlightLabel.Visible = False
+                LoadSaveTabHighlightLabel.Visible = False
+                MaskTabHighlightLabel.Visible = False
                 ScrollPanel.BackColor = System.Windows.Forms.Control.DefaultBackColor
             Else
-                CancelButton3.BackColor = System.Windows.Forms.Control.DefaultBackColor
+                NextButton.BackColor = System.Windows.Forms.Control.DefaultBackColor
             End If
         Else
             _confirmOverwrite = False
-            CancelButton3.BackColor = System.Windows.Forms.Control.DefaultBackColor
+            NextButton.BackColor = System.Windows.Forms.Control.DefaultBackColor
         End If
     End Sub
     ''' <summary>
     ''' Settings.AllowPaste mirrors this checkbox and decides whether the guide label shows; turning
     ''' it off also removes every highlight and restores default colors.
     ''' </summary>
-    Private Sub OnGuideToggled(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ShowGridCheckBox.CheckedChanged
-        Settings.AllowPaste = ShowGridCheckBox.Checked
-        NoteLabel2.Visible = Settings.AllowPaste
-        NoteLabel2.BringToFront()                          '画像の手前のガイドラベル
+    Private Sub OnGuideToggled(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles GuideCheckBox.CheckedChanged
+        Settings.AllowPaste = GuideCheckBox.Checked
+        GuideLabel.Visible = Settings.AllowPaste
+        GuideLabel.BringToFront()                          '画像の手前のガイドラベル
         If Settings.AllowPaste = False Then
             _confirmOverwrite = False
-            DetailLabel.Visible = False
-            StatusLabel3.Visible = False
-            NoteLabel.Visible = False
-            CancelButton3.BackColor = System.Windows.Forms.Control.DefaultBackColor
-            CancelButton3.ForeColor = System.Windows.Forms.Control.DefaultForeColor
+            HighlightLabel.Visible = False
+            LoadSaveTabHighlightLabel.Visible = False
+            MaskTabHighlightLabel.Visible = False
+            NextButton.BackColor = System.Windows.Forms.Control.DefaultBackColor
+            NextButton.ForeColor = System.Windows.Forms.Control.DefaultForeColor
             ScrollPanel.BackColor = System.Windows.Forms.Control.DefaultBackColor
         End If
     End Sub
@@ -402,10 +402,10 @@ Partial Public Class MainForm
         PreviewImageBox.Refresh()
         HoverPictureBox.Refresh()
     End Sub
-    Private Sub OnPreviewResized(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SaveButton.Click
+    Private Sub OnPreviewResized(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ShrinkButton.Click
         ResizeImagePreviews()
     End Sub
-    Private Sub OnStatusClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ResetButton2.Click
+    Private Sub OnVerifyClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles VerifyButton.Click
         Dim verified As Boolean
         Dim sample As String = "########" & vbNewLine & "AAAAAA"
         _engine.VerifyRoundTrip(sample, verified)
@@ -436,16 +436,16 @@ Partial Public Class MainForm
         h = PreviewPicture.Height
         e.Graphics.DrawRectangle(System.Drawing.Pens.Gray, x - 1, y - 1, w + 1, h + 1)
     End Sub
-    Private Sub OnMaskCheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles LockCheckBox.CheckedChanged
-        Settings.IsCancelled = LockCheckBox.Checked
-        If Settings.IsCancelled <> SideBarMenuItem.Checked Then SideBarMenuItem.Checked = Settings.IsCancelled
+    Private Sub OnExactMatchChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExactMatchCheckBox.CheckedChanged
+        Settings.IsCancelled = ExactMatchCheckBox.Checked
+        If Settings.IsCancelled <> ExactMatchMenuItem.Checked Then ExactMatchMenuItem.Checked = Settings.IsCancelled
         If _isLoading = False Then
             If Settings.IsCancelled = True Then
                 ' Exact fit and rotate/scale exclude each other, so turning it on clears both
                 ' checkboxes; the warning appears only when not loading.
                 Settings.ShowDialogMessage("画像とマスクをぴったりに合わせるので回転拡大縮小をキャンセルします")
-                WordWrapCheckBox.Checked = False
-                ShowHiddenCheckBox.Checked = False
+                MaskRotateCheckBox.Checked = False
+                MaskScaleCheckBox.Checked = False
             End If
         End If
         ' During initialization only the setting and menu sync run, with no recomputation.
@@ -456,15 +456,15 @@ Partial Public Class MainForm
             Call UpdatePreview()
             Call ApplyCrop()
             Call CalculateMaskBounds()
-            ' Exact fit also turns off minimal crop (ConfirmCheckBox); OnRoughDragChanged clears
+            ' Exact fit also turns off minimal crop (MinimalCropCheckBox); OnMinimalCropChanged clears
             ' this box the other way round, so the two never stay on together.
-            If Settings.AutoFit = True Then ConfirmCheckBox.Checked = False
-            If Settings.IsPinned = True Then MuteCheckBox.Checked = False
-            LockCheckBox.ForeColor = System.Drawing.Color.Red
-            LockCheckBox.BackColor = System.Drawing.Color.Yellow
+            If Settings.AutoFit = True Then MinimalCropCheckBox.Checked = False
+            If Settings.IsPinned = True Then TextWatermarkCheckBox.Checked = False
+            ExactMatchCheckBox.ForeColor = System.Drawing.Color.Red
+            ExactMatchCheckBox.BackColor = System.Drawing.Color.Yellow
         Else
-            LockCheckBox.ForeColor = System.Windows.Forms.Control.DefaultForeColor
-            LockCheckBox.BackColor = System.Windows.Forms.Control.DefaultBackColor
+            ExactMatchCheckBox.ForeColor = System.Windows.Forms.Control.DefaultForeColor
+            ExactMatchCheckBox.BackColor = System.Windows.Forms.Control.DefaultBackColor
         End If
         Call RenderOverlays()
         Call UpdatePreview()
@@ -477,10 +477,10 @@ Partial Public Class MainForm
         ' guide step unchanged.
         If _mouseDownX = _lastMouseX And _mouseDownY = _lastMouseY And _isRightButton = True Then
             '動いていない
-            ToolsContextMenu.Visible = True
+            TextContextMenu.Visible = True
             Exit Sub
         End If
-        ToolsContextMenu.Visible = False
+        TextContextMenu.Visible = False
         ' Without text insertion, a release on this box only hides or shows the context menu.
         If Settings.IsReserved = False Then Exit Sub
         _lastActionTime = Now
@@ -521,9 +521,9 @@ Partial Public Class MainForm
         Call RenderRotation()
         PreviewPicture.Refresh()
     End Sub
-    Private Sub OnInsertTextClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles UndoButton.Click
-        Dim previousText As String = NoteLabel2.Text
-        NoteLabel2.Text = "挿入文字の設定をします"
+    Private Sub OnInsertTextClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles InsertTextButton.Click
+        Dim previousText As String = GuideLabel.Text
+        GuideLabel.Text = "挿入文字の設定をします"
         Call SuspendTopMost()
         Settings.ShowMessage = False
         _exportPending = True
@@ -532,12 +532,12 @@ Partial Public Class MainForm
         textForm = New InsertTextForm
         ' The text is copied into the dialog and back out after it closes; ShowDialog blocks, so
         ' _exportPending is true only while the dialog is open.
-        textForm.InsertTextBox.Text = SearchTextBox.Text.Clone
-        ' The grid background is shown only when EnableCheckBox is checked.
-        If EnableCheckBox.Checked = True Then textForm.PreviewBox.BackgroundImage = _gridBitmap.Clone
+        textForm.InsertTextBox.Text = InsertTextBox.Text.Clone
+        ' The grid background is shown only when CheckerboardCheckBox is checked.
+        If CheckerboardCheckBox.Checked = True Then textForm.PreviewBox.BackgroundImage = _gridBitmap.Clone
         Settings.MessageFont = Settings.MessageFont
         textForm.ShowDialog()
-        SearchTextBox.Text = textForm.InsertTextBox.Text.Clone
+        InsertTextBox.Text = textForm.InsertTextBox.Text.Clone
         textForm.Dispose()
         _exportPending = False
         _needsRedraw = True
@@ -555,8 +555,8 @@ Partial Public Class MainForm
             Case 9
             Case 8
             Case Else
-                NoteLabel2.Text = previousText
-                NoteLabel2.Refresh()
+                GuideLabel.Text = previousText
+                GuideLabel.Refresh()
                 Exit Sub
         End Select
         If Settings.IsReserved = True Then
@@ -669,13 +669,13 @@ Partial Public Class MainForm
         g.DrawImage(Settings.ThumbnailBitmap, destPoints)
         g.Dispose()
     End Sub
-    Private Sub OnOverlayRefresh(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CancelButton2.Click
+    Private Sub OnOverlayRefresh(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ZoomInButton.Click
         DrawMaskOverlay()
         PreviewPicture.Image = RegionImage
         PreviewPicture.Refresh()
     End Sub
-    Private Sub OnAppModeChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AutoSaveCheckBox.CheckedChanged
-        Settings.IsReserved = AutoSaveCheckBox.Checked
+    Private Sub OnInsertTextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles InsertTextCheckBox.CheckedChanged
+        Settings.IsReserved = InsertTextCheckBox.Checked
         _needsRedraw = True
         Call RenderOverlays()
         Call UpdatePreview()
@@ -691,7 +691,7 @@ Partial Public Class MainForm
             Call UpdateStepInstructions()
         End If
     End Sub
-    Private Sub OnMaskResetClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DeleteButton.Click, RedoMenuItem.Click
+    Private Sub OnCenterTextClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CenterTextButton.Click, CenterTextMenuItem.Click
         Call CalculateMaskBounds()
         _needsRedraw = True
         Call RenderOverlays()
@@ -732,29 +732,29 @@ Partial Public Class MainForm
         End If
     End Sub
     '市松
-    Private Sub OnOption1Changed(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles NotifyCheckBox.CheckedChanged
-        Settings.IsInverted = NotifyCheckBox.Checked
+    Private Sub OnOverwriteChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OverwriteCheckBox.CheckedChanged
+        Settings.IsInverted = OverwriteCheckBox.Checked
     End Sub
-    Private Sub OnOption2Changed(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ReminderCheckBox.CheckedChanged
-        Settings.AutoSave = ReminderCheckBox.Checked
-        PreviewMenuItem.Checked = Settings.AutoSave
+    Private Sub OnShrinkOnLoadChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ShrinkOnLoadCheckBox.CheckedChanged
+        Settings.AutoSave = ShrinkOnLoadCheckBox.Checked
+        ShrinkOnLoadMenuItem.Checked = Settings.AutoSave
     End Sub
-    Private Sub OnRoughDragChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ConfirmCheckBox.CheckedChanged
-        Settings.AutoFit = ConfirmCheckBox.Checked
-        ShowToolbarMenuItem.Checked = Settings.AutoFit
+    Private Sub OnMinimalCropChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MinimalCropCheckBox.CheckedChanged
+        Settings.AutoFit = MinimalCropCheckBox.Checked
+        MinimalCropMenuItem.Checked = Settings.AutoFit
         If _isLoading = False Then
             If Settings.AutoFit = True Then
                 'おおまかドラッグチェックを外すと最小切抜きの時に精度が上がるから警告
                 If Settings.IsEnabled = True Then
                     If Settings.ShowDialogMessage("最小切抜の際に切抜精度が粗くて余白が大きくなるので" & vbNewLine & "「□ドラッグ粗く」 を解除しますか", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
-                        ShowHintCheckBox.Checked = False
+                        RoughDragCheckBox.Checked = False
                     End If
                 End If
             End If
         End If
         ' Turning minimal crop on clears exact fit, keeping the two modes exclusive.
         If Settings.AutoFit = True Then
-            If Settings.IsCancelled = True Then LockCheckBox.Checked = False
+            If Settings.IsCancelled = True Then ExactMatchCheckBox.Checked = False
             Call ClampSelection()
             Call RenderOverlays()
             Call ClampSelection()
@@ -763,16 +763,16 @@ Partial Public Class MainForm
             Call UpdatePreview()
             Call RefreshLabels()
             ResizeImagePreviews()
-            ConfirmCheckBox.BackColor = Color.Yellow
-            ConfirmCheckBox.ForeColor = Color.Blue
+            MinimalCropCheckBox.BackColor = Color.Yellow
+            MinimalCropCheckBox.ForeColor = Color.Blue
         Else
-            ConfirmCheckBox.BackColor = System.Windows.Forms.Control.DefaultBackColor
-            ConfirmCheckBox.ForeColor = System.Windows.Forms.Control.DefaultForeColor
+            MinimalCropCheckBox.BackColor = System.Windows.Forms.Control.DefaultBackColor
+            MinimalCropCheckBox.ForeColor = System.Windows.Forms.Control.DefaultForeColor
         End If
     End Sub
-    Private Sub OnFlipChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ArchiveCheckBox.CheckedChanged
-        Settings.IsTransparent = ArchiveCheckBox.Checked
-        GridMenuItem.Checked = Settings.IsTransparent
+    Private Sub OnFlipOriginalChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FlipOriginalCheckBox.CheckedChanged
+        Settings.IsTransparent = FlipOriginalCheckBox.Checked
+        FlipOriginalMenuItem.Checked = Settings.IsTransparent
         Call ApplyFlip()
         ' Taken after the flip so later re-fitting of the mask starts from the flipped picture.
         _sourceImage = _displayBitmap.Clone                  '画像の当て直しで使う
@@ -810,7 +810,7 @@ Partial Public Class MainForm
         End If
         g.Dispose()
     End Sub
-    Private Sub OnDeleteMasksClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SubmitButton.Click
+    Private Sub OnCreateMaskClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CreateMaskButton.Click
         Call SuspendTopMost()
         Dim files As String()
         files = System.IO.Directory.GetFiles(ImageFolder)  'ImageFolder=マスク画像のあるフォルダ
@@ -843,10 +843,10 @@ ShowEditor: Me.Hide()
         Call LoadMaterialImages()
         Settings.Quality = 0
         Call RefreshPreview()
-        ShowGridCheckBox.Checked = Settings.AllowPaste
+        GuideCheckBox.Checked = Settings.AllowPaste
         Call RestoreTopMost()
     End Sub
-    Private Sub OnHelpClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ApplyButton3.Click
+    Private Sub OnHelpClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ShowHelpButton.Click
         Dim found As Boolean
         Dim helpPath As String
         Dim fileName As String

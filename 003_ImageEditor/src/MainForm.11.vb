@@ -11,7 +11,7 @@ Partial Public Class MainForm
     ''' Opens the manual through its shell association. When no file is found, only a message is
     ''' shown.
     ''' </summary>
-    Private Sub OpenManual(ByVal sender As Object, ByVal e As EventArgs) Handles CloseButton2.Click
+    Private Sub OpenManual(ByVal sender As Object, ByVal e As EventArgs) Handles ManualButton.Click
         Const manualName As String = "即切抜Win11.txt"
         Dim found As Boolean = False
         Dim manualPath As String = CStr(FindDataFile(manualName, found))
@@ -44,33 +44,33 @@ Partial Public Class MainForm
     ''' <summary>
     ''' Each preset pairs its own Quality code, 81 to 86, with page 1 to 6.
     ''' </summary>
-    Private Sub ApplyPreset1Click(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailSix.MouseDown
+    Private Sub OnPageThumbnail1Click(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PageThumbnail1.MouseDown
         Settings.Quality = 81
         SelectPage(1)
     End Sub
-    Private Sub ApplyPreset2Click(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailFive.MouseDown
+    Private Sub OnPageThumbnail2Click(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PageThumbnail2.MouseDown
         Settings.Quality = 82
         SelectPage(2)
     End Sub
-    Private Sub ApplyPreset3Click(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailFour.MouseDown
+    Private Sub OnPageThumbnail3Click(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PageThumbnail3.MouseDown
         Settings.Quality = 83
         SelectPage(3)
     End Sub
-    Private Sub ApplyPreset4Click(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailThree.MouseDown
+    Private Sub OnPageThumbnail4Click(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PageThumbnail4.MouseDown
         Settings.Quality = 84
         SelectPage(4)
     End Sub
-    Private Sub ApplyPreset5Click(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailTwo.MouseDown
+    Private Sub OnPageThumbnail5Click(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PageThumbnail5.MouseDown
         Settings.Quality = 85
         SelectPage(5)
     End Sub
-    Private Sub ApplyPreset6Click(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailOne.MouseDown
+    Private Sub OnPageThumbnail6Click(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PageThumbnail6.MouseDown
         Settings.Quality = 86
         SelectPage(6)
     End Sub
-    Private Sub OnOpacityScroll(ByVal sender As Object, ByVal e As System.Windows.Forms.ScrollEventArgs) Handles ZoomScrollBar.Scroll
-        Settings.HighlightAlpha = ZoomScrollBar.Value
-        Settings.AlertAlpha = ZoomScrollBar.Value
+    Private Sub OnOpacityScroll(ByVal sender As Object, ByVal e As System.Windows.Forms.ScrollEventArgs) Handles TextOpacityScrollBar.Scroll
+        Settings.HighlightAlpha = TextOpacityScrollBar.Value
+        Settings.AlertAlpha = TextOpacityScrollBar.Value
         ' ThumbnailBitmap is a fresh Clone of PreviewImage, so drawing on the thumbnail leaves
         ' PreviewImage unchanged. The old thumbnail is held by that field alone and is disposed.
         Dim oldThumbnail As Bitmap = Settings.ThumbnailBitmap
@@ -88,7 +88,7 @@ Partial Public Class MainForm
             _currentStep = 5
             HideResultPanels()
         End If
-        If Not Settings.IsReserved Then AutoSaveCheckBox.Checked = True
+        If Not Settings.IsReserved Then InsertTextCheckBox.Checked = True
     End Sub
     Private Sub TrackShiftKeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.PreviewKeyDownEventArgs) Handles PreviewImageBox.PreviewKeyDown
         ' This only sets IsSelecting; neither Shift handler clears it.
@@ -105,34 +105,34 @@ Partial Public Class MainForm
         Dim textSize As SizeF
         Dim bestSize As Integer = 50
         Dim textWidth As Integer
-        Dim caption As String = ModeOneRadio.Text
+        Dim caption As String = SaveBesideOriginalRadio.Text
         ' Tries sizes from 40 down to 5 and keeps the first one where the caption width plus
-        ' ModeRadioButton's width fits inside ValueLabel. Setting fontSize to 1 ends the loop
+        ' MeasureRadio's width fits inside SavePlaceLabel. Setting fontSize to 1 ends the loop
         ' there.
         For fontSize As Integer = 40 To 5 Step -1
-            Dim trialFont As New Font(ModeOneRadio.Font.Name, fontSize)
+            Dim trialFont As New Font(SaveBesideOriginalRadio.Font.Name, fontSize)
             textSize = gr.MeasureString(caption + "", trialFont)
             trialFont.Dispose()
             textWidth = CInt(textSize.Width)
-            If textWidth + ModeRadioButton.Width < ValueLabel.Width - 0 Then bestSize = fontSize : fontSize = 1
+            If textWidth + MeasureRadio.Width < SavePlaceLabel.Width - 0 Then bestSize = fontSize : fontSize = 1
         Next
         gr.Dispose()
         scratch.Dispose()
         ' If no size fits, the starting value of 50 is kept.
-        Settings.HeaderFont = New Font(ModeOneRadio.Font.Name, bestSize)
+        Settings.HeaderFont = New Font(SaveBesideOriginalRadio.Font.Name, bestSize)
     End Sub
 #End Region
     ''' <summary>
-    ''' Runs on CancelButton3 clicks and moves the workflow on from the current step.
+    ''' Runs on NextButton clicks and moves the workflow on from the current step.
     ''' </summary>
-    Private Sub OnStateTimerTick(ByVal sender As Object, ByVal e As System.EventArgs) Handles CancelButton3.Click
+    Private Sub OnNextClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles NextButton.Click
         If _currentStep = 6 Then '終変更後
             If Not Settings.IsCropping Then
                 ' End stops the process at once, so nothing after this runs when not cropping.
                 Close()
                 End
             End If
-            If CancelButton3.Text = "終了" Then
+            If NextButton.Text = "終了" Then
                 ' Each save sits in its own Try, so a failure in one still lets the others run
                 ' before End. Errors are dropped without a message.
                 Try
@@ -176,53 +176,53 @@ Partial Public Class MainForm
         End If
         UpdateStepInstructions()
     End Sub
-    Private Sub OnBeginClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles BrowseButton2.Click
+    Private Sub OnResetSettingsClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles ResetSettingsButton.Click
         _engine.ResetDefaults()
         InitializeWorkspace()
     End Sub
-    Private Sub OnResetClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles HelpButton2.Click
+    Private Sub OnWatermarkClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles WatermarkButton.Click
         Settings.Quality = 1
         RefreshPreview()
         Settings.DefaultZoom = 1
         Settings.ZoomStep = 0
         ' The scroll bars hold 0 to 255 while DefaultZoom and ZoomStep are fractions, so 1 maps to
         ' 255 and 0 maps to 0.
-        VolumeScrollBar.Value = Settings.DefaultZoom * 255
-        OpacityScrollBar.Value = Settings.ZoomStep * 255
-        ZoomScrollBar.Value = 255
-        Settings.HighlightAlpha = ZoomScrollBar.Value
-        Settings.AlertAlpha = ZoomScrollBar.Value
+        ImageOpacityMaxScrollBar.Value = Settings.DefaultZoom * 255
+        ImageOpacityMinScrollBar.Value = Settings.ZoomStep * 255
+        TextOpacityScrollBar.Value = 255
+        Settings.HighlightAlpha = TextOpacityScrollBar.Value
+        Settings.AlertAlpha = TextOpacityScrollBar.Value
         Settings.ThumbnailBitmap = DirectCast(Settings.PreviewImage.Clone, Bitmap)
         My.Forms.CaptionForm.ApplyCaption()
         My.Forms.CaptionForm.ApplyAlpha(Settings.ThumbnailBitmap)
         Settings.IsPinned = True
         If Not _hasSourceImage Then
-            MuteCheckBox.Checked = True
+            TextWatermarkCheckBox.Checked = True
         End If
-        SecondaryRadio.Checked = True
-        ModeTwoRadio.Checked = True
-        LockCheckBox.Checked = False
-        GrayscaleCheckBox.Checked = False
-        EnableCheckBox2.Checked = False
-        ArchiveCheckBox.Checked = False
+        MultiplyBlendRadio.Checked = True
+        SaveToDesktopRadio.Checked = True
+        ExactMatchCheckBox.Checked = False
+        InvertCheckBox.Checked = False
+        MirrorCheckBox.Checked = False
+        FlipOriginalCheckBox.Checked = False
         Settings.IsPinned = True
         Settings.Quality = 1
         RefreshPreview()
-        AutoSaveCheckBox.Checked = True
-        SettingsTabs.SelectedTab = ThemeTab
+        InsertTextCheckBox.Checked = True
+        MainTabs.SelectedTab = LoadSaveTab
         PreviewPicture.Refresh()
         _currentStep = 21
         HideResultPanels()
         UpdateStepInstructions()
-        DetailLabel.Visible = False
+        HighlightLabel.Visible = False
         If Not _hasSourceImage Then
             Settings.ShowDialogMessage("透かしを入れたい画像を読み込んで下さい")
             OnOpenClick(sender, e)
             _hasSourceImage = False
             _autoScroll = False
-            MuteCheckBox.Checked = True
+            TextWatermarkCheckBox.Checked = True
         End If
-        LockCheckBox.Checked = False
+        ExactMatchCheckBox.Checked = False
         ComputeCanvasLayout()
         ComputeSelectionRect()
         OnInsertTextClick(sender, e)
@@ -248,12 +248,12 @@ Partial Public Class MainForm
         If Not Directory.Exists(_outputFolder) Then Directory.CreateDirectory(_outputFolder)
         Settings.MessageTitle = "*メッセージ*"
         My.Forms.CaptionForm.ApplyCaption()
-        FilterTextBox.Text = Settings.Word
+        MaskTextBox.Text = Settings.Word
         My.Forms.CaptionForm.ApplyCaption()
         If Me.WindowState = FormWindowState.Maximized Then
             ButtonPanel.Refresh()
-            ErrorLabel.Text = Application.StartupPath
-            ErrorLabel.Refresh()
+            StartupPathLabel.Text = Application.StartupPath
+            StartupPathLabel.Refresh()
             Me.Refresh()
             ' When maximized, the startup path stays on screen for one second, and the UI thread
             ' is blocked for that time.
@@ -268,65 +268,65 @@ Partial Public Class MainForm
         MaskImage = New Bitmap(_baseBitmap.Width, _baseBitmap.Height)
         _baseWidth = PreviewPicture.Width
         _baseHeight = PreviewPicture.Height
-        NoteLabel.Visible = False
-        DetailLabel.Visible = False
-        DetailLabel.BackColor = Control.DefaultBackColor
+        MaskTabHighlightLabel.Visible = False
+        HighlightLabel.Visible = False
+        HighlightLabel.BackColor = Control.DefaultBackColor
         ReservedHook()
         MainImageBox.Image = DirectCast(_sourceImage.Clone, Bitmap)
         PreviewImageBox.Image = DirectCast(_displayBitmap.Clone, Bitmap)
         ' StepCount 0, 1 and 2 each select a mode radio; any other value leaves the radios as they
         ' are. SelectedIndex below follows the same pattern.
         If Settings.StepCount = 0 Then
-            ModeTwoRadio.Checked = True
+            SaveToDesktopRadio.Checked = True
         ElseIf Settings.StepCount = 1 Then
-            ModeOneRadio.Checked = True
+            SaveBesideOriginalRadio.Checked = True
         ElseIf Settings.StepCount = 2 Then
-            PrimaryRadio.Checked = True
+            SaveToFolderRadio.Checked = True
         End If
         If Settings.SelectedIndex = 1 Then
-            QuaternaryRadio.Checked = True
+            BlackWhiteBlendRadio.Checked = True
         ElseIf Settings.SelectedIndex = 0 Then
-            TertiaryRadio.Checked = True
+            NormalBlendRadio.Checked = True
         ElseIf Settings.SelectedIndex = 2 Then
-            SecondaryRadio.Checked = True
+            MultiplyBlendRadio.Checked = True
         End If
-        ShowGridCheckBox.Checked = Settings.AllowPaste
-        EnableCheckBox.Checked = True
-        AutoSaveCheckBox.Checked = Settings.IsReserved
-        NotifyCheckBox.Checked = Settings.IsInverted
-        ReminderCheckBox.Checked = Settings.AutoSave
-        ConfirmCheckBox.Checked = Settings.AutoFit
-        ArchiveCheckBox.Checked = Settings.IsTransparent
+        GuideCheckBox.Checked = Settings.AllowPaste
+        CheckerboardCheckBox.Checked = True
+        InsertTextCheckBox.Checked = Settings.IsReserved
+        OverwriteCheckBox.Checked = Settings.IsInverted
+        ShrinkOnLoadCheckBox.Checked = Settings.AutoSave
+        MinimalCropCheckBox.Checked = Settings.AutoFit
+        FlipOriginalCheckBox.Checked = Settings.IsTransparent
         ' Assigning Value outside the bar's Minimum to Maximum range throws
         ' ArgumentOutOfRangeException.
-        ZoomScrollBar.Value = Settings.HighlightAlpha
+        TextOpacityScrollBar.Value = Settings.HighlightAlpha
         _isLoading = False
         MainImageBox.AllowDrop = True
         RefreshPreview()
         ' Int truncates before assignment: a zoom of 0.5 gives 127, where a rounded assignment
         ' would give 128.
-        VolumeScrollBar.Value = Int(Settings.DefaultZoom * 255)
-        OpacityScrollBar.Value = Int(Settings.ZoomStep * 255)
+        ImageOpacityMaxScrollBar.Value = Int(Settings.DefaultZoom * 255)
+        ImageOpacityMinScrollBar.Value = Int(Settings.ZoomStep * 255)
         IsAlphaMode = False
         _needsRedraw = True
-        ShowHintCheckBox.Checked = Settings.IsEnabled
-        GrayscaleCheckBox.Checked = Settings.IsPreviewing
-        EnableCheckBox2.Checked = Settings.IsSelecting
-        LockCheckBox.Checked = Settings.IsCancelled
-        FilterTextBox.Text = Settings.Word
+        RoughDragCheckBox.Checked = Settings.IsEnabled
+        InvertCheckBox.Checked = Settings.IsPreviewing
+        MirrorCheckBox.Checked = Settings.IsSelecting
+        ExactMatchCheckBox.Checked = Settings.IsCancelled
+        MaskTextBox.Text = Settings.Word
         RenderOverlays()
         Application.DoEvents()
         ResizeImagePreviews()
         RefreshLabels()
         _fadeSteps = 0
-        NoteLabel.Visible = False
+        MaskTabHighlightLabel.Visible = False
         ' Each label is 4 px taller and 2 px higher than its scaled layout, so its centre stays
-        ' put. Set from the layout, a repeated call (OnBeginClick) leaves the labels where they are.
-        With CountLabel
+        ' put. Set from the layout, a repeated call (OnResetSettingsClick) leaves the labels where they are.
+        With TextFrameLabel
             .Top = CInt(288 * Settings.MinScale) - 2
             .Height = CInt(176 * Settings.MinScale) + 4
         End With
-        With CaptionLabel
+        With LoadSaveFrameLabel
             .Top = CInt(16 * Settings.MinScale) - 2
             .Height = CInt(120 * Settings.MinScale) + 4
         End With
@@ -336,7 +336,7 @@ Partial Public Class MainForm
     End Sub
 #End Region
 #Region "長方形フォーム"
-    Private Sub FitToScreenSize(ByVal sender As Object, ByVal e As System.EventArgs) Handles ExportButton3.Click
+    Private Sub FitToScreenSize(ByVal sender As Object, ByVal e As System.EventArgs) Handles LargeSizeButton.Click
         'キャプチャ
         CaptureScrollOffset()
         Dim workArea As Rectangle = My.Computer.Screen.WorkingArea
@@ -367,7 +367,7 @@ Partial Public Class MainForm
     End Sub
 #End Region
 #Region "フォームサイズ"
-    Private Sub SetDefaultSize(ByVal sender As Object, ByVal e As System.EventArgs) Handles DeleteButton2.Click
+    Private Sub SetDefaultSize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MediumSizeButton.Click
         CaptureScrollOffset()
         Dim workArea As Rectangle = My.Computer.Screen.WorkingArea
         Dim newWidth As Integer = _baseClientSize.Width + _chromeWidth
@@ -382,7 +382,7 @@ Partial Public Class MainForm
     End Sub
 #End Region
 #Region "800"
-    Private Sub ResizeToSeventyPercent(ByVal sender As Object, ByVal e As System.EventArgs) Handles RefreshButton2.Click
+    Private Sub ResizeToSeventyPercent(ByVal sender As Object, ByVal e As System.EventArgs) Handles SmallSizeButton.Click
         CaptureScrollOffset()
         Dim workArea As Rectangle = My.Computer.Screen.WorkingArea
         Dim ratio As Single = 0.7
@@ -407,7 +407,7 @@ Partial Public Class MainForm
     End Sub
 #End Region
 #Region "仮保存"
-    Private Sub SaveAndOpenPreview(ByVal sender As Object, ByVal e As System.EventArgs) Handles ImportButton2.Click, PrintMenuItem.Click
+    Private Sub SaveAndOpenPreview(ByVal sender As Object, ByVal e As System.EventArgs) Handles ShowInViewerButton.Click, ShowInViewerMenuItem.Click
         FindViewerInstallations()
         Dim filePath As String
         Dim tempFolder, baseName As String
@@ -458,12 +458,12 @@ Partial Public Class MainForm
         Catch ex As Exception
         End Try
     End Sub
-    Private Sub OnTopMostChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles AutoSaveCheckBox2.CheckedChanged
-        _isPinnedBack = AutoSaveCheckBox2.Checked
+    Private Sub OnTopMostChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles TopMostCheckBox.CheckedChanged
+        _isPinnedBack = TopMostCheckBox.Checked
         Me.TopMost = _isPinnedBack
         Me.Refresh()
     End Sub
-    Private Sub OnSettingsClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles EditMenuItem.Click
+    Private Sub OnDragDropWindowClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles DragDropWindowMenuItem.Click
         Me.Hide()
         Dim dialog As DragDropForm = New DragDropForm
         dialog.ShowDialog()
@@ -476,15 +476,15 @@ Partial Public Class MainForm
         Me.Show()
     End Sub
 #End Region
-    Private Sub SyncOptionHChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles GridMenuItem.CheckedChanged
+    Private Sub OnFlipOriginalMenuChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles FlipOriginalMenuItem.CheckedChanged
         ' The menu item and the checkbox share one setting. Assigning the checkbox a value it
         ' already has raises no event.
-        Settings.IsTransparent = GridMenuItem.Checked
-        ArchiveCheckBox.Checked = Settings.IsTransparent
+        Settings.IsTransparent = FlipOriginalMenuItem.Checked
+        FlipOriginalCheckBox.Checked = Settings.IsTransparent
     End Sub
-    Private Sub SyncOptionFChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles PreviewMenuItem.CheckedChanged
-        Settings.AutoSave = PreviewMenuItem.Checked
-        ReminderCheckBox.Checked = Settings.AutoSave
+    Private Sub OnShrinkOnLoadMenuChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ShrinkOnLoadMenuItem.CheckedChanged
+        Settings.AutoSave = ShrinkOnLoadMenuItem.Checked
+        ShrinkOnLoadCheckBox.Checked = Settings.AutoSave
     End Sub
     ''' <summary>
     ''' Reads a shell shortcut through late-bound WScript.Shell. exists is True when the target is
@@ -528,15 +528,15 @@ Partial Public Class MainForm
         'アイコンファイルのパス
         iconPath = iconSpec
     End Sub
-    Private Sub ShowBasicTab(ByVal sender As Object, ByVal e As System.EventArgs) Handles UndoMenuItem.Click
-        SettingsTabs.SelectedTab = ThemeTab
-        AutoSaveCheckBox.Checked = True
+    Private Sub OnTextSettingsClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles TextSettingsMenuItem.Click
+        MainTabs.SelectedTab = LoadSaveTab
+        InsertTextCheckBox.Checked = True
         OnInsertTextClick(sender, e)
     End Sub
     Private Sub OnCanvasMouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MainImageBox.MouseDown
         _mouseDownX = e.X
         _mouseDownY = e.Y
-        TreeContextMenu.Visible = False
+        LoadContextMenu.Visible = False
         If e.Button = Windows.Forms.MouseButtons.Right Then
             _isRightButton = True
         Else
@@ -547,7 +547,7 @@ Partial Public Class MainForm
     ''' Records the pointer position on every move; OnCanvasClickCheck compares it with the press
     ''' position.
     ''' </summary>
-    Private Sub OnCanvasMouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MainImageBox.MouseMove
+    Private Sub OnCanvasMouseTrack(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MainImageBox.MouseMove
         _lastMouseX = e.X
         _lastMouseY = e.Y
     End Sub
@@ -555,28 +555,28 @@ Partial Public Class MainForm
         ' The menu opens only for a right-button press released at the position last seen on mouse
         ' move, so a drag does not open it.
         If _mouseDownX = _lastMouseX And _mouseDownY = _lastMouseY And _isRightButton Then
-            TreeContextMenu.Visible = True
+            LoadContextMenu.Visible = True
         Else
-            TreeContextMenu.Visible = False
+            LoadContextMenu.Visible = False
         End If
     End Sub
-    Private Sub OnOptionAChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles StatusBarMenuItem.CheckedChanged
-        Settings.IsPreviewing = StatusBarMenuItem.Checked
-        GrayscaleCheckBox.Checked = Settings.IsPreviewing
+    Private Sub OnInvertMenuChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles InvertMenuItem.CheckedChanged
+        Settings.IsPreviewing = InvertMenuItem.Checked
+        InvertCheckBox.Checked = Settings.IsPreviewing
     End Sub
-    Private Sub OnOptionBChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolBarMenuItem.CheckedChanged
-        Settings.IsSelecting = ToolBarMenuItem.Checked
-        EnableCheckBox2.Checked = Settings.IsSelecting
+    Private Sub OnMirrorMenuChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles MirrorMenuItem.CheckedChanged
+        Settings.IsSelecting = MirrorMenuItem.Checked
+        MirrorCheckBox.Checked = Settings.IsSelecting
     End Sub
-    Private Sub OnOptionCChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles SideBarMenuItem.CheckedChanged
-        Settings.IsCancelled = SideBarMenuItem.Checked
-        LockCheckBox.Checked = Settings.IsCancelled
+    Private Sub OnExactMatchMenuChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ExactMatchMenuItem.CheckedChanged
+        Settings.IsCancelled = ExactMatchMenuItem.Checked
+        ExactMatchCheckBox.Checked = Settings.IsCancelled
     End Sub
-    Private Sub OnTimerOneToggled(ByVal sender As Object, ByVal e As System.EventArgs) Handles WordWrapCheckBox.CheckedChanged
-        Settings.IsResizing = WordWrapCheckBox.Checked
-        ' WordWrapCheckBox and SpellCheckBox both mirror IsResizing. Assigning Checked the value
+    Private Sub OnMaskRotateChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles MaskRotateCheckBox.CheckedChanged
+        Settings.IsResizing = MaskRotateCheckBox.Checked
+        ' MaskRotateCheckBox and TextRotateCheckBox both mirror IsResizing. Assigning Checked the value
         ' it already has raises no CheckedChanged, so this cross-update stops after one round.
-        If Settings.IsResizing <> SpellCheckBox.Checked Then SpellCheckBox.Checked = Settings.IsResizing
+        If Settings.IsResizing <> TextRotateCheckBox.Checked Then TextRotateCheckBox.Checked = Settings.IsResizing
         If Settings.IsResizing Then
             _lastActionTime = Now
             ' Step 12 advances to 13 only when this flag is switched on.
@@ -584,26 +584,26 @@ Partial Public Class MainForm
                 _currentStep = 13
                 UpdateStepInstructions()
                 HideResultPanels()
-                DetailLabel.Visible = True
+                HighlightLabel.Visible = True
                 _confirmOverwrite = False
             End If
         Else
-            WordWrapCheckBox.BackColor = Control.DefaultBackColor
-            SpellCheckBox.BackColor = Control.DefaultBackColor
+            MaskRotateCheckBox.BackColor = Control.DefaultBackColor
+            TextRotateCheckBox.BackColor = Control.DefaultBackColor
         End If
         ' IsResizing and IsMoving are kept exclusive. Switching one on while the other is on
         ' unchecks the other box, and that box's handler clears its flag.
-        If Settings.IsResizing And Settings.IsMoving Then ShowHiddenCheckBox.Checked = False
-        OpenMenuItem.Checked = Settings.IsResizing
-        SaveMenuItem.Checked = Settings.IsMoving
-        SpellCheckBox.Checked = Settings.IsResizing
-        LineNumbersCheckBox.Checked = Settings.IsMoving
+        If Settings.IsResizing And Settings.IsMoving Then MaskScaleCheckBox.Checked = False
+        MaskRotateMenuItem.Checked = Settings.IsResizing
+        MaskScaleMenuItem.Checked = Settings.IsMoving
+        TextRotateCheckBox.Checked = Settings.IsResizing
+        TextScaleCheckBox.Checked = Settings.IsMoving
     End Sub
-    Private Sub OnTimerTwoToggled(ByVal sender As Object, ByVal e As System.EventArgs) Handles ShowHiddenCheckBox.CheckedChanged
-        Settings.IsMoving = ShowHiddenCheckBox.Checked
-        ' ShowHiddenCheckBox and LineNumbersCheckBox both mirror IsMoving. Step 14 advances to 15
+    Private Sub OnMaskScaleChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles MaskScaleCheckBox.CheckedChanged
+        Settings.IsMoving = MaskScaleCheckBox.Checked
+        ' MaskScaleCheckBox and TextScaleCheckBox both mirror IsMoving. Step 14 advances to 15
         ' only when it is switched on.
-        If Settings.IsMoving <> LineNumbersCheckBox.Checked Then LineNumbersCheckBox.Checked = Settings.IsMoving
+        If Settings.IsMoving <> TextScaleCheckBox.Checked Then TextScaleCheckBox.Checked = Settings.IsMoving
         If Settings.IsMoving Then
             _lastActionTime = Now
             If _currentStep = 14 Then
@@ -611,19 +611,19 @@ Partial Public Class MainForm
                 UpdateStepInstructions()
                 HideResultPanels()
                 _confirmOverwrite = False
-                DetailLabel.Visible = True
+                HighlightLabel.Visible = True
             End If
         Else
-            ShowHiddenCheckBox.BackColor = Control.DefaultBackColor
-            LineNumbersCheckBox.BackColor = Control.DefaultBackColor
+            MaskScaleCheckBox.BackColor = Control.DefaultBackColor
+            TextScaleCheckBox.BackColor = Control.DefaultBackColor
         End If
-        If Settings.IsResizing And Settings.IsMoving Then WordWrapCheckBox.Checked = False
-        OpenMenuItem.Checked = Settings.IsResizing
-        SaveMenuItem.Checked = Settings.IsMoving
+        If Settings.IsResizing And Settings.IsMoving Then MaskRotateCheckBox.Checked = False
+        MaskRotateMenuItem.Checked = Settings.IsResizing
+        MaskScaleMenuItem.Checked = Settings.IsMoving
     End Sub
-    Private Sub OnTimerThreeToggled(ByVal sender As Object, ByVal e As System.EventArgs) Handles SpellCheckBox.CheckedChanged
-        Settings.IsResizing = SpellCheckBox.Checked
-        If Settings.IsResizing <> WordWrapCheckBox.Checked Then WordWrapCheckBox.Checked = Settings.IsResizing
+    Private Sub OnTextRotateChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles TextRotateCheckBox.CheckedChanged
+        Settings.IsResizing = TextRotateCheckBox.Checked
+        If Settings.IsResizing <> MaskRotateCheckBox.Checked Then MaskRotateCheckBox.Checked = Settings.IsResizing
         If Settings.IsResizing Then
             _lastActionTime = Now
             ' Steps 16 and 23 advance to 17 and 24 only when IsResizing is switched on.
@@ -631,28 +631,28 @@ Partial Public Class MainForm
                 _currentStep = 17
                 UpdateStepInstructions()
                 HideResultPanels()
-                DetailLabel.Visible = True
+                HighlightLabel.Visible = True
                 _confirmOverwrite = False
             ElseIf _currentStep = 23 Then
                 _currentStep = 24
                 UpdateStepInstructions()
                 HideResultPanels()
-                DetailLabel.Visible = True
+                HighlightLabel.Visible = True
                 _confirmOverwrite = False
             End If
         Else
-            WordWrapCheckBox.BackColor = Control.DefaultBackColor
-            SpellCheckBox.BackColor = Control.DefaultBackColor
+            MaskRotateCheckBox.BackColor = Control.DefaultBackColor
+            TextRotateCheckBox.BackColor = Control.DefaultBackColor
         End If
-        If Settings.IsResizing And Settings.IsMoving Then ShowHiddenCheckBox.Checked = False
-        FindMenuItem.Checked = Settings.IsResizing
-        ReplaceMenuItem.Checked = Settings.IsMoving
-        WordWrapCheckBox.Checked = Settings.IsResizing
-        ShowHiddenCheckBox.Checked = Settings.IsMoving
+        If Settings.IsResizing And Settings.IsMoving Then MaskScaleCheckBox.Checked = False
+        TextRotateMenuItem.Checked = Settings.IsResizing
+        TextScaleMenuItem.Checked = Settings.IsMoving
+        MaskRotateCheckBox.Checked = Settings.IsResizing
+        MaskScaleCheckBox.Checked = Settings.IsMoving
     End Sub
-    Private Sub OnTimerFourToggled(ByVal sender As Object, ByVal e As System.EventArgs) Handles LineNumbersCheckBox.CheckedChanged
-        Settings.IsMoving = LineNumbersCheckBox.Checked
-        If Settings.IsMoving <> ShowHiddenCheckBox.Checked Then ShowHiddenCheckBox.Checked = Settings.IsMoving
+    Private Sub OnTextScaleChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles TextScaleCheckBox.CheckedChanged
+        Settings.IsMoving = TextScaleCheckBox.Checked
+        If Settings.IsMoving <> MaskScaleCheckBox.Checked Then MaskScaleCheckBox.Checked = Settings.IsMoving
         If Settings.IsMoving Then
             _lastActionTime = Now
             ' Steps 18 and 25 advance to 19 and 26 only when IsMoving is switched on.
@@ -661,23 +661,23 @@ Partial Public Class MainForm
                 UpdateStepInstructions()
                 HideResultPanels()
                 _confirmOverwrite = False
-                DetailLabel.Visible = True
+                HighlightLabel.Visible = True
             ElseIf _currentStep = 25 Then
                 _currentStep = 26
                 UpdateStepInstructions()
                 HideResultPanels()
                 _confirmOverwrite = False
-                DetailLabel.Visible = True
+                HighlightLabel.Visible = True
             End If
         Else
-            ShowHiddenCheckBox.BackColor = Control.DefaultBackColor
-            LineNumbersCheckBox.BackColor = Control.DefaultBackColor
+            MaskScaleCheckBox.BackColor = Control.DefaultBackColor
+            TextScaleCheckBox.BackColor = Control.DefaultBackColor
         End If
-        If Settings.IsResizing And Settings.IsMoving Then WordWrapCheckBox.Checked = False
-        FindMenuItem.Checked = Settings.IsResizing
-        ReplaceMenuItem.Checked = Settings.IsMoving
-        WordWrapCheckBox.Checked = Settings.IsResizing
-        ShowHiddenCheckBox.Checked = Settings.IsMoving
+        If Settings.IsResizing And Settings.IsMoving Then MaskRotateCheckBox.Checked = False
+        TextRotateMenuItem.Checked = Settings.IsResizing
+        TextScaleMenuItem.Checked = Settings.IsMoving
+        MaskRotateCheckBox.Checked = Settings.IsResizing
+        MaskScaleCheckBox.Checked = Settings.IsMoving
     End Sub
     Private Sub StartBackgroundWorker()
         '全画面ボタン

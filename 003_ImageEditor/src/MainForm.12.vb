@@ -212,25 +212,25 @@ Partial Public Class MainForm
 
     End Sub
 
-    Private Sub OnCaptionTextChanged(ByVal age1 As System.Object, ByVal age2 As System.EventArgs) Handles SearchTextBox.MouseLeave
+    Private Sub OnCaptionTextChanged(ByVal age1 As System.Object, ByVal age2 As System.EventArgs) Handles InsertTextBox.MouseLeave
         ' Seeded with "$" so the first MouseLeave applies unless the text is exactly "$". After
         ' that it applies only when the text changed since the last apply.
         Static _lastCaption As String = "$"
-        If _lastCaption <> SearchTextBox.Text Then
-            _lastCaption = SearchTextBox.Text
+        If _lastCaption <> InsertTextBox.Text Then
+            _lastCaption = InsertTextBox.Text
             ApplyTextToViewers()
         End If
     End Sub
 
-    Private Sub OnPanelMouseMove(ByVal age1 As System.Object, ByVal age2 As System.Windows.Forms.MouseEventArgs) Handles SearchTextBox.MouseUp
+    Private Sub OnInsertTextMouseUp(ByVal age1 As System.Object, ByVal age2 As System.Windows.Forms.MouseEventArgs) Handles InsertTextBox.MouseUp
     End Sub
 
-    Private Sub OnInputTextEdited(ByVal age1 As System.Object, ByVal age2 As System.EventArgs) Handles SearchTextBox.TextChanged
+    Private Sub OnInputTextEdited(ByVal age1 As System.Object, ByVal age2 As System.EventArgs) Handles InsertTextBox.TextChanged
         If _isLoading Then Exit Sub
         Dim mojiretu As String
         Dim tadashii As Boolean
         Dim tokushu As Boolean = False
-        mojiretu = SearchTextBox.Text
+        mojiretu = InsertTextBox.Text
 
         Dim kensa As New CutoutSettingsFile
         kensa.VerifyRoundTrip(mojiretu, tadashii)
@@ -238,24 +238,24 @@ Partial Public Class MainForm
         '全部消した時、改行を消した時は文字のチェックをせずに次に進む
         If Len(mojiretu) <= 2 Then
             If mojiretu = "" Then
-                SearchTextBox.Text = ""
+                InsertTextBox.Text = ""
                 tokushu = True
             ElseIf mojiretu = " " Or mojiretu = "　" Then
-                SearchTextBox.Text = " "
+                InsertTextBox.Text = " "
                 tokushu = True
             ElseIf mojiretu = vbCrLf Then
-                SearchTextBox.Text = ""
+                InsertTextBox.Text = ""
                 tokushu = True
             End If
         End If
         If Not tokushu Then
             ' Rejected input reverts to the last applied caption.
-            If Not tadashii Then Settings.ShowDialogMessage("この文字は使えません") : SearchTextBox.Text = Settings.MessageTitle : Exit Sub
+            If Not tadashii Then Settings.ShowDialogMessage("この文字は使えません") : InsertTextBox.Text = Settings.MessageTitle : Exit Sub
         End If
 
         Static _lastInput As String = "$"
-        If _lastInput <> SearchTextBox.Text Then '新しい文字<>古い文字
-            _lastInput = SearchTextBox.Text
+        If _lastInput <> InsertTextBox.Text Then '新しい文字<>古い文字
+            _lastInput = InsertTextBox.Text
             ' Only records the change. The viewers are updated elsewhere, from
             ' _hasPendingTextChange and the time stamp.
             _lastActionTime2 = Now
@@ -265,8 +265,8 @@ Partial Public Class MainForm
 
     Private Sub ApplyTextToViewers()
         '▼文字が変わった時の処理準備▼始まり
-        SearchTextBox.BackColor = Color.LightGray
-        SearchTextBox.Refresh() '更新
+        InsertTextBox.BackColor = Color.LightGray
+        InsertTextBox.Refresh() '更新
 
 
         ' An empty caption is first primed with a single space.
@@ -276,7 +276,7 @@ Partial Public Class MainForm
         End If
 
 
-        Settings.MessageTitle = SearchTextBox.Text
+        Settings.MessageTitle = InsertTextBox.Text
         My.Forms.CaptionForm.CaptionBox.Text = Settings.MessageTitle
         '▼抜き出した文字列を代入する
         My.Forms.CaptionForm.CaptionLength = Len(Settings.MessageTitle)
@@ -308,8 +308,8 @@ Partial Public Class MainForm
         PreviewPicture.Refresh() '更新
 
 
-        SearchTextBox.BackColor = Control.DefaultBackColor
-        SearchTextBox.Refresh() '更新
+        InsertTextBox.BackColor = Control.DefaultBackColor
+        InsertTextBox.Refresh() '更新
     End Sub
 
     Private Sub FindViewerInstallations()

@@ -7,62 +7,62 @@ Partial Public Class MainForm
         Dim scrollPosition As Point = Me.ScrollPanel.AutoScrollPosition
     End Sub
 
-    Private Sub OnClosingConfirm(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles TreeContextMenu.Opening
+    Private Sub OnLoadContextMenuOpening(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles LoadContextMenu.Opening
     End Sub
 
-    Private Sub OnResetChecksClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExitMenuItem.Click
-        Me.WordWrapCheckBox.Checked = False
-        Me.ShowHiddenCheckBox.Checked = False
+    Private Sub OnMaskMoveClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MaskMoveMenuItem.Click
+        Me.MaskRotateCheckBox.Checked = False
+        Me.MaskScaleCheckBox.Checked = False
         ' Showing the menu again keeps it open, so several options can be changed in a row.
-        Me.ListContextMenu.Show()
+        Me.MaskContextMenu.Show()
     End Sub
 
-    Private Sub OnToggleFirstClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OpenMenuItem.Click
-        Me.WordWrapCheckBox.Checked = Not (Me.WordWrapCheckBox.Checked)
-        Me.ListContextMenu.Show()
+    Private Sub OnMaskRotateClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MaskRotateMenuItem.Click
+        Me.MaskRotateCheckBox.Checked = Not (Me.MaskRotateCheckBox.Checked)
+        Me.MaskContextMenu.Show()
     End Sub
 
-    Private Sub OnToggleSecondClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SaveMenuItem.Click
-        Me.ShowHiddenCheckBox.Checked = Not (Me.ShowHiddenCheckBox.Checked)
-        Me.ListContextMenu.Show()
+    Private Sub OnMaskScaleClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MaskScaleMenuItem.Click
+        Me.MaskScaleCheckBox.Checked = Not (Me.MaskScaleCheckBox.Checked)
+        Me.MaskContextMenu.Show()
     End Sub
 
-    Private Sub OnToggleFlagOne(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ClearMenuItem.Click
-        Me.ShowHintCheckBox.Checked() = Not (Me.ShowHintCheckBox.Checked)
+    Private Sub OnMaskRoughDragClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MaskRoughDragMenuItem.Click
+        Me.RoughDragCheckBox.Checked() = Not (Me.RoughDragCheckBox.Checked)
     End Sub
 
-    Private Sub OnToggleFlagTwo(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ShowRulerMenuItem.Click
-        Me.ShowHintCheckBox.Checked() = Not (Me.ShowHintCheckBox.Checked)
+    Private Sub OnCropRoughDragClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CropRoughDragMenuItem.Click
+        Me.RoughDragCheckBox.Checked() = Not (Me.RoughDragCheckBox.Checked)
     End Sub
 
-    Private Sub OnToggleFlagThree(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ReloadMenuItem.Click
-        Me.ShowHintCheckBox.Checked() = Not (Me.ShowHintCheckBox.Checked)
+    Private Sub OnTextRoughDragClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextRoughDragMenuItem.Click
+        Me.RoughDragCheckBox.Checked() = Not (Me.RoughDragCheckBox.Checked)
     End Sub
 
-    Private Sub OnToggleThirdClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FindMenuItem.Click
-        Me.SpellCheckBox.Checked = Not (Me.SpellCheckBox.Checked)
-        Me.ToolsContextMenu.Show()
+    Private Sub OnTextRotateClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextRotateMenuItem.Click
+        Me.TextRotateCheckBox.Checked = Not (Me.TextRotateCheckBox.Checked)
+        Me.TextContextMenu.Show()
     End Sub
 
-    Private Sub OnToggleFourthClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ReplaceMenuItem.Click
-        Me.LineNumbersCheckBox.Checked = Not (Me.LineNumbersCheckBox.Checked)
-        Me.ToolsContextMenu.Show()
+    Private Sub OnTextScaleClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextScaleMenuItem.Click
+        Me.TextScaleCheckBox.Checked = Not (Me.TextScaleCheckBox.Checked)
+        Me.TextContextMenu.Show()
     End Sub
 
-    Private Sub OnResetThirdFourthClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles GoToMenuItem.Click
-        Me.SpellCheckBox.Checked = False
-        Me.LineNumbersCheckBox.Checked = False
-        Me.ToolsContextMenu.Show()
+    Private Sub OnTextMoveClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextMoveMenuItem.Click
+        Me.TextRotateCheckBox.Checked = False
+        Me.TextScaleCheckBox.Checked = False
+        Me.TextContextMenu.Show()
     End Sub
 
     ''' <summary>
     ''' Handles MouseLeave and repeats the ordering check once the pointer leaves the slider.
     ''' </summary>
-    Private Sub OnTrackBarScroll(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles VolumeScrollBar.MouseLeave
-        If Me.OpacityScrollBar.Value() >= Me.VolumeScrollBar.Value() Then
-            Me.VolumeScrollBar.Value() = Me.OpacityScrollBar.Value
+    Private Sub OnMaxValueSync(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ImageOpacityMaxScrollBar.MouseLeave
+        If Me.ImageOpacityMinScrollBar.Value() >= Me.ImageOpacityMaxScrollBar.Value() Then
+            Me.ImageOpacityMaxScrollBar.Value() = Me.ImageOpacityMinScrollBar.Value
         End If
-        Me.VolumeScrollBar.Refresh()
+        Me.ImageOpacityMaxScrollBar.Refresh()
     End Sub
 
     ''' <summary>
@@ -70,11 +70,11 @@ Partial Public Class MainForm
     ''' before anything is drawn. "/" gives a Double, so 128 / 255 ≈ 0.502, and DefaultZoom is then
     ''' kept at or above ZoomStep.
     ''' </summary>
-    Private Sub OnMaxValueScrolled(ByVal sender As System.Object, ByVal e As System.Windows.Forms.ScrollEventArgs) Handles VolumeScrollBar.Scroll
-        If Me.OpacityScrollBar.Value() >= Me.VolumeScrollBar.Value() Then
-            Me.VolumeScrollBar.Value() = Me.OpacityScrollBar.Value
+    Private Sub OnMaxValueScrolled(ByVal sender As System.Object, ByVal e As System.Windows.Forms.ScrollEventArgs) Handles ImageOpacityMaxScrollBar.Scroll
+        If Me.ImageOpacityMinScrollBar.Value() >= Me.ImageOpacityMaxScrollBar.Value() Then
+            Me.ImageOpacityMaxScrollBar.Value() = Me.ImageOpacityMinScrollBar.Value
         End If
-        Settings.DefaultZoom = Me.VolumeScrollBar.Value() / 255
+        Settings.DefaultZoom = Me.ImageOpacityMaxScrollBar.Value() / 255
         If Settings.ZoomStep >= Settings.DefaultZoom Then Settings.DefaultZoom = Settings.ZoomStep
         Me._needsRedraw = True
         RenderOverlays()
@@ -86,11 +86,11 @@ Partial Public Class MainForm
     ''' <summary>
     ''' Same check for the lower slider, pulling it down to the upper one.
     ''' </summary>
-    Private Sub OnMinValueSync(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OpacityScrollBar.MouseLeave
-        If Me.OpacityScrollBar.Value() >= Me.VolumeScrollBar.Value() Then
-            Me.OpacityScrollBar.Value() = Me.VolumeScrollBar.Value()
+    Private Sub OnMinValueSync(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ImageOpacityMinScrollBar.MouseLeave
+        If Me.ImageOpacityMinScrollBar.Value() >= Me.ImageOpacityMaxScrollBar.Value() Then
+            Me.ImageOpacityMinScrollBar.Value() = Me.ImageOpacityMaxScrollBar.Value()
         End If
-        Me.OpacityScrollBar.Refresh()
+        Me.ImageOpacityMinScrollBar.Refresh()
     End Sub
 
     ''' <summary>
@@ -98,34 +98,34 @@ Partial Public Class MainForm
     ''' redrawn. Otherwise ZoomStep = value / 255, kept at or below DefaultZoom, and the order is
     ''' checked again after redrawing.
     ''' </summary>
-    Private Sub OnMinValueScrolled(ByVal sender As System.Object, ByVal e As System.Windows.Forms.ScrollEventArgs) Handles OpacityScrollBar.Scroll
-        If Me.OpacityScrollBar.Value() >= Me.VolumeScrollBar.Value() Then
-            Me.OpacityScrollBar.Value() = Me.VolumeScrollBar.Value()
-            Me.OpacityScrollBar.Refresh()
+    Private Sub OnMinValueScrolled(ByVal sender As System.Object, ByVal e As System.Windows.Forms.ScrollEventArgs) Handles ImageOpacityMinScrollBar.Scroll
+        If Me.ImageOpacityMinScrollBar.Value() >= Me.ImageOpacityMaxScrollBar.Value() Then
+            Me.ImageOpacityMinScrollBar.Value() = Me.ImageOpacityMaxScrollBar.Value()
+            Me.ImageOpacityMinScrollBar.Refresh()
             Exit Sub
         End If
-        Settings.ZoomStep = Me.OpacityScrollBar.Value / 255
+        Settings.ZoomStep = Me.ImageOpacityMinScrollBar.Value / 255
         If Settings.ZoomStep >= Settings.DefaultZoom Then Settings.ZoomStep = Settings.DefaultZoom
         Me._needsRedraw = True
         RenderOverlays()
         UpdatePreview()
         ApplyCrop()
         RefreshLabels()
-        If Me.OpacityScrollBar.Value() >= Me.VolumeScrollBar.Value() Then
-            Me.OpacityScrollBar.Value() = Me.VolumeScrollBar.Value()
+        If Me.ImageOpacityMinScrollBar.Value() >= Me.ImageOpacityMaxScrollBar.Value() Then
+            Me.ImageOpacityMinScrollBar.Value() = Me.ImageOpacityMaxScrollBar.Value()
         End If
-        Me.OpacityScrollBar.Refresh()
+        Me.ImageOpacityMinScrollBar.Refresh()
     End Sub
 
     ''' <summary>
     ''' Unchecking also disables the box. While loading, clearing the pin leaves _autoScroll and
     ''' _currentStep alone. Otherwise step 21 falls back to 1.
     ''' </summary>
-    Private Sub OnEnableCheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MuteCheckBox.CheckedChanged
-        Settings.IsPinned = MuteCheckBox.Checked
-        Me.ShowHintCheckBox.Checked = False
-        MuteCheckBox.Enabled = MuteCheckBox.Checked
-        MuteCheckBox.Refresh()
+    Private Sub OnTextWatermarkChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextWatermarkCheckBox.CheckedChanged
+        Settings.IsPinned = TextWatermarkCheckBox.Checked
+        Me.RoughDragCheckBox.Checked = False
+        TextWatermarkCheckBox.Enabled = TextWatermarkCheckBox.Checked
+        TextWatermarkCheckBox.Refresh()
         If Me._isLoading = False AndAlso Settings.IsPinned = False Then
             Me._autoScroll = False
             If Me._currentStep = 21 Then Me._currentStep = 1
@@ -237,7 +237,7 @@ Partial Public Class MainForm
         ' When nothing is found the last candidate is returned even though it does not exist, so
         ' callers passing False must check it themselves.
         If showError = False Then Return filePath
-        Me.RefreshTimer.Enabled = True
+        Me.ExitTimer.Enabled = True
         message = "「" + fileName + "」 が見つかりません"
         Settings.ShowDialogMessage(message)
         ' With showError the message is shown and the process ends here.
@@ -309,7 +309,7 @@ hogehoge:
         Loop
     End Sub
 
-    Private Sub OnSaveCheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TouchPanelCheckBox.CheckedChanged
+    Private Sub OnTouchPanelChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TouchPanelCheckBox.CheckedChanged
         Settings.IsModified = TouchPanelCheckBox.Checked
     End Sub
 
@@ -318,9 +318,9 @@ hogehoge:
     ''' adjusted for the companion launcher.
     ''' </summary>
     Private Sub ShowLauncherSetupMessage(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles LauncherSettingsButton.Click
-        Me.NotifyCheckBox.Checked = False
-        Me.ModeOneRadio.Checked = True
-        Me.ShowHintCheckBox.Checked = False
+        Me.OverwriteCheckBox.Checked = False
+        Me.SaveBesideOriginalRadio.Checked = True
+        Me.RoughDragCheckBox.Checked = False
         Dim message As String
 
         Dim exeName = IO.Path.GetFileName(Application.ExecutablePath)
@@ -479,7 +479,7 @@ hogehoge:
     ''' when the pointer is above the middle and subtracts 2 when below. e.Y is in the sender's
     ''' coordinates but is compared with half of ThumbnailBox5's height.
     ''' </summary>
-    Private Sub OnPanelMouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox5.MouseMove, ThumbnailBox6.MouseMove, ThumbnailBox7.MouseMove, ThumbnailBox8.MouseMove, ThumbnailBox14.MouseMove, ThumbnailBox13.MouseMove, ThumbnailBox12.MouseMove, ThumbnailBox11.MouseMove, ThumbnailBox10.MouseMove, ThumbnailBox9.MouseMove, ThumbnailBox25.MouseMove, ThumbnailBox24.MouseMove, ThumbnailBox23.MouseMove, ThumbnailBox22.MouseMove, ThumbnailBox21.MouseMove, ThumbnailBox20.MouseMove, ThumbnailBox19.MouseMove, ThumbnailBox18.MouseMove, ThumbnailBox17.MouseMove, ThumbnailBox16.MouseMove, ThumbnailBox15.MouseMove, ThumbnailBox27.MouseMove, SwatchPictureTwo.MouseMove, SwatchPictureOne.MouseMove, SwatchPictureFive.MouseMove, SwatchPictureFour.MouseMove, SwatchPictureThree.MouseMove, SwatchPictureEight.MouseMove, SwatchPictureSeven.MouseMove, SwatchPictureSix.MouseMove, SwatchPictureEleven.MouseMove, SwatchPictureTen.MouseMove, SwatchPictureNine.MouseMove, ThumbnailPicture.MouseMove, EmblemPicture.MouseMove, FramePicture.MouseMove, CoverPicture.MouseMove, BadgePicture.MouseMove, AvatarPicture.MouseMove, LogoPicture.MouseMove, BannerPicture.MouseMove, IconPicture.MouseMove, ThumbnailOne.MouseMove, ThumbnailTwo.MouseMove, ThumbnailThree.MouseMove, ThumbnailFour.MouseMove, ThumbnailFive.MouseMove, ThumbnailSix.MouseMove
+    Private Sub OnThumbnailDragScroll(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox5.MouseMove, ThumbnailBox6.MouseMove, ThumbnailBox7.MouseMove, ThumbnailBox8.MouseMove, ThumbnailBox14.MouseMove, ThumbnailBox13.MouseMove, ThumbnailBox12.MouseMove, ThumbnailBox11.MouseMove, ThumbnailBox10.MouseMove, ThumbnailBox9.MouseMove, ThumbnailBox25.MouseMove, ThumbnailBox24.MouseMove, ThumbnailBox23.MouseMove, ThumbnailBox22.MouseMove, ThumbnailBox21.MouseMove, ThumbnailBox20.MouseMove, ThumbnailBox19.MouseMove, ThumbnailBox18.MouseMove, ThumbnailBox17.MouseMove, ThumbnailBox16.MouseMove, ThumbnailBox15.MouseMove, ThumbnailBox27.MouseMove, MaskThumbnail27.MouseMove, MaskThumbnail28.MouseMove, MaskThumbnail29.MouseMove, MaskThumbnail30.MouseMove, MaskThumbnail31.MouseMove, MaskThumbnail32.MouseMove, MaskThumbnail33.MouseMove, MaskThumbnail34.MouseMove, MaskThumbnail35.MouseMove, MaskThumbnail36.MouseMove, MaskThumbnail37.MouseMove, MaskThumbnail38.MouseMove, MaskThumbnail39.MouseMove, MaskThumbnail40.MouseMove, MaskThumbnail41.MouseMove, MaskThumbnail42.MouseMove, MaskThumbnail43.MouseMove, MaskThumbnail44.MouseMove, MaskThumbnail45.MouseMove, MaskThumbnail46.MouseMove, PageThumbnail6.MouseMove, PageThumbnail5.MouseMove, PageThumbnail4.MouseMove, PageThumbnail3.MouseMove, PageThumbnail2.MouseMove, PageThumbnail1.MouseMove
         If e.Button = Windows.Forms.MouseButtons.Left Then
             Dim scrollX As Integer
             Dim scrollY As Integer
@@ -631,7 +631,7 @@ hogehoge:
         Settings.ClipboardText = result
         ' XP stops the program after the message. Vista and Windows 7 only set IsRepositioned.
         If result = "XP" Then
-            Me.RefreshTimer.Enabled = True
+            Me.ExitTimer.Enabled = True
             Settings.StatusText = "このソフトはＸＰでは動きません"
             Settings.ShowDialogMessage(Settings.StatusText)
             ExitApplication()

@@ -6,37 +6,37 @@ Partial Class MainForm
 
     Friend WithEvents FontChooser As System.Windows.Forms.FontDialog
     Friend WithEvents ContentPanel As System.Windows.Forms.Panel
-    Friend WithEvents PrimaryRadio As System.Windows.Forms.RadioButton
-    Friend WithEvents ApplyButton2 As System.Windows.Forms.Button
-    Friend WithEvents TitleLabel2 As System.Windows.Forms.Label
-    Friend WithEvents SubtitleLabel As System.Windows.Forms.Label
+    Friend WithEvents SaveToFolderRadio As System.Windows.Forms.RadioButton
+    Friend WithEvents SelectAllButton As System.Windows.Forms.Button
+    Friend WithEvents CroppedImageLabel As System.Windows.Forms.Label
+    Friend WithEvents RangeImageLabel As System.Windows.Forms.Label
     Friend WithEvents PreviewPicture As System.Windows.Forms.PictureBox
-    Friend WithEvents CancelButton2 As System.Windows.Forms.Button
-    Friend WithEvents SwatchPictureOne As System.Windows.Forms.PictureBox
-    Friend WithEvents SwatchPictureTwo As System.Windows.Forms.PictureBox
-    Friend WithEvents ValueLabel As System.Windows.Forms.Label
-    Friend WithEvents EnableCheckBox2 As System.Windows.Forms.CheckBox
-    Friend WithEvents SecondaryRadio As System.Windows.Forms.RadioButton
-    Friend WithEvents TertiaryRadio As System.Windows.Forms.RadioButton
-    Friend WithEvents QuaternaryRadio As System.Windows.Forms.RadioButton
+    Friend WithEvents ZoomInButton As System.Windows.Forms.Button
+    Friend WithEvents MaskThumbnail28 As System.Windows.Forms.PictureBox
+    Friend WithEvents MaskThumbnail27 As System.Windows.Forms.PictureBox
+    Friend WithEvents SavePlaceLabel As System.Windows.Forms.Label
+    Friend WithEvents MirrorCheckBox As System.Windows.Forms.CheckBox
+    Friend WithEvents MultiplyBlendRadio As System.Windows.Forms.RadioButton
+    Friend WithEvents NormalBlendRadio As System.Windows.Forms.RadioButton
+    Friend WithEvents BlackWhiteBlendRadio As System.Windows.Forms.RadioButton
     Friend WithEvents CaptionLabel2 As System.Windows.Forms.Label
-    Friend WithEvents SwatchPictureThree As System.Windows.Forms.PictureBox
-    Friend WithEvents SwatchPictureFour As System.Windows.Forms.PictureBox
-    Friend WithEvents SwatchPictureFive As System.Windows.Forms.PictureBox
-    Friend WithEvents SwatchPictureSix As System.Windows.Forms.PictureBox
-    Friend WithEvents SwatchPictureSeven As System.Windows.Forms.PictureBox
-    Friend WithEvents SwatchPictureEight As System.Windows.Forms.PictureBox
-    Friend WithEvents SwatchPictureNine As System.Windows.Forms.PictureBox
-    Friend WithEvents SwatchPictureTen As System.Windows.Forms.PictureBox
-    Friend WithEvents SwatchPictureEleven As System.Windows.Forms.PictureBox
-    Friend WithEvents HintLabel As System.Windows.Forms.Label
-    Friend WithEvents ShowHintCheckBox As System.Windows.Forms.CheckBox
-    Friend WithEvents ShowGridCheckBox As System.Windows.Forms.CheckBox
-    Friend WithEvents SaveButton As System.Windows.Forms.Button
-    Friend WithEvents ResetButton2 As System.Windows.Forms.Button
-    Friend WithEvents NoteLabel As System.Windows.Forms.Label
-    Friend WithEvents LockCheckBox As System.Windows.Forms.CheckBox
-    Friend WithEvents StatusLabel2 As System.Windows.Forms.Label
+    Friend WithEvents MaskThumbnail31 As System.Windows.Forms.PictureBox
+    Friend WithEvents MaskThumbnail30 As System.Windows.Forms.PictureBox
+    Friend WithEvents MaskThumbnail29 As System.Windows.Forms.PictureBox
+    Friend WithEvents MaskThumbnail34 As System.Windows.Forms.PictureBox
+    Friend WithEvents MaskThumbnail33 As System.Windows.Forms.PictureBox
+    Friend WithEvents MaskThumbnail32 As System.Windows.Forms.PictureBox
+    Friend WithEvents MaskThumbnail37 As System.Windows.Forms.PictureBox
+    Friend WithEvents MaskThumbnail36 As System.Windows.Forms.PictureBox
+    Friend WithEvents MaskThumbnail35 As System.Windows.Forms.PictureBox
+    Friend WithEvents FileNameLabel As System.Windows.Forms.Label
+    Friend WithEvents RoughDragCheckBox As System.Windows.Forms.CheckBox
+    Friend WithEvents GuideCheckBox As System.Windows.Forms.CheckBox
+    Friend WithEvents ShrinkButton As System.Windows.Forms.Button
+    Friend WithEvents VerifyButton As System.Windows.Forms.Button
+    Friend WithEvents MaskTabHighlightLabel As System.Windows.Forms.Label
+    Friend WithEvents ExactMatchCheckBox As System.Windows.Forms.CheckBox
+    Friend WithEvents AutoCutoutLabel As System.Windows.Forms.Label
     Friend Shadows WithEvents HelpButton As System.Windows.Forms.Button
     Friend WithEvents OkButton As System.Windows.Forms.Button
     Friend WithEvents BrowseButton As System.Windows.Forms.Button
@@ -51,28 +51,28 @@ Partial Class MainForm
     Friend WithEvents CloseButton As System.Windows.Forms.Button
     Friend WithEvents InfoLabel2 As System.Windows.Forms.Label
     Friend WithEvents ButtonPanel As System.Windows.Forms.Panel
-    Friend WithEvents ErrorLabel As System.Windows.Forms.Label
-    Friend WithEvents UndoButton As System.Windows.Forms.Button
+    Friend WithEvents StartupPathLabel As System.Windows.Forms.Label
+    Friend WithEvents InsertTextButton As System.Windows.Forms.Button
     Friend WithEvents RedoButton As System.Windows.Forms.Button
-    Friend WithEvents AutoSaveCheckBox As System.Windows.Forms.CheckBox
-    Friend WithEvents DeleteButton As System.Windows.Forms.Button
-    Friend WithEvents CountLabel As System.Windows.Forms.Label
-    Friend WithEvents ThumbnailPicture As System.Windows.Forms.PictureBox
+    Friend WithEvents InsertTextCheckBox As System.Windows.Forms.CheckBox
+    Friend WithEvents CenterTextButton As System.Windows.Forms.Button
+    Friend WithEvents TextFrameLabel As System.Windows.Forms.Label
+    Friend WithEvents MaskThumbnail38 As System.Windows.Forms.PictureBox
     Friend WithEvents TotalLabel As System.Windows.Forms.Label
-    Friend WithEvents IconPicture As System.Windows.Forms.PictureBox
-    Friend WithEvents BannerPicture As System.Windows.Forms.PictureBox
-    Friend WithEvents LogoPicture As System.Windows.Forms.PictureBox
-    Friend WithEvents AvatarPicture As System.Windows.Forms.PictureBox
-    Friend WithEvents BadgePicture As System.Windows.Forms.PictureBox
-    Friend WithEvents CoverPicture As System.Windows.Forms.PictureBox
-    Friend WithEvents FramePicture As System.Windows.Forms.PictureBox
-    Friend WithEvents EmblemPicture As System.Windows.Forms.PictureBox
-    Friend WithEvents ConfirmCheckBox As System.Windows.Forms.CheckBox
-    Friend WithEvents NotifyCheckBox As System.Windows.Forms.CheckBox
-    Friend WithEvents ReminderCheckBox As System.Windows.Forms.CheckBox
+    Friend WithEvents MaskThumbnail46 As System.Windows.Forms.PictureBox
+    Friend WithEvents MaskThumbnail45 As System.Windows.Forms.PictureBox
+    Friend WithEvents MaskThumbnail44 As System.Windows.Forms.PictureBox
+    Friend WithEvents MaskThumbnail43 As System.Windows.Forms.PictureBox
+    Friend WithEvents MaskThumbnail42 As System.Windows.Forms.PictureBox
+    Friend WithEvents MaskThumbnail41 As System.Windows.Forms.PictureBox
+    Friend WithEvents MaskThumbnail40 As System.Windows.Forms.PictureBox
+    Friend WithEvents MaskThumbnail39 As System.Windows.Forms.PictureBox
+    Friend WithEvents MinimalCropCheckBox As System.Windows.Forms.CheckBox
+    Friend WithEvents OverwriteCheckBox As System.Windows.Forms.CheckBox
+    Friend WithEvents ShrinkOnLoadCheckBox As System.Windows.Forms.CheckBox
     Friend WithEvents ScoreLabel As System.Windows.Forms.Label
-    Friend WithEvents ArchiveCheckBox As System.Windows.Forms.CheckBox
-    Friend WithEvents SubmitButton As System.Windows.Forms.Button
+    Friend WithEvents FlipOriginalCheckBox As System.Windows.Forms.CheckBox
+    Friend WithEvents CreateMaskButton As System.Windows.Forms.Button
 #End Region
 
 End Class

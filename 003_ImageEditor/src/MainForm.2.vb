@@ -8,7 +8,7 @@ Partial Public Class MainForm
 
     Friend WithEvents TouchProbeWorker As BackgroundWorker
     Friend WithEvents TouchPanelCheckBox As System.Windows.Forms.CheckBox
-    Friend WithEvents OpacityScrollBar As System.Windows.Forms.HScrollBar
+    Friend WithEvents ImageOpacityMinScrollBar As System.Windows.Forms.HScrollBar
     Friend WithEvents LauncherSettingsButton As System.Windows.Forms.Button
     ''' <summary>
     ''' Hides the form's own Opacity property. Inside this class the bare name Opacity is this
@@ -124,17 +124,17 @@ Partial Public Class MainForm
 
 
         DrawRadialPattern()
-        FilterTextBox.Text = Settings.Word
+        MaskTextBox.Text = Settings.Word
         If _activeToken = "" = False Then
 
             If System.IO.File.Exists(_activeToken) Then
                 If _activeToken = Settings.BeforeCutPath Then
                     Try
                         LoadImage(_activeToken)
-                        DropButton.Enabled = False
-                        ApplyButton.Enabled = False
-                        DropButton.Visible = False
-                        ApplyButton.Visible = False
+                        LoadImageButton.Enabled = False
+                        SaveImageButton.Enabled = False
+                        LoadImageButton.Visible = False
+                        SaveImageButton.Visible = False
                     Catch ex As Exception
                         Settings.ShowDialogMessage("読み込みに失敗しました")
                         ExitApplication()
@@ -145,23 +145,23 @@ Partial Public Class MainForm
 
         My.Forms.CaptionForm.SetCaption(Settings.MessageTitle)
         My.Forms.CaptionForm.CaptionBox.Text = Settings.MessageTitle
-        SearchTextBox.Text = Settings.MessageTitle
+        InsertTextBox.Text = Settings.MessageTitle
 
 
-        ' Cleared after the restored title is written into SearchTextBox, so the tick handler does
+        ' Cleared after the restored title is written into InsertTextBox, so the tick handler does
         ' not push that loaded text to the viewers as if it were typed.
         _hasPendingTextChange = False
         ' Settings from 0 to 1 map to 0 to 255. CInt rounds half to even, so 0.5 gives 127.5,
         ' stored as 128. A result outside the bar's Minimum..Maximum throws here.
-        VolumeScrollBar.Value = CInt(Settings.DefaultZoom * 255)
-        OpacityScrollBar.Value = CInt(Settings.ZoomStep * 255)
+        ImageOpacityMaxScrollBar.Value = CInt(Settings.DefaultZoom * 255)
+        ImageOpacityMinScrollBar.Value = CInt(Settings.ZoomStep * 255)
 
         My.Forms.CaptionForm.ApplyCaption()
 
         If WindowState = FormWindowState.Maximized Then
             ButtonPanel.Refresh()
-            ErrorLabel.Text = Application.StartupPath
-            ErrorLabel.Refresh()
+            StartupPathLabel.Text = Application.StartupPath
+            StartupPathLabel.Refresh()
             Me.Refresh()
             System.Threading.Thread.Sleep(1000)
         End If
@@ -178,10 +178,10 @@ Partial Public Class MainForm
         _baseWidth = PreviewPicture.Width
         _baseHeight = PreviewPicture.Height
 
-        NoteLabel.Visible = False
-        DetailLabel.Visible = False
+        MaskTabHighlightLabel.Visible = False
+        HighlightLabel.Visible = False
 
-        DetailLabel.BackColor = System.Windows.Forms.Control.DefaultBackColor
+        HighlightLabel.BackColor = System.Windows.Forms.Control.DefaultBackColor
 
         ReservedHook()
 
@@ -191,56 +191,56 @@ Partial Public Class MainForm
         PreviewImageBox.Image = CType(_displayBitmap.Clone(), Image)
 
         If Settings.StepCount = 0 Then
-            ModeTwoRadio.Checked = True
+            SaveToDesktopRadio.Checked = True
         ElseIf Settings.StepCount = 1 Then
-            ModeOneRadio.Checked = True
+            SaveBesideOriginalRadio.Checked = True
         ElseIf Settings.StepCount = 2 Then
-            PrimaryRadio.Checked = True
+            SaveToFolderRadio.Checked = True
         End If
 
-        ' Values 1 and 3 share QuaternaryRadio and differ only in EnableCheckBox3. Values 0 and 2
+        ' Values 1 and 3 share BlackWhiteBlendRadio and differ only in DarkenCheckBox. Values 0 and 2
         ' disable that checkbox.
         If Settings.SelectedIndex = 1 Then
-            QuaternaryRadio.Checked = True
-            EnableCheckBox3.Checked = True
+            BlackWhiteBlendRadio.Checked = True
+            DarkenCheckBox.Checked = True
         ElseIf Settings.SelectedIndex = 3 Then
-            QuaternaryRadio.Checked = True
-            EnableCheckBox3.Checked = False
+            BlackWhiteBlendRadio.Checked = True
+            DarkenCheckBox.Checked = False
         ElseIf Settings.SelectedIndex = 0 Then
-            TertiaryRadio.Checked = True
-            EnableCheckBox3.Enabled = False
+            NormalBlendRadio.Checked = True
+            DarkenCheckBox.Enabled = False
         ElseIf Settings.SelectedIndex = 2 Then
-            SecondaryRadio.Checked = True
-            EnableCheckBox3.Enabled = False
+            MultiplyBlendRadio.Checked = True
+            DarkenCheckBox.Enabled = False
         End If
-        ShowGridCheckBox.Checked = Settings.AllowPaste
+        GuideCheckBox.Checked = Settings.AllowPaste
 
-        EnableCheckBox.Checked = True
+        CheckerboardCheckBox.Checked = True
 
-        AutoSaveCheckBox.Checked = Settings.IsReserved
-        MuteCheckBox.Checked = Settings.IsPinned
-        MuteCheckBox.Enabled = Settings.IsPinned
+        InsertTextCheckBox.Checked = Settings.IsReserved
+        TextWatermarkCheckBox.Checked = Settings.IsPinned
+        TextWatermarkCheckBox.Enabled = Settings.IsPinned
 
         _autoScroll = Settings.IsPinned
-        NotifyCheckBox.Checked = Settings.IsInverted
-        ReminderCheckBox.Checked = Settings.AutoSave
-        ConfirmCheckBox.Checked = Settings.AutoFit
-        ArchiveCheckBox.Checked = Settings.IsTransparent
-        ZoomScrollBar.Value = Settings.HighlightAlpha
-        ReadOnlyCheckBox.Checked = Settings.ShowOutline
-        ConfirmCheckBox2.Checked = Settings.ShowHint
-        AutoSaveCheckBox2.Checked = _isPinnedBack
+        OverwriteCheckBox.Checked = Settings.IsInverted
+        ShrinkOnLoadCheckBox.Checked = Settings.AutoSave
+        MinimalCropCheckBox.Checked = Settings.AutoFit
+        FlipOriginalCheckBox.Checked = Settings.IsTransparent
+        TextOpacityScrollBar.Value = Settings.HighlightAlpha
+        ShowOnExitCheckBox.Checked = Settings.ShowOutline
+        ToolTipCheckBox.Checked = Settings.ShowHint
+        TopMostCheckBox.Checked = _isPinnedBack
 
         MainImageBox.AllowDrop = True
         RefreshPreview()
         IsAlphaMode = False
         _needsRedraw = True
-        ShowHintCheckBox.Checked = Settings.IsEnabled
-        GrayscaleCheckBox.Checked = Settings.IsPreviewing
-        EnableCheckBox2.Checked = Settings.IsSelecting
-        LockCheckBox.Checked = Settings.IsCancelled
-        FilterTextBox.Text = Settings.Word
-        FooterLabel2.Text = Settings.Separator
+        RoughDragCheckBox.Checked = Settings.IsEnabled
+        InvertCheckBox.Checked = Settings.IsPreviewing
+        MirrorCheckBox.Checked = Settings.IsSelecting
+        ExactMatchCheckBox.Checked = Settings.IsCancelled
+        MaskTextBox.Text = Settings.Word
+        FontNameLabel.Text = Settings.Separator
 
         If WindowState = FormWindowState.Normal Then
             '次のFormStartPositionと同じ意味。    CenterScreen
@@ -268,7 +268,7 @@ Partial Public Class MainForm
         ResizeImagePreviews()
         RefreshLabels()
         _fadeSteps = 0
-        NoteLabel.Visible = False
+        MaskTabHighlightLabel.Visible = False
 
         InitInstallCheck()
 
@@ -284,17 +284,17 @@ Partial Public Class MainForm
 
 
         _currentStep = 1
-        CountLabel.Top = CountLabel.Top - 2
-        CountLabel.Height = CountLabel.Height + 4
-        CaptionLabel.Top = CaptionLabel.Top - 2
-        CaptionLabel.Height = CaptionLabel.Height + 4
+        TextFrameLabel.Top = TextFrameLabel.Top - 2
+        TextFrameLabel.Height = TextFrameLabel.Height + 4
+        LoadSaveFrameLabel.Top = LoadSaveFrameLabel.Top - 2
+        LoadSaveFrameLabel.Height = LoadSaveFrameLabel.Height + 4
 
         _currentStep = 1
         _isLoading2 = False
         If _activeToken = Settings.BeforeCutPath Then
             LoadImage(Settings.BeforeCutPath)
             UpdateStepInstructions()
-            OnStateTimerTick(sender, e)
+            OnNextClick(sender, e)
         Else
             UpdatePreview()
             ApplyCrop()
@@ -327,13 +327,13 @@ Partial Public Class MainForm
         If Settings.IsCropping Then
             _activeToken = ""
             _engine.ReadSettings()
-            ShowHintCheckBox.Checked = Settings.IsEnabled
+            RoughDragCheckBox.Checked = Settings.IsEnabled
             Settings.IsReserved = False
-            AutoSaveCheckBox.Checked = Settings.IsReserved
-            AutoSaveCheckBox.Enabled = False
-            ZoomScrollBar.Enabled = False
+            InsertTextCheckBox.Checked = Settings.IsReserved
+            InsertTextCheckBox.Enabled = False
+            TextOpacityScrollBar.Enabled = False
             ContentPanel2.Visible = False
-            CountLabel.BringToFront()
+            TextFrameLabel.BringToFront()
         End If
 
     End Sub
@@ -378,9 +378,9 @@ Partial Public Class MainForm
             ' DateDiff counts second boundaries crossed. ReadOnly blocks typing while the viewers
             ' update.
             If 2 <= ax And ax <= 4 Then
-                SearchTextBox.ReadOnly = True
+                InsertTextBox.ReadOnly = True
                 ApplyTextToViewers()
-                SearchTextBox.ReadOnly = False
+                InsertTextBox.ReadOnly = False
                 _hasPendingTextChange = False
             End If
         End If
@@ -416,10 +416,10 @@ Partial Public Class MainForm
             UpdateStepInstructions()
             If Settings.AllowPaste = False Then
                 _confirmOverwrite = False
-                DetailLabel.Visible = False
-                StatusLabel3.Visible = False
-                NoteLabel.Visible = False
-                CancelButton3.BackColor = System.Windows.Forms.Control.DefaultBackColor
+                HighlightLabel.Visible = False
+                LoadSaveTabHighlightLabel.Visible = False
+                MaskTabHighlightLabel.Visible = False
+                NextButton.BackColor = System.Windows.Forms.Control.DefaultBackColor
                 ScrollPanel.BackColor = System.Windows.Forms.Control.DefaultBackColor
                 GoTo outerM
             End If
@@ -433,21 +433,21 @@ Partial Public Class MainForm
             _blinkToggle = _blinkToggle = False
             If _confirmOverwrite Then
                 If _exportPending Or Settings.AllowPaste = False Then
-                    DetailLabel.BackColor = System.Windows.Forms.Control.DefaultBackColor
-                    CancelButton3.ForeColor = System.Windows.Forms.Control.DefaultForeColor
+                    HighlightLabel.BackColor = System.Windows.Forms.Control.DefaultBackColor
+                    NextButton.ForeColor = System.Windows.Forms.Control.DefaultForeColor
                 Else
-                    CancelButton3.ForeColor = Color.Yellow
+                    NextButton.ForeColor = Color.Yellow
                     If _blinkToggle Then
-                        CancelButton3.BackColor = Color.Red
+                        NextButton.BackColor = Color.Red
                     Else
-                        CancelButton3.BackColor = Color.Blue
+                        NextButton.BackColor = Color.Blue
                     End If
                 End If
             Else
                 If _exportPending Or Settings.AllowPaste = False Then
-                    DetailLabel.BackColor = System.Windows.Forms.Control.DefaultBackColor
-                    StatusLabel3.BackColor = System.Windows.Forms.Control.DefaultBackColor
-                    CancelButton3.BackColor = System.Windows.Forms.Control.DefaultBackColor
+                    HighlightLabel.BackColor = System.Windows.Forms.Control.DefaultBackColor
+                    LoadSaveTabHighlightLabel.BackColor = System.Windows.Forms.Control.DefaultBackColor
+                    NextButton.BackColor = System.Windows.Forms.Control.DefaultBackColor
                 Else
                     ' These guided steps blink one specific checkbox. target is late-bound, so
                     ' backcolor is resolved at run time on whichever control was picked. Setting
@@ -456,17 +456,17 @@ Partial Public Class MainForm
                         going = True
                         Dim target As Object
                         If _currentStep = 12 Then
-                            target = WordWrapCheckBox
+                            target = MaskRotateCheckBox
                         ElseIf _currentStep = 14 Then
-                            target = ShowHiddenCheckBox
+                            target = MaskScaleCheckBox
                         ElseIf _currentStep = 16 Then
-                            target = SpellCheckBox
+                            target = TextRotateCheckBox
                         ElseIf _currentStep = 18 Then
-                            target = LineNumbersCheckBox
+                            target = TextScaleCheckBox
                         ElseIf _currentStep = 23 Then
-                            target = SpellCheckBox
+                            target = TextRotateCheckBox
                         ElseIf _currentStep = 25 Then
-                            target = LineNumbersCheckBox
+                            target = TextScaleCheckBox
                         End If
                         If _blinkToggle Then
                             target.backcolor = Color.Red
@@ -475,13 +475,13 @@ Partial Public Class MainForm
                         End If
                     Else
                         If _blinkToggle Then
-                            StatusLabel3.BackColor = Color.Red
-                            DetailLabel.BackColor = Color.Red
-                            NoteLabel.BackColor = Color.Red
+                            LoadSaveTabHighlightLabel.BackColor = Color.Red
+                            HighlightLabel.BackColor = Color.Red
+                            MaskTabHighlightLabel.BackColor = Color.Red
                         Else
-                            StatusLabel3.BackColor = Color.Blue
-                            DetailLabel.BackColor = Color.Blue
-                            NoteLabel.BackColor = Color.Blue
+                            LoadSaveTabHighlightLabel.BackColor = Color.Blue
+                            HighlightLabel.BackColor = Color.Blue
+                            MaskTabHighlightLabel.BackColor = Color.Blue
                         End If
                         ' ScrollPanel blinks only after something else has coloured it. While it
                         ' has the default colour it keeps it.
@@ -494,18 +494,18 @@ Partial Public Class MainForm
 
                         If _currentStep <> 2 Then
 
-                            ' _fadeSteps is the number of further ticks NoteLabel stays shown in
+                            ' _fadeSteps is the number of further ticks MaskTabHighlightLabel stays shown in
                             ' the blink colour. At 0 the label is hidden.
                             If _fadeSteps > 0 Then
                                 _fadeSteps = _fadeSteps - 1
-                                NoteLabel.BackColor = DetailLabel.BackColor
-                                NoteLabel.Visible = True
+                                MaskTabHighlightLabel.BackColor = HighlightLabel.BackColor
+                                MaskTabHighlightLabel.Visible = True
                             Else
-                                NoteLabel.Visible = False
+                                MaskTabHighlightLabel.Visible = False
                             End If
 
-                            If StatusLabel2.Visible Then
-                                StatusLabel2.BackColor = DetailLabel.BackColor
+                            If AutoCutoutLabel.Visible Then
+                                AutoCutoutLabel.BackColor = HighlightLabel.BackColor
                             End If
 
                         End If
@@ -530,46 +530,46 @@ outerM:
             ' seconds pass, so they never reach the blink or reset phase.
             If 経過秒数 < 10 Or Settings.IsModified Then   'ループ開始後10秒間は下に続く
                 If Settings.IsResizing Then
-                    WordWrapCheckBox.BackColor = Color.Yellow
-                    SpellCheckBox.BackColor = Color.Yellow
+                    MaskRotateCheckBox.BackColor = Color.Yellow
+                    TextRotateCheckBox.BackColor = Color.Yellow
                     bj = System.Windows.Forms.Control.DefaultBackColor
-                    ShowHiddenCheckBox.BackColor = bj
-                    LineNumbersCheckBox.BackColor = bj
+                    MaskScaleCheckBox.BackColor = bj
+                    TextScaleCheckBox.BackColor = bj
                 End If
                 If Settings.IsMoving Then
-                    ShowHiddenCheckBox.BackColor = Color.Yellow
-                    LineNumbersCheckBox.BackColor = Color.Yellow
+                    MaskScaleCheckBox.BackColor = Color.Yellow
+                    TextScaleCheckBox.BackColor = Color.Yellow
                     bj = System.Windows.Forms.Control.DefaultBackColor
-                    WordWrapCheckBox.BackColor = bj
-                    SpellCheckBox.BackColor = bj
+                    MaskRotateCheckBox.BackColor = bj
+                    TextRotateCheckBox.BackColor = bj
                 End If
             ElseIf isRepeatStep Then
                 _lastActionTime = Now()
             ElseIf 経過秒数 < 15 Then
                 If Settings.IsResizing Then
-                    WordWrapCheckBox.BackColor = bj
-                    SpellCheckBox.BackColor = bj
+                    MaskRotateCheckBox.BackColor = bj
+                    TextRotateCheckBox.BackColor = bj
                     bj = System.Windows.Forms.Control.DefaultBackColor
-                    ShowHiddenCheckBox.BackColor = bj
-                    LineNumbersCheckBox.BackColor = bj
+                    MaskScaleCheckBox.BackColor = bj
+                    TextScaleCheckBox.BackColor = bj
                 End If
                 If Settings.IsMoving Then
-                    ShowHiddenCheckBox.BackColor = bj
-                    LineNumbersCheckBox.BackColor = bj
+                    MaskScaleCheckBox.BackColor = bj
+                    TextScaleCheckBox.BackColor = bj
                     bj = System.Windows.Forms.Control.DefaultBackColor
-                    WordWrapCheckBox.BackColor = bj
-                    SpellCheckBox.BackColor = bj
+                    MaskRotateCheckBox.BackColor = bj
+                    TextRotateCheckBox.BackColor = bj
                 End If
             Else
                 bj = System.Windows.Forms.Control.DefaultBackColor
-                WordWrapCheckBox.Checked = False
-                SpellCheckBox.Checked = False
-                ShowHiddenCheckBox.Checked = False
-                LineNumbersCheckBox.Checked = False
-                WordWrapCheckBox.BackColor = bj
-                SpellCheckBox.BackColor = bj
-                ShowHiddenCheckBox.BackColor = bj
-                LineNumbersCheckBox.BackColor = bj
+                MaskRotateCheckBox.Checked = False
+                TextRotateCheckBox.Checked = False
+                MaskScaleCheckBox.Checked = False
+                TextScaleCheckBox.Checked = False
+                MaskRotateCheckBox.BackColor = bj
+                TextRotateCheckBox.BackColor = bj
+                MaskScaleCheckBox.BackColor = bj
+                TextScaleCheckBox.BackColor = bj
             End If
         Else
             Select Case _currentStep
@@ -578,11 +578,11 @@ outerM:
                     ' cleared.
                     GoTo limitCheck
             End Select
-            If WordWrapCheckBox.Checked = False Then WordWrapCheckBox.BackColor = System.Windows.Forms.Control.DefaultBackColor
-            If ShowHiddenCheckBox.Checked = False Then ShowHiddenCheckBox.BackColor =
+            If MaskRotateCheckBox.Checked = False Then MaskRotateCheckBox.BackColor = System.Windows.Forms.Control.DefaultBackColor
+            If MaskScaleCheckBox.Checked = False Then MaskScaleCheckBox.BackColor =
             System.Windows.Forms.Control.DefaultBackColor
-            If SpellCheckBox.Checked = False Then SpellCheckBox.BackColor = System.Windows.Forms.Control.DefaultBackColor
-            If LineNumbersCheckBox.Checked = False Then LineNumbersCheckBox.BackColor = System.Windows.Forms.Control.DefaultBackColor
+            If TextRotateCheckBox.Checked = False Then TextRotateCheckBox.BackColor = System.Windows.Forms.Control.DefaultBackColor
+            If TextScaleCheckBox.Checked = False Then TextScaleCheckBox.BackColor = System.Windows.Forms.Control.DefaultBackColor
         End If
 
 limitCheck:
@@ -613,17 +613,17 @@ limitCheck:
         Dim dx As Integer = 6
         Dim dy As Integer = 6
         If _fontBold = False Then
-            DetailLabel.Visible = True
-            DetailLabel.Top = DropButton.Top - dy
-            DetailLabel.Left = DropButton.Left - dx
-            DetailLabel.Width = DropButton.Width + dx * 2
-            DetailLabel.Height = DropButton.Height + dy * 2
+            HighlightLabel.Visible = True
+            HighlightLabel.Top = LoadImageButton.Top - dy
+            HighlightLabel.Left = LoadImageButton.Left - dx
+            HighlightLabel.Width = LoadImageButton.Width + dx * 2
+            HighlightLabel.Height = LoadImageButton.Height + dy * 2
         Else
-            DetailLabel.Visible = True
-            DetailLabel.Top = ApplyButton.Top - dy
-            DetailLabel.Left = ApplyButton.Left - dx
-            DetailLabel.Width = ApplyButton.Width + dx * 2
-            DetailLabel.Height = ApplyButton.Height + dy * 2
+            HighlightLabel.Visible = True
+            HighlightLabel.Top = SaveImageButton.Top - dy
+            HighlightLabel.Left = SaveImageButton.Left - dx
+            HighlightLabel.Width = SaveImageButton.Width + dx * 2
+            HighlightLabel.Height = SaveImageButton.Height + dy * 2
         End If
     End Sub
 

@@ -435,7 +435,7 @@ Partial Public Class MainForm
                 Case 1
                     ThumbnailBox1.Image = o2.Clone
                     _baseBitmap = i2.Clone
-                    ThumbnailBox28.Image = i2.Clone
+                    BaseMaskBox.Image = i2.Clone
                 Case 2
                     ThumbnailBox2.Image = o2.Clone
                 Case 3
@@ -487,45 +487,45 @@ Partial Public Class MainForm
                 Case 26
                     ThumbnailBox27.Image = o2.Clone
                 Case 27
-                    SwatchPictureTwo.Image = o2.Clone
+                    MaskThumbnail27.Image = o2.Clone
                 Case 28
-                    SwatchPictureOne.Image = o2.Clone
+                    MaskThumbnail28.Image = o2.Clone
                 Case 29
-                    SwatchPictureFive.Image = o2.Clone
+                    MaskThumbnail29.Image = o2.Clone
                 Case 30
-                    SwatchPictureFour.Image = o2.Clone
+                    MaskThumbnail30.Image = o2.Clone
                 Case 31
-                    SwatchPictureThree.Image = o2.Clone
+                    MaskThumbnail31.Image = o2.Clone
                 Case 32
-                    SwatchPictureEight.Image = o2.Clone
+                    MaskThumbnail32.Image = o2.Clone
                 Case 33
-                    SwatchPictureSeven.Image = o2.Clone
+                    MaskThumbnail33.Image = o2.Clone
                 Case 34
-                    SwatchPictureSix.Image = o2.Clone
+                    MaskThumbnail34.Image = o2.Clone
                 Case 35
-                    SwatchPictureEleven.Image = o2.Clone
+                    MaskThumbnail35.Image = o2.Clone
                 Case 36
-                    SwatchPictureTen.Image = o2.Clone
+                    MaskThumbnail36.Image = o2.Clone
                 Case 37
-                    SwatchPictureNine.Image = o2.Clone
+                    MaskThumbnail37.Image = o2.Clone
                 Case 38
-                    ThumbnailPicture.Image = o2.Clone
+                    MaskThumbnail38.Image = o2.Clone
                 Case 39
-                    EmblemPicture.Image = o2.Clone
+                    MaskThumbnail39.Image = o2.Clone
                 Case 40
-                    FramePicture.Image = o2.Clone
+                    MaskThumbnail40.Image = o2.Clone
                 Case 41
-                    CoverPicture.Image = o2.Clone
+                    MaskThumbnail41.Image = o2.Clone
                 Case 42
-                    BadgePicture.Image = o2.Clone
+                    MaskThumbnail42.Image = o2.Clone
                 Case 43
-                    AvatarPicture.Image = o2.Clone
+                    MaskThumbnail43.Image = o2.Clone
                 Case 44
-                    LogoPicture.Image = o2.Clone
+                    MaskThumbnail44.Image = o2.Clone
                 Case 45
-                    BannerPicture.Image = o2.Clone
+                    MaskThumbnail45.Image = o2.Clone
                 Case 46
-                    IconPicture.Image = o2.Clone
+                    MaskThumbnail46.Image = o2.Clone
             End Select
             ' The boxes and _baseBitmap hold clones, so the loaded file is released here.
             i2.Dispose()
@@ -546,7 +546,7 @@ jp1:
         bmg2.DrawImage(i2, 0, 0, o2.Width, o2.Height)
         bmg2.Dispose()
         i2.Dispose()
-        ThumbnailBox28.Image = o2.Clone
+        BaseMaskBox.Image = o2.Clone
         o2.Dispose()
 
         LoadFolderThumbnails()
@@ -569,18 +569,18 @@ jp1:
         pmf = New Bitmap(56, 56)
         bmg3 = Graphics.FromImage(pmf)
         bmg3.DrawString("未定義", New Font(" ", 11, FontStyle.Bold), Brushes.Gray, 0, 20)
-        ThumbnailSix.Image = pmf.Clone
-        ThumbnailFive.Image = pmf.Clone
-        ThumbnailFour.Image = pmf.Clone
-        ThumbnailThree.Image = pmf.Clone
-        ThumbnailTwo.Image = pmf.Clone
-        ThumbnailOne.Image = pmf.Clone
-        ThumbnailSix.Enabled = False
-        ThumbnailFive.Enabled = False
-        ThumbnailFour.Enabled = False
-        ThumbnailThree.Enabled = False
-        ThumbnailTwo.Enabled = False
-        ThumbnailOne.Enabled = False
+        PageThumbnail1.Image = pmf.Clone
+        PageThumbnail2.Image = pmf.Clone
+        PageThumbnail3.Image = pmf.Clone
+        PageThumbnail4.Image = pmf.Clone
+        PageThumbnail5.Image = pmf.Clone
+        PageThumbnail6.Image = pmf.Clone
+        PageThumbnail1.Enabled = False
+        PageThumbnail2.Enabled = False
+        PageThumbnail3.Enabled = False
+        PageThumbnail4.Enabled = False
+        PageThumbnail5.Enabled = False
+        PageThumbnail6.Enabled = False
 jp1:
 
 
@@ -607,7 +607,7 @@ jp1:
 
     ''' <summary>
     ''' dx counts only accepted files, and the slots fill in reverse, so file 1 goes to
-    ''' ThumbnailSix. When _isInitializing is set, paths are recorded without loading images.
+    ''' PageThumbnail1. When _isInitializing is set, paths are recorded without loading images.
     ''' _pageFilePaths is indexed 1 to 6, so it needs at least seven elements.
     ''' </summary>
     Private Sub AddPageThumbnail(ByRef source As String, ByRef thumb As Bitmap, ByRef dx As Integer)
@@ -639,23 +639,23 @@ jp1:
 
         Select Case dx
             Case 1
-                ThumbnailSix.Image = thumb.Clone
-                ThumbnailSix.Enabled = True
+                PageThumbnail1.Image = thumb.Clone
+                PageThumbnail1.Enabled = True
             Case 2
-                ThumbnailFive.Image = thumb.Clone
-                ThumbnailFive.Enabled = True
+                PageThumbnail2.Image = thumb.Clone
+                PageThumbnail2.Enabled = True
             Case 3
-                ThumbnailFour.Image = thumb.Clone
-                ThumbnailFour.Enabled = True
+                PageThumbnail3.Image = thumb.Clone
+                PageThumbnail3.Enabled = True
             Case 4
-                ThumbnailThree.Image = thumb.Clone
-                ThumbnailThree.Enabled = True
+                PageThumbnail4.Image = thumb.Clone
+                PageThumbnail4.Enabled = True
             Case 5
-                ThumbnailTwo.Image = thumb.Clone
-                ThumbnailTwo.Enabled = True
+                PageThumbnail5.Image = thumb.Clone
+                PageThumbnail5.Enabled = True
             Case 6
-                ThumbnailOne.Image = thumb.Clone
-                ThumbnailOne.Enabled = True
+                PageThumbnail6.Image = thumb.Clone
+                PageThumbnail6.Enabled = True
 
         End Select
 jp1:
@@ -672,7 +672,7 @@ jp1:
 
         Dim ii As Integer
         ' sender is converted late-bound to the slot number used by AddPageThumbnail, where 1
-        ' means ThumbnailSix. A value that cannot convert throws.
+        ' means PageThumbnail1. A value that cannot convert throws.
         ii = sender
 
         Dim i3 As Bitmap
@@ -732,9 +732,9 @@ jp1:
     Public Sub OnViewRefreshRequested()
         RedrawView()
     End Sub
-    Private Sub HandleThumbnailRightClick(ByVal sender As Object, ByVal e As MouseEventArgs) Handles LogoImage.MouseDown
+    Private Sub HandleThumbnailRightClick(ByVal sender As Object, ByVal e As MouseEventArgs) Handles ContentBoundsBox.MouseDown
         If e.Button = MouseButtons.Right Then
-            OnSettingsClick(sender, e)
+            OnDragDropWindowClick(sender, e)
         End If
     End Sub
 

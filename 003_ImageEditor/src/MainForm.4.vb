@@ -7,7 +7,7 @@ Partial Public Class MainForm
 #Region "Dim"
 #End Region
 #Region "画像読み込み"
-    Private Sub OnOpenClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FileMenuItem.Click, DropButton.Click
+    Private Sub OnOpenClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OpenImageMenuItem.Click, LoadImageButton.Click
         OpenImageDialog.InitialDirectory = Environment.GetFolderPath(Environment.SpecialFolder.MyPictures)
         OpenImageDialog.FileName = _currentFilePath
         OpenImageDialog.Filter = "イメージ|" & FilterLabel & "|JPEG形式|*.jpg;*.jpeg;*.jpe;*.jfif;|PNG形式|*.png;|BMP形式|*.bmp;*.dib;|TIFF形式|*.tiff;*.tif;|GIF形式|*.gif"
@@ -23,7 +23,7 @@ Partial Public Class MainForm
         LoadImage((filerr))
         If _autoScroll Then
             _hasSourceImage = True
-            OnResetClick((sender), (e))
+            OnWatermarkClick((sender), (e))
             _hasSourceImage = False
             _autoScroll = False
         End If
@@ -110,7 +110,7 @@ Partial Public Class MainForm
         ' one separator gives "C:\pics".
         _currentDirectory = Mid(CStr(File_f), 1, Len(File_f) - Len(_currentFilePath) - 1)
         _currentFilePath = hal & ".PNG"
-        HintLabel.Text = "" & (File_f)
+        FileNameLabel.Text = "" & (File_f)
         _currentFilePath = CStr(File_f)
         _sourceImage = DirectCast(_displayBitmap.Clone(), Bitmap)
         RenderOverlays()
@@ -130,7 +130,7 @@ Partial Public Class MainForm
     End Sub
 #End Region
 #Region "画像名を設定"
-    Private Sub OnSaveAsClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ApplyButton.Click
+    Private Sub OnSaveAsClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SaveImageButton.Click
         SuspendTopMost()
         Dim SaveName_a As String
         If _currentDirectory = "" Then
@@ -254,7 +254,7 @@ Partial Public Class MainForm
         Dim myBitmap As Bitmap
 
         If Me.WindowState = FormWindowState.Maximized Then
-            ErrorLabel.Text = Application.StartupPath
+            StartupPathLabel.Text = Application.StartupPath
         End If
 
         ' Command() returns the whole argument string. One leading and one trailing quote are
@@ -296,14 +296,14 @@ Partial Public Class MainForm
             ResolveShortcut(_activeToken, fro, frofol, shortcutFlag)
             _activeToken = fro
             If Not IO.File.Exists(_activeToken) Then
-                RefreshTimer.Enabled = True
+                ExitTimer.Enabled = True
                 Settings.ShowDialogMessage("画像ファイルが見つかりません")
                 End
             End If
             Fileext = Microsoft.VisualBasic.Right(_activeToken, 4)
         End If
         ' The last four characters decide the format, and "TIFF" covers ".tiff". Anything else
-        ' enables RefreshTimer, whose Tick handler ends the process.
+        ' enables ExitTimer, whose Tick handler ends the process.
         Select Case Fileext
             Case ".BMP", ".bmp", ".Bmp"
                 kariio = True
@@ -318,7 +318,7 @@ Partial Public Class MainForm
             Case ".GIF", ".gif", ".Gif"
                 kariio = True
             Case Else
-                RefreshTimer.Enabled = True
+                ExitTimer.Enabled = True
                 Settings.ShowDialogMessage("このﾌｧｲﾙは画像として認識できませんでした")
         End Select
         If kariio Then
@@ -340,7 +340,7 @@ Partial Public Class MainForm
                 Settings.Cache.LocateColumns(Application.ExecutablePath)
             End If
             If Not TryLoadBitmap(KariSaveName, myBitmap) Then
-                RefreshTimer.Enabled = True
+                ExitTimer.Enabled = True
                 Settings.ShowDialogMessage("画像読み込みに失敗しました")
                 ExitApplication()
             End If
@@ -348,10 +348,10 @@ Partial Public Class MainForm
             ' When the argument equals Settings.BeforeCutPath, only the sliders and zoom values
             ' are set and nothing is saved. Here 3/255 is about 0.012 and 255/255 is 1.
             If KariSaveName = Settings.BeforeCutPath Then
-                OpacityScrollBar.Value = 3
-                VolumeScrollBar.Value = 255
-                Settings.ZoomStep = OpacityScrollBar.Value / 255
-                Settings.DefaultZoom = VolumeScrollBar.Value / 255
+                ImageOpacityMinScrollBar.Value = 3
+                ImageOpacityMaxScrollBar.Value = 255
+                Settings.ZoomStep = ImageOpacityMinScrollBar.Value / 255
+                Settings.DefaultZoom = ImageOpacityMaxScrollBar.Value / 255
                 Settings.IsCropping = True
                 _isInitializing = False
                 Exit Sub
@@ -502,19 +502,19 @@ Partial Public Class MainForm
     ''' these handlers set. The modes are 0 for the desktop crop folder, 1 for the source folder and
     ''' 2 for the custom folder.
     ''' </summary>
-    Private Sub SetSaveModeSource(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ModeOneRadio.CheckedChanged
+    Private Sub SetSaveModeSource(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SaveBesideOriginalRadio.CheckedChanged
         Settings.IsDirty = False
         Settings.StepCount = 1
     End Sub
-    Private Sub SetSaveModeDesktop(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ModeTwoRadio.CheckedChanged
+    Private Sub SetSaveModeDesktop(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SaveToDesktopRadio.CheckedChanged
         Settings.IsDirty = True
         Settings.StepCount = 0
     End Sub
-    Private Sub SetSaveModeCustom(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PrimaryRadio.CheckedChanged
+    Private Sub SetSaveModeCustom(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SaveToFolderRadio.CheckedChanged
         Settings.StepCount = 2
     End Sub
 
-    Private Sub OnOpenFolderClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ResetButton3.Click
+    Private Sub OnOpenFolderClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OpenFolderButton.Click
         Dim yjusrr As String = Environment.GetFolderPath(Environment.SpecialFolder.MyPictures)
         Select Case Settings.StepCount
             Case 0
@@ -549,7 +549,7 @@ Partial Public Class MainForm
     ''' Any tick ends the process. The startup code enables the timer to quit after reporting a bad
     ''' argument.
     ''' </summary>
-    Private Sub OnExitClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RefreshTimer.Tick
+    Private Sub OnExitTimerTick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExitTimer.Tick
         End
     End Sub
 #End Region

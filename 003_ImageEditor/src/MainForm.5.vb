@@ -16,38 +16,38 @@ Partial Public Class MainForm
 
         '文字描画中か判定する
         Settings.AllowPaste = False
-        ShowGridCheckBox.Checked = Settings.AllowPaste
-        DetailLabel.Visible = Settings.AllowPaste   '仮レイヤー上に描き込み中か
+        GuideCheckBox.Checked = Settings.AllowPaste
+        HighlightLabel.Visible = Settings.AllowPaste   '仮レイヤー上に描き込み中か
 
 
-        StatusLabel2.Visible = True
+        AutoCutoutLabel.Visible = True
 
 
-        ModeOneRadio.Enabled = False
-        PrimaryRadio.Enabled = False
-        ModeTwoRadio.Enabled = False
-        FilterTextBox.Enabled = False
-        ClearButton.Enabled = False
-        ExportButton.Enabled = False
-        ResetButton.Enabled = False
-        ApplyButton2.Enabled = False
-        DropButton.Enabled = False
-        ApplyButton.Enabled = False
-        UndoButton.Enabled = False
-        DeleteButton.Enabled = False
-        ShowGridCheckBox.Enabled = False
-        ShowHintCheckBox.Enabled = False
-        EnableCheckBox.Enabled = False
-        LockCheckBox.Enabled = False
-        AutoSaveCheckBox.Enabled = False
-        ValueLabel.Enabled = False
+        SaveBesideOriginalRadio.Enabled = False
+        SaveToFolderRadio.Enabled = False
+        SaveToDesktopRadio.Enabled = False
+        MaskTextBox.Enabled = False
+        FontButton.Enabled = False
+        LoadMaskButton.Enabled = False
+        FullSizeButton.Enabled = False
+        SelectAllButton.Enabled = False
+        LoadImageButton.Enabled = False
+        SaveImageButton.Enabled = False
+        InsertTextButton.Enabled = False
+        CenterTextButton.Enabled = False
+        GuideCheckBox.Enabled = False
+        RoughDragCheckBox.Enabled = False
+        CheckerboardCheckBox.Enabled = False
+        ExactMatchCheckBox.Enabled = False
+        InsertTextCheckBox.Enabled = False
+        SavePlaceLabel.Enabled = False
         MainImageBox.Enabled = False
         PreviewImageBox.Enabled = False
         HoverPictureBox.Enabled = False
         PreviewPicture.Enabled = False
 
-        SettingsTabs.Enabled = False
-        CancelButton3.Enabled = False
+        MainTabs.Enabled = False
+        NextButton.Enabled = False
 
 
         LoadMaterialImages()
@@ -71,29 +71,29 @@ Partial Public Class MainForm
 
         '上下反転。左右反転。回転。
         If Settings.StepCount = 0 Then
-            ModeTwoRadio.Checked = True
+            SaveToDesktopRadio.Checked = True
         ElseIf Settings.StepCount = 1 Then
-            ModeOneRadio.Checked = True
+            SaveBesideOriginalRadio.Checked = True
         ElseIf Settings.StepCount = 2 Then
-            PrimaryRadio.Checked = True
+            SaveToFolderRadio.Checked = True
         End If
 
         If Settings.SelectedIndex = 1 Then
-            QuaternaryRadio.Checked = True
+            BlackWhiteBlendRadio.Checked = True
         ElseIf Settings.SelectedIndex = 0 Then
-            TertiaryRadio.Checked = True
+            NormalBlendRadio.Checked = True
         ElseIf Settings.SelectedIndex = 2 Then
-            SecondaryRadio.Checked = True
+            MultiplyBlendRadio.Checked = True
         End If
 
         '8の倍数
-        ShowHintCheckBox.Checked = Settings.IsEnabled
-        GrayscaleCheckBox.Checked = Settings.IsPreviewing
+        RoughDragCheckBox.Checked = Settings.IsEnabled
+        InvertCheckBox.Checked = Settings.IsPreviewing
 
         '重ねる
-        EnableCheckBox2.Checked = Settings.IsSelecting
-        LockCheckBox.Checked = Settings.IsCancelled
-        AutoSaveCheckBox.Checked = Settings.IsReserved
+        MirrorCheckBox.Checked = Settings.IsSelecting
+        ExactMatchCheckBox.Checked = Settings.IsCancelled
+        InsertTextCheckBox.Checked = Settings.IsReserved
         _previewView.Show()
 
         Dim c, d As Integer
@@ -240,7 +240,7 @@ Partial Public Class MainForm
                 ApplyFlip()
 
 
-                HintLabel.Text = "" + _activeToken
+                FileNameLabel.Text = "" + _activeToken
 
                 ' Taken after ApplyFlip, unlike _backupBitmap.
                 If _sourceImage IsNot Nothing Then _sourceImage.Dispose()
@@ -308,7 +308,7 @@ Partial Public Class MainForm
     End Sub
 
     'ドラッグ
-    Private Sub HandleDragEnter(ByVal s As Object, ByVal by As System.Windows.Forms.DragEventArgs) Handles MainImageBox.DragEnter, DropButton.DragEnter
+    Private Sub HandleDragEnter(ByVal s As Object, ByVal by As System.Windows.Forms.DragEventArgs) Handles MainImageBox.DragEnter, LoadImageButton.DragEnter
         ' Only file drops are accepted, so HandleDragDrop is reached with file-drop data.
         If by.Data.GetDataPresent(DataFormats.FileDrop) Then
             by.Effect = DragDropEffects.Copy
@@ -317,7 +317,7 @@ Partial Public Class MainForm
         End If
     End Sub
     'ドロップ時　ファイル指定
-    Private Sub HandleDragDrop(ByVal s As Object, ByVal by As System.Windows.Forms.DragEventArgs) Handles MainImageBox.DragDrop, DropButton.DragDrop
+    Private Sub HandleDragDrop(ByVal s As Object, ByVal by As System.Windows.Forms.DragEventArgs) Handles MainImageBox.DragDrop, LoadImageButton.DragDrop
 
         Dim isValid As Boolean
         Dim st As String
@@ -428,7 +428,7 @@ Partial Public Class MainForm
             _currentFilePath = ss
 
 
-            HintLabel.Text = "" + ss
+            FileNameLabel.Text = "" + ss
 
             _sourceImage = CType(_displayBitmap.Clone, Bitmap)
 
@@ -493,8 +493,8 @@ Partial Public Class MainForm
         Return False
     End Function
     '「背景白」チェックボックスクリック時
-    Private Sub UpdateBackground(ByVal s As System.Object, ByVal by As System.EventArgs) Handles EnableCheckBox.CheckedChanged
-        Dim w As Boolean = EnableCheckBox.Checked
+    Private Sub OnCheckerboardChanged(ByVal s As System.Object, ByVal by As System.EventArgs) Handles CheckerboardCheckBox.CheckedChanged
+        Dim w As Boolean = CheckerboardCheckBox.Checked
         ' When checked, each box gets its own clone of the grid. When unchecked, all four boxes
         ' share one blank 5x5 bitmap.
         If w = True Then
@@ -518,7 +518,7 @@ Partial Public Class MainForm
     ''' Presets 0 to 4 react on MouseDown, and presets 5 and above on MouseUp. Quality n from 1
     ''' upward loads _materialFiles(n - 1).
     ''' </summary>
-    Private Sub SelectPreset0(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox28.MouseDown
+    Private Sub SelectPreset0(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles BaseMaskBox.MouseDown
 
         Settings.Quality = 0
         RefreshPreview()
@@ -654,109 +654,109 @@ Partial Public Class MainForm
         RefreshPreview()
 
     End Sub
-    Private Sub SelectPreset27(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureTwo.MouseUp
+    Private Sub SelectPreset27(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles MaskThumbnail27.MouseUp
         Settings.Quality = 27
         RefreshPreview()
 
     End Sub
-    Private Sub SelectPreset28(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureOne.MouseUp
+    Private Sub SelectPreset28(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles MaskThumbnail28.MouseUp
         Settings.Quality = 28
         RefreshPreview()
 
     End Sub
-    Private Sub SelectPreset29(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureFive.MouseUp
+    Private Sub SelectPreset29(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles MaskThumbnail29.MouseUp
         Settings.Quality = 29
         RefreshPreview()
 
     End Sub
-    Private Sub SelectPreset30(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureFour.MouseUp
+    Private Sub SelectPreset30(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles MaskThumbnail30.MouseUp
         Settings.Quality = 30
         RefreshPreview()
 
     End Sub
-    Private Sub SelectPreset31(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureThree.MouseUp
+    Private Sub SelectPreset31(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles MaskThumbnail31.MouseUp
         Settings.Quality = 31
         RefreshPreview()
 
     End Sub
-    Private Sub SelectPreset32(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureEight.MouseUp
+    Private Sub SelectPreset32(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles MaskThumbnail32.MouseUp
         Settings.Quality = 32
         RefreshPreview()
 
     End Sub
-    Private Sub SelectPreset33(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureSeven.MouseUp
+    Private Sub SelectPreset33(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles MaskThumbnail33.MouseUp
         Settings.Quality = 33
         RefreshPreview()
 
     End Sub
-    Private Sub SelectPreset34(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureSix.MouseUp
+    Private Sub SelectPreset34(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles MaskThumbnail34.MouseUp
         Settings.Quality = 34
         RefreshPreview()
 
     End Sub
-    Private Sub SelectPreset35(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureEleven.MouseUp
+    Private Sub SelectPreset35(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles MaskThumbnail35.MouseUp
         Settings.Quality = 35
         RefreshPreview()
 
     End Sub
-    Private Sub SelectPreset36(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureTen.MouseUp
+    Private Sub SelectPreset36(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles MaskThumbnail36.MouseUp
         Settings.Quality = 36
         RefreshPreview()
 
     End Sub
-    Private Sub SelectPreset37(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureNine.MouseUp
+    Private Sub SelectPreset37(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles MaskThumbnail37.MouseUp
         Settings.Quality = 37
         RefreshPreview()
 
     End Sub
-    Private Sub SelectPreset38(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailPicture.MouseUp
+    Private Sub SelectPreset38(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles MaskThumbnail38.MouseUp
         Settings.Quality = 38
         RefreshPreview()
 
     End Sub
-    Private Sub SelectPreset39(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles EmblemPicture.MouseUp
+    Private Sub SelectPreset39(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles MaskThumbnail39.MouseUp
         Settings.Quality = 39
         RefreshPreview()
 
     End Sub
-    Private Sub SelectPreset40(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles FramePicture.MouseUp
+    Private Sub SelectPreset40(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles MaskThumbnail40.MouseUp
         Settings.Quality = 40
         RefreshPreview()
 
     End Sub
-    Private Sub SelectPreset41(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles CoverPicture.MouseUp
+    Private Sub SelectPreset41(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles MaskThumbnail41.MouseUp
         Settings.Quality = 41
         RefreshPreview()
 
     End Sub
-    Private Sub SelectPreset42(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles BadgePicture.MouseUp
+    Private Sub SelectPreset42(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles MaskThumbnail42.MouseUp
         Settings.Quality = 42
         RefreshPreview()
 
     End Sub
-    Private Sub SelectPreset43(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles AvatarPicture.MouseUp
+    Private Sub SelectPreset43(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles MaskThumbnail43.MouseUp
         Settings.Quality = 43
         RefreshPreview()
 
     End Sub
-    Private Sub SelectPreset44(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles LogoPicture.MouseUp
+    Private Sub SelectPreset44(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles MaskThumbnail44.MouseUp
         Settings.Quality = 44
         RefreshPreview()
 
     End Sub
-    Private Sub SelectPreset45(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles BannerPicture.MouseUp
+    Private Sub SelectPreset45(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles MaskThumbnail45.MouseUp
         Settings.Quality = 45
         RefreshPreview()
 
     End Sub
-    Private Sub SelectPreset46(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles IconPicture.MouseUp
+    Private Sub SelectPreset46(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles MaskThumbnail46.MouseUp
         Settings.Quality = 46
         RefreshPreview()
 
     End Sub
-    Private Sub ResetToOriginal(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox26.MouseDown
+    Private Sub SelectTextMask(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles TextMaskBox.MouseDown
         _fadeSteps = 0
-        ' 100 makes the ThumbnailBox26 image the mask.
+        ' 100 makes the TextMaskBox image the mask.
         Settings.Quality = 100
         RefreshPreview()
 
@@ -798,11 +798,11 @@ Partial Public Class MainForm
             SelectPage(Settings.Quality - 80)
         ElseIf Settings.Quality = 100 Then
 
-            MaskImage = CType(ThumbnailBox26.Image.Clone, Bitmap)
+            MaskImage = CType(TextMaskBox.Image.Clone, Bitmap)
             Dim ax As Integer
             Dim ay As Integer
-            ax = ThumbnailBox28.Left
-            ay = ThumbnailBox28.Top
+            ax = BaseMaskBox.Left
+            ay = BaseMaskBox.Top
         Else
             Dim bm As Bitmap
             bm = CType(Image.FromFile(_materialFiles(Settings.Quality - 1).Replace("\"c, IO.Path.DirectorySeparatorChar)), Bitmap)
@@ -948,7 +948,7 @@ Partial Public Class MainForm
         _mouseDownX = by.X
         _mouseDownY = by.Y
 
-        ListContextMenu.Visible = False
+        MaskContextMenu.Visible = False
 
 
         If by.Button() = MouseButtons.Right Then
@@ -965,16 +965,16 @@ Partial Public Class MainForm
             Dim ret As Integer
             ret = Settings.ShowDialogMessage(st, MsgBoxStyle.YesNo)
             If ret = MsgBoxResult.Yes Then
-                SettingsTabs.SelectedTab = GeneralTab
-                GeneralTab.Refresh()
+                MainTabs.SelectedTab = MaskTab
+                MaskTab.Refresh()
                 ' Blocks the UI thread for one second, with the newly selected tab already
                 ' repainted.
                 Threading.Thread.Sleep(1000)
 
 
                 Settings.IsCancelled = False
-                LockCheckBox.Checked = False
-                MuteCheckBox.Checked = False
+                ExactMatchCheckBox.Checked = False
+                TextWatermarkCheckBox.Checked = False
                 Settings.IsPinned = False
 
                 Exit Sub
@@ -985,11 +985,11 @@ Partial Public Class MainForm
             Dim ret As Integer
             ret = Settings.ShowDialogMessage(st, MsgBoxStyle.YesNo)
             If ret = MsgBoxResult.Yes Then
-                SettingsTabs.SelectedTab = AdvancedTab
-                AdvancedTab.Refresh()
+                MainTabs.SelectedTab = SettingsTab
+                SettingsTab.Refresh()
                 Threading.Thread.Sleep(1000)
 
-                MuteCheckBox.Checked = False
+                TextWatermarkCheckBox.Checked = False
 
                 Exit Sub
             End If

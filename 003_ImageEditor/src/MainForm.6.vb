@@ -6,8 +6,8 @@ Partial Public Class MainForm
     Inherits System.Windows.Forms.Form
 
     ''' <summary>
-    ''' Rewrites the four labels. Unless SkipFontFit is set, it then resizes the fonts of TitleLabel
-    ''' and SubtitleLabel to fit the width of PreviewImageBox. BaseFont, _sourceImage and
+    ''' Rewrites the four labels. Unless SkipFontFit is set, it then resizes the fonts of CutImageLabel
+    ''' and RangeImageLabel to fit the width of PreviewImageBox. BaseFont, _sourceImage and
     ''' RegionImage must be set first.
     ''' </summary>
     Private Sub RefreshLabels()
@@ -23,14 +23,14 @@ Partial Public Class MainForm
         ' Clamped for display only; Settings keep negative values.
         If y < 0 Then y = 0
 
-        InfoLabel.Text = "元の画像 (" + CStr(_sourceImage.Width) + "," + CStr(_sourceImage.Height) + ")"
+        OriginalImageLabel.Text = "元の画像 (" + CStr(_sourceImage.Width) + "," + CStr(_sourceImage.Height) + ")"
         ' FrameWidth 128 gives 128 / 256 * 200 = 100%; Int rounds down.
-        TitleLabel.Text = "切り抜く画像  中心(" + CStr(Settings.PreviewWidth) + "," + CStr(Settings.PreviewHeight) + ")  角" + CStr(Settings.Mode) + "°比(" + CStr(Int(Settings.FrameWidth / 256 * 200)) + "% ," + CStr(Int(Settings.FrameHeight / 256 * 200)) + "%)"
+        CutImageLabel.Text = "切り抜く画像  中心(" + CStr(Settings.PreviewWidth) + "," + CStr(Settings.PreviewHeight) + ")  角" + CStr(Settings.Mode) + "°比(" + CStr(Int(Settings.FrameWidth / 256 * 200)) + "% ," + CStr(Int(Settings.FrameHeight / 256 * 200)) + "%)"
         ' y holds BoxX and x holds BoxY, so this reads (BoxX, BoxY). BoxWidth and BoxHeight are
         ' exclusive edges, hence the - 1.
-        TitleLabel2.Text = "切抜後の画像 (" + CStr(y) + "," + CStr(x) + ")-(" + CStr(Settings.BoxWidth - 1) + "," + CStr(Settings.BoxHeight - 1) + ")"
+        CroppedImageLabel.Text = "切抜後の画像 (" + CStr(y) + "," + CStr(x) + ")-(" + CStr(Settings.BoxWidth - 1) + "," + CStr(Settings.BoxHeight - 1) + ")"
         ' RangeRight and RangeBottom are exclusive, hence the - 1.
-        SubtitleLabel.Text = "範囲内の画像 (" + CStr(RangeLeft) + "," + CStr(RangeTop) + ")-(" + CStr(RangeRight - 1) + "," + CStr(RangeBottom - 1) + ") サイズ(" + CStr(RegionImage.Width) + "," + CStr(RegionImage.Height) + ")"
+        RangeImageLabel.Text = "範囲内の画像 (" + CStr(RangeLeft) + "," + CStr(RangeTop) + ")-(" + CStr(RangeRight - 1) + "," + CStr(RangeBottom - 1) + ") サイズ(" + CStr(RegionImage.Width) + "," + CStr(RegionImage.Height) + ")"
 
 
         ' Skips only the font fitting; the texts above are already updated.
@@ -51,8 +51,8 @@ Partial Public Class MainForm
         Dim font_1, Fonthenkan As System.Drawing.Font
         Dim radio_ As Single
 
-        TitleLabel.Font = BaseFont  'ラベルコントロールにFrmのLABELに設定されているフォントに設定
-        TitleLabel.Refresh()
+        CutImageLabel.Font = BaseFont  'ラベルコントロールにFrmのLABELに設定されているフォントに設定
+        CutImageLabel.Refresh()
 
 
         Dim sizeF1 As System.Drawing.SizeF
@@ -61,13 +61,13 @@ Partial Public Class MainForm
         Dim StatusStr3_width As Single
         Dim Label3Lmar2 As Single
 
-        sizeF1 = graphics1.MeasureString(TitleLabel.Text + "", BaseFont)
+        sizeF1 = graphics1.MeasureString(CutImageLabel.Text + "", BaseFont)
         font_1 = BaseFont
         rStatusSize = 9
         ' The Width * 0 term drops out, leaving the measured text width.
-        Label3Lmar3 = TitleLabel.Width * 0 + sizeF1.Width * 1
+        Label3Lmar3 = CutImageLabel.Width * 0 + sizeF1.Width * 1
         Label1_2_width = PreviewImageBox.Width
-        Label3Lmar2 = TitleLabel.Width
+        Label3Lmar2 = CutImageLabel.Width
         StatusStr3_width = sizeF1.Width
 
 
@@ -77,10 +77,10 @@ Partial Public Class MainForm
         If Label3Lmar3 + 0 >= Label1_2_width Then
             For radio_ = rStatusSize To 1 Step -0.1
                 Fonthenkan = New System.Drawing.Font(BaseFont.Name, radio_ * Settings.MinScale * Settings.MaxScale)
-                sizeF1 = graphics1.MeasureString(TitleLabel.Text + "", Fonthenkan)
+                sizeF1 = graphics1.MeasureString(CutImageLabel.Text + "", Fonthenkan)
                 Label3Lmar3 = sizeF1.Width
-                TitleLabel.Font = Fonthenkan
-                Label3Lmar2 = TitleLabel.Width
+                CutImageLabel.Font = Fonthenkan
+                Label3Lmar2 = CutImageLabel.Width
                 StatusStr3_width = sizeF1.Width
                 ' This tests the label's Width after the font change, not the measured text.
                 ' Setting radio_ to 0 ends the loop at the first size whose label fits.
@@ -89,36 +89,36 @@ Partial Public Class MainForm
                     Me.NoOpHandler("-", BaseFont, Fonthenkan, radio_, Label3Lmar3, Label3Lmar2, StatusStr3_width, Label1_2_width)
                     radio_ = 0
                 End If
-                If font_1 IsNot BaseFont And font_1 IsNot TitleLabel.Font Then font_1.Dispose()
+                If font_1 IsNot BaseFont And font_1 IsNot CutImageLabel.Font Then font_1.Dispose()
                 font_1 = Fonthenkan
             Next
         Else
             For radio_ = rStatusSize To 30 Step 0.1
                 Fonthenkan = New System.Drawing.Font(BaseFont.Name, radio_ * Settings.MinScale * Settings.MaxScale)
-                sizeF1 = graphics1.MeasureString(TitleLabel.Text + "", Fonthenkan)
+                sizeF1 = graphics1.MeasureString(CutImageLabel.Text + "", Fonthenkan)
                 Label3Lmar3 = sizeF1.Width
-                TitleLabel.Font = Fonthenkan
-                Label3Lmar2 = TitleLabel.Width
+                CutImageLabel.Font = Fonthenkan
+                Label3Lmar2 = CutImageLabel.Width
                 StatusStr3_width = sizeF1.Width
                 ' At the first size whose label is too wide, the previous font in font_1 is
                 ' restored, and 10000 ends the loop.
                 If Label3Lmar2 + 0 > Label1_2_width Then
                     Me.NoOpHandler("xxt +", BaseFont, Fonthenkan, radio_, Label3Lmar3, Label3Lmar2, StatusStr3_width, Label1_2_width)
                     radio_ = 10000   'ループ抜け
-                    TitleLabel.Font = font_1
+                    CutImageLabel.Font = font_1
                 Else
                 End If
-                If font_1 IsNot BaseFont And font_1 IsNot TitleLabel.Font Then font_1.Dispose()
+                If font_1 IsNot BaseFont And font_1 IsNot CutImageLabel.Font Then font_1.Dispose()
                 font_1 = Fonthenkan
             Next
         End If
 
-        TitleLabel.Refresh()
-        TitleLabel.Refresh()
+        CutImageLabel.Refresh()
+        CutImageLabel.Refresh()
 
 
         '@【3】範囲内画像の表示範囲
-        With SubtitleLabel
+        With RangeImageLabel
 
             .Font = BaseFont
             .Refresh()
@@ -327,7 +327,7 @@ Partial Public Class MainForm
     ''' Runs on MouseLeave: it hides the overlay and rebuilds the preview from the mask without the
     ''' guide.
     ''' </summary>
-    Private Sub OnOriginalButtonClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PreviewImageBox.MouseLeave
+    Private Sub OnMaskOverlayMouseLeave(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PreviewImageBox.MouseLeave
 
         IsOverlayVisible = False
         IsAlphaMode = False
@@ -340,7 +340,7 @@ Partial Public Class MainForm
     ''' Runs on MouseEnter and is ignored while loading. Opacity 100 makes the paint use alpha 200
     ''' and draw the guide over the mask.
     ''' </summary>
-    Private Sub OnProcessButtonClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PreviewImageBox.MouseEnter
+    Private Sub OnMaskOverlayMouseEnter(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PreviewImageBox.MouseEnter
 
         If _isLoading Then Exit Sub
         IsOverlayVisible = True
@@ -476,7 +476,7 @@ Partial Public Class MainForm
         graphics5.Dispose()
 
         ' The bitmap is filled white first so DetectContentBounds sees only the mask as content.
-        ' The clone shown in LogoImage already carries the bound lines.
+        ' The clone shown in ContentBoundsBox already carries the bound lines.
         If Settings.AutoFit Then
             bitmap5 = New System.Drawing.Bitmap(256, 256)
 
@@ -485,10 +485,10 @@ Partial Public Class MainForm
             graphics5.DrawImage(MaskImage, DA)
             Call DetectContentBounds(bitmap5)
             graphics5.Dispose()
-            If LogoImage.Image IsNot Nothing Then LogoImage.Image.Dispose()
-            LogoImage.Image = bitmap5.Clone
+            If ContentBoundsBox.Image IsNot Nothing Then ContentBoundsBox.Image.Dispose()
+            ContentBoundsBox.Image = bitmap5.Clone
             bitmap5.Dispose()
-            LogoImage.Refresh()
+            ContentBoundsBox.Refresh()
         End If
 
         ' This runs in every mode; under AutoFit, ComputeCropBounds replaces these corners with

@@ -166,10 +166,10 @@ Partial Public Class MainForm
         ' A right button release with no movement only opens the context menu and skips all
         ' cropping.
         If _mouseDownX = _lastMouseX And _mouseDownY = _lastMouseY And _isRightButton = True Then
-            ListContextMenu.Visible = True
+            MaskContextMenu.Visible = True
             Exit Sub
         Else
-            ListContextMenu.Visible = False
+            MaskContextMenu.Visible = False
         End If
 
         If Settings.IsCancelled Then
@@ -205,7 +205,7 @@ Partial Public Class MainForm
     ''' <summary>
     ''' 切り抜き
     ''' </summary>
-    Private Sub OnLayoutChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SelectButton.Click
+    Private Sub OnCropClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CropButton.Click
         ' UpdatePreview must come first, because it rebuilds _backupImage, which ApplyCrop crops.
         UpdatePreview()
         ApplyCrop()
@@ -333,7 +333,7 @@ Partial Public Class MainForm
     ''' <summary>
     ''' 頂点座標から、小さいほうの座標を決める（マウスup）
     ''' </summary>
-    Private Sub OnSizeSettled(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CancelButton.Click
+    Private Sub OnRangeClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CancelButton.Click
         ApplyCrop()
 
     End Sub

@@ -86,7 +86,7 @@ Partial Public Class MainForm
 
     End Sub
 
-    Private Sub RefreshEditorLayout(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ResetButton.Click
+    Private Sub OnFullSizeClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FullSizeButton.Click
 
         ' _hasError stays True for the whole rebuild and is cleared before the labels are
         ' refreshed.
@@ -147,7 +147,7 @@ Partial Public Class MainForm
         End If
     End Sub
 
-    Private Sub OpenMaskImage(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExportButton.Click
+    Private Sub OpenMaskImage(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles LoadMaskButton.Click
 
         Dim s As Bitmap
         Dim tr As Bitmap
@@ -164,20 +164,20 @@ Partial Public Class MainForm
         Dim files() = System.IO.Directory.GetFiles(ImageFolder)
         ' Falls back to My Pictures while the image folder is empty.
         If files.Length = 0 Then
-            LoadImageDialog.InitialDirectory = System.Environment.GetFolderPath(Environment.SpecialFolder.MyPictures)
+            OpenMaskDialog.InitialDirectory = System.Environment.GetFolderPath(Environment.SpecialFolder.MyPictures)
         Else
-            LoadImageDialog.InitialDirectory = ImageFolder
+            OpenMaskDialog.InitialDirectory = ImageFolder
         End If
 
-        LoadImageDialog.Filter = "イメージ|" & FilterLabel & "|JPEG形式|*.jpg;*.jpeg;*.jpe;*.jfif;|PNG形式|*.png;|BMP形式|*.bmp;*.dib;|TIFF形式|*.tiff;*.tif;|GIF形式|*.gif"
-        If Settings.IsWebpSupported = True Then LoadImageDialog.Filter += ";|Webp形式|*.webp"
+        OpenMaskDialog.Filter = "イメージ|" & FilterLabel & "|JPEG形式|*.jpg;*.jpeg;*.jpe;*.jfif;|PNG形式|*.png;|BMP形式|*.bmp;*.dib;|TIFF形式|*.tiff;*.tif;|GIF形式|*.gif"
+        If Settings.IsWebpSupported = True Then OpenMaskDialog.Filter += ";|Webp形式|*.webp"
 
-        If LoadImageDialog.ShowDialog() = DialogResult.Cancel Then
+        If OpenMaskDialog.ShowDialog() = DialogResult.Cancel Then
             RestoreTopMost()
             Exit Sub
         End If
 
-        iz = LoadImageDialog.FileName
+        iz = OpenMaskDialog.FileName
 
         pr = False
         _engine.VerifyRoundTrip(iz, pr)
@@ -196,7 +196,7 @@ Partial Public Class MainForm
         g.DrawImage(s, 0, 0, tr.Width, tr.Height)
         g.Dispose()
         ' A clone goes to the picture box, so disposing tr does not affect what it shows.
-        ThumbnailBox28.Image = CType(tr.Clone, Image)
+        BaseMaskBox.Image = CType(tr.Clone, Image)
         s.Dispose()
         tr.Dispose()
 
@@ -217,13 +217,13 @@ Partial Public Class MainForm
 
     End Sub
 
-    Private Sub SyncCheckedState(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles GrayscaleCheckBox.CheckedChanged
+    Private Sub OnInvertChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles InvertCheckBox.CheckedChanged
 
-        Settings.IsPreviewing = GrayscaleCheckBox.Checked
+        Settings.IsPreviewing = InvertCheckBox.Checked
         ' Mirrored before the initialising check, so the menu item follows the checkbox even
         ' during start-up.
-        If Settings.IsPreviewing <> StatusBarMenuItem.Checked Then
-            StatusBarMenuItem.Checked = Settings.IsPreviewing
+        If Settings.IsPreviewing <> InvertMenuItem.Checked Then
+            InvertMenuItem.Checked = Settings.IsPreviewing
         End If
 
         If _isInitializing = True Then Exit Sub
@@ -239,12 +239,12 @@ Partial Public Class MainForm
 
     End Sub
 
-    Private Sub ValidateTextInput(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FilterTextBox.TextChanged
+    Private Sub OnMaskTextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MaskTextBox.TextChanged
 
         Dim i As String
         Dim j As Boolean
 
-        i = FilterTextBox.Text
+        i = MaskTextBox.Text
 
         j = False
         _engine.VerifyRoundTrip(i, j)
@@ -252,13 +252,13 @@ Partial Public Class MainForm
             Settings.ShowDialogMessage("この文字は使えません")
             ' Restoring the last accepted word raises TextChanged again, which validates and
             ' renders that word.
-            FilterTextBox.Text = Settings.Word
+            MaskTextBox.Text = Settings.Word
             Exit Sub
         End If
 
         ' Mono's text box breaks lines with LF alone; the line count (Step) counts CR, so LF becomes
         ' CRLF (no-op on Windows).
-        Settings.Word = Replace(Replace(FilterTextBox.Text, vbCrLf, vbLf), vbLf, vbCrLf)
+        Settings.Word = Replace(Replace(MaskTextBox.Text, vbCrLf, vbLf), vbLf, vbCrLf)
 
         RenderTextPreview()
         _fadeSteps = 10
@@ -344,26 +344,26 @@ Partial Public Class MainForm
         tempgfx.DrawString(s2, pic_font, System.Drawing.Brushes.Black, 0, 0)
         tempgfx.Dispose()
         pic_font.Dispose()
-        ' A clone goes to ThumbnailBox26, so disposing tempbmp leaves the preview intact. The
+        ' A clone goes to TextMaskBox, so disposing tempbmp leaves the preview intact. The
         ' image it replaces is read nowhere else (RefreshPreview clones it), so it is disposed.
-        Dim oldThumbnail As Image = ThumbnailBox26.Image
-        ThumbnailBox26.Image = CType(tempbmp.Clone, Image)
+        Dim oldThumbnail As Image = TextMaskBox.Image
+        TextMaskBox.Image = CType(tempbmp.Clone, Image)
         If oldThumbnail IsNot Nothing Then oldThumbnail.Dispose()
 
         tempbmp.Dispose()
 
         If Settings.Quality = 100 Then RefreshPreview()
 
-        temp_cr = ThumbnailBox26.Left
-        temp_row = ThumbnailBox26.Top
-        temp_column = ThumbnailBox26.Width
-        temp_a = ThumbnailBox26.Height
+        temp_cr = TextMaskBox.Left
+        temp_row = TextMaskBox.Top
+        temp_column = TextMaskBox.Width
+        temp_a = TextMaskBox.Height
 
-        ' NoteLabel sits 4 pixels outside ThumbnailBox26 on every side, framing it.
-        NoteLabel.Left = temp_cr - 4
-        NoteLabel.Top = temp_row - 4
-        NoteLabel.Width = temp_column + 8
-        NoteLabel.Height = temp_a + 8
+        ' MaskTabHighlightLabel sits 4 pixels outside TextMaskBox on every side, framing it.
+        MaskTabHighlightLabel.Left = temp_cr - 4
+        MaskTabHighlightLabel.Top = temp_row - 4
+        MaskTabHighlightLabel.Width = temp_column + 8
+        MaskTabHighlightLabel.Height = temp_a + 8
 
         StatusLabel.Refresh()
 
@@ -747,7 +747,7 @@ here1:
 
     End Sub
 
-    Private Sub ChooseFont(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ClearButton.Click
+    Private Sub ChooseFont(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FontButton.Click
 
         Dim temp As Font
         Dim temp2 As FontStyle
@@ -764,11 +764,11 @@ here1:
 
         ' These settings are written before RenderTextPreview, which reads them.
         Settings.Separator = FontChooser.Font.Name
-        FooterLabel2.Text = Settings.Separator
+        FontNameLabel.Text = Settings.Separator
         ' Strikeout is cleared for the text box and not kept in Settings, so it never reaches the
         ' rendered text.
         temp2 = FontChooser.Font.Style And Not FontStyle.Strikeout
-        FilterTextBox.Font = New Font(Settings.Separator, FilterTextBox.Font.Size, temp2)
+        MaskTextBox.Font = New Font(Settings.Separator, MaskTextBox.Font.Size, temp2)
 
         Settings.ShowGrid = FontChooser.Font.Bold
         Settings.IsDragging = FontChooser.Font.Italic
@@ -791,7 +791,7 @@ here1:
 
     End Sub
 
-    Private Sub SaveBackup(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ApplyButton2.Click
+    Private Sub OnSelectAllClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SelectAllButton.Click
 
         ' _isBackupMode is set only for this refresh. The selection box is reset to the full area
         ' before the backup copy is taken.
@@ -960,7 +960,7 @@ here1:
         ClampSelection()
 
         RefreshLabels()
-        TitleLabel2.Refresh()
+        CroppedImageLabel.Refresh()
 
         HoverPictureBox.Refresh()
 

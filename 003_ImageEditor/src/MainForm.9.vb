@@ -161,36 +161,36 @@ Partial Public Class MainForm
             '完全一致中なら解除
             Dim stringDialog As String = "完全一致状態を解除しますか"
             If Settings.ShowDialogMessage(stringDialog, MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
-                SettingsTabs.SelectedTab = GeneralTab
+                MainTabs.SelectedTab = MaskTab
                 ' Refresh paints the tab at once, so the tab is on screen during the one-second
                 ' Sleep, which blocks the UI thread.
-                GeneralTab.Refresh()
+                MaskTab.Refresh()
                 Threading.Thread.Sleep(1000)
                 Settings.IsCancelled = False
-                LockCheckBox.Checked = False
-                MuteCheckBox.Checked = False
+                ExactMatchCheckBox.Checked = False
+                TextWatermarkCheckBox.Checked = False
                 Exit Sub
             End If
         ElseIf Settings.AutoFit AndAlso e.Button = Windows.Forms.MouseButtons.Left Then
             '最小切抜中なら確認
             Dim stringDialog As String = "_最小切抜状態を解除しますか"
             If Settings.ShowDialogMessage(stringDialog, MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
-                SettingsTabs.SelectedTab = AdvancedTab
-                AdvancedTab.Refresh()
+                MainTabs.SelectedTab = SettingsTab
+                SettingsTab.Refresh()
                 Threading.Thread.Sleep(1000)
 
                 Settings.AutoFit = False
-                ConfirmCheckBox.Checked = False
-                MuteCheckBox.Checked = False
+                MinimalCropCheckBox.Checked = False
+                TextWatermarkCheckBox.Checked = False
                 Exit Sub
             End If
         ElseIf Settings.IsPinned AndAlso e.Button = Windows.Forms.MouseButtons.Left Then
             Dim stringDialog As String = "透かし合成状態を解除しますか"
             If Settings.ShowDialogMessage(stringDialog, MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
-                SettingsTabs.SelectedTab = AdvancedTab
-                AdvancedTab.Refresh()
+                MainTabs.SelectedTab = SettingsTab
+                SettingsTab.Refresh()
                 Threading.Thread.Sleep(1000)
-                MuteCheckBox.Checked = False
+                TextWatermarkCheckBox.Checked = False
                 Settings.IsPinned = False
                 Exit Sub
             End If
@@ -201,7 +201,7 @@ Partial Public Class MainForm
             ' OnCanvasMouseMove records on every move over this box.
             _mouseDownX = e.X
             _mouseDownY = e.Y
-            EditContextMenu.Visible = False
+            CropContextMenu.Visible = False
 
             ' A right press chooses no handle, and _dragMode2 keeps its previous value.
             If e.Button = Windows.Forms.MouseButtons.Right Then
@@ -266,10 +266,10 @@ Partial Public Class MainForm
 
         ' A right click without movement opens the context menu and skips applying the crop.
         If _mouseDownX = _lastMouseX And _mouseDownY = _lastMouseY And _isRightButton = True Then
-            EditContextMenu.Visible = True
+            CropContextMenu.Visible = True
             Exit Sub
         Else
-            EditContextMenu.Visible = False
+            CropContextMenu.Visible = False
         End If
 
         ApplyCrop()
@@ -283,7 +283,7 @@ Partial Public Class MainForm
         End If
 
         If Settings.ShowMessage Then
-            If AutoSaveCheckBox.Checked = False Then
+            If InsertTextCheckBox.Checked = False Then
                 _currentStep = 8
             Else
                 _currentStep = 9
@@ -301,11 +301,11 @@ Partial Public Class MainForm
         HideResultPanels()
     End Sub
 
-    Private Sub HandleOverlayCheckedChanged(sender As System.Object, e As System.EventArgs) Handles ShowHintCheckBox.CheckedChanged
-        Settings.IsEnabled = ShowHintCheckBox.Checked
-        ShowRulerMenuItem.Checked = Settings.IsEnabled
-        ClearMenuItem.Checked = Settings.IsEnabled
-        ReloadMenuItem.Checked = Settings.IsEnabled
+    Private Sub OnRoughDragChanged(sender As System.Object, e As System.EventArgs) Handles RoughDragCheckBox.CheckedChanged
+        Settings.IsEnabled = RoughDragCheckBox.Checked
+        CropRoughDragMenuItem.Checked = Settings.IsEnabled
+        MaskRoughDragMenuItem.Checked = Settings.IsEnabled
+        TextRoughDragMenuItem.Checked = Settings.IsEnabled
         ' No prompt is shown while loading.
         If _isLoading = False Then
             If Settings.IsEnabled Then
@@ -313,7 +313,7 @@ Partial Public Class MainForm
                     ' Answering No leaves both IsEnabled and AutoFit on.
                     If Settings.ShowDialogMessage("動きが粗くなるので" & Chr(13) & Chr(10) & "最小切抜を解除しますか" _
                             , MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
-                        ConfirmCheckBox.Checked = False
+                        MinimalCropCheckBox.Checked = False
                     End If
                 End If
             End If
@@ -325,32 +325,32 @@ Partial Public Class MainForm
         UpdatePreview()
     End Sub
 
-    Private Sub HandleActiveCheckedChanged(sender As System.Object, e As System.EventArgs) Handles ConfirmCheckBox2.CheckedChanged
-        Settings.ShowHint = ConfirmCheckBox2.Checked
+    Private Sub OnToolTipChanged(sender As System.Object, e As System.EventArgs) Handles ToolTipCheckBox.CheckedChanged
+        Settings.ShowHint = ToolTipCheckBox.Checked
         HelpToolTip.Active = Settings.ShowHint
     End Sub
 
-    Private Sub HandlePlaceholderEvent(sender As System.Object, e As System.EventArgs) Handles ShowRulerMenuItem.CheckedChanged
+    Private Sub HandlePlaceholderEvent(sender As System.Object, e As System.EventArgs) Handles CropRoughDragMenuItem.CheckedChanged
 
     End Sub
 
-    Private Sub HandleMinCropCheckedChanged(sender As System.Object, e As System.EventArgs) Handles ShowToolbarMenuItem.CheckedChanged
-        Settings.AutoFit = ShowToolbarMenuItem.Checked
-        ConfirmCheckBox.Checked = Settings.AutoFit
+    Private Sub HandleMinCropCheckedChanged(sender As System.Object, e As System.EventArgs) Handles MinimalCropMenuItem.CheckedChanged
+        Settings.AutoFit = MinimalCropMenuItem.Checked
+        MinimalCropCheckBox.Checked = Settings.AutoFit
     End Sub
 
-    Private Sub HandleSettingCheckedChanged(sender As Object, e As EventArgs) Handles ReadOnlyCheckBox.CheckedChanged
-        Settings.ShowOutline = ReadOnlyCheckBox.Checked
+    Private Sub OnShowOnExitChanged(sender As Object, e As EventArgs) Handles ShowOnExitCheckBox.CheckedChanged
+        Settings.ShowOutline = ShowOnExitCheckBox.Checked
 
     End Sub
 
     Private Sub HandleUnusedEvent(sender As System.Object, e As System.EventArgs) Handles HelpButton.Click
     End Sub
 
-    Private Sub HandleSmoothCheckedChanged(sender As System.Object, e As System.EventArgs) Handles EnableCheckBox2.CheckedChanged
-        Settings.IsSelecting = EnableCheckBox2.Checked
-        If Settings.IsSelecting <> ToolBarMenuItem.Checked Then
-            ToolBarMenuItem.Checked = Settings.IsSelecting
+    Private Sub OnMirrorChanged(sender As System.Object, e As System.EventArgs) Handles MirrorCheckBox.CheckedChanged
+        Settings.IsSelecting = MirrorCheckBox.Checked
+        If Settings.IsSelecting <> MirrorMenuItem.Checked Then
+            MirrorMenuItem.Checked = Settings.IsSelecting
         End If
         ' During initialization the setting is stored, but nothing is re-rendered.
         If _isInitializing Then
@@ -368,11 +368,11 @@ Partial Public Class MainForm
         End If
     End Sub
 
-    Private Sub HandleModeDetailChanged(sender As System.Object, e As System.EventArgs) Handles EnableCheckBox3.CheckedChanged
-        ' HandleModeOneChanged enables this box only while QuaternaryRadio is checked, so the
+    Private Sub OnDarkenChanged(sender As System.Object, e As System.EventArgs) Handles DarkenCheckBox.CheckedChanged
+        ' OnBlackWhiteBlendChanged enables this box only while BlackWhiteBlendRadio is checked, so the
         ' index changes only in that mode: checked gives 1, unchecked gives 3.
-        If EnableCheckBox3.Enabled = True Then
-            If EnableCheckBox3.Checked = True Then
+        If DarkenCheckBox.Enabled = True Then
+            If DarkenCheckBox.Checked = True Then
                 Settings.SelectedIndex = 1
             Else
                 Settings.SelectedIndex = 3
@@ -392,19 +392,19 @@ Partial Public Class MainForm
 
     End Sub
 
-    Private Sub HandleModeOneChanged(sender As System.Object, e As System.EventArgs) Handles QuaternaryRadio.CheckedChanged
+    Private Sub OnBlackWhiteBlendChanged(sender As System.Object, e As System.EventArgs) Handles BlackWhiteBlendRadio.CheckedChanged
         ' This also runs when the radio is unchecked, so 1 is written then too. Each mode handler
         ' overwrites SelectedIndex.
         Settings.SelectedIndex = 1
-        If QuaternaryRadio.Checked = True Then
-            If EnableCheckBox3.Checked = True Then
+        If BlackWhiteBlendRadio.Checked = True Then
+            If DarkenCheckBox.Checked = True Then
                 Settings.SelectedIndex = 1
             Else
                 Settings.SelectedIndex = 3
             End If
-            OpacityScrollBar.Enabled = True
+            ImageOpacityMinScrollBar.Enabled = True
         End If
-        EnableCheckBox3.Enabled = QuaternaryRadio.Checked
+        DarkenCheckBox.Enabled = BlackWhiteBlendRadio.Checked
         If _isInitializing Then
             Exit Sub
         End If
@@ -420,17 +420,17 @@ Partial Public Class MainForm
 
     End Sub
 
-    Private Sub HandleModeTwoChanged(sender As System.Object, e As System.EventArgs) Handles SecondaryRadio.CheckedChanged
+    Private Sub OnMultiplyBlendChanged(sender As System.Object, e As System.EventArgs) Handles MultiplyBlendRadio.CheckedChanged
         ' The index is written before the checks, so unchecking this radio also stores 2.
         Settings.SelectedIndex = 2
         If _isInitializing Then
             Exit Sub
         End If
-        If SecondaryRadio.Checked = False Then
+        If MultiplyBlendRadio.Checked = False Then
             Exit Sub
         End If
         ' The opacity scroll bar is disabled only in mode 2.
-        OpacityScrollBar.Enabled = False
+        ImageOpacityMinScrollBar.Enabled = False
         RenderOverlays()
         UpdatePreview()
         ApplyCrop()
@@ -441,15 +441,15 @@ Partial Public Class MainForm
         End If
     End Sub
 
-    Private Sub HandleModeZeroChanged(sender As System.Object, e As System.EventArgs) Handles TertiaryRadio.CheckedChanged
+    Private Sub OnNormalBlendChanged(sender As System.Object, e As System.EventArgs) Handles NormalBlendRadio.CheckedChanged
         Settings.SelectedIndex = 0
         If _isInitializing Then
             Exit Sub
         End If
-        If TertiaryRadio.Checked = False Then
+        If NormalBlendRadio.Checked = False Then
             Exit Sub
         End If
-        OpacityScrollBar.Enabled = True
+        ImageOpacityMinScrollBar.Enabled = True
         RenderOverlays()
         UpdatePreview()
         ApplyCrop()
@@ -471,11 +471,11 @@ Partial Public Class MainForm
             '完全一致中なら解除
             Dim stringDialog As String = "完全一致状態を解除しますか"
             If Settings.ShowDialogMessage(stringDialog, MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
-                SettingsTabs.SelectedTab = GeneralTab
-                GeneralTab.Refresh()
+                MainTabs.SelectedTab = MaskTab
+                MaskTab.Refresh()
                 Threading.Thread.Sleep(1000)
                 Settings.IsCancelled = False
-                LockCheckBox.Checked = False
+                ExactMatchCheckBox.Checked = False
                 Exit Sub
             End If
         Else
@@ -483,7 +483,7 @@ Partial Public Class MainForm
             SkipFontFit = True
             _mouseDownX = e.X
             _mouseDownY = e.Y
-            ToolsContextMenu.Visible = False
+            TextContextMenu.Visible = False
             If e.Button = Windows.Forms.MouseButtons.Right Then
                 _isRightButton = True
             Else
@@ -780,10 +780,10 @@ Partial Public Class MainForm
     ''' </summary>
     Private Sub HideResultPanels()
         _confirmOverwrite = True
-        DetailLabel.Visible = False
-        StatusLabel3.Visible = False
-        NoteLabel.Visible = False
-        CancelButton3.BackColor = Control.DefaultBackColor
+        HighlightLabel.Visible = False
+        LoadSaveTabHighlightLabel.Visible = False
+        MaskTabHighlightLabel.Visible = False
+        NextButton.BackColor = Control.DefaultBackColor
         ScrollPanel.BackColor = Control.DefaultBackColor
     End Sub
 End Class

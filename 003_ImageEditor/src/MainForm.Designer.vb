@@ -10,12 +10,12 @@ Partial Class MainForm
         Me._components = New System.ComponentModel.Container
         Me.HelpToolTip = New ToolTip(Me._components)
         Me.AnimationTimer = New System.Windows.Forms.Timer(Me._components)
-        Me.RefreshTimer = New System.Windows.Forms.Timer(Me._components)
+        Me.ExitTimer = New System.Windows.Forms.Timer(Me._components)
         Me.TouchProbeWorker = New System.ComponentModel.BackgroundWorker
         Me.FontChooser = New FontDialog
         Me.OpenImageDialog = New OpenFileDialog
         Me.SaveImageDialog = New SaveFileDialog
-        Me.LoadImageDialog = New OpenFileDialog
+        Me.OpenMaskDialog = New OpenFileDialog
         Me.FileDialog = New OpenFileDialog
         Me.FileDialog.Filter = "マスク画像|*.png;*.jpg"
 
@@ -23,7 +23,7 @@ Partial Class MainForm
         Me.PreviewImageBox = New PictureBox
         Me.HoverPictureBox = New PictureBox
         Me.PreviewPicture = New PictureBox
-        Me.LogoImage = New PictureBox
+        Me.ContentBoundsBox = New PictureBox
         Me.ThumbnailBox1 = New PictureBox
         Me.ThumbnailBox2 = New PictureBox
         Me.ThumbnailBox3 = New PictureBox
@@ -49,78 +49,78 @@ Partial Class MainForm
         Me.ThumbnailBox23 = New PictureBox
         Me.ThumbnailBox24 = New PictureBox
         Me.ThumbnailBox25 = New PictureBox
-        Me.ThumbnailBox26 = New PictureBox
+        Me.TextMaskBox = New PictureBox
         Me.ThumbnailBox27 = New PictureBox
-        Me.ThumbnailBox28 = New PictureBox
-        Me.SwatchPictureOne = New PictureBox
-        Me.SwatchPictureTwo = New PictureBox
-        Me.SwatchPictureThree = New PictureBox
-        Me.SwatchPictureFour = New PictureBox
-        Me.SwatchPictureFive = New PictureBox
-        Me.SwatchPictureSix = New PictureBox
-        Me.SwatchPictureSeven = New PictureBox
-        Me.SwatchPictureEight = New PictureBox
-        Me.SwatchPictureNine = New PictureBox
-        Me.SwatchPictureTen = New PictureBox
-        Me.SwatchPictureEleven = New PictureBox
-        Me.ThumbnailPicture = New PictureBox
-        Me.EmblemPicture = New PictureBox
-        Me.FramePicture = New PictureBox
-        Me.CoverPicture = New PictureBox
-        Me.BadgePicture = New PictureBox
-        Me.AvatarPicture = New PictureBox
-        Me.LogoPicture = New PictureBox
-        Me.BannerPicture = New PictureBox
-        Me.IconPicture = New PictureBox
-        Me.ThumbnailOne = New PictureBox
-        Me.ThumbnailTwo = New PictureBox
-        Me.ThumbnailThree = New PictureBox
-        Me.ThumbnailFour = New PictureBox
-        Me.ThumbnailFive = New PictureBox
-        Me.ThumbnailSix = New PictureBox
+        Me.BaseMaskBox = New PictureBox
+        Me.MaskThumbnail28 = New PictureBox
+        Me.MaskThumbnail27 = New PictureBox
+        Me.MaskThumbnail31 = New PictureBox
+        Me.MaskThumbnail30 = New PictureBox
+        Me.MaskThumbnail29 = New PictureBox
+        Me.MaskThumbnail34 = New PictureBox
+        Me.MaskThumbnail33 = New PictureBox
+        Me.MaskThumbnail32 = New PictureBox
+        Me.MaskThumbnail37 = New PictureBox
+        Me.MaskThumbnail36 = New PictureBox
+        Me.MaskThumbnail35 = New PictureBox
+        Me.MaskThumbnail38 = New PictureBox
+        Me.MaskThumbnail39 = New PictureBox
+        Me.MaskThumbnail40 = New PictureBox
+        Me.MaskThumbnail41 = New PictureBox
+        Me.MaskThumbnail42 = New PictureBox
+        Me.MaskThumbnail43 = New PictureBox
+        Me.MaskThumbnail44 = New PictureBox
+        Me.MaskThumbnail45 = New PictureBox
+        Me.MaskThumbnail46 = New PictureBox
+        Me.PageThumbnail6 = New PictureBox
+        Me.PageThumbnail5 = New PictureBox
+        Me.PageThumbnail4 = New PictureBox
+        Me.PageThumbnail3 = New PictureBox
+        Me.PageThumbnail2 = New PictureBox
+        Me.PageThumbnail1 = New PictureBox
 
-        Me.InfoLabel = New Label
-        Me.TitleLabel = New Label
-        Me.TitleLabel2 = New Label
-        Me.SubtitleLabel = New Label
-        Me.CaptionLabel = New Label
-        Me.DetailLabel = New Label
+        Me.OriginalImageLabel = New Label
+        Me.CutImageLabel = New Label
+        Me.CroppedImageLabel = New Label
+        Me.RangeImageLabel = New Label
+        Me.LoadSaveFrameLabel = New Label
+        Me.HighlightLabel = New Label
         Me.StatusLabel = New Label
-        Me.ValueLabel = New Label
+        Me.SavePlaceLabel = New Label
         Me.CaptionLabel2 = New Label
-        Me.HintLabel = New Label
-        Me.NoteLabel = New Label
-        Me.StatusLabel2 = New Label
+        Me.FileNameLabel = New Label
+        Me.MaskTabHighlightLabel = New Label
+        Me.AutoCutoutLabel = New Label
         Me.DetailLabel2 = New Label
         Me.DescriptionLabel = New Label
         Me.FooterLabel = New Label
         Me.MessageLabel = New Label
         Me.WarningLabel = New Label
         Me.InfoLabel2 = New Label
-        Me.ErrorLabel = New Label
-        Me.CountLabel = New Label
+        Me.StartupPathLabel = New Label
+        Me.TextFrameLabel = New Label
         Me.TotalLabel = New Label
         Me.ScoreLabel = New Label
-        Me.TitleLabel3 = New Label
-        Me.StatusLabel3 = New Label
+        Me.TextOpacityLabel = New Label
+        Me.LoadSaveTabHighlightLabel = New Label
         Me.SearchLabel = New Label
-        Me.FooterLabel2 = New Label
-        Me.HintLabel2 = New Label
+        Me.FontNameLabel = New Label
+        Me.ImageOpacityLabel = New Label
         Me.ValueLabel2 = New Label
         Me.UnitLabel = New Label
-        Me.NoteLabel2 = New Label
+        Me.GuideLabel = New Label
 
-        Me.DropButton = New Button
-        Me.ApplyButton = New Button
-        Me.SelectButton = New Button
+        Me.LoadImageButton = New Button
+        Me.SaveImageButton = New Button
+        Me.CropButton = New Button
         Me.CancelButton = New Button
-        Me.ResetButton = New Button
-        Me.ExportButton = New Button
-        Me.ClearButton = New Button
-        Me.ApplyButton2 = New Button
-        Me.CancelButton2 = New Button
-        Me.SaveButton = New Button
-        Me.ResetButton2 = New Button
+        Me.FullSizeButton = New Button
+        Me.LoadMaskButton = New Button
+        Me.FontButton = New Button
+        Me.SelectAllButton = New Button
+        Me.ZoomInButton = New Button
+        Me.ShrinkButton = New Button
+        Me.VerifyButton = New Button
         Me.HelpButton = New Button
         Me.OkButton = New Button
         Me.BrowseButton = New Button
@@ -128,97 +128,97 @@ Partial Class MainForm
         Me.ImportButton = New Button
         Me.RefreshButton = New Button
         Me.CloseButton = New Button
-        Me.UndoButton = New Button
+        Me.InsertTextButton = New Button
         Me.RedoButton = New Button
-        Me.DeleteButton = New Button
-        Me.SubmitButton = New Button
-        Me.ApplyButton3 = New Button
-        Me.CancelButton3 = New Button
-        Me.ResetButton3 = New Button
-        Me.CloseButton2 = New Button
-        Me.BrowseButton2 = New Button
-        Me.RefreshButton2 = New Button
-        Me.DeleteButton2 = New Button
-        Me.ExportButton3 = New Button
-        Me.ImportButton2 = New Button
-        Me.HelpButton2 = New Button
+        Me.CenterTextButton = New Button
+        Me.CreateMaskButton = New Button
+        Me.ShowHelpButton = New Button
+        Me.NextButton = New Button
+        Me.OpenFolderButton = New Button
+        Me.ManualButton = New Button
+        Me.ResetSettingsButton = New Button
+        Me.SmallSizeButton = New Button
+        Me.MediumSizeButton = New Button
+        Me.LargeSizeButton = New Button
+        Me.ShowInViewerButton = New Button
+        Me.WatermarkButton = New Button
         Me.LauncherSettingsButton = New Button
 
-        Me.EnableCheckBox = New CheckBox
-        Me.GrayscaleCheckBox = New CheckBox
-        Me.EnableCheckBox2 = New CheckBox
-        Me.ShowHintCheckBox = New CheckBox
-        Me.ShowGridCheckBox = New CheckBox
-        Me.LockCheckBox = New CheckBox
-        Me.AutoSaveCheckBox = New CheckBox
-        Me.ConfirmCheckBox = New CheckBox
-        Me.NotifyCheckBox = New CheckBox
-        Me.ReminderCheckBox = New CheckBox
-        Me.ArchiveCheckBox = New CheckBox
-        Me.AutoSaveCheckBox2 = New CheckBox
-        Me.WordWrapCheckBox = New CheckBox
-        Me.LineNumbersCheckBox = New CheckBox
-        Me.SpellCheckBox = New CheckBox
-        Me.ShowHiddenCheckBox = New CheckBox
-        Me.ConfirmCheckBox2 = New CheckBox
-        Me.ReadOnlyCheckBox = New CheckBox
-        Me.MuteCheckBox = New CheckBox
-        Me.EnableCheckBox3 = New CheckBox
+        Me.CheckerboardCheckBox = New CheckBox
+        Me.InvertCheckBox = New CheckBox
+        Me.MirrorCheckBox = New CheckBox
+        Me.RoughDragCheckBox = New CheckBox
+        Me.GuideCheckBox = New CheckBox
+        Me.ExactMatchCheckBox = New CheckBox
+        Me.InsertTextCheckBox = New CheckBox
+        Me.MinimalCropCheckBox = New CheckBox
+        Me.OverwriteCheckBox = New CheckBox
+        Me.ShrinkOnLoadCheckBox = New CheckBox
+        Me.FlipOriginalCheckBox = New CheckBox
+        Me.TopMostCheckBox = New CheckBox
+        Me.MaskRotateCheckBox = New CheckBox
+        Me.TextScaleCheckBox = New CheckBox
+        Me.TextRotateCheckBox = New CheckBox
+        Me.MaskScaleCheckBox = New CheckBox
+        Me.ToolTipCheckBox = New CheckBox
+        Me.ShowOnExitCheckBox = New CheckBox
+        Me.TextWatermarkCheckBox = New CheckBox
+        Me.DarkenCheckBox = New CheckBox
         Me.TouchPanelCheckBox = New CheckBox
 
-        Me.ModeOneRadio = New RadioButton
-        Me.ModeTwoRadio = New RadioButton
-        Me.PrimaryRadio = New RadioButton
-        Me.SecondaryRadio = New RadioButton
-        Me.TertiaryRadio = New RadioButton
-        Me.QuaternaryRadio = New RadioButton
-        Me.ModeRadioButton = New RadioButton
+        Me.SaveBesideOriginalRadio = New RadioButton
+        Me.SaveToDesktopRadio = New RadioButton
+        Me.SaveToFolderRadio = New RadioButton
+        Me.MultiplyBlendRadio = New RadioButton
+        Me.NormalBlendRadio = New RadioButton
+        Me.BlackWhiteBlendRadio = New RadioButton
+        Me.MeasureRadio = New RadioButton
 
-        Me.FilterTextBox = New TextBox
-        Me.SearchTextBox = New TextBox
-        Me.ZoomScrollBar = New HScrollBar
-        Me.VolumeScrollBar = New HScrollBar
-        Me.OpacityScrollBar = New HScrollBar
+        Me.MaskTextBox = New TextBox
+        Me.InsertTextBox = New TextBox
+        Me.TextOpacityScrollBar = New HScrollBar
+        Me.ImageOpacityMaxScrollBar = New HScrollBar
+        Me.ImageOpacityMinScrollBar = New HScrollBar
         Me.ScrollPanel = New Panel
         Me.ContentPanel = New Panel
         Me.ContentPanel2 = New Panel
         Me.ButtonPanel = New Panel
-        Me.SettingsTabs = New TabControl
-        Me.GeneralTab = New TabPage
-        Me.AdvancedTab = New TabPage
-        Me.ThemeTab = New TabPage
+        Me.MainTabs = New TabControl
+        Me.MaskTab = New TabPage
+        Me.SettingsTab = New TabPage
+        Me.LoadSaveTab = New TabPage
 
-        Me.TreeContextMenu = New ContextMenuStrip
-        Me.ListContextMenu = New ContextMenuStrip
-        Me.EditContextMenu = New ContextMenuStrip
-        Me.ToolsContextMenu = New ContextMenuStrip
-        Me.FileMenuItem = New ToolStripMenuItem
-        Me.EditMenuItem = New ToolStripMenuItem
-        Me.ViewMenuItem = New ToolStripMenuItem
-        Me.PreviewMenuItem = New ToolStripMenuItem
-        Me.GridMenuItem = New ToolStripMenuItem
-        Me.SortMenuItem = New ToolStripMenuItem
-        Me.OpenMenuItem = New ToolStripMenuItem
-        Me.SaveMenuItem = New ToolStripMenuItem
-        Me.ExitMenuItem = New ToolStripMenuItem
-        Me.ZoomMenuItem = New ToolStripMenuItem
-        Me.StatusBarMenuItem = New ToolStripMenuItem
-        Me.ToolBarMenuItem = New ToolStripMenuItem
-        Me.SideBarMenuItem = New ToolStripMenuItem
-        Me.ClearMenuItem = New ToolStripMenuItem
-        Me.CopyMenuItem = New ToolStripMenuItem
-        Me.PasteMenuItem = New ToolStripMenuItem
-        Me.ShowRulerMenuItem = New ToolStripMenuItem
-        Me.ShowToolbarMenuItem = New ToolStripMenuItem
-        Me.HelpMenuItem = New ToolStripMenuItem
-        Me.UndoMenuItem = New ToolStripMenuItem
-        Me.RedoMenuItem = New ToolStripMenuItem
-        Me.PrintMenuItem = New ToolStripMenuItem
-        Me.ReloadMenuItem = New ToolStripMenuItem
-        Me.SelectAllMenuItem = New ToolStripMenuItem
-        Me.FindMenuItem = New ToolStripMenuItem
-        Me.ReplaceMenuItem = New ToolStripMenuItem
-        Me.GoToMenuItem = New ToolStripMenuItem
+        Me.LoadContextMenu = New ContextMenuStrip
+        Me.MaskContextMenu = New ContextMenuStrip
+        Me.CropContextMenu = New ContextMenuStrip
+        Me.TextContextMenu = New ContextMenuStrip
+        Me.OpenImageMenuItem = New ToolStripMenuItem
+        Me.DragDropWindowMenuItem = New ToolStripMenuItem
+        Me.LoadPromptMenuItem = New ToolStripMenuItem
+        Me.ShrinkOnLoadMenuItem = New ToolStripMenuItem
+        Me.FlipOriginalMenuItem = New ToolStripMenuItem
+        Me.MaskRightDragMenuItem = New ToolStripMenuItem
+        Me.MaskRotateMenuItem = New ToolStripMenuItem
+        Me.MaskScaleMenuItem = New ToolStripMenuItem
+        Me.MaskMoveMenuItem = New ToolStripMenuItem
+        Me.MaskMenuItem = New ToolStripMenuItem
+        Me.InvertMenuItem = New ToolStripMenuItem
+        Me.MirrorMenuItem = New ToolStripMenuItem
+        Me.ExactMatchMenuItem = New ToolStripMenuItem
+        Me.MaskRoughDragMenuItem = New ToolStripMenuItem
+        Me.CropFrameDragMenuItem = New ToolStripMenuItem
+        Me.CropInnerDragMenuItem = New ToolStripMenuItem
+        Me.CropRoughDragMenuItem = New ToolStripMenuItem
+        Me.MinimalCropMenuItem = New ToolStripMenuItem
+        Me.InsertTextMenuItem = New ToolStripMenuItem
+        Me.TextSettingsMenuItem = New ToolStripMenuItem
+        Me.CenterTextMenuItem = New ToolStripMenuItem
+        Me.ShowInViewerMenuItem = New ToolStripMenuItem
+        Me.TextRoughDragMenuItem = New ToolStripMenuItem
+        Me.TextRightDragMenuItem = New ToolStripMenuItem
+        Me.TextRotateMenuItem = New ToolStripMenuItem
+        Me.TextScaleMenuItem = New ToolStripMenuItem
+        Me.TextMoveMenuItem = New ToolStripMenuItem
 
         ' Start-up reads these sizes before the first ApplyScaledLayout: the thumbnails are drawn at
         ' ThumbnailBox1's size, and the preview base (_baseWidth) is PreviewPicture's.
@@ -229,131 +229,131 @@ Partial Class MainForm
         Me.PreviewPicture.Size = New Size(256, 256)
         ' The cut-out, the mask text and the custom mask are given at full size and shown whole.
         Me.PreviewPicture.SizeMode = PictureBoxSizeMode.Zoom
-        Me.ThumbnailBox26.SizeMode = PictureBoxSizeMode.Zoom
-        Me.ThumbnailBox28.SizeMode = PictureBoxSizeMode.Zoom
+        Me.TextMaskBox.SizeMode = PictureBoxSizeMode.Zoom
+        Me.BaseMaskBox.SizeMode = PictureBoxSizeMode.Zoom
         Me.ThumbnailBox1.Size = New Size(56, 56)
 
         Me.Text = "即切抜"
-        Me.DropButton.Text = "画像読込"
-        Me.DropButton.AllowDrop = True
-        Me.ApplyButton.Text = "画像保存"
-        Me.SelectButton.Text = "切抜"
+        Me.LoadImageButton.Text = "画像読込"
+        Me.LoadImageButton.AllowDrop = True
+        Me.SaveImageButton.Text = "画像保存"
+        Me.CropButton.Text = "切抜"
         Me.CancelButton.Text = "範囲"
-        Me.ResetButton.Text = "フルサイズ"
-        Me.ExportButton.Text = "マスク読込"
-        Me.ClearButton.Text = "フォント"
-        Me.ApplyButton2.Text = "全選択"
-        Me.CancelButton2.Text = "拡大"
-        Me.SaveButton.Text = "縮小"
-        Me.UndoButton.Text = "文字入力"
-        Me.DeleteButton.Text = "文字中央"
-        Me.SubmitButton.Text = "マスク作成"
-        Me.ApplyButton3.Text = "ヘルプ"
-        Me.CancelButton3.Text = "次へ"
-        Me.ResetButton3.Text = "フォルダ"
-        Me.CloseButton2.Text = "説明書"
-        Me.BrowseButton2.Text = "設定初期化"
-        Me.RefreshButton2.Text = "小"
-        Me.DeleteButton2.Text = "中"
-        Me.ExportButton3.Text = "大"
-        Me.ImportButton2.Text = "Viewer表示"
-        Me.HelpButton2.Text = "透かし"
+        Me.FullSizeButton.Text = "フルサイズ"
+        Me.LoadMaskButton.Text = "マスク読込"
+        Me.FontButton.Text = "フォント"
+        Me.SelectAllButton.Text = "全選択"
+        Me.ZoomInButton.Text = "拡大"
+        Me.ShrinkButton.Text = "縮小"
+        Me.InsertTextButton.Text = "文字入力"
+        Me.CenterTextButton.Text = "文字中央"
+        Me.CreateMaskButton.Text = "マスク作成"
+        Me.ShowHelpButton.Text = "ヘルプ"
+        Me.NextButton.Text = "次へ"
+        Me.OpenFolderButton.Text = "フォルダ"
+        Me.ManualButton.Text = "説明書"
+        Me.ResetSettingsButton.Text = "設定初期化"
+        Me.SmallSizeButton.Text = "小"
+        Me.MediumSizeButton.Text = "中"
+        Me.LargeSizeButton.Text = "大"
+        Me.ShowInViewerButton.Text = "Viewer表示"
+        Me.WatermarkButton.Text = "透かし"
         Me.LauncherSettingsButton.Text = "D拡ランチャ設定"
 
-        Me.EnableCheckBox.Text = "市松模様"
-        Me.GrayscaleCheckBox.Text = "白黒反転"
-        Me.EnableCheckBox2.Text = "左右反転"
-        Me.ShowHintCheckBox.Text = "ドラッグ粗く"
-        Me.ShowGridCheckBox.Text = "ナビ点滅"
-        Me.LockCheckBox.Text = "完全一致"
-        Me.AutoSaveCheckBox.Text = "文字挿入"
-        Me.ConfirmCheckBox.Text = "最小切抜"
-        Me.NotifyCheckBox.Text = "上書き保存"
-        Me.ReminderCheckBox.Text = "縮小読込"
-        Me.ArchiveCheckBox.Text = "元画像反転"
-        Me.AutoSaveCheckBox2.Text = "最前面"
-        Me.WordWrapCheckBox.Text = "回転"
-        Me.ShowHiddenCheckBox.Text = "拡縮"
-        Me.SpellCheckBox.Text = "回転"
-        Me.LineNumbersCheckBox.Text = "拡縮"
-        Me.ConfirmCheckBox2.Text = "ツールチップ"
-        Me.ReadOnlyCheckBox.Text = "終了時表示"
-        Me.MuteCheckBox.Text = "文字透かし"
-        Me.EnableCheckBox3.Text = "暗"
+        Me.CheckerboardCheckBox.Text = "市松模様"
+        Me.InvertCheckBox.Text = "白黒反転"
+        Me.MirrorCheckBox.Text = "左右反転"
+        Me.RoughDragCheckBox.Text = "ドラッグ粗く"
+        Me.GuideCheckBox.Text = "ナビ点滅"
+        Me.ExactMatchCheckBox.Text = "完全一致"
+        Me.InsertTextCheckBox.Text = "文字挿入"
+        Me.MinimalCropCheckBox.Text = "最小切抜"
+        Me.OverwriteCheckBox.Text = "上書き保存"
+        Me.ShrinkOnLoadCheckBox.Text = "縮小読込"
+        Me.FlipOriginalCheckBox.Text = "元画像反転"
+        Me.TopMostCheckBox.Text = "最前面"
+        Me.MaskRotateCheckBox.Text = "回転"
+        Me.MaskScaleCheckBox.Text = "拡縮"
+        Me.TextRotateCheckBox.Text = "回転"
+        Me.TextScaleCheckBox.Text = "拡縮"
+        Me.ToolTipCheckBox.Text = "ツールチップ"
+        Me.ShowOnExitCheckBox.Text = "終了時表示"
+        Me.TextWatermarkCheckBox.Text = "文字透かし"
+        Me.DarkenCheckBox.Text = "暗"
         Me.TouchPanelCheckBox.Text = "タッチパネル"
-        Me.ModeOneRadio.Text = "元画像のフォルダ"
-        Me.ModeTwoRadio.Text = "デスクトップ"
-        Me.PrimaryRadio.Text = "専用フォルダ"
-        Me.SecondaryRadio.Text = "乗算合成"
-        Me.TertiaryRadio.Text = "通常合成"
-        Me.QuaternaryRadio.Text = "白黒合成"
+        Me.SaveBesideOriginalRadio.Text = "元画像のフォルダ"
+        Me.SaveToDesktopRadio.Text = "デスクトップ"
+        Me.SaveToFolderRadio.Text = "専用フォルダ"
+        Me.MultiplyBlendRadio.Text = "乗算合成"
+        Me.NormalBlendRadio.Text = "通常合成"
+        Me.BlackWhiteBlendRadio.Text = "白黒合成"
 
-        Me.ValueLabel.Text = "保存先"
-        Me.TitleLabel3.Text = "文字の透明度"
-        Me.HintLabel2.Text = "画像の透明度"
-        Me.HintLabel2.TextAlign = ContentAlignment.MiddleCenter
-        Me.StatusLabel2.Text = "自動切抜中"
-        Me.StatusLabel2.Visible = False
-        Me.CaptionLabel.BorderStyle = BorderStyle.FixedSingle
-        Me.CountLabel.BorderStyle = BorderStyle.FixedSingle
-        Me.FilterTextBox.Multiline = True
-        Me.SearchTextBox.Multiline = True
-        Me.ZoomScrollBar.Maximum = 255
-        Me.ZoomScrollBar.LargeChange = 1
-        Me.VolumeScrollBar.Maximum = 255
-        Me.VolumeScrollBar.LargeChange = 1
-        Me.OpacityScrollBar.Maximum = 255
-        Me.OpacityScrollBar.LargeChange = 1
+        Me.SavePlaceLabel.Text = "保存先"
+        Me.TextOpacityLabel.Text = "文字の透明度"
+        Me.ImageOpacityLabel.Text = "画像の透明度"
+        Me.ImageOpacityLabel.TextAlign = ContentAlignment.MiddleCenter
+        Me.AutoCutoutLabel.Text = "自動切抜中"
+        Me.AutoCutoutLabel.Visible = False
+        Me.LoadSaveFrameLabel.BorderStyle = BorderStyle.FixedSingle
+        Me.TextFrameLabel.BorderStyle = BorderStyle.FixedSingle
+        Me.MaskTextBox.Multiline = True
+        Me.InsertTextBox.Multiline = True
+        Me.TextOpacityScrollBar.Maximum = 255
+        Me.TextOpacityScrollBar.LargeChange = 1
+        Me.ImageOpacityMaxScrollBar.Maximum = 255
+        Me.ImageOpacityMaxScrollBar.LargeChange = 1
+        Me.ImageOpacityMinScrollBar.Maximum = 255
+        Me.ImageOpacityMinScrollBar.LargeChange = 1
         Me.ScrollPanel.AutoScroll = True
 
-        Me.ThemeTab.Text = "読込・保存"
-        Me.GeneralTab.Text = "マスク"
-        Me.AdvancedTab.Text = "設定"
-        Me.ViewMenuItem.Text = "加工する画像を読み込みます"
-        Me.FileMenuItem.Text = "画像を開く"
-        Me.EditMenuItem.Text = "DragDrop小窓"
-        Me.PreviewMenuItem.Text = "縮小読込"
-        Me.PreviewMenuItem.CheckOnClick = True
-        Me.GridMenuItem.Text = "元画像反転"
-        Me.GridMenuItem.CheckOnClick = True
-        Me.ZoomMenuItem.Text = "マスク"
-        Me.StatusBarMenuItem.Text = "白黒反転"
-        Me.StatusBarMenuItem.CheckOnClick = True
-        Me.ToolBarMenuItem.Text = "左右反転"
-        Me.ToolBarMenuItem.CheckOnClick = True
-        Me.SideBarMenuItem.Text = "完全一致"
-        Me.SideBarMenuItem.CheckOnClick = True
-        Me.ClearMenuItem.Text = "ドラッグ粗く"
-        Me.SortMenuItem.Text = "右ドラッグ：拡縮"
-        Me.OpenMenuItem.Text = "青ドラッグ：回転"
-        Me.SaveMenuItem.Text = "赤ドラッグ：拡縮"
-        Me.ExitMenuItem.Text = "その他ドラッグ：移動"
-        Me.CopyMenuItem.Text = "枠ドラッグ：範囲変更"
-        Me.ShowRulerMenuItem.Text = "ドラッグ粗く"
-        Me.ShowToolbarMenuItem.Text = "最小切抜"
-        Me.ShowToolbarMenuItem.CheckOnClick = True
-        Me.PasteMenuItem.Text = "内側ドラッグ：範囲移動"
-        Me.HelpMenuItem.Text = "挿入文字"
-        Me.UndoMenuItem.Text = "文字設定"
-        Me.RedoMenuItem.Text = "文字中央"
-        Me.PrintMenuItem.Text = "Viewer表示"
-        Me.ReloadMenuItem.Text = "ドラッグ粗く"
-        Me.SelectAllMenuItem.Text = "右ドラッグ：拡縮"
-        Me.FindMenuItem.Text = "青ドラッグ：回転"
-        Me.ReplaceMenuItem.Text = "赤ドラッグ：拡縮"
-        Me.GoToMenuItem.Text = "その他ドラッグ：移動"
+        Me.LoadSaveTab.Text = "読込・保存"
+        Me.MaskTab.Text = "マスク"
+        Me.SettingsTab.Text = "設定"
+        Me.LoadPromptMenuItem.Text = "加工する画像を読み込みます"
+        Me.OpenImageMenuItem.Text = "画像を開く"
+        Me.DragDropWindowMenuItem.Text = "DragDrop小窓"
+        Me.ShrinkOnLoadMenuItem.Text = "縮小読込"
+        Me.ShrinkOnLoadMenuItem.CheckOnClick = True
+        Me.FlipOriginalMenuItem.Text = "元画像反転"
+        Me.FlipOriginalMenuItem.CheckOnClick = True
+        Me.MaskMenuItem.Text = "マスク"
+        Me.InvertMenuItem.Text = "白黒反転"
+        Me.InvertMenuItem.CheckOnClick = True
+        Me.MirrorMenuItem.Text = "左右反転"
+        Me.MirrorMenuItem.CheckOnClick = True
+        Me.ExactMatchMenuItem.Text = "完全一致"
+        Me.ExactMatchMenuItem.CheckOnClick = True
+        Me.MaskRoughDragMenuItem.Text = "ドラッグ粗く"
+        Me.MaskRightDragMenuItem.Text = "右ドラッグ：拡縮"
+        Me.MaskRotateMenuItem.Text = "青ドラッグ：回転"
+        Me.MaskScaleMenuItem.Text = "赤ドラッグ：拡縮"
+        Me.MaskMoveMenuItem.Text = "その他ドラッグ：移動"
+        Me.CropFrameDragMenuItem.Text = "枠ドラッグ：範囲変更"
+        Me.CropRoughDragMenuItem.Text = "ドラッグ粗く"
+        Me.MinimalCropMenuItem.Text = "最小切抜"
+        Me.MinimalCropMenuItem.CheckOnClick = True
+        Me.CropInnerDragMenuItem.Text = "内側ドラッグ：範囲移動"
+        Me.InsertTextMenuItem.Text = "挿入文字"
+        Me.TextSettingsMenuItem.Text = "文字設定"
+        Me.CenterTextMenuItem.Text = "文字中央"
+        Me.ShowInViewerMenuItem.Text = "Viewer表示"
+        Me.TextRoughDragMenuItem.Text = "ドラッグ粗く"
+        Me.TextRightDragMenuItem.Text = "右ドラッグ：拡縮"
+        Me.TextRotateMenuItem.Text = "青ドラッグ：回転"
+        Me.TextScaleMenuItem.Text = "赤ドラッグ：拡縮"
+        Me.TextMoveMenuItem.Text = "その他ドラッグ：移動"
 
-        Me.TreeContextMenu.Items.AddRange(New ToolStripItem() {Me.ViewMenuItem, Me.FileMenuItem, Me.EditMenuItem, Me.PreviewMenuItem, Me.GridMenuItem})
-        Me.ListContextMenu.Items.AddRange(New ToolStripItem() {Me.ZoomMenuItem, Me.StatusBarMenuItem, Me.ToolBarMenuItem, Me.SideBarMenuItem, Me.ClearMenuItem, Me.SortMenuItem, Me.OpenMenuItem, Me.SaveMenuItem, Me.ExitMenuItem})
-        Me.EditContextMenu.Items.AddRange(New ToolStripItem() {Me.CopyMenuItem, Me.ShowRulerMenuItem, Me.ShowToolbarMenuItem, Me.PasteMenuItem})
-        Me.ToolsContextMenu.Items.AddRange(New ToolStripItem() {Me.HelpMenuItem, Me.UndoMenuItem, Me.RedoMenuItem, Me.PrintMenuItem, Me.ReloadMenuItem, Me.SelectAllMenuItem, Me.FindMenuItem, Me.ReplaceMenuItem, Me.GoToMenuItem})
-        Me.MainImageBox.ContextMenuStrip = Me.TreeContextMenu
-        Me.PreviewImageBox.ContextMenuStrip = Me.ListContextMenu
-        Me.HoverPictureBox.ContextMenuStrip = Me.EditContextMenu
-        Me.PreviewPicture.ContextMenuStrip = Me.ToolsContextMenu
+        Me.LoadContextMenu.Items.AddRange(New ToolStripItem() {Me.LoadPromptMenuItem, Me.OpenImageMenuItem, Me.DragDropWindowMenuItem, Me.ShrinkOnLoadMenuItem, Me.FlipOriginalMenuItem})
+        Me.MaskContextMenu.Items.AddRange(New ToolStripItem() {Me.MaskMenuItem, Me.InvertMenuItem, Me.MirrorMenuItem, Me.ExactMatchMenuItem, Me.MaskRoughDragMenuItem, Me.MaskRightDragMenuItem, Me.MaskRotateMenuItem, Me.MaskScaleMenuItem, Me.MaskMoveMenuItem})
+        Me.CropContextMenu.Items.AddRange(New ToolStripItem() {Me.CropFrameDragMenuItem, Me.CropRoughDragMenuItem, Me.MinimalCropMenuItem, Me.CropInnerDragMenuItem})
+        Me.TextContextMenu.Items.AddRange(New ToolStripItem() {Me.InsertTextMenuItem, Me.TextSettingsMenuItem, Me.CenterTextMenuItem, Me.ShowInViewerMenuItem, Me.TextRoughDragMenuItem, Me.TextRightDragMenuItem, Me.TextRotateMenuItem, Me.TextScaleMenuItem, Me.TextMoveMenuItem})
+        Me.MainImageBox.ContextMenuStrip = Me.LoadContextMenu
+        Me.PreviewImageBox.ContextMenuStrip = Me.MaskContextMenu
+        Me.HoverPictureBox.ContextMenuStrip = Me.CropContextMenu
+        Me.PreviewPicture.ContextMenuStrip = Me.TextContextMenu
         ' Tooltips (shown while ツールチップ is checked): the step guide's sentence for the control it frames,
         ' or the text of the context-menu item that does the same.
-        Me.HelpToolTip.SetToolTip(Me.DropButton, "加工する画像を読み込みます")
+        Me.HelpToolTip.SetToolTip(Me.LoadImageButton, "加工する画像を読み込みます")
         Me.HelpToolTip.SetToolTip(Me.MainImageBox, "加工する画像を読み込みます")
         Me.HelpToolTip.SetToolTip(Me.ScrollPanel, "切り抜きに使うマスクを選択して下さい")
         Me.HelpToolTip.SetToolTip(Me.ThumbnailBox1, "切り抜きに使うマスクを選択して下さい")
@@ -361,36 +361,36 @@ Partial Class MainForm
         Me.HelpToolTip.SetToolTip(Me.ThumbnailBox3, "切り抜きに使うマスクを選択して下さい")
         Me.HelpToolTip.SetToolTip(Me.ThumbnailBox4, "切り抜きに使うマスクを選択して下さい")
         Me.HelpToolTip.SetToolTip(Me.PreviewImageBox, "画像上の切り抜きマスク位置をドラッグして調整して下さい")
-        Me.HelpToolTip.SetToolTip(Me.WordWrapCheckBox, "回転のチェックを入れて回転モードにして下さい")
-        Me.HelpToolTip.SetToolTip(Me.SpellCheckBox, "回転のチェックを入れて回転モードにして下さい")
-        Me.HelpToolTip.SetToolTip(Me.ShowHiddenCheckBox, "拡縮のチェックを入れて拡大縮小モードにして下さい")
-        Me.HelpToolTip.SetToolTip(Me.LineNumbersCheckBox, "拡縮のチェックを入れて拡大縮小モードにして下さい")
+        Me.HelpToolTip.SetToolTip(Me.MaskRotateCheckBox, "回転のチェックを入れて回転モードにして下さい")
+        Me.HelpToolTip.SetToolTip(Me.TextRotateCheckBox, "回転のチェックを入れて回転モードにして下さい")
+        Me.HelpToolTip.SetToolTip(Me.MaskScaleCheckBox, "拡縮のチェックを入れて拡大縮小モードにして下さい")
+        Me.HelpToolTip.SetToolTip(Me.TextScaleCheckBox, "拡縮のチェックを入れて拡大縮小モードにして下さい")
         Me.HelpToolTip.SetToolTip(Me.HoverPictureBox, "型で切り抜いた画像の使用する範囲をドラッグして選択して下さい")
-        Me.HelpToolTip.SetToolTip(Me.ApplyButton, "完成した画像を名前を付けて保存します")
-        Me.HelpToolTip.SetToolTip(Me.AutoSaveCheckBox, "切り抜いた画像上に重ねる文字を設定します　文字を合成しないのなら「次へ」をクリックして下さい")
-        Me.HelpToolTip.SetToolTip(Me.UndoButton, "切り抜いた画像上に重ねる文字を設定します　文字を合成しないのなら「次へ」をクリックして下さい")
+        Me.HelpToolTip.SetToolTip(Me.SaveImageButton, "完成した画像を名前を付けて保存します")
+        Me.HelpToolTip.SetToolTip(Me.InsertTextCheckBox, "切り抜いた画像上に重ねる文字を設定します　文字を合成しないのなら「次へ」をクリックして下さい")
+        Me.HelpToolTip.SetToolTip(Me.InsertTextButton, "切り抜いた画像上に重ねる文字を設定します　文字を合成しないのなら「次へ」をクリックして下さい")
         Me.HelpToolTip.SetToolTip(Me.PreviewPicture, "画像に重ねる文字の位置をドラッグして調整して下さい")
-        Me.HelpToolTip.SetToolTip(Me.TitleLabel3, "画像に重ねる挿入文字の透明度を調整して下さい")
-        Me.HelpToolTip.SetToolTip(Me.GrayscaleCheckBox, "白黒反転")
-        Me.HelpToolTip.SetToolTip(Me.EnableCheckBox2, "左右反転")
-        Me.HelpToolTip.SetToolTip(Me.LockCheckBox, "完全一致")
-        Me.HelpToolTip.SetToolTip(Me.ShowHintCheckBox, "ドラッグ粗く")
-        Me.HelpToolTip.SetToolTip(Me.ReminderCheckBox, "縮小読込")
-        Me.HelpToolTip.SetToolTip(Me.ConfirmCheckBox, "最小切抜")
-        Me.HelpToolTip.SetToolTip(Me.ArchiveCheckBox, "元画像反転")
-        Me.HelpToolTip.SetToolTip(Me.DeleteButton, "文字中央")
-        Me.HelpToolTip.SetToolTip(Me.ImportButton2, "Viewer表示")
+        Me.HelpToolTip.SetToolTip(Me.TextOpacityLabel, "画像に重ねる挿入文字の透明度を調整して下さい")
+        Me.HelpToolTip.SetToolTip(Me.InvertCheckBox, "白黒反転")
+        Me.HelpToolTip.SetToolTip(Me.MirrorCheckBox, "左右反転")
+        Me.HelpToolTip.SetToolTip(Me.ExactMatchCheckBox, "完全一致")
+        Me.HelpToolTip.SetToolTip(Me.RoughDragCheckBox, "ドラッグ粗く")
+        Me.HelpToolTip.SetToolTip(Me.ShrinkOnLoadCheckBox, "縮小読込")
+        Me.HelpToolTip.SetToolTip(Me.MinimalCropCheckBox, "最小切抜")
+        Me.HelpToolTip.SetToolTip(Me.FlipOriginalCheckBox, "元画像反転")
+        Me.HelpToolTip.SetToolTip(Me.CenterTextButton, "文字中央")
+        Me.HelpToolTip.SetToolTip(Me.ShowInViewerButton, "Viewer表示")
 
         ' Earlier in a list is in front: highlight labels lie behind what they frame, frames behind all.
-        Me.ScrollPanel.Controls.AddRange(New Control() {Me.ThumbnailBox5, Me.ThumbnailBox6, Me.ThumbnailBox7, Me.ThumbnailBox8, Me.ThumbnailBox14, Me.ThumbnailBox13, Me.ThumbnailBox12, Me.ThumbnailBox11, Me.ThumbnailBox10, Me.ThumbnailBox9, Me.ThumbnailBox25, Me.ThumbnailBox24, Me.ThumbnailBox23, Me.ThumbnailBox22, Me.ThumbnailBox21, Me.ThumbnailBox20, Me.ThumbnailBox19, Me.ThumbnailBox18, Me.ThumbnailBox17, Me.ThumbnailBox16, Me.ThumbnailBox15, Me.ThumbnailBox27, Me.SwatchPictureTwo, Me.SwatchPictureOne, Me.SwatchPictureFive, Me.SwatchPictureFour, Me.SwatchPictureThree, Me.SwatchPictureEight, Me.SwatchPictureSeven, Me.SwatchPictureSix, Me.SwatchPictureEleven, Me.SwatchPictureTen, Me.SwatchPictureNine, Me.ThumbnailPicture, Me.EmblemPicture, Me.FramePicture, Me.CoverPicture, Me.BadgePicture, Me.AvatarPicture, Me.LogoPicture, Me.BannerPicture, Me.IconPicture, Me.ThumbnailSix, Me.ThumbnailFive, Me.ThumbnailFour, Me.ThumbnailThree, Me.ThumbnailTwo, Me.ThumbnailOne, Me.TotalLabel})
-        Me.GeneralTab.Controls.AddRange(New Control() {Me.ScrollPanel, Me.ThumbnailBox1, Me.ThumbnailBox2, Me.ThumbnailBox3, Me.ThumbnailBox4, Me.ThumbnailBox28, Me.ThumbnailBox26, Me.WordWrapCheckBox, Me.ShowHiddenCheckBox, Me.GrayscaleCheckBox, Me.EnableCheckBox2, Me.LockCheckBox, Me.ExportButton, Me.SubmitButton, Me.ClearButton, Me.FooterLabel2, Me.FilterTextBox, Me.QuaternaryRadio, Me.EnableCheckBox3, Me.TertiaryRadio, Me.SecondaryRadio, Me.SearchLabel, Me.NoteLabel, Me.StatusLabel, Me.UnitLabel, Me.ValueLabel2, Me.CaptionLabel2})
-        Me.ContentPanel2.Controls.AddRange(New Control() {Me.ModeOneRadio, Me.ModeTwoRadio, Me.PrimaryRadio, Me.ImportButton2, Me.ResetButton3, Me.ValueLabel, Me.ModeRadioButton})
-        Me.ThemeTab.Controls.AddRange(New Control() {Me.DropButton, Me.ApplyButton, Me.OpacityScrollBar, Me.VolumeScrollBar, Me.ContentPanel2, Me.AutoSaveCheckBox, Me.UndoButton, Me.SpellCheckBox, Me.LineNumbersCheckBox, Me.DeleteButton, Me.SearchTextBox, Me.ZoomScrollBar, Me.TitleLabel3, Me.StatusLabel3, Me.HintLabel2, Me.CaptionLabel, Me.CountLabel})
-        Me.ContentPanel.Controls.AddRange(New Control() {Me.ConfirmCheckBox, Me.ReminderCheckBox, Me.ArchiveCheckBox, Me.NotifyCheckBox, Me.MuteCheckBox, Me.TouchPanelCheckBox, Me.EnableCheckBox, Me.ShowHintCheckBox, Me.ConfirmCheckBox2, Me.ReadOnlyCheckBox, Me.ExportButton3, Me.DeleteButton2, Me.RefreshButton2, Me.ResetButton, Me.ApplyButton2, Me.ApplyButton3, Me.CloseButton2, Me.HelpButton2, Me.LauncherSettingsButton, Me.BrowseButton2})
-        Me.AdvancedTab.Controls.Add(Me.ContentPanel)
-        Me.SettingsTabs.TabPages.AddRange(New TabPage() {Me.ThemeTab, Me.GeneralTab, Me.AdvancedTab})
+        Me.ScrollPanel.Controls.AddRange(New Control() {Me.ThumbnailBox5, Me.ThumbnailBox6, Me.ThumbnailBox7, Me.ThumbnailBox8, Me.ThumbnailBox14, Me.ThumbnailBox13, Me.ThumbnailBox12, Me.ThumbnailBox11, Me.ThumbnailBox10, Me.ThumbnailBox9, Me.ThumbnailBox25, Me.ThumbnailBox24, Me.ThumbnailBox23, Me.ThumbnailBox22, Me.ThumbnailBox21, Me.ThumbnailBox20, Me.ThumbnailBox19, Me.ThumbnailBox18, Me.ThumbnailBox17, Me.ThumbnailBox16, Me.ThumbnailBox15, Me.ThumbnailBox27, Me.MaskThumbnail27, Me.MaskThumbnail28, Me.MaskThumbnail29, Me.MaskThumbnail30, Me.MaskThumbnail31, Me.MaskThumbnail32, Me.MaskThumbnail33, Me.MaskThumbnail34, Me.MaskThumbnail35, Me.MaskThumbnail36, Me.MaskThumbnail37, Me.MaskThumbnail38, Me.MaskThumbnail39, Me.MaskThumbnail40, Me.MaskThumbnail41, Me.MaskThumbnail42, Me.MaskThumbnail43, Me.MaskThumbnail44, Me.MaskThumbnail45, Me.MaskThumbnail46, Me.PageThumbnail1, Me.PageThumbnail2, Me.PageThumbnail3, Me.PageThumbnail4, Me.PageThumbnail5, Me.PageThumbnail6, Me.TotalLabel})
+        Me.MaskTab.Controls.AddRange(New Control() {Me.ScrollPanel, Me.ThumbnailBox1, Me.ThumbnailBox2, Me.ThumbnailBox3, Me.ThumbnailBox4, Me.BaseMaskBox, Me.TextMaskBox, Me.MaskRotateCheckBox, Me.MaskScaleCheckBox, Me.InvertCheckBox, Me.MirrorCheckBox, Me.ExactMatchCheckBox, Me.LoadMaskButton, Me.CreateMaskButton, Me.FontButton, Me.FontNameLabel, Me.MaskTextBox, Me.BlackWhiteBlendRadio, Me.DarkenCheckBox, Me.NormalBlendRadio, Me.MultiplyBlendRadio, Me.SearchLabel, Me.MaskTabHighlightLabel, Me.StatusLabel, Me.UnitLabel, Me.ValueLabel2, Me.CaptionLabel2})
+        Me.ContentPanel2.Controls.AddRange(New Control() {Me.SaveBesideOriginalRadio, Me.SaveToDesktopRadio, Me.SaveToFolderRadio, Me.ShowInViewerButton, Me.OpenFolderButton, Me.SavePlaceLabel, Me.MeasureRadio})
+        Me.LoadSaveTab.Controls.AddRange(New Control() {Me.LoadImageButton, Me.SaveImageButton, Me.ImageOpacityMinScrollBar, Me.ImageOpacityMaxScrollBar, Me.ContentPanel2, Me.InsertTextCheckBox, Me.InsertTextButton, Me.TextRotateCheckBox, Me.TextScaleCheckBox, Me.CenterTextButton, Me.InsertTextBox, Me.TextOpacityScrollBar, Me.TextOpacityLabel, Me.LoadSaveTabHighlightLabel, Me.ImageOpacityLabel, Me.LoadSaveFrameLabel, Me.TextFrameLabel})
+        Me.ContentPanel.Controls.AddRange(New Control() {Me.MinimalCropCheckBox, Me.ShrinkOnLoadCheckBox, Me.FlipOriginalCheckBox, Me.OverwriteCheckBox, Me.TextWatermarkCheckBox, Me.TouchPanelCheckBox, Me.CheckerboardCheckBox, Me.RoughDragCheckBox, Me.ToolTipCheckBox, Me.ShowOnExitCheckBox, Me.LargeSizeButton, Me.MediumSizeButton, Me.SmallSizeButton, Me.FullSizeButton, Me.SelectAllButton, Me.ShowHelpButton, Me.ManualButton, Me.WatermarkButton, Me.LauncherSettingsButton, Me.ResetSettingsButton})
+        Me.SettingsTab.Controls.Add(Me.ContentPanel)
+        Me.MainTabs.TabPages.AddRange(New TabPage() {Me.LoadSaveTab, Me.MaskTab, Me.SettingsTab})
         Me.ButtonPanel.Controls.AddRange(New Control() {Me.HelpButton, Me.OkButton, Me.BrowseButton, Me.ExportButton2, Me.ImportButton, Me.RefreshButton, Me.CloseButton, Me.DetailLabel2, Me.DescriptionLabel, Me.FooterLabel, Me.MessageLabel, Me.WarningLabel, Me.InfoLabel2})
-        Me.Controls.AddRange(New Control() {Me.StatusLabel2, Me.NoteLabel2, Me.HintLabel, Me.MainImageBox, Me.PreviewImageBox, Me.HoverPictureBox, Me.PreviewPicture, Me.InfoLabel, Me.TitleLabel, Me.TitleLabel2, Me.SubtitleLabel, Me.SettingsTabs, Me.CancelButton3, Me.ShowGridCheckBox, Me.AutoSaveCheckBox2, Me.SelectButton, Me.CancelButton, Me.CancelButton2, Me.SaveButton, Me.ResetButton2, Me.ButtonPanel, Me.RedoButton, Me.ScoreLabel, Me.ErrorLabel, Me.DetailLabel, Me.LogoImage})
+        Me.Controls.AddRange(New Control() {Me.AutoCutoutLabel, Me.GuideLabel, Me.FileNameLabel, Me.MainImageBox, Me.PreviewImageBox, Me.HoverPictureBox, Me.PreviewPicture, Me.OriginalImageLabel, Me.CutImageLabel, Me.CroppedImageLabel, Me.RangeImageLabel, Me.MainTabs, Me.NextButton, Me.GuideCheckBox, Me.TopMostCheckBox, Me.CropButton, Me.CancelButton, Me.ZoomInButton, Me.ShrinkButton, Me.VerifyButton, Me.ButtonPanel, Me.RedoButton, Me.ScoreLabel, Me.StartupPathLabel, Me.HighlightLabel, Me.ContentBoundsBox})
     End Sub
 
     Private _displayBitmap As New System.Drawing.Bitmap(256, 256)

@@ -13,20 +13,20 @@ Partial Public Class MainForm
     ''' </summary>
     Friend WithEvents MainImageBox As System.Windows.Forms.PictureBox
     Friend WithEvents PreviewImageBox As System.Windows.Forms.PictureBox
-    Friend WithEvents InfoLabel As System.Windows.Forms.Label
-    Friend WithEvents TitleLabel As System.Windows.Forms.Label
+    Friend WithEvents OriginalImageLabel As System.Windows.Forms.Label
+    Friend WithEvents CutImageLabel As System.Windows.Forms.Label
     Friend WithEvents HelpToolTip As System.Windows.Forms.ToolTip
     Friend WithEvents AnimationTimer As System.Windows.Forms.Timer
-    Friend WithEvents DropButton As System.Windows.Forms.Button
-    Friend WithEvents ApplyButton As System.Windows.Forms.Button
+    Friend WithEvents LoadImageButton As System.Windows.Forms.Button
+    Friend WithEvents SaveImageButton As System.Windows.Forms.Button
     Friend WithEvents OpenImageDialog As System.Windows.Forms.OpenFileDialog
     Friend WithEvents SaveImageDialog As System.Windows.Forms.SaveFileDialog
-    Friend WithEvents ModeOneRadio As System.Windows.Forms.RadioButton
-    Friend WithEvents ModeTwoRadio As System.Windows.Forms.RadioButton
-    Friend WithEvents CaptionLabel As System.Windows.Forms.Label
-    Friend WithEvents RefreshTimer As System.Windows.Forms.Timer
-    Friend WithEvents EnableCheckBox As System.Windows.Forms.CheckBox
-    Friend WithEvents DetailLabel As System.Windows.Forms.Label
+    Friend WithEvents SaveBesideOriginalRadio As System.Windows.Forms.RadioButton
+    Friend WithEvents SaveToDesktopRadio As System.Windows.Forms.RadioButton
+    Friend WithEvents LoadSaveFrameLabel As System.Windows.Forms.Label
+    Friend WithEvents ExitTimer As System.Windows.Forms.Timer
+    Friend WithEvents CheckerboardCheckBox As System.Windows.Forms.CheckBox
+    Friend WithEvents HighlightLabel As System.Windows.Forms.Label
     ''' <summary>
     ''' Each thumbnail is its own field, not an item in a collection. A handler shared by several
     ''' thumbnails has to name each field in its Handles clause.
@@ -38,7 +38,7 @@ Partial Public Class MainForm
     Friend WithEvents ThumbnailBox5 As System.Windows.Forms.PictureBox
     Friend WithEvents ThumbnailBox6 As System.Windows.Forms.PictureBox
     Friend WithEvents StatusLabel As System.Windows.Forms.Label
-    Friend WithEvents SelectButton As System.Windows.Forms.Button
+    Friend WithEvents CropButton As System.Windows.Forms.Button
     Friend WithEvents HoverPictureBox As System.Windows.Forms.PictureBox
     ''' <summary>
     ''' Shadows is needed because Form already has a CancelButton property. Inside this class,
@@ -46,10 +46,10 @@ Partial Public Class MainForm
     ''' that wants that setting has to go through MyBase.CancelButton.
     ''' </summary>
     Friend Shadows WithEvents CancelButton As System.Windows.Forms.Button
-    Friend WithEvents ResetButton As System.Windows.Forms.Button
+    Friend WithEvents FullSizeButton As System.Windows.Forms.Button
     Friend WithEvents ThumbnailBox7 As System.Windows.Forms.PictureBox
-    Friend WithEvents ExportButton As System.Windows.Forms.Button
-    Friend WithEvents LoadImageDialog As System.Windows.Forms.OpenFileDialog
+    Friend WithEvents LoadMaskButton As System.Windows.Forms.Button
+    Friend WithEvents OpenMaskDialog As System.Windows.Forms.OpenFileDialog
     Friend WithEvents ThumbnailBox8 As System.Windows.Forms.PictureBox
     Friend WithEvents ScrollPanel As System.Windows.Forms.Panel
     Friend WithEvents ThumbnailBox9 As System.Windows.Forms.PictureBox
@@ -69,12 +69,12 @@ Partial Public Class MainForm
     Friend WithEvents ThumbnailBox23 As System.Windows.Forms.PictureBox
     Friend WithEvents ThumbnailBox24 As System.Windows.Forms.PictureBox
     Friend WithEvents ThumbnailBox25 As System.Windows.Forms.PictureBox
-    Friend WithEvents ThumbnailBox26 As System.Windows.Forms.PictureBox
+    Friend WithEvents TextMaskBox As System.Windows.Forms.PictureBox
     Friend WithEvents ThumbnailBox27 As System.Windows.Forms.PictureBox
-    Friend WithEvents GrayscaleCheckBox As System.Windows.Forms.CheckBox
-    Friend WithEvents ThumbnailBox28 As System.Windows.Forms.PictureBox
-    Friend WithEvents FilterTextBox As System.Windows.Forms.TextBox
-    Friend WithEvents ClearButton As System.Windows.Forms.Button
+    Friend WithEvents InvertCheckBox As System.Windows.Forms.CheckBox
+    Friend WithEvents BaseMaskBox As System.Windows.Forms.PictureBox
+    Friend WithEvents MaskTextBox As System.Windows.Forms.TextBox
+    Friend WithEvents FontButton As System.Windows.Forms.Button
 #End Region
 End Class
 End Namespace

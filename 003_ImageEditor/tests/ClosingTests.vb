@@ -1,7 +1,7 @@
 Imports ImageEditor
 Imports Xunit
 
-' Job 23 of JOBS.md: fatal paths end through RefreshTimer; a message box left open too long closes
+' Job 23 of JOBS.md: fatal paths end through ExitTimer; a message box left open too long closes
 ' the window (Settings.HideIfInactive).
 Public Class ClosingTests
 
@@ -33,7 +33,7 @@ Public Class ClosingTests
     Public Sub AMessageBoxLeftOpenNinetySecondsHidesTheWindow()
         If RunsElsewhere() Then Return
         Dim form = ShowMainForm()
-        form.SettingsTabs.SelectedTab = form.AdvancedTab
+        form.MainTabs.SelectedTab = form.SettingsTab
         ' While "ヘルプが見つかりません" is open, its opening time is set 91 s back; AnimationTimer's
         ' tick then applies the rule. The box is closed once the window has gone, or after 10 s.
         Dim waited = Stopwatch.StartNew()
@@ -46,7 +46,7 @@ Public Class ClosingTests
                                       Next
                                   End Sub
             user.Start()
-            form.ApplyButton3.PerformClick()
+            form.ShowHelpButton.PerformClick()
         End Using
         ' Mono refuses Close while the message box is modal, so the window stays hidden rather than
         ' closed (Windows would close it and end the program).

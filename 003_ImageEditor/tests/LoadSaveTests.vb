@@ -17,8 +17,8 @@ Public Class LoadSaveTests
     ' Saves as a user does: the 読込・保存 tab (the step guide may have left another open), then
     ' 画像保存.
     Private Shared Sub Save(ByVal form As MainForm)
-        form.SettingsTabs.SelectedTab = form.ThemeTab
-        form.ApplyButton.PerformClick()
+        form.MainTabs.SelectedTab = form.LoadSaveTab
+        form.SaveImageButton.PerformClick()
     End Sub
 
     ' Raises the control's DragDrop event as a drop of the path from a file manager does.
@@ -73,13 +73,13 @@ Public Class LoadSaveTests
         Dim huge = Picture("huge.png", 3001, 2001)
         Dim photo = PhotoMetadataTests.WriteJpeg(Path.Combine(Home, "in", "photo.jpg"), 6)
         Using asked As New MessageBoxes(DialogResult.No), answers As New DialogAnswers(form.OpenImageDialog, huge, photo)
-            form.DropButton.PerformClick()
+            form.LoadImageButton.PerformClick()
             Assert.StartsWith("画像サイズが大きいので", asked.Texts.Single())
-            Assert.NotEqual(huge, form.HintLabel.Text)
-            form.FileMenuItem.PerformClick()
+            Assert.NotEqual(huge, form.FileNameLabel.Text)
+            form.OpenImageMenuItem.PerformClick()
             Assert.Single(asked.Texts)
         End Using
-        Assert.Equal(photo, form.HintLabel.Text)
+        Assert.Equal(photo, form.FileNameLabel.Text)
         ' The 8x4 photo is turned by its EXIF orientation, so the box shows it standing.
         Assert.True(form.MainImageBox.Image.Height > form.MainImageBox.Image.Width)
     End Sub
@@ -96,12 +96,12 @@ Public Class LoadSaveTests
         link.Save()
         Using boxes As New MessageBoxes()
             Drop(form.MainImageBox, Path.Combine(Home, "in"))
-            Drop(form.DropButton, text)
+            Drop(form.LoadImageButton, text)
             Assert.Equal({"フォルダは指定できません", "このﾌｧｲﾙは画像として認識できませんでした"}, boxes.Texts)
             Drop(form.MainImageBox, Path.Combine(Home, "a.lnk"))
             Assert.Equal(2, boxes.Texts.Count)
         End Using
-        Assert.Equal(image, form.HintLabel.Text)
+        Assert.Equal(image, form.FileNameLabel.Text)
         Assert.Equal(Color.Red.ToArgb(), DirectCast(form.MainImageBox.Image, Bitmap).GetPixel(10, 10).ToArgb())
     End Sub
 
@@ -126,10 +126,10 @@ Public Class LoadSaveTests
                     Drop(small, image)
                 End Sub
             timer.Start()
-            form.EditMenuItem.PerformClick()
+            form.DragDropWindowMenuItem.PerformClick()
         End Using
         Assert.Equal({"*　 フォルダは 　*" & vbNewLine & "*指定できません*", "＊　画像では　＊" & vbNewLine & "＊　ありません　＊"}, refusals)
-        Assert.Equal(image, form.HintLabel.Text)
+        Assert.Equal(image, form.FileNameLabel.Text)
         Assert.True(form.Visible)
     End Sub
 
@@ -151,7 +151,7 @@ Public Class LoadSaveTests
                     small.Close()
                 End Sub
             timer.Start()
-            form.EditMenuItem.PerformClick()
+            form.DragDropWindowMenuItem.PerformClick()
         End Using
         Assert.True(centred.X > 100 AndAlso centred.Y > 100, centred.ToString())
         Assert.Equal(centred + New Size(30, 20), moved)
@@ -180,18 +180,18 @@ Public Class LoadSaveTests
         Dim dated = Path.Combine(desktop, "切り抜き", Date.Now.ToString("yy-MM-dd"))
         Dim places As New List(Of Integer)
         Using answers As New DialogAnswers(form.SaveImageDialog, Nothing, Nothing, Nothing, Nothing, Nothing)
-            form.ModeOneRadio.PerformClick()
+            form.SaveBesideOriginalRadio.PerformClick()
             places.Add(Settings.StepCount)
             Save(form)
-            form.ModeTwoRadio.PerformClick()
+            form.SaveToDesktopRadio.PerformClick()
             places.Add(Settings.StepCount)
             Save(form)
             Directory.CreateDirectory(dated)
             Save(form)
-            form.PrimaryRadio.PerformClick()
+            form.SaveToFolderRadio.PerformClick()
             places.Add(Settings.StepCount)
             Save(form)
-            form.NotifyCheckBox.Checked = True
+            form.OverwriteCheckBox.Checked = True
             Save(form)
             Assert.Equal({Path.Combine(Home, "in", "a.b_2.png"), Path.Combine(desktop, "a.b_1.png"), Path.Combine(dated, "a.b_1.png"),
                           Path.Combine(Home, "Pictures", "切り抜き", "素材", Date.Now.ToString("yy-MM-dd"), "a.b_1.png"),
@@ -213,7 +213,7 @@ Public Class LoadSaveTests
         If RunsElsewhere() Then Return
         Dim form = ShowMainForm()
         Drop(form.MainImageBox, Picture("a.png", 60, 40))
-        form.NotifyCheckBox.Checked = True
+        form.OverwriteCheckBox.Checked = True
         Dim old = Path.Combine(Home, "in", "cut.png")
         File.WriteAllText(old, "old")
         ' The dialog asks before replacing; Yes.
@@ -234,7 +234,7 @@ Public Class LoadSaveTests
         If RunsElsewhere() Then Return
         Dim form = ShowMainForm()
         Drop(form.MainImageBox, Picture("a.png", 60, 40))
-        form.NotifyCheckBox.Checked = True
+        form.OverwriteCheckBox.Checked = True
         Dim old = Path.Combine(Home, "in", "photo.jpeg")
         File.WriteAllText(old, "old")
         ' The dialog asks before replacing (Yes), the name is refused, then Cancel.
@@ -252,8 +252,8 @@ Public Class LoadSaveTests
         If RunsElsewhere(check:=Sub(output) Assert.Matches("explorer: opens /\S+/in selecting /\S+/in/a b\.png", output)) Then Return
         Dim form = ShowMainForm()
         Drop(form.MainImageBox, Picture("a b.png", 60, 40))
-        form.ModeOneRadio.PerformClick()
-        form.ResetButton3.PerformClick()
+        form.SaveBesideOriginalRadio.PerformClick()
+        form.OpenFolderButton.PerformClick()
     End Sub
 
     ' PNG and TIFF keep the cut-out's transparent corner, BMP, JPEG and GIF put it on white; any

@@ -1,39 +1,39 @@
 Imports ImageEditor
 Imports Xunit
 
-' Job 19 of JOBS.md: the settings tab (AdvancedTab).
+' Job 19 of JOBS.md: the settings tab (SettingsTab).
 Public Class SettingsTabTests
 
     <Fact>
     Public Sub TheSettingsTabSizesPinsTipsAndResetsTheWindow()
         If RunsElsewhere() Then Return
         Dim form = ShowMainForm()
-        form.SettingsTabs.SelectedTab = form.AdvancedTab
+        form.MainTabs.SelectedTab = form.SettingsTab
         Dim medium = form.MainImageBox.Width
-        form.RefreshButton2.PerformClick()
+        form.SmallSizeButton.PerformClick()
         Assert.True(form.MainImageBox.Width < medium)
-        form.ExportButton3.PerformClick()
+        form.LargeSizeButton.PerformClick()
         Assert.True(form.MainImageBox.Width > medium)
-        form.DeleteButton2.PerformClick()
+        form.MediumSizeButton.PerformClick()
         Assert.Equal(medium, form.MainImageBox.Width)
 
-        form.AutoSaveCheckBox2.Checked = True
+        form.TopMostCheckBox.Checked = True
         Assert.True(form.TopMost)
         ' ツールチップ: the load button's tip is the step guide's sentence for it.
         Assert.True(form.HelpToolTip.Active)
-        Assert.Equal("加工する画像を読み込みます", form.HelpToolTip.GetToolTip(form.DropButton))
-        form.ConfirmCheckBox2.Checked = False
+        Assert.Equal("加工する画像を読み込みます", form.HelpToolTip.GetToolTip(form.LoadImageButton))
+        form.ToolTipCheckBox.Checked = False
         Assert.False(form.HelpToolTip.Active)
         ' No DD拡張ランチャ is installed here.
         Assert.False(form.LauncherSettingsButton.Enabled)
 
-        form.ModeTwoRadio.Checked = True
-        form.NotifyCheckBox.Checked = True
-        form.FilterTextBox.Text = "別の言葉"
-        form.BrowseButton2.PerformClick()
-        Assert.True(form.ModeOneRadio.Checked)
-        Assert.False(form.NotifyCheckBox.Checked)
-        Assert.Equal("言葉", form.FilterTextBox.Text)
+        form.SaveToDesktopRadio.Checked = True
+        form.OverwriteCheckBox.Checked = True
+        form.MaskTextBox.Text = "別の言葉"
+        form.ResetSettingsButton.PerformClick()
+        Assert.True(form.SaveBesideOriginalRadio.Checked)
+        Assert.False(form.OverwriteCheckBox.Checked)
+        Assert.Equal("言葉", form.MaskTextBox.Text)
         form.Close()
         Dim saved = File.ReadAllLines(Path.Combine(Home, ".config", "Galrero", "DragDrop", "形状切抜設定4.dat"))
         Assert.Contains("言葉", saved)
@@ -44,11 +44,11 @@ Public Class SettingsTabTests
     Public Sub TheManualShipsBesideTheProgramAndAMissingHelpFileIsReported()
         If RunsElsewhere() Then Return
         Dim form = ShowMainForm()
-        form.SettingsTabs.SelectedTab = form.AdvancedTab
+        form.MainTabs.SelectedTab = form.SettingsTab
         Using boxes As New MessageBoxes()
             ' Found, the manual is handed to Process.Start, which cannot open a document under Mono.
-            Assert.Throws(Of ComponentModel.Win32Exception)(Sub() form.CloseButton2.PerformClick())
-            form.ApplyButton3.PerformClick()
+            Assert.Throws(Of ComponentModel.Win32Exception)(Sub() form.ManualButton.PerformClick())
+            form.ShowHelpButton.PerformClick()
             Assert.Equal({"ヘルプが見つかりません"}, boxes.Texts)
         End Using
     End Sub

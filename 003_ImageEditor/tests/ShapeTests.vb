@@ -104,7 +104,7 @@ Public Class ShapeTests
         If RunsElsewhere(AddressOf UserMask) Then Return
         Dim form = Start()
         ' Materials 2, 14 and 46, the custom mask, the text and the first user mask.
-        Dim boxes = {form.ThumbnailBox2, form.ThumbnailBox9, form.IconPicture, form.ThumbnailBox28, form.ThumbnailBox26, form.ThumbnailSix}
+        Dim boxes = {form.ThumbnailBox2, form.ThumbnailBox9, form.MaskThumbnail46, form.BaseMaskBox, form.TextMaskBox, form.PageThumbnail1}
         For i = 0 To boxes.Length - 1
             Click(boxes(i))
             Assert.True(Shows(Cut(form), boxes(i).Image, Placed), "box " & i)
@@ -115,7 +115,7 @@ Public Class ShapeTests
     Public Sub DraggingMovesScalesAndRotatesTheSavedShape()
         If RunsElsewhere(AddressOf UserMask) Then Return
         Dim form = Start()
-        Click(form.ThumbnailSix)
+        Click(form.PageThumbnail1)
         Drag(form.PreviewImageBox, 128, 128, 100, 107)
         Assert.Equal({96.0F, 104.0F}, {Settings.PreviewWidth, Settings.PreviewHeight})
         Drag(form.PreviewImageBox, 208, 104, 160, 136)
@@ -124,9 +124,9 @@ Public Class ShapeTests
         Assert.Equal(90, Settings.Mode)
 
         Dim saved = Path.Combine(Home, "saved.png")
-        form.SettingsTabs.SelectedTab = form.ThemeTab
+        form.MainTabs.SelectedTab = form.LoadSaveTab
         Using answers As New Answers(Choose(saved), Press("OK"))
-            form.ApplyButton.PerformClick()
+            form.SaveImageButton.PerformClick()
         End Using
         ' Centre (150,112.5), turned a quarter clockwise: the black half is now the top half of the
         ' box x 87.5-212.5, y -25-250, the gray half its bottom half.
@@ -145,7 +145,7 @@ Public Class ShapeTests
         Dim form = Start()
         Dim box = form.PreviewImageBox
         ' Rough dragging snaps to multiples of 8; without it the point is taken as it is.
-        form.ShowHintCheckBox.Checked = False
+        form.RoughDragCheckBox.Checked = False
         Drag(box, 128, 128, 101, 107)
         Assert.Equal({101.0F, 107.0F}, {Settings.PreviewWidth, Settings.PreviewHeight})
         ' The right button scales from anywhere, by √2 times the distance to the centre.
@@ -156,19 +156,19 @@ Public Class ShapeTests
         Drag(box, 101, 107, 181, 109, MouseButtons.Right)
         Assert.Equal(4 / 3.0F, Settings.FrameWidth / Settings.FrameHeight, 2)
         ' The lock boxes: rotate, then scale, from anywhere; the menu's last item frees both.
-        form.WordWrapCheckBox.Checked = True
+        form.MaskRotateCheckBox.Checked = True
         Drag(box, 151, 107, 101, 57)
         Assert.Equal(90, Settings.Mode)
-        form.SaveMenuItem.PerformClick()
-        Assert.True(form.ShowHiddenCheckBox.Checked And Not form.WordWrapCheckBox.Checked)
+        form.MaskScaleMenuItem.PerformClick()
+        Assert.True(form.MaskScaleCheckBox.Checked And Not form.MaskRotateCheckBox.Checked)
         Drag(box, 101, 107, 111, 107)
         Assert.Equal(14, CInt(Settings.FrameWidth))
-        form.ExitMenuItem.PerformClick()
+        form.MaskMoveMenuItem.PerformClick()
         Drag(box, 101, 107, 60, 70)
         Assert.Equal({60.0F, 70.0F}, {Settings.PreviewWidth, Settings.PreviewHeight})
         ' A right click without moving opens that menu.
         Click(box, MouseButtons.Right)
-        Assert.True(form.ListContextMenu.Visible)
+        Assert.True(form.MaskContextMenu.Visible)
         ' Dragging on a thumbnail scrolls the shape list.
         Raise(form.ThumbnailBox20, "MouseMove", New MouseEventArgs(MouseButtons.Left, 0, 5, 0, 0))
         Assert.Equal(-2, form.ScrollPanel.AutoScrollPosition.Y)
@@ -191,11 +191,11 @@ Public Class ShapeTests
         Assert.Equal(256, Cut(form).Width)
         form.CancelButton.PerformClick()
         Assert.Equal(200 - 56, Cut(form).Width)
-        form.SettingsTabs.SelectedTab = form.AdvancedTab
-        form.ApplyButton2.PerformClick()
+        form.MainTabs.SelectedTab = form.SettingsTab
+        form.SelectAllButton.PerformClick()
         Assert.Equal(New Size(400, 300), Cut(form).Size)
         ' Full size fits the shape to the photo.
-        form.ResetButton.PerformClick()
+        form.FullSizeButton.PerformClick()
         Assert.Equal({128.0F, 128.0F, 128.0F, 96.0F}, {Settings.PreviewWidth, Settings.PreviewHeight, Settings.FrameWidth, Settings.FrameHeight})
     End Sub
 
@@ -210,15 +210,15 @@ Public Class ShapeTests
         ' Rough: a span under 8 pixels becomes one 8-pixel cell.
         Drag(box, 250, 128, 4, 128)
         Assert.Equal(8, Range(form).Width)
-        form.SettingsTabs.SelectedTab = form.AdvancedTab
-        form.ApplyButton2.PerformClick()
+        form.MainTabs.SelectedTab = form.SettingsTab
+        form.SelectAllButton.PerformClick()
         ' Minimal crop asks to stop rough dragging, then cuts to the shape's bounds.
-        Click(form.ThumbnailSix)
+        Click(form.PageThumbnail1)
         Using answers As New Answers(Press("Yes"))
-            form.ConfirmCheckBox.Checked = True
+            form.MinimalCropCheckBox.Checked = True
             Assert.Single(answers.Texts)
         End Using
-        Assert.False(form.ShowHintCheckBox.Checked)
+        Assert.False(form.RoughDragCheckBox.Checked)
         Assert.InRange(Cut(form).Width, 370, 384)
         Assert.InRange(Cut(form).Height, 276, 290)
         Assert.Equal({255, 127}, {Cut(form).GetPixel(10, 10).A, Cut(form).GetPixel(Cut(form).Width - 10, 10).A})
@@ -247,8 +247,8 @@ Public Class ShapeTests
         Assert.Equal(Rectangle.FromLTRB(263, 0, 271, 200), Range(form))
         Assert.Equal(New Size(8, 200), Cut(form).Size)
         ' The same with the top edge on tall photos.
-        form.SettingsTabs.SelectedTab = form.AdvancedTab
-        form.ApplyButton2.PerformClick()
+        form.MainTabs.SelectedTab = form.SettingsTab
+        form.SelectAllButton.PerformClick()
         open(200, 320)
         Drag(box, 128, 5, 128, 250)
         Assert.Equal(Rectangle.FromLTRB(0, 312, 200, 320), Range(form))
@@ -260,17 +260,17 @@ Public Class ShapeTests
     Public Sub TheOptionsAreSavedAndComeBackAtTheNextStart()
         If RunsElsewhere(AddressOf UserMask) Then Return
         Dim form = Start()
-        Click(form.ThumbnailSix)
-        form.QuaternaryRadio.Checked = True
-        form.EnableCheckBox3.Checked = False
-        Scroll(form.VolumeScrollBar, 204)
-        Scroll(form.OpacityScrollBar, 51)
-        form.GrayscaleCheckBox.Checked = True
-        form.EnableCheckBox2.Checked = True
-        form.ArchiveCheckBox.Checked = True
-        form.ShowHintCheckBox.Checked = False
+        Click(form.PageThumbnail1)
+        form.BlackWhiteBlendRadio.Checked = True
+        form.DarkenCheckBox.Checked = False
+        Scroll(form.ImageOpacityMaxScrollBar, 204)
+        Scroll(form.ImageOpacityMinScrollBar, 51)
+        form.InvertCheckBox.Checked = True
+        form.MirrorCheckBox.Checked = True
+        form.FlipOriginalCheckBox.Checked = True
+        form.RoughDragCheckBox.Checked = False
         Using answers As New Answers(Press("OK"))
-            form.LockCheckBox.Checked = True
+            form.ExactMatchCheckBox.Checked = True
         End Using
         form.Close()
         StartsAgain(NameOf(OptionsComeBack))
@@ -279,10 +279,10 @@ Public Class ShapeTests
     ''' <summary>The second start of TheOptionsAreSavedAndComeBackAtTheNextStart.</summary>
     Public Sub OptionsComeBack()
         Dim form = Start()
-        Assert.True(form.QuaternaryRadio.Checked And Not form.EnableCheckBox3.Checked)
-        Assert.Equal({204, 51}, {form.VolumeScrollBar.Value, form.OpacityScrollBar.Value})
-        Assert.True(form.GrayscaleCheckBox.Checked And form.EnableCheckBox2.Checked And form.ArchiveCheckBox.Checked)
-        Assert.True(form.LockCheckBox.Checked And Not form.ShowHintCheckBox.Checked)
+        Assert.True(form.BlackWhiteBlendRadio.Checked And Not form.DarkenCheckBox.Checked)
+        Assert.Equal({204, 51}, {form.ImageOpacityMaxScrollBar.Value, form.ImageOpacityMinScrollBar.Value})
+        Assert.True(form.InvertCheckBox.Checked And form.MirrorCheckBox.Checked And form.FlipOriginalCheckBox.Checked)
+        Assert.True(form.ExactMatchCheckBox.Checked And Not form.RoughDragCheckBox.Checked)
         Assert.Equal(81, Settings.Quality)
         ' Exact fit: the mask covers the whole photo. Black-white, tone inverted: every pixel but
         ' black gets the maximum 204, black the minimum 51. The mask is mirrored (gray left, black
@@ -297,28 +297,28 @@ Public Class ShapeTests
     Public Sub MaskPixelsGiveAlphaByModeAndTheOpacityBarsKeepTheirOrder()
         If RunsElsewhere(AddressOf UserMask) Then Return
         Dim form = Start()
-        Click(form.ThumbnailSix)
+        Click(form.PageThumbnail1)
         ' The lower bar cannot pass the upper one, and the upper one pushes the lower one up.
-        Scroll(form.VolumeScrollBar, 100)
-        Scroll(form.OpacityScrollBar, 150)
-        Assert.Equal(100, form.OpacityScrollBar.Value)
+        Scroll(form.ImageOpacityMaxScrollBar, 100)
+        Scroll(form.ImageOpacityMinScrollBar, 150)
+        Assert.Equal(100, form.ImageOpacityMinScrollBar.Value)
         Assert.Equal(0.0F, Settings.ZoomStep)
-        Scroll(form.VolumeScrollBar, 204)
-        Scroll(form.OpacityScrollBar, 51)
+        Scroll(form.ImageOpacityMaxScrollBar, 204)
+        Scroll(form.ImageOpacityMinScrollBar, 51)
         ' Alpha at a black (100,150), gray 128 (300,150) and, outside the shape, white (5,5) pixel.
         Dim expected As New Dictionary(Of RadioButton, Integer()) From {
-            {form.TertiaryRadio, {204, 127, 51}},
-            {form.SecondaryRadio, {204, 101, 0}},
-            {form.QuaternaryRadio, {204, 51, 51}}}
+            {form.NormalBlendRadio, {204, 127, 51}},
+            {form.MultiplyBlendRadio, {204, 101, 0}},
+            {form.BlackWhiteBlendRadio, {204, 51, 51}}}
         For Each pair In expected
             pair.Key.Checked = True
             Dim region = Cut(form)
             Assert.Equal(pair.Value, {region.GetPixel(100, 150).A, region.GetPixel(300, 150).A, region.GetPixel(5, 5).A})
         Next
-        form.EnableCheckBox3.Checked = True
+        form.DarkenCheckBox.Checked = True
         Assert.Equal({204, 204, 51}, {Cut(form).GetPixel(100, 150).A, Cut(form).GetPixel(300, 150).A, Cut(form).GetPixel(5, 5).A})
-        form.TertiaryRadio.Checked = True
-        form.GrayscaleCheckBox.Checked = True
+        form.NormalBlendRadio.Checked = True
+        form.InvertCheckBox.Checked = True
         Assert.Equal({51, 127, 204}, {Cut(form).GetPixel(100, 150).A, Cut(form).GetPixel(300, 150).A, Cut(form).GetPixel(5, 5).A})
     End Sub
 
@@ -338,16 +338,16 @@ Public Class ShapeTests
             g.FillEllipse(Brushes.Black, 0, 0, 60, 60)
             b.Save(made, Imaging.ImageFormat.Png)
         End Using
-        form.SettingsTabs.SelectedTab = form.GeneralTab
+        form.MainTabs.SelectedTab = form.MaskTab
         ' Seven masks: delete two, then in the editor take in a picture as a new mask.
         Using answers As New Answers(Press("Yes"), Choose(Path.Combine(masks, "old1.png")), Press("Yes"),
                                      Choose(Path.Combine(masks, "old2.png")), Press("Yes"), Cancel(),
                                      Edit("ImportButton"), Choose(made), Edit("ExitButton"))
-            form.SubmitButton.PerformClick()
+            form.CreateMaskButton.PerformClick()
         End Using
         Assert.Equal({"half.png", "made.png", "old3.png", "old4.png", "old5.png", "old6.png"}, Directory.GetFiles(masks).Select(AddressOf Path.GetFileName).OrderBy(Function(n) n))
         ' Six masks, six slots: the new one is the slot with a white corner.
-        Dim slot = {form.ThumbnailOne, form.ThumbnailTwo, form.ThumbnailThree, form.ThumbnailFour, form.ThumbnailFive, form.ThumbnailSix}.Single(
+        Dim slot = {form.PageThumbnail6, form.PageThumbnail5, form.PageThumbnail4, form.PageThumbnail3, form.PageThumbnail2, form.PageThumbnail1}.Single(
             Function(t) t.Enabled AndAlso New Bitmap(t.Image).GetPixel(3, 3).R = 255)
         Click(slot)
         Assert.True(Shows(Cut(form), slot.Image, Placed))
@@ -358,25 +358,25 @@ Public Class ShapeTests
         If RunsElsewhere(AddressOf UserMask) Then Return
         Dim form = Start()
         Dim mask = Path.Combine(Home, "Pictures", "切り抜き", "マスク", "half.png")
-        form.SettingsTabs.SelectedTab = form.GeneralTab
+        form.MainTabs.SelectedTab = form.MaskTab
         Using answers As New Answers(Choose(mask))
-            form.ExportButton.PerformClick()
+            form.LoadMaskButton.PerformClick()
         End Using
         Assert.Equal(0, Settings.Quality)
         Assert.Equal(mask, Settings.LastError)
-        Dim thumb As New Bitmap(form.ThumbnailBox28.Image)
+        Dim thumb As New Bitmap(form.BaseMaskBox.Image)
         Assert.Equal({0, 128}, {CInt(thumb.GetPixel(thumb.Width \ 4, 9).R), CInt(thumb.GetPixel(thumb.Width * 3 \ 4, 9).R)})
         Assert.True(Shows(Cut(form), Image.FromFile(mask), Placed))
         ' A name that UTF-8 cannot carry (a lone surrogate) fails the round trip and is refused.
         ' No file can have that name here and Mono's dialog refuses it, so its answer is set as its
         ' Open button would set it.
         Dim bad = Tuple.Create(Of String, Action(Of Form))("DialogForm", Sub(dialog)
-            GetType(FileDialog).GetField("fileNames", F).SetValue(form.LoadImageDialog, {Path.Combine(Home, "bad" & ChrW(&HD800) & ".png")})
-            GetType(FileDialog).GetField("disable_form_closed_event", F).SetValue(form.LoadImageDialog, True)
+            GetType(FileDialog).GetField("fileNames", F).SetValue(form.OpenMaskDialog, {Path.Combine(Home, "bad" & ChrW(&HD800) & ".png")})
+            GetType(FileDialog).GetField("disable_form_closed_event", F).SetValue(form.OpenMaskDialog, True)
             dialog.DialogResult = DialogResult.OK
         End Sub)
         Using answers As New Answers(bad, Press("OK"))
-            form.ExportButton.PerformClick()
+            form.LoadMaskButton.PerformClick()
             Assert.Equal({"このファイルはマスク画像には使えません"}, answers.Texts)
         End Using
         Assert.Equal(mask, Settings.LastError)

@@ -10,8 +10,8 @@ Public Class StartTests
         Dim settingsFile = Path.Combine(Home, ".config", "Galrero", "DragDrop", "形状切抜設定4.dat")
         Assert.True(File.Exists(settingsFile))
         Assert.NotNull(form.ThumbnailBox1.Image)
-        Assert.NotNull(form.IconPicture.Image)
-        Assert.NotNull(form.ThumbnailBox28.Image)
+        Assert.NotNull(form.MaskThumbnail46.Image)
+        Assert.NotNull(form.BaseMaskBox.Image)
         Assert.Equal(3, Settings.Quality)
 
         File.Delete(settingsFile)

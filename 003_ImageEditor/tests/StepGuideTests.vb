@@ -2,7 +2,7 @@ Imports System.Reflection
 Imports ImageEditor
 Imports Xunit
 
-' Job 18 of JOBS.md: the step guide (ShowGridCheckBox) and Next/Finish (CancelButton3).
+' Job 18 of JOBS.md: the step guide (GuideCheckBox) and Next/Finish (NextButton).
 Public Class StepGuideTests
 
     <Fact>
@@ -14,10 +14,10 @@ Public Class StepGuideTests
             Return
         End If
         Dim form = ShowMainForm()
-        Assert.True(form.ShowGridCheckBox.Checked)
-        Assert.Equal("加工する画像を読み込みます", form.NoteLabel2.Text)
+        Assert.True(form.GuideCheckBox.Checked)
+        Assert.Equal("加工する画像を読み込みます", form.GuideLabel.Text)
         ' Off, so closing does not reach the reveal that Mono cannot do (job 17).
-        form.ReadOnlyCheckBox.Checked = False
+        form.ShowOnExitCheckBox.Checked = False
 
         ' A picture opened as Windows names it; OnOpenClick hands LoadImage the dialog's path.
         Using picture As New Bitmap(300, 200)
@@ -25,30 +25,30 @@ Public Class StepGuideTests
             picture.Save(Path.Combine(Home, "photo.png"))
         End Using
         GetType(MainForm).GetMethod("LoadImage", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(form, {Home & "\photo.png"})
-        Assert.Equal("切り抜きに使うマスクを選択して下さい", form.NoteLabel2.Text)
+        Assert.Equal("切り抜きに使うマスクを選択して下さい", form.GuideLabel.Text)
 
         Drag(form.ThumbnailBox1, 5, 5, 5, 5)
-        form.CancelButton3.PerformClick()
-        Assert.Equal("画像上の切り抜きマスク位置をドラッグして調整して下さい", form.NoteLabel2.Text)
+        form.NextButton.PerformClick()
+        Assert.Equal("画像上の切り抜きマスク位置をドラッグして調整して下さい", form.GuideLabel.Text)
 
         Drag(form.PreviewImageBox, 128, 128, 140, 136)
-        form.CancelButton3.PerformClick()
-        Assert.Equal("型で切り抜いた画像の使用する範囲をドラッグして選択して下さい", form.NoteLabel2.Text)
+        form.NextButton.PerformClick()
+        Assert.Equal("型で切り抜いた画像の使用する範囲をドラッグして選択して下さい", form.GuideLabel.Text)
 
         Drag(form.HoverPictureBox, 120, 120, 110, 110)
-        form.CancelButton3.PerformClick()
-        Assert.StartsWith("切り抜いた画像上に重ねる文字を設定します", form.NoteLabel2.Text)
-        form.CancelButton3.PerformClick()
-        Assert.Equal("完成した画像を名前を付けて保存します", form.NoteLabel2.Text)
+        form.NextButton.PerformClick()
+        Assert.StartsWith("切り抜いた画像上に重ねる文字を設定します", form.GuideLabel.Text)
+        form.NextButton.PerformClick()
+        Assert.Equal("完成した画像を名前を付けて保存します", form.GuideLabel.Text)
 
         Using typing = TypeInFileDialog(form.SaveImageDialog, Path.Combine(Home, "cut.png")), boxes As New MessageBoxes()
-            form.ApplyButton.PerformClick()
+            form.SaveImageButton.PerformClick()
         End Using
-        Assert.StartsWith("全工程完了しました", form.NoteLabel2.Text)
-        Assert.Equal("終了", form.CancelButton3.Text)
+        Assert.StartsWith("全工程完了しました", form.GuideLabel.Text)
+        Assert.Equal("終了", form.NextButton.Text)
 
         ' Finish closes the window, which writes the settings, and ends the program.
         File.Delete(Path.Combine(Home, ".config", "Galrero", "DragDrop", "形状切抜設定4.dat"))
-        form.CancelButton3.PerformClick()
+        form.NextButton.PerformClick()
     End Sub
 End Class

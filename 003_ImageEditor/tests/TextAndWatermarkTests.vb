@@ -66,14 +66,14 @@ Public Class TextAndWatermarkTests
     Public Sub TypedTextInTheChosenFontBecomesTheShape()
         If RunsElsewhere() Then Return
         Dim form = ShowMainForm()
-        form.SettingsTabs.SelectedTab = form.GeneralTab
-        Dim start = MiddleRow(form.ThumbnailBox26)
+        form.MainTabs.SelectedTab = form.MaskTab
+        Dim start = MiddleRow(form.TextMaskBox)
         ' Two lines, broken as Mono's text box breaks them.
-        form.FilterTextBox.Text = "Cut" & vbLf & "Out"
+        form.MaskTextBox.Text = "Cut" & vbLf & "Out"
         Assert.Equal("Cut" & vbCrLf & "Out", Settings.Word)
-        Dim upright = MiddleRow(form.ThumbnailBox26)
+        Dim upright = MiddleRow(form.TextMaskBox)
         Assert.NotEqual(start, upright)
-        Dim shot = Shown(form.ThumbnailBox26)
+        Dim shot = Shown(form.TextMaskBox)
         Dim pixels = From x In Enumerable.Range(0, shot.Width) From y In Enumerable.Range(0, shot.Height) Select shot.GetPixel(x, y)
         Assert.Contains(pixels, Function(c) c.R < 128)
 
@@ -82,15 +82,15 @@ Public Class TextAndWatermarkTests
                             form.FontChooser.Font = New Font(serif, 12, FontStyle.Italic)
                             dialog.AcceptButton.PerformClick()
                         End Sub)
-            form.ClearButton.PerformClick()
+            form.FontButton.PerformClick()
         End Using
         Assert.Equal(serif, Settings.Separator)
         Assert.True(Settings.IsDragging)
-        Assert.NotEqual(upright, MiddleRow(form.ThumbnailBox26))
+        Assert.NotEqual(upright, MiddleRow(form.TextMaskBox))
 
         ' Choosing the text box makes the text the mask of the cut-out.
         Dim cut = MiddleRow(form.PreviewPicture)
-        Raise(form.ThumbnailBox26, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
+        Raise(form.TextMaskBox, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
         Assert.Equal(100, Settings.Quality)
         Assert.NotEqual(cut, MiddleRow(form.PreviewPicture))
         File.WriteAllLines(Path.Combine(Home, "cut.txt"), MiddleRow(form.PreviewPicture).Select(Function(c) CStr(c.ToArgb())))
@@ -117,17 +117,17 @@ Public Class TextAndWatermarkTests
     Public Sub CharactersThatDoNotSurviveTheRoundTripAreRefused()
         If RunsElsewhere() Then Return
         Dim form = ShowMainForm()
-        form.FilterTextBox.Text = "形"
-        form.SearchTextBox.Text = "見出し"
+        form.MaskTextBox.Text = "形"
+        form.InsertTextBox.Text = "見出し"
         Using boxes As New MessageBoxes()
-            form.FilterTextBox.Text = "形" & ChrW(&HD800)
+            form.MaskTextBox.Text = "形" & ChrW(&HD800)
             Assert.Equal({"この文字は使えません"}, boxes.Texts)
-            Assert.Equal("形", form.FilterTextBox.Text)
+            Assert.Equal("形", form.MaskTextBox.Text)
             Assert.Equal("形", Settings.Word)
 
-            form.SearchTextBox.Text = "見" & ChrW(&HD800)
+            form.InsertTextBox.Text = "見" & ChrW(&HD800)
             Assert.Equal(2, boxes.Texts.Count)
-            Assert.Equal(Settings.MessageTitle, form.SearchTextBox.Text)
+            Assert.Equal(Settings.MessageTitle, form.InsertTextBox.Text)
         End Using
     End Sub
 
@@ -144,16 +144,16 @@ Public Class TextAndWatermarkTests
                             Descendants(dialog).OfType(Of ComboBox)().First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = desktop & "\blue.png"
                             dialog.AcceptButton.PerformClick()
                         End Sub)
-            form.DropButton.PerformClick()
+            form.LoadImageButton.PerformClick()
         End Using
-        form.AutoSaveCheckBox.Checked = True
+        form.InsertTextCheckBox.Checked = True
         Using Answering(Sub(dialog)
                             DirectCast(dialog, InsertTextForm).InsertTextBox.Text = "Hello"
                             dialog.AcceptButton.PerformClick()
                         End Sub)
-            form.UndoButton.PerformClick()
+            form.InsertTextButton.PerformClick()
         End Using
-        Assert.Equal("Hello", form.SearchTextBox.Text)
+        Assert.Equal("Hello", form.InsertTextBox.Text)
         ' The caption is rendered only after the idle delay.
         WaitFor(Function() Settings.MessageTitle = "Hello")
         Assert.Equal("Hello", My.Forms.CaptionForm.CaptionBox.Text)
@@ -172,7 +172,7 @@ Public Class TextAndWatermarkTests
         Assert.True(CountYellow(preview, New Rectangle(half, half, half, half)) > 100)
 
         Using boxes As New MessageBoxes(), answers = Answering(Sub(dialog) dialog.AcceptButton.PerformClick())
-            form.ApplyButton.PerformClick()
+            form.SaveImageButton.PerformClick()
             Assert.Equal({"変更後の画像を保存しました"}, boxes.Texts)
         End Using
         Dim saved = Directory.GetFiles(Home, "*.png", SearchOption.AllDirectories).Single(Function(f) Path.GetFileName(f) <> "blue.png")
@@ -186,14 +186,14 @@ Public Class TextAndWatermarkTests
     Public Sub TheTextIsCentredAndItsOpacityFollowsTheBar()
         If RunsElsewhere() Then Return
         Dim form = ShowMainForm()
-        form.AutoSaveCheckBox.Checked = True
-        form.DeleteButton.PerformClick()
+        form.InsertTextCheckBox.Checked = True
+        form.CenterTextButton.PerformClick()
         Assert.Equal(128, Settings.MinWidth)
         Assert.Equal(128, Settings.MinHeight)
         Assert.Equal(0, Settings.Index)
 
-        form.ZoomScrollBar.Value = 51
-        Raise(form.ZoomScrollBar, "OnScroll", New ScrollEventArgs(ScrollEventType.EndScroll, 51))
+        form.TextOpacityScrollBar.Value = 51
+        Raise(form.TextOpacityScrollBar, "OnScroll", New ScrollEventArgs(ScrollEventType.EndScroll, 51))
         Dim alphas = From x In Enumerable.Range(0, Settings.ThumbnailBitmap.Width)
                      From y In Enumerable.Range(0, Settings.ThumbnailBitmap.Height)
                      Select CInt(Settings.ThumbnailBitmap.GetPixel(x, y).A)
@@ -204,14 +204,14 @@ Public Class TextAndWatermarkTests
     Public Sub TheWatermarkSetsShapeBlendPlaceAndTextAndAsksForAnImage()
         If RunsElsewhere() Then Return
         Dim form = ShowMainForm()
-        form.SettingsTabs.SelectedTab = form.AdvancedTab
+        form.MainTabs.SelectedTab = form.SettingsTab
         Using boxes As New MessageBoxes(), typing = TypeInFileDialog(form.OpenImageDialog, LoadSaveTests.Picture("photo.png", 400, 300)), answers = Answering(Sub(dialog)
                                                          If TypeOf dialog Is InsertTextForm Then
                                                              DirectCast(dialog, InsertTextForm).InsertTextBox.Text = "(c) 透かし"
                                                              dialog.AcceptButton.PerformClick()
                                                          End If
                                                      End Sub)
-            form.HelpButton2.PerformClick()
+            form.WatermarkButton.PerformClick()
             Assert.Equal({"透かしを入れたい画像を読み込んで下さい"}, boxes.Texts)
         End Using
         ' Shape 1, the first material by name (0000.png, the full frame), keeps the whole picture,
@@ -223,17 +223,17 @@ Public Class TextAndWatermarkTests
         Next
         Assert.True(CountYellow(cut, New Rectangle(0, 0, 400, 300)) > 0)
         Assert.Equal(1, Settings.Quality)
-        Assert.True(form.SecondaryRadio.Checked)
-        Assert.True(form.ModeTwoRadio.Checked)
+        Assert.True(form.MultiplyBlendRadio.Checked)
+        Assert.True(form.SaveToDesktopRadio.Checked)
         Assert.Equal(0, Settings.StepCount)
         Assert.True(Settings.IsReserved)
-        Assert.Equal("(c) 透かし", form.SearchTextBox.Text)
+        Assert.Equal("(c) 透かし", form.InsertTextBox.Text)
         Assert.True(Settings.IsPinned)
-        Assert.True(form.MuteCheckBox.Checked)
+        Assert.True(form.TextWatermarkCheckBox.Checked)
 
-        form.MuteCheckBox.Checked = False
+        form.TextWatermarkCheckBox.Checked = False
         Assert.False(Settings.IsPinned)
-        Assert.False(form.MuteCheckBox.Enabled)
+        Assert.False(form.TextWatermarkCheckBox.Enabled)
     End Sub
 
     <Fact>
@@ -248,10 +248,10 @@ Public Class TextAndWatermarkTests
         engine.ResetDefaults()
 
         Dim form = ShowMainForm()
-        Assert.Equal("保存した文字", form.SearchTextBox.Text)
+        Assert.Equal("保存した文字", form.InsertTextBox.Text)
         Assert.Equal(FontFamily.GenericSerif.Name, Settings.MessageFont.Name)
-        form.SearchTextBox.Text = "次の" & vbCrLf & "文字"
-        WaitFor(Function() Settings.MessageTitle = form.SearchTextBox.Text)
+        form.InsertTextBox.Text = "次の" & vbCrLf & "文字"
+        WaitFor(Function() Settings.MessageTitle = form.InsertTextBox.Text)
         form.Close()
 
         engine.ResetDefaults()

@@ -18,7 +18,7 @@ Public Class ViewerTests
     Private Shared Function OpenPhoto(ByVal form As MainForm) As String
         Dim photo = LoadSaveTests.Picture("photo.png", 40, 30)
         Using typing = TypeInFileDialog(form.OpenImageDialog, photo)
-            form.DropButton.PerformClick()
+            form.LoadImageButton.PerformClick()
         End Using
         Return photo
     End Function
@@ -44,7 +44,7 @@ Public Class ViewerTests
                                     Threading.Thread.Sleep(500)
                                 Loop
                             End Sub)
-        form.ImportButton2.PerformClick()
+        form.ShowInViewerButton.PerformClick()
         Assert.True(user.Wait(0))
         Assert.StartsWith(Path.Combine(Home, "Pictures"), shown)
         Assert.Equal(0, corner.A)
@@ -55,12 +55,12 @@ Public Class ViewerTests
     Public Sub OnExitWithShowOnExitCheckedTheSavedCutOutIsRevealedAndShownInTheViewer()
         If RunsElsewhere(check:=Sub(output) Assert.Matches("explorer: opens /\S+ selecting /\S+/cut\.png", output)) Then Return
         Dim form = ShowMainForm()
-        Assert.True(form.ReadOnlyCheckBox.Checked)
+        Assert.True(form.ShowOnExitCheckBox.Checked)
         OpenPhoto(form)
         Dim saved = Path.Combine(Home, "cut.png")
         Using typing = TypeInFileDialog(form.SaveImageDialog, saved), boxes As New MessageBoxes()
-            form.SettingsTabs.SelectedTab = form.ThemeTab
-            form.ApplyButton.PerformClick()
+            form.MainTabs.SelectedTab = form.LoadSaveTab
+            form.SaveImageButton.PerformClick()
         End Using
         Assert.True(File.Exists(saved))
 
@@ -96,8 +96,8 @@ Public Class ViewerTests
             Return
         End If
         Dim form = ShowMainForm()
-        Assert.False(form.DropButton.Visible)
-        Assert.False(form.ApplyButton.Visible)
+        Assert.False(form.LoadImageButton.Visible)
+        Assert.False(form.SaveImageButton.Visible)
         form.Close()
     End Sub
 
@@ -110,7 +110,7 @@ Public Class ViewerTests
         File.Move(viewer, viewer & ".away")
         Try
             Dim form = ShowMainForm()
-            Assert.Equal(OpenPhoto(form), form.HintLabel.Text)
+            Assert.Equal(OpenPhoto(form), form.FileNameLabel.Text)
             Assert.Equal("", form.SelectedViewerPath)
         Finally
             File.Move(viewer & ".away", viewer)
@@ -124,7 +124,7 @@ Public Class ViewerTests
         If RunsElsewhere() Then Return
         Directory.CreateDirectory(Path.Combine(Home, ".config", "Galrero", "起動時刻管理_"))
         Dim form = ShowMainForm()
-        Assert.Equal(OpenPhoto(form), form.HintLabel.Text)
+        Assert.Equal(OpenPhoto(form), form.FileNameLabel.Text)
         Assert.EndsWith("半透明Viewer2.exe", form.SelectedViewerPath)
     End Sub
 End Class
