@@ -819,10 +819,10 @@ Partial Public Class MainForm
             Dim prompt As String
             prompt = "マスク画像をいくつか削除しますか"
             If Settings.ShowDialogMessage(prompt, MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
-SelectFile:     FileDialog.InitialDirectory = ImageFolder
-                If FileDialog.ShowDialog() = System.Windows.Forms.DialogResult.Cancel Then GoTo ShowEditor
+SelectFile:     DeleteMaskDialog.InitialDirectory = ImageFolder
+                If DeleteMaskDialog.ShowDialog() = System.Windows.Forms.DialogResult.Cancel Then GoTo ShowEditor
                 Dim fileName As String
-                fileName = FileDialog.FileName
+                fileName = DeleteMaskDialog.FileName
                 prompt = fileName & "を削除しますか"
                 If Settings.ShowDialogMessage(prompt, MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                     ' Kill deletes at once; the file dialog then reopens so more files can be

@@ -495,9 +495,9 @@ Partial Public Class MainForm
         CropButton.Size = New Size(64 * Settings.MinScale, 40 * Settings.MinScale)
         CropButton.Font = BaseFont
 
-        CancelButton.Location = New Point(1032 * Settings.MinScale, 160 * Settings.MinScale)
-        CancelButton.Size = New Size(64 * Settings.MinScale, 40 * Settings.MinScale)
-        CancelButton.Font = BaseFont
+        RangeButton.Location = New Point(1032 * Settings.MinScale, 160 * Settings.MinScale)
+        RangeButton.Size = New Size(64 * Settings.MinScale, 40 * Settings.MinScale)
+        RangeButton.Font = BaseFont
 
         ContentPanel.Location = New Point(12 * Settings.MinScale, 10 * Settings.MinScale)
         ContentPanel.Size = New Size(396 * Settings.MinScale, 446 * Settings.MinScale)

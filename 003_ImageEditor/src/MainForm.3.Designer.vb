@@ -10,7 +10,7 @@ Partial Class MainForm
     Friend WithEvents PageThumbnail3 As System.Windows.Forms.PictureBox
     Friend WithEvents PageThumbnail2 As System.Windows.Forms.PictureBox
     Friend WithEvents PageThumbnail1 As System.Windows.Forms.PictureBox
-    Friend WithEvents FileDialog As System.Windows.Forms.OpenFileDialog
+    Friend WithEvents DeleteMaskDialog As System.Windows.Forms.OpenFileDialog
     Friend WithEvents TextOpacityScrollBar As System.Windows.Forms.HScrollBar
     Friend WithEvents TextOpacityLabel As System.Windows.Forms.Label
     Friend WithEvents MeasureRadio As System.Windows.Forms.RadioButton

@@ -333,7 +333,7 @@ Partial Public Class MainForm
     ''' <summary>
     ''' 頂点座標から、小さいほうの座標を決める（マウスup）
     ''' </summary>
-    Private Sub OnRangeClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CancelButton.Click
+    Private Sub OnRangeClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RangeButton.Click
         ApplyCrop()
 
     End Sub

@@ -16,8 +16,8 @@ Partial Class MainForm
         Me.OpenImageDialog = New OpenFileDialog
         Me.SaveImageDialog = New SaveFileDialog
         Me.OpenMaskDialog = New OpenFileDialog
-        Me.FileDialog = New OpenFileDialog
-        Me.FileDialog.Filter = "マスク画像|*.png;*.jpg"
+        Me.DeleteMaskDialog = New OpenFileDialog
+        Me.DeleteMaskDialog.Filter = "マスク画像|*.png;*.jpg"
 
         Me.MainImageBox = New PictureBox
         Me.PreviewImageBox = New PictureBox
@@ -113,7 +113,7 @@ Partial Class MainForm
         Me.LoadImageButton = New Button
         Me.SaveImageButton = New Button
         Me.CropButton = New Button
-        Me.CancelButton = New Button
+        Me.RangeButton = New Button
         Me.FullSizeButton = New Button
         Me.LoadMaskButton = New Button
         Me.FontButton = New Button
@@ -238,7 +238,7 @@ Partial Class MainForm
         Me.LoadImageButton.AllowDrop = True
         Me.SaveImageButton.Text = "画像保存"
         Me.CropButton.Text = "切抜"
-        Me.CancelButton.Text = "範囲"
+        Me.RangeButton.Text = "範囲"
         Me.FullSizeButton.Text = "フルサイズ"
         Me.LoadMaskButton.Text = "マスク読込"
         Me.FontButton.Text = "フォント"
@@ -390,7 +390,7 @@ Partial Class MainForm
         Me.SettingsTab.Controls.Add(Me.ContentPanel)
         Me.MainTabs.TabPages.AddRange(New TabPage() {Me.LoadSaveTab, Me.MaskTab, Me.SettingsTab})
         Me.ButtonPanel.Controls.AddRange(New Control() {Me.HelpButton, Me.OkButton, Me.BrowseButton, Me.ExportButton2, Me.ImportButton, Me.RefreshButton, Me.CloseButton, Me.DetailLabel2, Me.DescriptionLabel, Me.FooterLabel, Me.MessageLabel, Me.WarningLabel, Me.InfoLabel2})
-        Me.Controls.AddRange(New Control() {Me.AutoCutoutLabel, Me.GuideLabel, Me.FileNameLabel, Me.MainImageBox, Me.PreviewImageBox, Me.HoverPictureBox, Me.PreviewPicture, Me.OriginalImageLabel, Me.CutImageLabel, Me.CroppedImageLabel, Me.RangeImageLabel, Me.MainTabs, Me.NextButton, Me.GuideCheckBox, Me.TopMostCheckBox, Me.CropButton, Me.CancelButton, Me.ZoomInButton, Me.ShrinkButton, Me.VerifyButton, Me.ButtonPanel, Me.RedoButton, Me.ScoreLabel, Me.StartupPathLabel, Me.HighlightLabel, Me.ContentBoundsBox})
+        Me.Controls.AddRange(New Control() {Me.AutoCutoutLabel, Me.GuideLabel, Me.FileNameLabel, Me.MainImageBox, Me.PreviewImageBox, Me.HoverPictureBox, Me.PreviewPicture, Me.OriginalImageLabel, Me.CutImageLabel, Me.CroppedImageLabel, Me.RangeImageLabel, Me.MainTabs, Me.NextButton, Me.GuideCheckBox, Me.TopMostCheckBox, Me.CropButton, Me.RangeButton, Me.ZoomInButton, Me.ShrinkButton, Me.VerifyButton, Me.ButtonPanel, Me.RedoButton, Me.ScoreLabel, Me.StartupPathLabel, Me.HighlightLabel, Me.ContentBoundsBox})
     End Sub
 
     Private _displayBitmap As New System.Drawing.Bitmap(256, 256)
