@@ -189,7 +189,7 @@ Public Class ShapeTests
         ' The right edge dragged but not released is cut by the range button.
         Drag(box, 190, 90, 128, 90, release:=False)
         Assert.Equal(256, Cut(form).Width)
-        form.CancelButton.PerformClick()
+        form.RangeButton.PerformClick()
         Assert.Equal(200 - 56, Cut(form).Width)
         form.MainTabs.SelectedTab = form.SettingsTab
         form.SelectAllButton.PerformClick()
