@@ -40,12 +40,7 @@ Partial Public Class MainForm
     Friend WithEvents StatusLabel As System.Windows.Forms.Label
     Friend WithEvents CropButton As System.Windows.Forms.Button
     Friend WithEvents HoverPictureBox As System.Windows.Forms.PictureBox
-    ''' <summary>
-    ''' Shadows is needed because Form already has a RangeButton property. Inside this class,
-    ''' RangeButton therefore means this Button, not the form's Escape-key button setting. Code
-    ''' that wants that setting has to go through MyBase.RangeButton.
-    ''' </summary>
-    Friend Shadows WithEvents RangeButton As System.Windows.Forms.Button
+    Friend WithEvents RangeButton As System.Windows.Forms.Button
     Friend WithEvents FullSizeButton As System.Windows.Forms.Button
     Friend WithEvents ThumbnailBox7 As System.Windows.Forms.PictureBox
     Friend WithEvents LoadMaskButton As System.Windows.Forms.Button
