@@ -26,7 +26,7 @@ Partial Class DragDropForm
         Me.components = New System.ComponentModel.Container
         Me.LabelDragMsg = New System.Windows.Forms.Label
         Me.LabelErrMsg = New System.Windows.Forms.Label
-        Me.Timer1 = New System.Windows.Forms.Timer(Me.components)
+        Me.MessageTimer = New System.Windows.Forms.Timer(Me.components)
         Me.SuspendLayout()
         '
         'LabelDragMsg
@@ -52,10 +52,10 @@ Partial Class DragDropForm
         Me.LabelErrMsg.TextAlign = System.Drawing.ContentAlignment.MiddleCenter
         Me.LabelErrMsg.Visible = False
         '
-        'Timer1
+        'MessageTimer
         '
-        Me.Timer1.Enabled = True
-        Me.Timer1.Interval = 1000
+        Me.MessageTimer.Enabled = True
+        Me.MessageTimer.Interval = 1000
         '
         'FormDrag
         '
@@ -78,6 +78,6 @@ Partial Class DragDropForm
     End Sub
     Friend WithEvents LabelDragMsg As System.Windows.Forms.Label
     Friend WithEvents LabelErrMsg As System.Windows.Forms.Label
-    Friend WithEvents Timer1 As System.Windows.Forms.Timer
+    Friend WithEvents MessageTimer As System.Windows.Forms.Timer
 End Class
 End Namespace

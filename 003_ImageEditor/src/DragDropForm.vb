@@ -148,8 +148,8 @@ ErrRtn:
     End Sub
 
     ''' <summary>メッセージタイマー</summary>
-    Private Sub Timer1_Tick(ByVal sender As Object, _
-                    ByVal e As EventArgs) Handles Timer1.Tick
+    Private Sub MessageTimer_Tick(ByVal sender As Object, _
+                    ByVal e As EventArgs) Handles MessageTimer.Tick
 
         ' Static keeps the count between ticks. With the 1000 ms interval, a reset request hides
         ' the warning on the third tick, counting the tick that sees the request.

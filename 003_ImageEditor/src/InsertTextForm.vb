@@ -19,7 +19,7 @@ Public Class InsertTextForm
         AcceptButton = OkButton
     End Sub
 
-    Private Sub OnTextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles InsertTextBox.TextChanged
+    Private Sub OnInsertTextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles InsertTextBox.TextChanged
         PreviewBox.Invalidate()
     End Sub
 

@@ -1,7 +1,7 @@
 Namespace ImageEditor
 Public Class LoadingForm
 
-    Private BoolOnce As Boolean = False
+    Private _isScaling As Boolean = False
 
     Public Sub New()
         ' この呼び出しは、Windows フォーム デザイナで必要です。
@@ -14,7 +14,7 @@ Public Class LoadingForm
     ''' <summary>
     ''' Scales the window first, then pins it top-most at the upper-left corner of the screen.
     ''' </summary>
-    Private Sub FormPrint_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub LoadingForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         AdjustControls()
 
         TopMost = True
@@ -36,10 +36,10 @@ Public Class LoadingForm
     ''' フォームの大きさを倍率に合わせて調節する
     ''' </summary>
     Private Sub AdjustControls()
-        If BoolOnce = True Then Exit Sub
+        If _isScaling = True Then Exit Sub
         ' The flag only blocks a nested call while resizing. It is cleared at the end, so a later
         ' call runs again. For example, MinScale 1.5 gives a 398 by 32 client area.
-        BoolOnce = True
+        _isScaling = True
 
         '初期のクライアント領域の大きさに倍率を掛ける
         ClientSize = New Size( _
@@ -50,7 +50,7 @@ Public Class LoadingForm
         Dim StFont As Font = New Font(DefaultFont.Name, 9 * Settings.MaxScale * Settings.MinScale)
         Font = StFont
 
-        BoolOnce = False
+        _isScaling = False
     End Sub
 
 End Class
