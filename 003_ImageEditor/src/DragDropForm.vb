@@ -252,26 +252,26 @@ ErrRtn:
         ' Designer sizes are multiplied by MinScale, and CInt rounds halves to even. At 1.5,
         ' 225×113 becomes 338×170.
         Me.ClientSize = New Size( _
-            CInt(CType(225 * Settings.MinScale, Single)), _
-            CInt(CType(113 * Settings.MinScale, Single)))
+            CInt(225 * Settings.MinScale), _
+            CInt(113 * Settings.MinScale))
 
         LabelDragMsg.Font = New Font( _
-            "MS UI Gothic", CType(20 * Settings.MaxScale * Settings.MinScale, Single), _
+            "MS UI Gothic", 20 * Settings.MaxScale * Settings.MinScale, _
             System.Drawing.FontStyle.Regular, GraphicsUnit.Point, CType(128, Byte))
         LabelDragMsg.Location = New Point( _
-            CInt(CType(8 * Settings.MinScale, Single)), CInt(CType(8 * Settings.MinScale, Single)))
+            CInt(8 * Settings.MinScale), CInt(8 * Settings.MinScale))
         LabelDragMsg.Size = New Size( _
-            CInt(CType(208 * Settings.MinScale, Single)), _
-            CInt(CType(96 * Settings.MinScale, Single)))
+            CInt(208 * Settings.MinScale), _
+            CInt(96 * Settings.MinScale))
 
         LabelErrMsg.Font = New Font( _
-            "MS UI Gothic", CType(20 * Settings.MaxScale * Settings.MinScale, Single), _
+            "MS UI Gothic", 20 * Settings.MaxScale * Settings.MinScale, _
             System.Drawing.FontStyle.Bold, GraphicsUnit.Point, CType(128, Byte))
         LabelErrMsg.Location = New Point( _
-            CInt(CType(0 * Settings.MinScale, Single)), CInt(CType(0 * Settings.MinScale, Single)))
+            CInt(0 * Settings.MinScale), CInt(0 * Settings.MinScale))
         LabelErrMsg.Size = New Size( _
-            CInt(CType(224 * Settings.MinScale, Single)), _
-            CInt(CType(112 * Settings.MinScale, Single)))
+            CInt(224 * Settings.MinScale), _
+            CInt(112 * Settings.MinScale))
 
         _isScaling = False
 

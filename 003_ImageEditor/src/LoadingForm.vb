@@ -47,8 +47,7 @@ Public Class LoadingForm
             CInt(21 * Settings.MinScale))
 
         ' Font のサイズ調整
-        Dim StFont As Font = New Font(DefaultFont.Name, 9 * Settings.MaxScale * Settings.MinScale)
-        Font = StFont
+        Font = New Font(DefaultFont.Name, 9 * Settings.MaxScale * Settings.MinScale)
 
         _isScaling = False
     End Sub
