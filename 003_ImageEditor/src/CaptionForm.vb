@@ -24,12 +24,12 @@ Public Class CaptionForm
     End Sub
 
     Public Sub ApplyCaption()
-        Dim font As Font = Settings.MessageFont
+        Dim captionFont As Font = Settings.MessageFont
         Using path As New GraphicsPath
             ' An empty caption still gives a one-pixel transparent bitmap.
-            path.AddString(Settings.MessageTitle & "", font.FontFamily, CInt(font.Style), font.SizeInPoints * 96 / 72, New PointF(0, 0), StringFormat.GenericDefault)
+            path.AddString(Settings.MessageTitle & "", captionFont.FontFamily, CInt(captionFont.Style), captionFont.SizeInPoints * 96 / 72, New PointF(0, 0), StringFormat.GenericDefault)
             Dim bounds As RectangleF = path.GetBounds()
-            Dim outline As Single = Math.Max(2, font.SizeInPoints / 16)
+            Dim outline As Single = Math.Max(2, captionFont.SizeInPoints / 16)
             Using move As New Matrix
                 move.Translate(outline - bounds.X, outline - bounds.Y)
                 path.Transform(move)

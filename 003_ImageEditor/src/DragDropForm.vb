@@ -63,25 +63,25 @@ Public Class DragDropForm
     Private Sub DragDropForm_DragDrop(ByVal sender As Object, _
                     ByVal e As DragEventArgs) Handles Me.DragDrop
 
-        Dim dir As String, fi As String
+        Dim pathLine As String, fi As String
         ' Only the first of several dropped items is used.
-        Dim fna() As String = CType(e.Data.GetData(DataFormats.FileDrop), String())
-        fi = "" : dir = fna(0) & vbNewLine
+        Dim droppedPaths() As String = CType(e.Data.GetData(DataFormats.FileDrop), String())
+        fi = "" : pathLine = droppedPaths(0) & vbNewLine
 
-        ' vbNewLine adds two characters and Mid drops the last two, so dirOrg equals the first
+        ' vbNewLine adds two characters and Mid drops the last two, so droppedPath equals the first
         ' dropped path. For example, "C:\a.png" becomes 10 characters and is cut back to 8.
-        Dim dirOrg As String = Mid(dir, 1, Len(dir) - 2)
-        Dim fn As String = dirOrg
-        Dim ex As String = IO.Path.GetExtension(dirOrg)
-        Dim fname As String = IO.Path.GetFileName(dirOrg)
+        Dim droppedPath As String = Mid(pathLine, 1, Len(pathLine) - 2)
+        Dim fn As String = droppedPath
+        Dim ex As String = IO.Path.GetExtension(droppedPath)
+        Dim fname As String = IO.Path.GetFileName(droppedPath)
 
         'リンク(ショートカット)ファイルの場合
         If ex.ToLower = ".lnk" Then
-            Dim fipath As String
-            Dim iconId As Boolean
+            Dim iconPath As String
+            Dim targetExists As Boolean
             ' fn, ex and fname are replaced with the shortcut target, so the folder and image
             ' checks below apply to the target, not to the .lnk file.
-            My.Forms.MainForm.ResolveShortcut(dirOrg, fn, fipath, iconId)
+            My.Forms.MainForm.ResolveShortcut(droppedPath, fn, iconPath, targetExists)
             ex = IO.Path.GetExtension(fn)
             fname = IO.Path.GetFileName(fn)
         End If
