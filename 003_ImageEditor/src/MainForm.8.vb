@@ -113,34 +113,34 @@ Partial Public Class MainForm
     End Sub
 
     ''' <summary>
-    ''' _sourceImage must be loaded, since its Width and Height are divisors below. The factor i
-    ''' makes the longer preview side 128 units whatever the box size.
+    ''' _sourceImage must be loaded, since its Width and Height are divisors below. The factor
+    ''' unitScale makes the longer preview side 128 units whatever the box size.
     ''' </summary>
     Public Sub ComputeCanvasLayout()
 
-        Dim i As Single
+        Dim unitScale As Single
 
-        i = (256 / PreviewImageBox.Width)
-        Settings.PreviewWidth = (PreviewImageBox.Width / 2) * i
-        Settings.PreviewHeight = (PreviewImageBox.Height / 2) * i
+        unitScale = (256 / PreviewImageBox.Width)
+        Settings.PreviewWidth = (PreviewImageBox.Width / 2) * unitScale
+        Settings.PreviewHeight = (PreviewImageBox.Height / 2) * unitScale
         Settings.FrameWidth = Settings.PreviewWidth
         Settings.FrameHeight = Settings.PreviewHeight
         Settings.Mode = 0
 
         ' Frame values keep the source aspect, while the shorter Preview side is raised to match
-        ' the longer one. Example: box 512 x 512 and source 800 x 400 give i = 0.5, Frame 128 x 64
-        ' and Preview 128 x 128.
+        ' the longer one. Example: box 512 x 512 and source 800 x 400 give unitScale = 0.5, Frame
+        ' 128 x 64 and Preview 128 x 128.
         If _sourceImage.Width >= _sourceImage.Height Then
-            Settings.PreviewWidth = (PreviewImageBox.Width / 2) * i
-            Settings.PreviewHeight = (PreviewImageBox.Height / 2) * (_sourceImage.Height / _sourceImage.Width) * i
+            Settings.PreviewWidth = (PreviewImageBox.Width / 2) * unitScale
+            Settings.PreviewHeight = (PreviewImageBox.Height / 2) * (_sourceImage.Height / _sourceImage.Width) * unitScale
             Settings.FrameWidth = Settings.PreviewWidth
             Settings.FrameHeight = Settings.PreviewHeight
             ' (a - b) / 2 * 2 equals a - b under floating division, so PreviewHeight ends equal to
             ' PreviewWidth.
             Settings.PreviewHeight += (Settings.PreviewWidth - Settings.PreviewHeight) / 2 * 2
         Else
-            Settings.PreviewWidth = (PreviewImageBox.Height / 2) * (_sourceImage.Width / _sourceImage.Height) * i
-            Settings.PreviewHeight = (PreviewImageBox.Width / 2) * i
+            Settings.PreviewWidth = (PreviewImageBox.Height / 2) * (_sourceImage.Width / _sourceImage.Height) * unitScale
+            Settings.PreviewHeight = (PreviewImageBox.Width / 2) * unitScale
             Settings.FrameWidth = Settings.PreviewWidth
             Settings.FrameHeight = Settings.PreviewHeight
             Settings.PreviewWidth += (Settings.PreviewHeight - Settings.PreviewWidth) / 2 * 2
@@ -149,10 +149,10 @@ Partial Public Class MainForm
 
     Private Sub OpenMaskImage(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExportButton.Click
 
-        Dim s As Bitmap
-        Dim tr As Bitmap
-        Dim pr As Boolean
-        Dim iz As String
+        Dim maskSource As Bitmap
+        Dim stretched As Bitmap
+        Dim usable As Boolean
+        Dim maskPath As String
         Dim g As Graphics
 
         SuspendTopMost()
@@ -177,28 +177,28 @@ Partial Public Class MainForm
             Exit Sub
         End If
 
-        iz = LoadImageDialog.FileName
+        maskPath = LoadImageDialog.FileName
 
-        pr = False
-        _engine.VerifyRoundTrip(iz, pr)
-        If pr = False Then
+        usable = False
+        _engine.VerifyRoundTrip(maskPath, usable)
+        If usable = False Then
             Settings.ShowDialogMessage("このファイルはマスク画像には使えません")
             RestoreTopMost()
             Exit Sub
         End If
-        Settings.LastError = iz
+        Settings.LastError = maskPath
 
         ' The mask is drawn stretched to the size of _baseBitmap. The loaded bitmap is then
         ' disposed, which releases the file that Bitmap.FromFile keeps open.
-        s = CType(Bitmap.FromFile(iz), Bitmap)
-        tr = New Bitmap(_baseBitmap.Width, _baseBitmap.Height)
-        g = System.Drawing.Graphics.FromImage(tr)
-        g.DrawImage(s, 0, 0, tr.Width, tr.Height)
+        maskSource = CType(Bitmap.FromFile(maskPath), Bitmap)
+        stretched = New Bitmap(_baseBitmap.Width, _baseBitmap.Height)
+        g = System.Drawing.Graphics.FromImage(stretched)
+        g.DrawImage(maskSource, 0, 0, stretched.Width, stretched.Height)
         g.Dispose()
-        ' A clone goes to the picture box, so disposing tr does not affect what it shows.
-        ThumbnailBox28.Image = CType(tr.Clone, Image)
-        s.Dispose()
-        tr.Dispose()
+        ' A clone goes to the picture box, so disposing stretched does not affect what it shows.
+        ThumbnailBox28.Image = CType(stretched.Clone, Image)
+        maskSource.Dispose()
+        stretched.Dispose()
 
         ' Quality is reset to 0 so that preset 0 is applied for the new mask.
         Settings.Quality = 0
@@ -241,14 +241,14 @@ Partial Public Class MainForm
 
     Private Sub ValidateTextInput(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FilterTextBox.TextChanged
 
-        Dim i As String
-        Dim j As Boolean
+        Dim typedText As String
+        Dim usable As Boolean
 
-        i = FilterTextBox.Text
+        typedText = FilterTextBox.Text
 
-        j = False
-        _engine.VerifyRoundTrip(i, j)
-        If j = False Then
+        usable = False
+        _engine.VerifyRoundTrip(typedText, usable)
+        If usable = False Then
             Settings.ShowDialogMessage("この文字は使えません")
             ' Restoring the last accepted word raises TextChanged again, which validates and
             ' renders that word.
@@ -268,22 +268,22 @@ Partial Public Class MainForm
     Private Sub RenderTextPreview()
 
         Dim tempbmp As Bitmap
-        Dim temp As Integer
-        Dim pic_font As System.Drawing.Font
-        Dim pic_temp As Integer
+        Dim lineBreaks As Integer
+        Dim textFont As System.Drawing.Font
+        Dim longestLine As Integer
         Dim p_temp As Integer
         Dim tempgfx As System.Drawing.Graphics
         Dim temp2 As Integer
         Dim temp3 As Integer
-        Dim temp4 As Integer
-        Dim s2 As String
+        Dim measuredWidth As Integer
+        Dim wordText As String
         Dim i As Integer
-        Dim temp_font As Integer
-        Dim temp_cr As Integer
-        Dim temp_row As Integer
-        Dim temp_column As Integer
-        Dim temp_a As Integer
-        Dim temp_b As Integer
+        Dim pointSize As Integer
+        Dim thumbLeft As Integer
+        Dim thumbTop As Integer
+        Dim thumbWidth As Integer
+        Dim thumbHeight As Integer
+        Dim measuredHeight As Integer
 
         ' Skipped only while initialising and busy, unless Quality is 100.
         If _isInitializing = True Then
@@ -292,58 +292,58 @@ Partial Public Class MainForm
             End If
         End If
 
-        s2 = Settings.Word
-        If s2 = "" Then s2 = " "
+        wordText = Settings.Word
+        If wordText = "" Then wordText = " "
 
-        temp = 0
-        pic_temp = 0
+        lineBreaks = 0
+        longestLine = 0
         temp2 = 0
 
-        ' A line break is counted on CR only; LF is skipped, so CRLF counts once. temp ends as the
-        ' number of breaks and pic_temp as the longest line length.
-        For i = 1 To Len(s2)
-            If Mid(s2, i, 1) = vbCr Then
-                temp += 1
+        ' A line break is counted on CR only; LF is skipped, so CRLF counts once. lineBreaks ends as
+        ' the number of breaks and longestLine as the longest line length.
+        For i = 1 To Len(wordText)
+            If Mid(wordText, i, 1) = vbCr Then
+                lineBreaks += 1
                 temp2 = 0
             Else
-                If Mid(s2, i, 1) = vbLf Then
+                If Mid(wordText, i, 1) = vbLf Then
                 Else
                     temp2 += 1
-                    If temp2 >= pic_temp Then
-                        pic_temp = temp2
+                    If temp2 >= longestLine Then
+                        longestLine = temp2
                     End If
                 End If
             End If
         Next
 
-        Settings.Step = temp + 1
+        Settings.Step = lineBreaks + 1
 
-        temp_font = 1024
-        pic_font = New Font(Settings.Separator, temp_font)
+        pointSize = 1024
+        textFont = New Font(Settings.Separator, pointSize)
 
-        p_temp = pic_temp + temp + 1
+        p_temp = longestLine + lineBreaks + 1
         ' The font size is 1024 divided by (longest line + line count) once that sum exceeds 6,
         ' and never below 12. Example: a single 10-character line gives 1024 / 11 = 93.
-        If p_temp > 6 Then temp_font = temp_font / p_temp
-        If temp_font < 12 Then temp_font = 12
+        If p_temp > 6 Then pointSize = pointSize / p_temp
+        If pointSize < 12 Then pointSize = 12
 
         ' ApplyFontStyle only replaces the font it is given, so the first one is done with here.
-        pic_font.Dispose()
-        ApplyFontStyle(temp_font, pic_font)
+        textFont.Dispose()
+        ApplyFontStyle(pointSize, textFont)
 
-        temp2 = temp_font * pic_temp * 1.7
-        temp3 = temp_font * (temp + 1) * 2 * 0.7
+        temp2 = pointSize * longestLine * 1.7
+        temp3 = pointSize * (lineBreaks + 1) * 2 * 0.7
 
         ' The Integer arguments pass through ByRef Object, so the Single measurements come back
         ' rounded to whole pixels.
-        Call MeasureTextSize(temp4, temp_b)
-        tempbmp = New Bitmap(temp4 + 2, temp_b + 1)
+        Call MeasureTextSize(measuredWidth, measuredHeight)
+        tempbmp = New Bitmap(measuredWidth + 2, measuredHeight + 1)
         tempgfx = Graphics.FromImage(tempbmp)
 
         tempgfx.FillRectangle(Brushes.White, 0, 0, tempbmp.Width, tempbmp.Height)
-        tempgfx.DrawString(s2, pic_font, System.Drawing.Brushes.Black, 0, 0)
+        tempgfx.DrawString(wordText, textFont, System.Drawing.Brushes.Black, 0, 0)
         tempgfx.Dispose()
-        pic_font.Dispose()
+        textFont.Dispose()
         ' A clone goes to ThumbnailBox26, so disposing tempbmp leaves the preview intact. The
         ' image it replaces is read nowhere else (RefreshPreview clones it), so it is disposed.
         Dim oldThumbnail As Image = ThumbnailBox26.Image
@@ -354,16 +354,16 @@ Partial Public Class MainForm
 
         If Settings.Quality = 100 Then RefreshPreview()
 
-        temp_cr = ThumbnailBox26.Left
-        temp_row = ThumbnailBox26.Top
-        temp_column = ThumbnailBox26.Width
-        temp_a = ThumbnailBox26.Height
+        thumbLeft = ThumbnailBox26.Left
+        thumbTop = ThumbnailBox26.Top
+        thumbWidth = ThumbnailBox26.Width
+        thumbHeight = ThumbnailBox26.Height
 
         ' NoteLabel sits 4 pixels outside ThumbnailBox26 on every side, framing it.
-        NoteLabel.Left = temp_cr - 4
-        NoteLabel.Top = temp_row - 4
-        NoteLabel.Width = temp_column + 8
-        NoteLabel.Height = temp_a + 8
+        NoteLabel.Left = thumbLeft - 4
+        NoteLabel.Top = thumbTop - 4
+        NoteLabel.Width = thumbWidth + 8
+        NoteLabel.Height = thumbHeight + 8
 
         StatusLabel.Refresh()
 
@@ -376,48 +376,48 @@ Partial Public Class MainForm
 
         Dim tempbmp As Bitmap
         Dim temp As Integer
-        Dim pic_font As System.Drawing.Font
-        Dim pic_temp As Integer
+        Dim textFont As System.Drawing.Font
+        Dim longestLine As Integer
         Dim p_temp As Integer
         Dim tempgfx As System.Drawing.Graphics
-        Dim temp2 As Integer
-        Dim s2 As String
+        Dim lineLength As Integer
+        Dim wordText As String
         Dim i As Integer
 
         Dim siz As SizeF
 
-        s2 = Settings.Word
-        If s2 = "" Then s2 = " "
+        wordText = Settings.Word
+        If wordText = "" Then wordText = " "
 
         temp = 0
-        pic_temp = 0
-        temp2 = 0
+        longestLine = 0
+        lineLength = 0
 
 
-        For i = 1 To Len(s2)
-            If Mid(s2, i, 1) = vbCr Then
+        For i = 1 To Len(wordText)
+            If Mid(wordText, i, 1) = vbCr Then
                 temp += 1
-                temp2 = 0
+                lineLength = 0
             Else
-                If Mid(s2, i, 1) = vbLf Then
+                If Mid(wordText, i, 1) = vbLf Then
                 Else
-                    temp2 += 1
-                    If temp2 >= pic_temp Then
-                        pic_temp = temp2
+                    lineLength += 1
+                    If lineLength >= longestLine Then
+                        longestLine = lineLength
                     End If
                 End If
             End If
         Next
 
-        p_temp = pic_temp + temp + 1
+        p_temp = longestLine + temp + 1
         temp = 1024
         If p_temp > 6 Then temp = CType(temp / p_temp, Integer)
         If temp < 12 Then temp = 12
 
-        pic_font = New Font(Settings.Separator, temp)
+        textFont = New Font(Settings.Separator, temp)
 
-        pic_font.Dispose()
-        Call ApplyFontStyle(temp, pic_font)
+        textFont.Dispose()
+        Call ApplyFontStyle(temp, textFont)
 
 
         ' The bitmap only supplies a Graphics for MeasureString; its size does not limit the
@@ -425,12 +425,12 @@ Partial Public Class MainForm
         tempbmp = New Bitmap(300, 300)
         tempgfx = Graphics.FromImage(tempbmp)
 
-        siz = tempgfx.MeasureString(Settings.Word, pic_font)
+        siz = tempgfx.MeasureString(Settings.Word, textFont)
         textWidth = siz.Width
         textHeight = siz.Height
         tempgfx.Dispose()
         tempbmp.Dispose()
-        pic_font.Dispose()
+        textFont.Dispose()
 
     End Sub
 
@@ -441,14 +441,14 @@ Partial Public Class MainForm
     ''' </summary>
     Private Sub BuildMaskTextImage(ByRef textWidth As Object, ByRef textHeight As Object)
 
-        Dim s2 As String
+        Dim wordText As String
         Dim i As Integer
-        Dim pic_temp As Integer
-        Dim temp2 As Integer
-        Dim temp3 As Integer
-        Dim pic_font As System.Drawing.Font
+        Dim lineBreaks As Integer
+        Dim lineLength As Integer
+        Dim longestLine As Integer
+        Dim textFont As System.Drawing.Font
         Dim p_temp As Integer
-        Dim temp As Integer
+        Dim pointSize As Integer
         Dim tempbmp As Bitmap
         Dim tempgfx As System.Drawing.Graphics
         Dim temp_a As String
@@ -467,75 +467,75 @@ Partial Public Class MainForm
         Dim tempm As Integer
         Dim tempr() As Integer
         Dim tempt() As Integer
-        Dim tempn() As Object
-        Dim temp_l As Integer
-        Dim temp_k As Integer
-        Dim temp_j As Integer
-        Dim temp_i As Integer
+        Dim isMarkedLine() As Object
+        Dim cellWidth As Integer
+        Dim cellLeft As Integer
+        Dim lineHeight As Integer
+        Dim cellTop As Integer
         Dim temp_h As Integer
         Dim temp_g As Integer
         Dim temp_e As Integer
         Dim temp_d As Integer
         Dim temp_c As Integer
 
-        s2 = Settings.Word
-        If s2 = "" Then s2 = " "
+        wordText = Settings.Word
+        If wordText = "" Then wordText = " "
 
-        pic_temp = 0
-        temp2 = 0
-        temp3 = 0
+        lineBreaks = 0
+        lineLength = 0
+        longestLine = 0
 
-        For i = 1 To Len(s2)
-            If Mid(s2, i, 1) = vbCr Then
-                pic_temp += 1
-                temp2 = 0
+        For i = 1 To Len(wordText)
+            If Mid(wordText, i, 1) = vbCr Then
+                lineBreaks += 1
+                lineLength = 0
             Else
-                If Mid(s2, i, 1) = vbLf Then
+                If Mid(wordText, i, 1) = vbLf Then
                 Else
-                    temp2 += 1
-                    If temp2 >= temp3 Then
-                        temp3 = temp2
+                    lineLength += 1
+                    If lineLength >= longestLine Then
+                        longestLine = lineLength
                     End If
                 End If
             End If
         Next
 
-        Settings.Step = pic_temp + 1
-        p_temp = temp3 + pic_temp + 1
-        temp = 256
-        If p_temp > 6 Then temp = CType(temp / p_temp, Integer)
-        If temp < 12 Then temp = 12
-        pic_font = New Font(Settings.Separator, temp)
-        pic_font.Dispose()
-        Call ApplyFontStyle(temp, pic_font)
+        Settings.Step = lineBreaks + 1
+        p_temp = longestLine + lineBreaks + 1
+        pointSize = 256
+        If p_temp > 6 Then pointSize = CType(pointSize / p_temp, Integer)
+        If pointSize < 12 Then pointSize = 12
+        textFont = New Font(Settings.Separator, pointSize)
+        textFont.Dispose()
+        Call ApplyFontStyle(pointSize, textFont)
 
-        temp_g = temp * temp3 * 1.7 + 1
-        temp_h = temp * (pic_temp + 1) * 2 * 0.7
+        temp_g = pointSize * longestLine * 1.7 + 1
+        temp_h = pointSize * (lineBreaks + 1) * 2 * 0.7
 
         temp_a = ""
 
         tempbmp = New Bitmap(temp_g, temp_h)
-        tempbmp2 = New Bitmap(temp * 3, temp * 3)
+        tempbmp2 = New Bitmap(pointSize * 3, pointSize * 3)
         tempgfx2 = Graphics.FromImage(tempbmp2)
         ' Red fills both cells of both rows. Lime then repaints only the left column, so the scans
         ' can tell the first cell from the second by colour.
-        tempgfx2.DrawString("■■" & vbNewLine & "■■", pic_font, Brushes.Red, 0, 0)
-        tempgfx2.DrawString("■  " & vbNewLine & "■  ", pic_font, Brushes.Lime, 0, 0)
+        tempgfx2.DrawString("■■" & vbNewLine & "■■", textFont, Brushes.Red, 0, 0)
+        tempgfx2.DrawString("■  " & vbNewLine & "■  ", textFont, Brushes.Lime, 0, 0)
         tempgfx2.Dispose()
 
         temph = 0
         ' Walks the diagonal to the first red pixel. Its index is used as the row for the row scan
         ' and as the column for the column scan.
-        For tempf = 0 To (temp * 3) - 1
+        For tempf = 0 To (pointSize * 3) - 1
             tempc = tempbmp2.GetPixel(tempf, tempf)
             If tempc.R > 100 Then
                 temph = tempf
-                tempf = temp * 3
+                tempf = pointSize * 3
             End If
         Next
         ' In the row scan, tempj is where lime starts. tempk goes to -1 once lime ends, then takes
         ' the column where red resumes. The column scan does the same with red only.
-        For tempf = 0 To (temp * 3) - 1
+        For tempf = 0 To (pointSize * 3) - 1
             tempc = tempbmp2.GetPixel(tempf, temph)
             If tempj > 0 And tempk = 0 Then
                 If tempc.G = 0 Then
@@ -575,25 +575,25 @@ Partial Public Class MainForm
             End If
         Next
 
-        ' temp_l is the horizontal cell pitch and temp_j the line pitch. temp_k and temp_i are the
-        ' left and top offsets of the first cell. Example: lime starting at column 3 and red
-        ' resuming at 35 gives temp_l = 32.
-        temp_l = tempk - tempj
-        temp_k = tempj
+        ' cellWidth is the horizontal cell pitch and lineHeight the line pitch. cellLeft and cellTop
+        ' are the left and top offsets of the first cell. Example: lime starting at column 3 and
+        ' red resuming at 35 gives cellWidth = 32.
+        cellWidth = tempk - tempj
+        cellLeft = tempj
 
-        temp_j = tempm - templ
-        temp_i = templ
+        lineHeight = tempm - templ
+        cellTop = templ
 
-        temp_g = temp * (temp3 + 1) * 2.5
-        temp_h = temp * (pic_temp + 1) * 2.5
+        temp_g = pointSize * (longestLine + 1) * 2.5
+        temp_h = pointSize * (lineBreaks + 1) * 2.5
         tempbmp3 = New Bitmap(temp_g, temp_h)
         tempgfx = Graphics.FromImage(tempbmp3)
 
         temp_b = ""
         ' Each CR gets a marker cell plus another CR, and two marker lines are appended, so the
         ' red layer always reaches past the last text line.
-        For tempe = 1 To Len(s2)
-            temp_b = Mid(s2, tempe, 1)
+        For tempe = 1 To Len(wordText)
+            temp_b = Mid(wordText, tempe, 1)
             If temp_b = vbCr Then
                 temp_a = temp_a & temp_b & "■" & vbCr
             Else
@@ -604,34 +604,34 @@ Partial Public Class MainForm
 
         ' Red markers are drawn first, then the text in blue on top. The probes below read only
         ' the red channel, so blue glyph pixels count as not red.
-        tempgfx.DrawString(temp_a, pic_font, Brushes.Red, 0, 0)
-        tempgfx.DrawString(s2, pic_font, Brushes.Blue, 0, 0)
+        tempgfx.DrawString(temp_a, textFont, Brushes.Red, 0, 0)
+        tempgfx.DrawString(wordText, textFont, Brushes.Blue, 0, 0)
 
-        ReDim tempr(pic_temp + 1 + 1)
-        ReDim tempt(pic_temp + 1 + 1)
-        ReDim tempn(pic_temp + 1)
+        ReDim tempr(lineBreaks + 1 + 1)
+        ReDim tempt(lineBreaks + 1 + 1)
+        ReDim isMarkedLine(lineBreaks + 1)
 
-        ' tempn(n) records whether the centre of the first cell on line n shows red. The bitmap
-        ' must contain every sample point, or GetPixel throws ArgumentOutOfRangeException.
-        For tempe = 0 To pic_temp + 1
-            tempf = temp_i * 0 + tempe * temp_j + temp_j / 2
-            tempc = tempbmp3.GetPixel(temp_l / 2, tempf)
+        ' isMarkedLine(n) records whether the centre of the first cell on line n shows red. The
+        ' bitmap must contain every sample point, or GetPixel throws ArgumentOutOfRangeException.
+        For tempe = 0 To lineBreaks + 1
+            tempf = cellTop * 0 + tempe * lineHeight + lineHeight / 2
+            tempc = tempbmp3.GetPixel(cellWidth / 2, tempf)
 
             If tempc.R > 100.0 Then
-                tempn(tempe) = True
+                isMarkedLine(tempe) = True
             Else
-                tempn(tempe) = False
+                isMarkedLine(tempe) = False
             End If
         Next
-        temp_c = pic_temp + 1
+        temp_c = lineBreaks + 1
 
         ' temp_c becomes the first index of the run of True entries that ends at the last line. If
-        ' the last line is not red, it stays pic_temp + 1. Example: F, F, T, T gives temp_c = 2,
-        ' so textHeight = temp_i + 2 * temp_j.
-        For tempe = pic_temp + 1 To 1 Step -1
-            If tempn(tempe) = True Then
+        ' the last line is not red, it stays lineBreaks + 1. Example: F, F, T, T gives temp_c = 2,
+        ' so textHeight = cellTop + 2 * lineHeight.
+        For tempe = lineBreaks + 1 To 1 Step -1
+            If isMarkedLine(tempe) = True Then
                 For tempf = tempe To 0 Step -1
-                    If tempn(tempf) = True Then
+                    If isMarkedLine(tempf) = True Then
                         temp_c = tempf
                     Else
                         tempf = 0
@@ -641,19 +641,19 @@ Partial Public Class MainForm
                 tempe = 0
             End If
         Next
-        textHeight = temp_i + temp_j * temp_c
+        textHeight = cellTop + lineHeight * temp_c
 
         Dim markPen As New Pen(System.Drawing.Color.Black, 24)
-        tempgfx.DrawLine(markPen, 0, textHeight, temp_l + temp_k, textHeight)
+        tempgfx.DrawLine(markPen, 0, textHeight, cellWidth + cellLeft, textHeight)
         markPen.Dispose()
-        For tempe = 0 To pic_temp + 1
+        For tempe = 0 To lineBreaks + 1
             tempg = 0
-            ' Scans each line leftwards from temp3 * temp_l + temp for the first pixel with no red
-            ' after one with red above 150. GoTo leaves the scan at the first hit. The largest hit
-            ' over all lines becomes textWidth.
-            For tempf = temp3 * temp_l + 1 * temp To 0 Step -1
+            ' Scans each line leftwards from longestLine * cellWidth + pointSize for the first pixel
+            ' with no red after one with red above 150. GoTo leaves the scan at the first hit. The
+            ' largest hit over all lines becomes textWidth.
+            For tempf = longestLine * cellWidth + 1 * pointSize To 0 Step -1
                 temp_e = tempf
-                temp_d = temp_i + 3 + tempe * temp_j + temp_j / 2 * 0
+                temp_d = cellTop + 3 + tempe * lineHeight + lineHeight / 2 * 0
                 tempc = tempbmp3.GetPixel(temp_e, temp_d)
                 If tempc.R > 150 And tempg = 0 Then
                     tempg = 1
@@ -661,33 +661,33 @@ Partial Public Class MainForm
 
                 If tempc.R = 0 And tempg = 1 Then
                     tempr(tempe) = temp_e
-                    tempf = temp3 + 2
-                    tempgfx.FillRectangle(Brushes.Lime, temp_e, temp_d, temp, temp)
+                    tempf = longestLine + 2
+                    tempgfx.FillRectangle(Brushes.Lime, temp_e, temp_d, pointSize, pointSize)
                     GoTo here1
                 End If
             Next
-            tempgfx.FillRectangle(Brushes.Gray, tempr(tempe), temp_d, temp, temp)
+            tempgfx.FillRectangle(Brushes.Gray, tempr(tempe), temp_d, pointSize, pointSize)
 here1:
         Next
 
         temp_e = 0
         temp_d = 0
 
-        For tempe = 0 To pic_temp + 1
+        For tempe = 0 To lineBreaks + 1
             If temp_e < tempr(tempe) Then
                 temp_e = tempr(tempe)
-                temp_d = temp_i + 3 + tempe * temp_j + temp_j / 2 * 0
+                temp_d = cellTop + 3 + tempe * lineHeight + lineHeight / 2 * 0
             End If
         Next
         textWidth = temp_e
 
-        tempgfx.DrawString("#", pic_font, Brushes.Black, temp_e, temp_d)
+        tempgfx.DrawString("#", textFont, Brushes.Black, temp_e, temp_d)
 
         Dim shade As New SolidBrush(System.Drawing.Color.FromArgb(100, 255, 0, 0))
         tempgfx.FillRectangle(shade, 0, 0, textWidth, textHeight)
         shade.Dispose()
         tempgfx.Dispose()
-        pic_font.Dispose()
+        textFont.Dispose()
 
         tempbmp.Dispose()
         tempbmp = CType(tempbmp3.Clone, Bitmap)
@@ -704,26 +704,26 @@ here1:
     ''' stores them; strikeout is never applied. Settings.Separator holds the font family name.
     ''' </summary>
     Private Sub ApplyFontStyle(ByVal fontSize As Integer, ByRef targetFont As Font)
-        Dim tempk As Boolean
-        Dim italic As Boolean, tempa As Boolean
+        Dim bold As Boolean
+        Dim italic As Boolean, underline As Boolean
         Dim temps As String
         Dim fontName As String
-        tempk = Settings.ShowGrid
+        bold = Settings.ShowGrid
         italic = Settings.IsDragging
-        tempa = Settings.IsDropped
+        underline = Settings.IsDropped
 
         temps = Settings.Separator
         fontName = temps
 
-        If tempk = True Then
+        If bold = True Then
             If italic = True Then
-                If tempa = True Then
+                If underline = True Then
                     targetFont = New Font(fontName, fontSize, FontStyle.Bold Or FontStyle.Italic Or FontStyle.Underline)
                 Else
                     targetFont = New Font(fontName, fontSize, FontStyle.Bold Or FontStyle.Italic)
                 End If
             Else
-                If tempa = True Then
+                If underline = True Then
                     targetFont = New Font(fontName, fontSize, FontStyle.Bold Or FontStyle.Underline)
                 Else
                     targetFont = New Font(fontName, fontSize, FontStyle.Bold)
@@ -731,13 +731,13 @@ here1:
             End If
         Else
             If italic = True Then
-                If tempa = True Then
+                If underline = True Then
                     targetFont = New Font(fontName, fontSize, FontStyle.Italic Or FontStyle.Underline)
                 Else
                     targetFont = New Font(fontName, fontSize, FontStyle.Italic)
                 End If
             Else
-                If tempa = True Then
+                If underline = True Then
                     targetFont = New Font(fontName, fontSize, FontStyle.Underline)
                 Else
                     targetFont = New Font(fontName, fontSize)
@@ -749,13 +749,13 @@ here1:
 
     Private Sub ChooseFont(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ClearButton.Click
 
-        Dim temp As Font
-        Dim temp2 As FontStyle
+        Dim currentFont As Font
+        Dim boxStyle As FontStyle
 
         SuspendTopMost()
 
-        Call ApplyFontStyle(12, temp)
-        FontChooser.Font = temp
+        Call ApplyFontStyle(12, currentFont)
+        FontChooser.Font = currentFont
 
         If FontChooser.ShowDialog() = DialogResult.Cancel Then
             RestoreTopMost()
@@ -767,8 +767,8 @@ here1:
         FooterLabel2.Text = Settings.Separator
         ' Strikeout is cleared for the text box and not kept in Settings, so it never reaches the
         ' rendered text.
-        temp2 = FontChooser.Font.Style And Not FontStyle.Strikeout
-        FilterTextBox.Font = New Font(Settings.Separator, FilterTextBox.Font.Size, temp2)
+        boxStyle = FontChooser.Font.Style And Not FontStyle.Strikeout
+        FilterTextBox.Font = New Font(Settings.Separator, FilterTextBox.Font.Size, boxStyle)
 
         Settings.ShowGrid = FontChooser.Font.Bold
         Settings.IsDragging = FontChooser.Font.Italic
@@ -820,13 +820,13 @@ here1:
     ''' box from 0,0 to 256,192.
     ''' </summary>
     Private Sub ComputeSelectionRect()
-        Dim temp As Single
+        Dim unitScale As Single
 
-        temp = (256 / PreviewImageBox.Width)
-        Settings.BoxWidth = HoverPictureBox.Width * temp
+        unitScale = (256 / PreviewImageBox.Width)
+        Settings.BoxWidth = HoverPictureBox.Width * unitScale
         Settings.BoxX = 0
         Settings.BoxY = 0
-        Settings.BoxHeight = HoverPictureBox.Height * temp
+        Settings.BoxHeight = HoverPictureBox.Height * unitScale
     End Sub
 
     Private Sub OnPreviewShown(ByVal sender As Object, ByVal e As System.EventArgs) Handles HoverPictureBox.MouseEnter
@@ -850,9 +850,9 @@ here1:
 
     Private Sub OnCanvasMouseMove(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles HoverPictureBox.MouseMove
 
-        Dim pr As Integer
-        Dim k As Single
-        Dim j As Integer
+        Dim pointerY As Integer
+        Dim unitScale As Single
+        Dim pointerX As Integer
 
         If Settings.AutoFit = True Then Exit Sub
 
@@ -864,20 +864,20 @@ here1:
         ' against the box centre. Nothing moves.
         If e.Button = MouseButtons.None Then
 
-            j = e.X : pr = e.Y
+            pointerX = e.X : pointerY = e.Y
 
             Dim dirX As Integer
             Dim dirY As Integer
             ' Int(x / 8 * 8) is just the floor of x, since / is floating division. dirX is +1
             ' right of the centre and -1 left of it; dirY is likewise +1 below and -1 above.
-            dirX = -Math.Sign(Int(((Settings.BoxWidth + Settings.BoxX) / 2 - j) / 8 * 8))
-            dirY = -Math.Sign(Int(((Settings.BoxY + Settings.BoxHeight) / 2 - pr) / 8 * 8))
+            dirX = -Math.Sign(Int(((Settings.BoxWidth + Settings.BoxX) / 2 - pointerX) / 8 * 8))
+            dirY = -Math.Sign(Int(((Settings.BoxY + Settings.BoxHeight) / 2 - pointerY) / 8 * 8))
 
             Dim distX As Integer
             Dim distY As Integer
 
-            distX = Math.Abs(Int(((Settings.BoxWidth + Settings.BoxX) / 2 - j) / 8 * 8))
-            distY = Math.Abs(Int(((Settings.BoxY + Settings.BoxHeight) / 2 - pr) / 8 * 8))
+            distX = Math.Abs(Int(((Settings.BoxWidth + Settings.BoxX) / 2 - pointerX) / 8 * 8))
+            distY = Math.Abs(Int(((Settings.BoxY + Settings.BoxHeight) / 2 - pointerY) / 8 * 8))
 
             ' Within 20 of the centre on either axis, the nearer edge is picked (5 top, 6 bottom,
             ' 7 left, 8 right). Elsewhere a corner is picked (1 top-left, 2 top-right, 3
@@ -918,13 +918,13 @@ here1:
 
         ' Drag positions are scaled to the 256-unit space and clamped to the box, so x stays in
         ' 0..256.
-        k = 256 / HoverPictureBox.Width
+        unitScale = 256 / HoverPictureBox.Width
 
-        j = e.X * k : pr = e.Y * k
-        If j < 0 Then j = 0
-        If j > HoverPictureBox.Width * k Then j = HoverPictureBox.Width * k
-        If pr < 0 Then pr = 0
-        If pr > HoverPictureBox.Height * k Then pr = HoverPictureBox.Height * k
+        pointerX = e.X * unitScale : pointerY = e.Y * unitScale
+        If pointerX < 0 Then pointerX = 0
+        If pointerX > HoverPictureBox.Width * unitScale Then pointerX = HoverPictureBox.Width * unitScale
+        If pointerY < 0 Then pointerY = 0
+        If pointerY > HoverPictureBox.Height * unitScale Then pointerY = HoverPictureBox.Height * unitScale
 
         ClampSelection()
 
@@ -934,25 +934,25 @@ here1:
             Case 0
                 Exit Sub
             Case 1
-                If Settings.BoxWidth > j + 4 Then Settings.BoxX = j
-                If Settings.BoxHeight >= pr + 4 Then Settings.BoxY = pr
+                If Settings.BoxWidth > pointerX + 4 Then Settings.BoxX = pointerX
+                If Settings.BoxHeight >= pointerY + 4 Then Settings.BoxY = pointerY
             Case 2
-                If Settings.BoxHeight >= pr + 4 Then Settings.BoxY = pr
-                If Settings.BoxX <= j - 4 Then Settings.BoxWidth = j
+                If Settings.BoxHeight >= pointerY + 4 Then Settings.BoxY = pointerY
+                If Settings.BoxX <= pointerX - 4 Then Settings.BoxWidth = pointerX
             Case 3
-                If Settings.BoxWidth > j + 4 Then Settings.BoxX = j
-                If Settings.BoxY < pr - 4 Then Settings.BoxHeight = pr
+                If Settings.BoxWidth > pointerX + 4 Then Settings.BoxX = pointerX
+                If Settings.BoxY < pointerY - 4 Then Settings.BoxHeight = pointerY
             Case 4
-                If Settings.BoxX <= j - 4 Then Settings.BoxWidth = j
-                If Settings.BoxY < pr - 4 Then Settings.BoxHeight = pr
+                If Settings.BoxX <= pointerX - 4 Then Settings.BoxWidth = pointerX
+                If Settings.BoxY < pointerY - 4 Then Settings.BoxHeight = pointerY
             Case 5
-                If Settings.BoxHeight >= pr + 4 Then Settings.BoxY = pr
+                If Settings.BoxHeight >= pointerY + 4 Then Settings.BoxY = pointerY
             Case 6
-                If Settings.BoxY < pr - 4 Then Settings.BoxHeight = pr
+                If Settings.BoxY < pointerY - 4 Then Settings.BoxHeight = pointerY
             Case 7
-                If Settings.BoxWidth > j + 4 Then Settings.BoxX = j
+                If Settings.BoxWidth > pointerX + 4 Then Settings.BoxX = pointerX
             Case 8
-                If Settings.BoxX <= j - 4 Then Settings.BoxWidth = j
+                If Settings.BoxX <= pointerX - 4 Then Settings.BoxWidth = pointerX
         End Select
 
         ClampSelection()
