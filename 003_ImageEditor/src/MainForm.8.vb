@@ -706,14 +706,12 @@ here1:
     Private Sub ApplyFontStyle(ByVal fontSize As Integer, ByRef targetFont As Font)
         Dim bold As Boolean
         Dim italic As Boolean, underline As Boolean
-        Dim temps As String
         Dim fontName As String
         bold = Settings.ShowGrid
         italic = Settings.IsDragging
         underline = Settings.IsDropped
 
-        temps = Settings.Separator
-        fontName = temps
+        fontName = Settings.Separator
 
         If bold = True Then
             If italic = True Then
