@@ -33,32 +33,32 @@ Partial Public Class MainForm
         Me.Show()
         Dim clientSize1 = ClientSize
         Dim size1 = Size
-        Dim my_Width As Integer = size1.Width - clientSize1.Width
-        Dim my_Height As Integer = size1.Height - clientSize1.Height
+        Dim borderWidth As Integer = size1.Width - clientSize1.Width
+        Dim borderHeight As Integer = size1.Height - clientSize1.Height
         ' The dummy form's frame measurement replaces the one just taken from this window.
         With My.Forms.FrameSizeDummyForm
-            my_Width = .Width - .ClientSize.Width
-            my_Height = .Height - .ClientSize.Height
+            borderWidth = .Width - .ClientSize.Width
+            borderHeight = .Height - .ClientSize.Height
         End With
-        _chromeWidth = my_Width
-        _chromeHeight = my_Height
+        _chromeWidth = borderWidth
+        _chromeHeight = borderHeight
         '▲タイトルバーの大きさの差を見つけます。▲
         BaseWidth = _batchSize
         BaseHeight = _batchIndex
         Me.ClientSize = New Point(BaseWidth, BaseHeight)
         Settings.MinScale = 1
         With My.Computer.Screen.WorkingArea 'タスクバーを含まないデスクトップ領域
-            Dim wax1 As Integer = .Width
-            Dim hax1 As Integer = .Height
+            Dim areaWidth As Integer = .Width
+            Dim areaHeight As Integer = .Height
 
             '▼最小の大きさを指定する
             Me.MinimumSize = New Point(Me.Width * 0.5, Me.Height * 0.5)
             Settings.MinScale = 320 / _batchSize
             Settings.MinScale = 0.5
-            Dim ctmp1 As Integer = Me.Width * Settings.MinScale
-            Dim ctmp12 As Integer = Me.Height * Settings.MinScale
+            Dim halfWidth As Integer = Me.Width * Settings.MinScale
+            Dim halfHeight As Integer = Me.Height * Settings.MinScale
             ' Above 400 px at half scale, the minimum is recomputed so the window is 410 px wide.
-            If ctmp1 > 400 Then
+            If halfWidth > 400 Then
                 Settings.MinScale = 410 / Me.Width
                 Me.MinimumSize = New Point(Me.Width * Settings.MinScale, Me.Height * Settings.MinScale)
             End If
@@ -68,7 +68,7 @@ Partial Public Class MainForm
                 ' window is left larger than the screen.
                 Me.ClientSize = New Size(_batchSize * Settings.MinScale, _batchIndex * Settings.MinScale)
                 Me.MinimumSize = Size
-                If Me.Width > wax1 Or Me.Height > hax1 Then
+                If Me.Width > areaWidth Or Me.Height > areaHeight Then
                     If Settings.MinScale > 0.1 Then
                         Settings.MinScale = Settings.MinScale - 0.05
                     Else
@@ -79,35 +79,35 @@ Partial Public Class MainForm
                 End If
             Loop Until True = False
 
-            Dim wax21 As Integer = wax1 - my_Width
+            Dim fitWidth As Integer = areaWidth - borderWidth
             ' Fill the working-area width and derive the height from the base aspect. Example:
             ' area 1920x1040, chrome 16x39, base 983x595. Width 1904 gives height 1152, and
             ' 1152+39 exceeds 1040, so height becomes 1001 and width becomes 1654.
-            Dim hax21 As Integer = wax21 / _batchSize * _batchIndex
-            If hax21 + my_Height > hax1 Then
-                hax21 = hax1 - my_Height 'プライマリーディスプレイ　有効画面
-                wax21 = hax21 / _batchIndex * _batchSize
+            Dim fitHeight As Integer = fitWidth / _batchSize * _batchIndex
+            If fitHeight + borderHeight > areaHeight Then
+                fitHeight = areaHeight - borderHeight 'プライマリーディスプレイ　有効画面
+                fitWidth = fitHeight / _batchIndex * _batchSize
             End If
 
             ' _fontSize and _lineSpacing hold the largest client size and act as the upper clamp
             ' in UpdateScale.
-            _fontSize = wax21
-            _lineSpacing = hax21
-            wax21 = wax21 + my_Width
-            hax21 = hax21 + my_Height
-            MaximumSize = New Size(wax21, hax21)
+            _fontSize = fitWidth
+            _lineSpacing = fitHeight
+            fitWidth = fitWidth + borderWidth
+            fitHeight = fitHeight + borderHeight
+            MaximumSize = New Size(fitWidth, fitHeight)
 
             '▲プライマリーディスプレイ(モニター)の有効画面領域の大きさを指定します
             Me.Size = _originalSize
             Settings.MinScale = 1
-            Dim wax001 As Integer
-            wax001 = (wax1 - Me.Width) / 2
+            Dim centredLeft As Integer
+            centredLeft = (areaWidth - Me.Width) / 2
 
-            Dim hax001 As Integer
-            hax001 = (hax1 - Me.Height) / 2
+            Dim centredTop As Integer
+            centredTop = (areaHeight - Me.Height) / 2
 
             ' Centred on the working area's size, which assumes it starts at the origin.
-            Me.Location = New Point(wax001, hax001)
+            Me.Location = New Point(centredLeft, centredTop)
 
         End With
     End Sub
@@ -117,26 +117,26 @@ Partial Public Class MainForm
         ' Guard against re-entry while the scale is being recomputed.
         If _fontItalic Then Exit Sub
         _fontItalic = True
-        Dim Width As Integer = ClientSize.Width
-        Dim Height As Integer = ClientSize.Height
+        Dim clampedWidth As Integer = ClientSize.Width
+        Dim clampedHeight As Integer = ClientSize.Height
 
-        If Width > _fontSize Or Height > _lineSpacing Then
-            Width = _fontSize
-            Height = _lineSpacing
+        If clampedWidth > _fontSize Or clampedHeight > _lineSpacing Then
+            clampedWidth = _fontSize
+            clampedHeight = _lineSpacing
         End If
 
-        Dim aql_a As Single = Width / BaseWidth
-        Dim bgd_a As Single = Height / BaseHeight
-        Dim kav As Integer
-        Dim kay As Integer
-        kav = System.Math.Abs(ClientSize.Width - _clientWidth)
-        kay = System.Math.Abs(ClientSize.Height - _clientHeight)
+        Dim widthScale As Single = clampedWidth / BaseWidth
+        Dim heightScale As Single = clampedHeight / BaseHeight
+        Dim widthChange As Integer
+        Dim heightChange As Integer
+        widthChange = System.Math.Abs(ClientSize.Width - _clientWidth)
+        heightChange = System.Math.Abs(ClientSize.Height - _clientHeight)
         ' The scale follows whichever axis changed more from the stored client size. It is then
         ' clamped so neither base side exceeds the maximum client size.
-        If kav >= kay Then
-            Settings.MinScale = aql_a
+        If widthChange >= heightChange Then
+            Settings.MinScale = widthScale
         Else
-            Settings.MinScale = bgd_a
+            Settings.MinScale = heightScale
         End If
         If BaseWidth * Settings.MinScale > _fontSize Then
             Settings.MinScale = _fontSize / BaseWidth
@@ -212,7 +212,7 @@ Partial Public Class MainForm
 
     End Sub
 
-    Private Sub OnCaptionTextChanged(ByVal age1 As System.Object, ByVal age2 As System.EventArgs) Handles SearchTextBox.MouseLeave
+    Private Sub OnCaptionTextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SearchTextBox.MouseLeave
         ' Seeded with "$" so the first MouseLeave applies unless the text is exactly "$". After
         ' that it applies only when the text changed since the last apply.
         Static _lastCaption As String = "$"
@@ -222,10 +222,10 @@ Partial Public Class MainForm
         End If
     End Sub
 
-    Private Sub OnPanelMouseMove(ByVal age1 As System.Object, ByVal age2 As System.Windows.Forms.MouseEventArgs) Handles SearchTextBox.MouseUp
+    Private Sub OnPanelMouseMove(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles SearchTextBox.MouseUp
     End Sub
 
-    Private Sub OnInputTextEdited(ByVal age1 As System.Object, ByVal age2 As System.EventArgs) Handles SearchTextBox.TextChanged
+    Private Sub OnInputTextEdited(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SearchTextBox.TextChanged
         If _isLoading Then Exit Sub
         Dim mojiretu As String
         Dim tadashii As Boolean
@@ -372,41 +372,41 @@ Partial Public Class MainForm
             AddViewerPath(apppas2)
         End If
 
-        Dim tc As String = System.Environment.GetFolderPath(System.Environment.SpecialFolder.ApplicationData)
+        Dim roamingFolder As String = System.Environment.GetFolderPath(System.Environment.SpecialFolder.ApplicationData)
 
-        Dim tc2 = tc & "\Galrero\起動時刻管理_"
-        If System.IO.File.Exists(tc2 & "\保存NormalFile.dat") Then
-            Dim bz As String
+        Dim launcherFolder = roamingFolder & "\Galrero\起動時刻管理_"
+        If System.IO.File.Exists(launcherFolder & "\保存NormalFile.dat") Then
+            Dim listedFile As String
 
-            Dim file As String = tc2 & "\保存NormalFile.dat"
+            Dim file As String = launcherFolder & "\保存NormalFile.dat"
             Dim sr As System.IO.StreamReader
             sr = My.Computer.FileSystem.OpenTextFileReader(file, System.Text.Encoding.Unicode)
 
-            bz = ""
+            listedFile = ""
             Do
                 Try
-                    bz = sr.ReadLine
+                    listedFile = sr.ReadLine
                 Catch ex As Exception
                     Exit Do
                 End Try
                 ' ReadLine returns Nothing at the end of the file, and VB treats Nothing as equal
                 ' to "", so the end of the file, a blank line or "end" all stop the scan.
-                If bz = "" Then Exit Do
-                If bz.ToLower = "end" Then Exit Do
-                If System.IO.File.Exists(bz) = False Then
+                If listedFile = "" Then Exit Do
+                If listedFile.ToLower = "end" Then Exit Do
+                If System.IO.File.Exists(listedFile) = False Then
                     '存在しないファイルだった時
                     Continue Do
                 End If
-                Dim aa = System.IO.Path.GetFileName(bz)
-                aa = aa.ToLower
+                Dim fileName = System.IO.Path.GetFileName(listedFile)
+                fileName = fileName.ToLower
                 ' A listed sample image marks an install. The viewer is looked for in EXE色々 under
                 ' the parent of the image's folder, and the first hit ends the scan.
-                If aa = "sample2.png" Or aa = "sample3.png" Then
-                    Dim bc As String = System.IO.Path.GetDirectoryName(bz)
-                    Dim bc1_ As String = System.IO.Path.GetDirectoryName(bc)
-                    bc = bc1_ & "\EXE色々"
-                    Dim tv = AddViewerPath(bc)
-                    If tv <> "" Then Exit Do
+                If fileName = "sample2.png" Or fileName = "sample3.png" Then
+                    Dim folder As String = System.IO.Path.GetDirectoryName(listedFile)
+                    Dim parentFolder As String = System.IO.Path.GetDirectoryName(folder)
+                    folder = parentFolder & "\EXE色々"
+                    Dim foundPath = AddViewerPath(folder)
+                    If foundPath <> "" Then Exit Do
                 End If
             Loop
 
@@ -415,29 +415,29 @@ Partial Public Class MainForm
         SelectLatestViewer()
     End Sub
 
-    Private Function AddViewerPath(ByVal chiz As String) As String
-        Dim f As String
-        Dim f8 As String = CStr(0)
-        Dim tb As String = ""
+    Private Function AddViewerPath(ByVal folder As String) As String
+        Dim exePath As String
+        Dim suffixNumber As String = CStr(0)
+        Dim suffix As String = ""
         Do
-            f = chiz & "\半透明Viewer" & tb & ".exe"
-            If System.IO.File.Exists(f) Then
+            exePath = folder & "\半透明Viewer" & suffix & ".exe"
+            If System.IO.File.Exists(exePath) Then
 
             Else
-                f = chiz & "\半透明Viewer" & tb & "_.exe"
-                If System.IO.File.Exists(f) Then
+                exePath = folder & "\半透明Viewer" & suffix & "_.exe"
+                If System.IO.File.Exists(exePath) Then
                     Exit Do
                 End If
 
-                f = chiz & "\半透明Viewer改" & tb & ".exe"
-                If System.IO.File.Exists(f) Then
+                exePath = folder & "\半透明Viewer改" & suffix & ".exe"
+                If System.IO.File.Exists(exePath) Then
                     Exit Do
                 End If
 
                 '▼同じフォルダーに　半透明Viewer.exeが存在しない時
-                f8 += 1
-                tb = f8.ToString()
-                If f8 <= 9 Then Continue Do
+                suffixNumber += 1
+                suffix = suffixNumber.ToString()
+                If suffixNumber <= 9 Then Continue Do
                 '▲同じフォルダーに　半透明Viewer.exeが存在しない時
                 Return ""
             End If
@@ -446,13 +446,13 @@ Partial Public Class MainForm
 
         ' Each hit grows ViewerPaths by one slot. A folder adds at most one file, the first name
         ' matched for the lowest suffix.
-        Dim cw As Integer = ViewerPaths.Length
+        Dim slot As Integer = ViewerPaths.Length
 
-        ReDim Preserve ViewerPaths(cw)
+        ReDim Preserve ViewerPaths(slot)
 
-        ViewerPaths(cw) = f
+        ViewerPaths(slot) = exePath
 
-        Return f
+        Return exePath
 
     End Function
 
@@ -465,35 +465,35 @@ Partial Public Class MainForm
             End If
         End If
 
-        Dim f7 As String
-        Dim tb As String = ""
-        Dim wo As New Version()
-        Dim tw As Integer = 0
+        Dim viewerPath As String
+        Dim report As String = ""
+        Dim latestVersion As New Version()
+        Dim latestIndex As Integer = 0
 
-        For f8 As Integer = 0 To ViewerPaths.Length - 1
-            f7 = ViewerPaths(f8)
-            If System.IO.File.Exists(f7) = False Then Continue For
-            Dim ih = System.Diagnostics.FileVersionInfo.GetVersionInfo(f7)
-            Dim wq As New Version(ih.FileMajorPart, ih.FileMinorPart, ih.FileBuildPart, ih.FilePrivatePart)
-            ' File versions are compared as numbers, part by part, so 10.0 ranks above 9.9. tw
-            ' stays 0, the empty slot, if no listed file exists.
-            If wq > wo Then wo = wq : tw = f8
+        For slotIndex As Integer = 0 To ViewerPaths.Length - 1
+            viewerPath = ViewerPaths(slotIndex)
+            If System.IO.File.Exists(viewerPath) = False Then Continue For
+            Dim info = System.Diagnostics.FileVersionInfo.GetVersionInfo(viewerPath)
+            Dim fileVersion As New Version(info.FileMajorPart, info.FileMinorPart, info.FileBuildPart, info.FilePrivatePart)
+            ' File versions are compared as numbers, part by part, so 10.0 ranks above 9.9.
+            ' latestIndex stays 0, the empty slot, if no listed file exists.
+            If fileVersion > latestVersion Then latestVersion = fileVersion : latestIndex = slotIndex
 
-            tb = tb & ih.FileVersion & vbCrLf
-            tb = tb & ViewerPaths(f8) & vbCrLf
+            report = report & info.FileVersion & vbCrLf
+            report = report & ViewerPaths(slotIndex) & vbCrLf
         Next
         '▲全てのフォルダーを調べて　最新ヴァージョンのファイルのパスを取得する。
 
-        Dim fup = ViewerPaths(tw)
+        Dim latestPath = ViewerPaths(latestIndex)
         ' With no viewer found, none is selected and the callers open the file by itself.
-        If fup Is Nothing Then SelectedViewerPath = "" : Exit Sub
-        Dim vi = System.Diagnostics.FileVersionInfo.GetVersionInfo(fup)
+        If latestPath Is Nothing Then SelectedViewerPath = "" : Exit Sub
+        Dim latestInfo = System.Diagnostics.FileVersionInfo.GetVersionInfo(latestPath)
         '▲最新バージョンの情報を表示する。ver/path
 
-        tb = tb & vbCrLf & vbCrLf
-        tb = tb & vi.FileVersion & vbCrLf
-        tb = tb & ViewerPaths(tw) & vbCrLf
-        SelectedViewerPath = ViewerPaths(tw)
+        report = report & vbCrLf & vbCrLf
+        report = report & latestInfo.FileVersion & vbCrLf
+        report = report & ViewerPaths(latestIndex) & vbCrLf
+        SelectedViewerPath = ViewerPaths(latestIndex)
 
     End Sub
 
@@ -513,26 +513,26 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub RestoreScrollOffset()
-        Dim ae As Integer = (_scrollOffsetX) * Settings.MinScale
-        Dim ofb As Integer = (_scrollOffsetY) * Settings.MinScale
+        Dim scrollX As Integer = (_scrollOffsetX) * Settings.MinScale
+        Dim scrollY As Integer = (_scrollOffsetY) * Settings.MinScale
 
         ' AutoScrollPosition reads back negative but must be set with positive values.
-        ScrollPanel.AutoScrollPosition = New Point(-ae, -ofb)
+        ScrollPanel.AutoScrollPosition = New Point(-scrollX, -scrollY)
         ScrollPanel.Refresh()
 
-        Dim szp11 As Point = ScrollPanel.AutoScrollPosition
-        Dim szp As New Point(ae, ofb)
-        Dim com As Integer = 0
+        Dim actual As Point = ScrollPanel.AutoScrollPosition
+        Dim wanted As New Point(scrollX, scrollY)
+        Dim tries As Integer = 0
         ' The getter returns negative offsets, so the loop succeeds once the read-back equals the
         ' stored pair. It retries at most ten times and sleeps 100 ms from the third try on, which
         ' blocks the UI for up to 0.8 s.
-        Do Until szp11 = szp
-            ScrollPanel.AutoScrollPosition = New Point(-ae, -ofb)
+        Do Until actual = wanted
+            ScrollPanel.AutoScrollPosition = New Point(-scrollX, -scrollY)
             ScrollPanel.Refresh()
-            szp11 = ScrollPanel.AutoScrollPosition
-            com += 1
-            If com >= 3 Then Threading.Thread.Sleep(100)
-            If com >= 10 Then
+            actual = ScrollPanel.AutoScrollPosition
+            tries += 1
+            If tries >= 3 Then Threading.Thread.Sleep(100)
+            If tries >= 10 Then
                 Exit Sub
             End If
         Loop
