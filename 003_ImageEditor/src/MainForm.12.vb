@@ -31,10 +31,8 @@ Partial Public Class MainForm
         Me.Enabled = False
         Me.Opacity = 0.01
         Me.Show()
-        Dim clientSize1 = ClientSize
-        Dim size1 = Size
-        Dim borderWidth As Integer = size1.Width - clientSize1.Width
-        Dim borderHeight As Integer = size1.Height - clientSize1.Height
+        Dim borderWidth As Integer = Size.Width - ClientSize.Width
+        Dim borderHeight As Integer = Size.Height - ClientSize.Height
         ' The dummy form's frame measurement replaces the one just taken from this window.
         With My.Forms.FrameSizeDummyForm
             borderWidth = .Width - .ClientSize.Width
