@@ -63,25 +63,25 @@ Public Class DragDropForm
     Private Sub DragDropForm_DragDrop(ByVal sender As Object, _
                     ByVal e As DragEventArgs) Handles Me.DragDrop
 
-        Dim dir As String, fi As String
+        Dim pathLine As String, fi As String
         ' Only the first of several dropped items is used.
-        Dim fna() As String = CType(e.Data.GetData(DataFormats.FileDrop), String())
-        fi = "" : dir = fna(0) & vbNewLine
+        Dim droppedPaths() As String = CType(e.Data.GetData(DataFormats.FileDrop), String())
+        fi = "" : pathLine = droppedPaths(0) & vbNewLine
 
-        ' vbNewLine adds two characters and Mid drops the last two, so dirOrg equals the first
+        ' vbNewLine adds two characters and Mid drops the last two, so droppedPath equals the first
         ' dropped path. For example, "C:\a.png" becomes 10 characters and is cut back to 8.
-        Dim dirOrg As String = Mid(dir, 1, Len(dir) - 2)
-        Dim fn As String = dirOrg
-        Dim ex As String = IO.Path.GetExtension(dirOrg)
-        Dim fname As String = IO.Path.GetFileName(dirOrg)
+        Dim droppedPath As String = Mid(pathLine, 1, Len(pathLine) - 2)
+        Dim fn As String = droppedPath
+        Dim ex As String = IO.Path.GetExtension(droppedPath)
+        Dim fname As String = IO.Path.GetFileName(droppedPath)
 
         'リンク(ショートカット)ファイルの場合
         If ex.ToLower = ".lnk" Then
-            Dim fipath As String
-            Dim iconId As Boolean
+            Dim iconPath As String
+            Dim targetExists As Boolean
             ' fn, ex and fname are replaced with the shortcut target, so the folder and image
             ' checks below apply to the target, not to the .lnk file.
-            My.Forms.MainForm.ResolveShortcut(dirOrg, fn, fipath, iconId)
+            My.Forms.MainForm.ResolveShortcut(droppedPath, fn, iconPath, targetExists)
             ex = IO.Path.GetExtension(fn)
             fname = IO.Path.GetFileName(fn)
         End If
@@ -148,8 +148,8 @@ ErrRtn:
     End Sub
 
     ''' <summary>メッセージタイマー</summary>
-    Private Sub Timer1_Tick(ByVal sender As Object, _
-                    ByVal e As EventArgs) Handles Timer1.Tick
+    Private Sub MessageTimer_Tick(ByVal sender As Object, _
+                    ByVal e As EventArgs) Handles MessageTimer.Tick
 
         ' Static keeps the count between ticks. With the 1000 ms interval, a reset request hides
         ' the warning on the third tick, counting the tick that sees the request.
@@ -252,26 +252,26 @@ ErrRtn:
         ' Designer sizes are multiplied by MinScale, and CInt rounds halves to even. At 1.5,
         ' 225×113 becomes 338×170.
         Me.ClientSize = New Size( _
-            CInt(CType(225 * Settings.MinScale, Single)), _
-            CInt(CType(113 * Settings.MinScale, Single)))
+            CInt(225 * Settings.MinScale), _
+            CInt(113 * Settings.MinScale))
 
         LabelDragMsg.Font = New Font( _
-            "MS UI Gothic", CType(20 * Settings.MaxScale * Settings.MinScale, Single), _
+            "MS UI Gothic", 20 * Settings.MaxScale * Settings.MinScale, _
             System.Drawing.FontStyle.Regular, GraphicsUnit.Point, CType(128, Byte))
         LabelDragMsg.Location = New Point( _
-            CInt(CType(8 * Settings.MinScale, Single)), CInt(CType(8 * Settings.MinScale, Single)))
+            CInt(8 * Settings.MinScale), CInt(8 * Settings.MinScale))
         LabelDragMsg.Size = New Size( _
-            CInt(CType(208 * Settings.MinScale, Single)), _
-            CInt(CType(96 * Settings.MinScale, Single)))
+            CInt(208 * Settings.MinScale), _
+            CInt(96 * Settings.MinScale))
 
         LabelErrMsg.Font = New Font( _
-            "MS UI Gothic", CType(20 * Settings.MaxScale * Settings.MinScale, Single), _
+            "MS UI Gothic", 20 * Settings.MaxScale * Settings.MinScale, _
             System.Drawing.FontStyle.Bold, GraphicsUnit.Point, CType(128, Byte))
         LabelErrMsg.Location = New Point( _
-            CInt(CType(0 * Settings.MinScale, Single)), CInt(CType(0 * Settings.MinScale, Single)))
+            CInt(0 * Settings.MinScale), CInt(0 * Settings.MinScale))
         LabelErrMsg.Size = New Size( _
-            CInt(CType(224 * Settings.MinScale, Single)), _
-            CInt(CType(112 * Settings.MinScale, Single)))
+            CInt(224 * Settings.MinScale), _
+            CInt(112 * Settings.MinScale))
 
         _isScaling = False
 
