@@ -66,7 +66,7 @@ Partial Public Class MainForm
     End Sub
 
     ''' <summary>
-    ''' Volume is the upper slider and Opacity the lower one. The upper is pushed up to the lower
+    ''' ImageOpacityMaxScrollBar is the upper slider and ImageOpacityMinScrollBar the lower one. The upper is pushed up to the lower
     ''' before anything is drawn. "/" gives a Double, so 128 / 255 ≈ 0.502, and DefaultZoom is then
     ''' kept at or above ZoomStep.
     ''' </summary>
