@@ -1,24 +1,24 @@
-Namespace AppSupport
+Namespace My
 
     <Global.System.CodeDom.Compiler.GeneratedCodeAttribute("Microsoft.VisualStudio.Editors.SettingsDesigner.SettingsSingleFileGenerator", "10.0.0.0"), _
      Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)> _
-    Partial Friend NotInheritable Class UserSettings
+    Partial Friend NotInheritable Class MySettings
         Inherits Global.System.Configuration.ApplicationSettingsBase
 
         Private Shared addedHandler As Boolean
 
-        Private Shared defaultInstance As UserSettings = CType(Global.System.Configuration.ApplicationSettingsBase.Synchronized(New UserSettings), UserSettings)
+        Private Shared defaultInstance As MySettings = CType(Global.System.Configuration.ApplicationSettingsBase.Synchronized(New MySettings), MySettings)
 
         Private Shared addedHandlerLockObject As New Object()
 
         <Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced), Global.System.Diagnostics.DebuggerNonUserCodeAttribute()> _
         Private Shared Sub AutoSaveSettings(ByVal sender As Global.System.Object, ByVal e As Global.System.EventArgs)
             If Global.My.Application.SaveMySettingsOnExit Then
-                SettingsAccess.Settings.Save()
+                MySettingsProperty.Settings.Save()
             End If
         End Sub
 
-        Public Shared ReadOnly Property [Default]() As UserSettings
+        Public Shared ReadOnly Property [Default]() As MySettings
             Get
                 If Not addedHandler Then
                     SyncLock addedHandlerLockObject
@@ -34,16 +34,16 @@ Namespace AppSupport
     End Class
 End Namespace
 
-Namespace AppSupport
+Namespace My
 
     <Global.Microsoft.VisualBasic.HideModuleNameAttribute(), _
      Global.System.Diagnostics.DebuggerNonUserCodeAttribute()> _
-    Friend Module SettingsAccess
+    Friend Module MySettingsProperty
 
         <Global.System.ComponentModel.Design.HelpKeywordAttribute("My.Settings")> _
-        Friend ReadOnly Property Settings() As UserSettings
+        Friend ReadOnly Property Settings() As MySettings
             Get
-                Return UserSettings.Default
+                Return MySettings.Default
             End Get
         End Property
     End Module

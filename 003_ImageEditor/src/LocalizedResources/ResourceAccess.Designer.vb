@@ -2,14 +2,14 @@ Option Strict On
 Option Explicit On
 
 
-Namespace LocalizedResources
+Namespace My.Resources
 '''<summary>
 '''  ローカライズされた文字列などを検索するための、厳密に型指定されたリソース クラスです。
 '''</summary>
 <Global.System.Diagnostics.DebuggerNonUserCodeAttribute(), _
  Global.Microsoft.VisualBasic.HideModuleNameAttribute(), _
  Global.System.CodeDom.Compiler.GeneratedCodeAttribute("System.Resources.Tools.StronglyTypedResourceBuilder", "4.0.0.0")> _
-Friend Module ResourceAccess
+Friend Module Resources
 
     Private resourceMan As Global.System.Resources.ResourceManager
 
@@ -19,10 +19,10 @@ Friend Module ResourceAccess
     '''  このクラスで使用されているキャッシュされた ResourceManager インスタンスを返します。
     '''</summary>
     <Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)> _
-    Friend ReadOnly Property Manager() As Global.System.Resources.ResourceManager
+    Friend ReadOnly Property ResourceManager() As Global.System.Resources.ResourceManager
         Get
             If Object.ReferenceEquals(resourceMan, Nothing) Then
-                Dim temp As Global.System.Resources.ResourceManager = New Global.System.Resources.ResourceManager("即切抜4.Resources", GetType(ResourceAccess).Assembly)
+                Dim temp As Global.System.Resources.ResourceManager = New Global.System.Resources.ResourceManager("即切抜4.Resources", GetType(Resources).Assembly)
                 resourceMan = temp
             End If
             Return resourceMan
