@@ -3,9 +3,9 @@ Imports System.Drawing.Imaging
 
 Namespace ImageEditor
 ''' <summary>
-''' The caption renderer. ApplyCaption draws Settings.MessageTitle in Settings.MessageFont, filled
-''' with HighlightColor and outlined with AlertColor, into Settings.PreviewImage, and puts a copy
-''' with the alpha applied into Settings.ThumbnailBitmap, which MainForm draws as the inserted text.
+''' The caption renderer. ApplyCaption draws Settings.CaptionText in Settings.CaptionFont, filled
+''' with CaptionFillColor and outlined with CaptionOutlineColor, into Settings.CaptionImage, and puts a copy
+''' with the alpha applied into Settings.CaptionOverlay, which MainForm draws as the inserted text.
 ''' MainForm never shows the form itself; CaptionBox holds the text as last set.
 ''' </summary>
 Public Class CaptionForm
@@ -24,33 +24,33 @@ Public Class CaptionForm
     End Sub
 
     Public Sub ApplyCaption()
-        Dim font As Font = Settings.MessageFont
+        Dim font As Font = Settings.CaptionFont
         Using path As New GraphicsPath
             ' An empty caption still gives a one-pixel transparent bitmap.
-            path.AddString(Settings.MessageTitle & "", font.FontFamily, CInt(font.Style), font.SizeInPoints * 96 / 72, New PointF(0, 0), StringFormat.GenericDefault)
+            path.AddString(Settings.CaptionText & "", font.FontFamily, CInt(font.Style), font.SizeInPoints * 96 / 72, New PointF(0, 0), StringFormat.GenericDefault)
             Dim bounds As RectangleF = path.GetBounds()
             Dim outline As Single = Math.Max(2, font.SizeInPoints / 16)
             Using move As New Matrix
                 move.Translate(outline - bounds.X, outline - bounds.Y)
                 path.Transform(move)
             End Using
-            Settings.PreviewImage = New Bitmap(CInt(Math.Ceiling(bounds.Width + outline * 2)) + 1, CInt(Math.Ceiling(bounds.Height + outline * 2)) + 1)
-            Using g As Graphics = Graphics.FromImage(Settings.PreviewImage), fill As New SolidBrush(Settings.HighlightColor), pen As New Pen(Settings.AlertColor, outline)
+            Settings.CaptionImage = New Bitmap(CInt(Math.Ceiling(bounds.Width + outline * 2)) + 1, CInt(Math.Ceiling(bounds.Height + outline * 2)) + 1)
+            Using g As Graphics = Graphics.FromImage(Settings.CaptionImage), fill As New SolidBrush(Settings.CaptionFillColor), pen As New Pen(Settings.CaptionOutlineColor, outline)
                 g.SmoothingMode = SmoothingMode.AntiAlias
                 g.DrawPath(pen, path)
                 g.FillPath(fill, path)
             End Using
         End Using
-        Settings.ThumbnailBitmap = DirectCast(Settings.PreviewImage.Clone, Bitmap)
-        ApplyAlpha(Settings.ThumbnailBitmap)
+        Settings.CaptionOverlay = DirectCast(Settings.CaptionImage.Clone, Bitmap)
+        ApplyAlpha(Settings.CaptionOverlay)
     End Sub
 
     ''' <summary>
-    ''' Scales every pixel's alpha of the bitmap by Settings.HighlightAlpha (0 to 255).
+    ''' Scales every pixel's alpha of the bitmap by Settings.CaptionAlpha (0 to 255).
     ''' </summary>
     Public Sub ApplyAlpha(ByVal bitmap As Bitmap)
         Using copy As Bitmap = DirectCast(bitmap.Clone, Bitmap), g As Graphics = Graphics.FromImage(bitmap), attributes As New ImageAttributes
-            attributes.SetColorMatrix(New ColorMatrix With {.Matrix33 = Settings.HighlightAlpha / 255.0F})
+            attributes.SetColorMatrix(New ColorMatrix With {.Matrix33 = Settings.CaptionAlpha / 255.0F})
             g.Clear(Color.Transparent)
             g.DrawImage(copy, New Rectangle(0, 0, bitmap.Width, bitmap.Height), 0, 0, bitmap.Width, bitmap.Height, GraphicsUnit.Pixel, attributes)
         End Using

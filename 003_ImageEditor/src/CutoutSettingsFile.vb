@@ -66,7 +66,7 @@ Partial Public Class CutoutSettingsFile
         ' A new default file is written here, then checked and read below like an existing one.
         If exists = False Then
             '設定ファイルが存在しない
-            Settings.IsLoaded = True
+            Settings.IsFirstRun = True
             ResetDefaults()
             RewriteSettings()
         End If
@@ -114,72 +114,72 @@ Partial Public Class CutoutSettingsFile
         PrintLine(fileNo, headerText)
         ' Step is written twice. This first copy is read back only into imageCount. The copy
         ' before Word sets Step.
-        PrintLine(fileNo, Settings.Step)      '保存データ数
+        PrintLine(fileNo, Settings.WordLineCount)      '保存データ数
         'Darw
-        PrintLine(fileNo, Settings.IsDirty)
-        PrintLine(fileNo, Settings.Mode)
+        PrintLine(fileNo, Settings.SaveToDesktop)
+        PrintLine(fileNo, Settings.MaskAngle)
         ' The reader uses LineInput for this and the other free-text fields, so commas inside them
         ' survive.
-        PrintLine(fileNo, Settings.LastError)      ' 切抜く対象のファイル名
-        PrintLine(fileNo, Settings.FrameWidth)
-        PrintLine(fileNo, Settings.FrameHeight)
-        PrintLine(fileNo, Settings.PreviewWidth)
-        PrintLine(fileNo, Settings.PreviewHeight)
-        PrintLine(fileNo, Settings.IsPreviewing)
-        PrintLine(fileNo, Settings.IsEnabled)
-        PrintLine(fileNo, Settings.Step)
+        PrintLine(fileNo, Settings.MaskFile)      ' 切抜く対象のファイル名
+        PrintLine(fileNo, Settings.MaskRadiusX)
+        PrintLine(fileNo, Settings.MaskRadiusY)
+        PrintLine(fileNo, Settings.MaskCenterX)
+        PrintLine(fileNo, Settings.MaskCenterY)
+        PrintLine(fileNo, Settings.InvertBlackWhite)
+        PrintLine(fileNo, Settings.CoarseDrag)
+        PrintLine(fileNo, Settings.WordLineCount)
         ' Word may span several lines. The Step written just above must equal its line count, or
         ' every later field is read one or more lines off.
         PrintLine(fileNo, Settings.Word)      ' 保存データの中身
-        PrintLine(fileNo, Settings.Separator)      ' フォント名
-        PrintLine(fileNo, Settings.Quality)     '形状
-        PrintLine(fileNo, Settings.BoxWidth)
-        PrintLine(fileNo, Settings.BoxX)
-        PrintLine(fileNo, Settings.BoxY)
-        PrintLine(fileNo, Settings.BoxHeight)
-        PrintLine(fileNo, Settings.IsSelecting)
-        PrintLine(fileNo, Settings.StepCount)      'セル数
-        PrintLine(fileNo, Settings.ShowGrid)
-        PrintLine(fileNo, Settings.IsDragging)
-        PrintLine(fileNo, Settings.IsDropped)
+        PrintLine(fileNo, Settings.WordFontName)      ' フォント名
+        PrintLine(fileNo, Settings.ShapeIndex)     '形状
+        PrintLine(fileNo, Settings.CropRight)
+        PrintLine(fileNo, Settings.CropLeft)
+        PrintLine(fileNo, Settings.CropTop)
+        PrintLine(fileNo, Settings.CropBottom)
+        PrintLine(fileNo, Settings.FlipHorizontal)
+        PrintLine(fileNo, Settings.SaveFolderMode)      'セル数
+        PrintLine(fileNo, Settings.WordBold)
+        PrintLine(fileNo, Settings.WordItalic)
+        PrintLine(fileNo, Settings.WordUnderline)
         'GazoImage
-        PrintLine(fileNo, Settings.SelectedIndex)
-        PrintLine(fileNo, Settings.IsCancelled)
-        PrintLine(fileNo, Settings.MinWidth)
-        PrintLine(fileNo, Settings.MinHeight)
-        PrintLine(fileNo, Settings.MaxWidth)
-        PrintLine(fileNo, Settings.MaxHeight)
+        PrintLine(fileNo, Settings.BlendMode)
+        PrintLine(fileNo, Settings.ExactFit)
+        PrintLine(fileNo, Settings.CaptionCenterX)
+        PrintLine(fileNo, Settings.CaptionCenterY)
+        PrintLine(fileNo, Settings.CaptionRadiusX)
+        PrintLine(fileNo, Settings.CaptionRadiusY)
         'Option sonota
         PrintLine(fileNo, Settings.FontName)
         PrintLine(fileNo, Settings.IsLocked)
         PrintLine(fileNo, Settings.IsHidden)
         PrintLine(fileNo, Settings.IsSaved)
-        PrintLine(fileNo, Settings.IsReserved)
+        PrintLine(fileNo, Settings.InsertCaption)
         'Color
-        PrintLine(fileNo, Settings.HighlightAlpha)      ' RGB分解計算用
-        PrintLine(fileNo, Settings.HighlightRed)      ' RGB分解計算用
-        PrintLine(fileNo, Settings.HighlightGreen)      ' RGB分解計算用
-        PrintLine(fileNo, Settings.HighlightBlue)      ' RGB分解計算用
-        PrintLine(fileNo, Settings.AlertAlpha)      ' RGB分解計算用
-        PrintLine(fileNo, Settings.AlertRed)      ' RGB分解計算用
-        PrintLine(fileNo, Settings.AlertGreen)      ' RGB分解計算用
-        PrintLine(fileNo, Settings.AlertBlue)      ' RGB分解計算用
+        PrintLine(fileNo, Settings.CaptionAlpha)      ' RGB分解計算用
+        PrintLine(fileNo, Settings.CaptionFillRed)      ' RGB分解計算用
+        PrintLine(fileNo, Settings.CaptionFillGreen)      ' RGB分解計算用
+        PrintLine(fileNo, Settings.CaptionFillBlue)      ' RGB分解計算用
+        PrintLine(fileNo, Settings.CaptionOutlineAlpha)      ' RGB分解計算用
+        PrintLine(fileNo, Settings.CaptionOutlineRed)      ' RGB分解計算用
+        PrintLine(fileNo, Settings.CaptionOutlineGreen)      ' RGB分解計算用
+        PrintLine(fileNo, Settings.CaptionOutlineBlue)      ' RGB分解計算用
         'Option Text
         ' The caption box takes several lines; its line breaks are written as tabs, so the caption
         ' stays one line of the file, as the reader takes it.
-        PrintLine(fileNo, Replace(Replace(Settings.MessageTitle, vbCrLf, vbTab), vbLf, vbTab))
+        PrintLine(fileNo, Replace(Replace(Settings.CaptionText, vbCrLf, vbTab), vbLf, vbTab))
         'NewOption
-        PrintLine(fileNo, Settings.Index)            '基本幅設定（ピクセル）
+        PrintLine(fileNo, Settings.CaptionAngle)            '基本幅設定（ピクセル）
         'アイコン作成
         PrintLine(fileNo, Settings.GridSize)
-        PrintLine(fileNo, Settings.IsInverted)
-        PrintLine(fileNo, Settings.AutoSave)
-        PrintLine(fileNo, Settings.AutoFit)
-        PrintLine(fileNo, Settings.IsTransparent)
-        PrintLine(fileNo, Settings.ShowOutline)
-        PrintLine(fileNo, Settings.ZoomStep)
-        PrintLine(fileNo, Settings.DefaultZoom)
-        PrintLine(fileNo, Settings.IsPinned)
+        PrintLine(fileNo, Settings.OverwriteSave)
+        PrintLine(fileNo, Settings.ShrinkOnLoad)
+        PrintLine(fileNo, Settings.MinimalCrop)
+        PrintLine(fileNo, Settings.FlipSource)
+        PrintLine(fileNo, Settings.ShowOnExit)
+        PrintLine(fileNo, Settings.MinOpacity)
+        PrintLine(fileNo, Settings.MaxOpacity)
+        PrintLine(fileNo, Settings.TextWatermark)
         '終端
         PrintLine(fileNo, footerText)
         FileClose(fileNo)
@@ -229,27 +229,27 @@ Partial Public Class CutoutSettingsFile
             imageCount = CInt(value)
             'Darw
             Input(fileNo, flag)
-            Settings.IsDirty = flag
+            Settings.SaveToDesktop = flag
             Input(fileNo, value)
-            Settings.Mode = CInt(value)
+            Settings.MaskAngle = CInt(value)
             buffer = LineInput(fileNo)           '切抜く対象のファイル名
-            Settings.LastError = buffer
+            Settings.MaskFile = buffer
             Input(fileNo, value)
-            Settings.FrameWidth = value
+            Settings.MaskRadiusX = value
             Input(fileNo, value)
-            Settings.FrameHeight = value
+            Settings.MaskRadiusY = value
             Input(fileNo, value)
-            Settings.PreviewWidth = value
+            Settings.MaskCenterX = value
             Input(fileNo, value)
-            Settings.PreviewHeight = value
+            Settings.MaskCenterY = value
             Input(fileNo, flag)
-            Settings.IsPreviewing = flag
+            Settings.InvertBlackWhite = flag
             Input(fileNo, flag)
-            Settings.IsEnabled = flag
+            Settings.CoarseDrag = flag
 
             '保存データの中身
             Input(fileNo, value)
-            Settings.Step = CInt(value)
+            Settings.WordLineCount = CInt(value)
             text = ""
             ' With Step = 2 and lines "a" and "b", Word becomes "a" & vbCrLf & "b", with no break
             ' after the last line. With Step = 0 no line is consumed.
@@ -263,50 +263,50 @@ Partial Public Class CutoutSettingsFile
             Settings.Word = text
             'フォント名
             buffer = LineInput(fileNo)
-            Settings.Separator = buffer
+            Settings.WordFontName = buffer
 
             '形状
             Input(fileNo, value)
-            Settings.Quality = CInt(value)
+            Settings.ShapeIndex = CInt(value)
             Input(fileNo, value)
-            Settings.BoxWidth = value
+            Settings.CropRight = value
             Input(fileNo, value)
-            Settings.BoxX = value
+            Settings.CropLeft = value
             Input(fileNo, value)
-            Settings.BoxY = value
+            Settings.CropTop = value
             Input(fileNo, value)
-            Settings.BoxHeight = value
+            Settings.CropBottom = value
             Input(fileNo, flag)
-            Settings.IsSelecting = flag
+            Settings.FlipHorizontal = flag
 
             'セル数取得
             Input(fileNo, value)
-            Settings.StepCount = CInt(value)
+            Settings.SaveFolderMode = CInt(value)
             Input(fileNo, flag)
-            Settings.ShowGrid = flag
+            Settings.WordBold = flag
             Input(fileNo, flag)
-            Settings.IsDragging = flag
+            Settings.WordItalic = flag
             Input(fileNo, flag)
-            Settings.IsDropped = flag
+            Settings.WordUnderline = flag
 
             'GazoImage
             Input(fileNo, value)
-            Settings.SelectedIndex = CInt(value)
+            Settings.BlendMode = CInt(value)
             Input(fileNo, flag)
-            Settings.IsCancelled = flag
+            Settings.ExactFit = flag
             Input(fileNo, value)
-            Settings.MinWidth = value
+            Settings.CaptionCenterX = value
             Input(fileNo, value)
-            Settings.MinHeight = value
+            Settings.CaptionCenterY = value
             Input(fileNo, value)
-            Settings.MaxWidth = value
+            Settings.CaptionRadiusX = value
             Input(fileNo, value)
-            Settings.MaxHeight = value
+            Settings.CaptionRadiusY = value
 
             'Option sonota
             buffer = LineInput(fileNo)
             Settings.FontName = buffer
-            Settings.MessageFont = New Font(Settings.FontName, Settings.FontSize)
+            Settings.CaptionFont = New Font(Settings.FontName, Settings.FontSize)
             Input(fileNo, flag)
             Settings.IsLocked = flag
             Input(fileNo, flag)
@@ -314,54 +314,54 @@ Partial Public Class CutoutSettingsFile
             Input(fileNo, flag)
             Settings.IsSaved = flag
             Input(fileNo, flag)
-            Settings.IsReserved = flag
+            Settings.InsertCaption = flag
 
             'Color
             Input(fileNo, value)
-            Settings.HighlightAlpha = CInt(value)
+            Settings.CaptionAlpha = CInt(value)
             Input(fileNo, value)
-            Settings.HighlightRed = CInt(value)
+            Settings.CaptionFillRed = CInt(value)
             Input(fileNo, value)
-            Settings.HighlightGreen = CInt(value)
+            Settings.CaptionFillGreen = CInt(value)
             Input(fileNo, value)
-            Settings.HighlightBlue = CInt(value)
+            Settings.CaptionFillBlue = CInt(value)
             Input(fileNo, value)
-            Settings.AlertAlpha = CInt(value)
+            Settings.CaptionOutlineAlpha = CInt(value)
             Input(fileNo, value)
-            Settings.AlertRed = CInt(value)
+            Settings.CaptionOutlineRed = CInt(value)
             Input(fileNo, value)
-            Settings.AlertGreen = CInt(value)
+            Settings.CaptionOutlineGreen = CInt(value)
             Input(fileNo, value)
-            Settings.AlertBlue = CInt(value)
+            Settings.CaptionOutlineBlue = CInt(value)
 
             'Option Text
             buffer = LineInput(fileNo)
-            Settings.MessageTitle = Replace(buffer, vbTab, vbCrLf)
+            Settings.CaptionText = Replace(buffer, vbTab, vbCrLf)
 
             'NewOption
             Input(fileNo, value) '基本幅設定（ピクセル）
-            Settings.Index = CInt(value)
+            Settings.CaptionAngle = CInt(value)
 
             'アイコン作成
             Input(fileNo, value)
             Settings.GridSize = CInt(value)
             Input(fileNo, flag)
-            Settings.IsInverted = flag
+            Settings.OverwriteSave = flag
             Input(fileNo, flag)
-            Settings.AutoSave = flag
+            Settings.ShrinkOnLoad = flag
             Input(fileNo, flag)
-            Settings.AutoFit = flag
+            Settings.MinimalCrop = flag
             Input(fileNo, flag)
-            Settings.IsTransparent = flag
+            Settings.FlipSource = flag
             Input(fileNo, flag)
-            Settings.ShowOutline = flag
+            Settings.ShowOnExit = flag
 
             Input(fileNo, value)
-            Settings.ZoomStep = value
+            Settings.MinOpacity = value
             Input(fileNo, value)
-            Settings.DefaultZoom = value
+            Settings.MaxOpacity = value
             Input(fileNo, flag)
-            Settings.IsPinned = flag
+            Settings.TextWatermark = flag
 
             '最後まで正常読み込みされた場合は終了処理
             [handles] = New Integer(0) {}
@@ -489,76 +489,76 @@ Partial Public Class CutoutSettingsFile
         Settings.Hue = 0
         Settings.Rotation = 0
         Settings.Spacing = 1
-        Settings.IsDirty = False
-        Settings.StepCount = 1  '基本セル数
-        Settings.FrameWidth = 120
-        Settings.FrameHeight = 90
-        Settings.PreviewWidth = 128
-        Settings.PreviewHeight = 128
-        Settings.Quality = 3
-        Settings.BoxWidth = 256
-        Settings.BoxX = 0
-        Settings.BoxY = 0
-        Settings.BoxHeight = 256
+        Settings.SaveToDesktop = False
+        Settings.SaveFolderMode = 1  '基本セル数
+        Settings.MaskRadiusX = 120
+        Settings.MaskRadiusY = 90
+        Settings.MaskCenterX = 128
+        Settings.MaskCenterY = 128
+        Settings.ShapeIndex = 3
+        Settings.CropRight = 256
+        Settings.CropLeft = 0
+        Settings.CropTop = 0
+        Settings.CropBottom = 256
 
         '色情報初期化
-        Settings.HighlightColor = Color.Yellow
-        Settings.AlertColor = Color.Red
+        Settings.CaptionFillColor = Color.Yellow
+        Settings.CaptionOutlineColor = Color.Red
         ' The file stores colors as separate channel numbers, so the channels are split out of the
         ' Color values here.
-        Settings.HighlightAlpha = Settings.HighlightColor.A
-        Settings.HighlightRed = Settings.HighlightColor.R
-        Settings.HighlightGreen = Settings.HighlightColor.G
-        Settings.HighlightBlue = Settings.HighlightColor.B
-        Settings.AlertAlpha = Settings.AlertColor.A
-        Settings.AlertRed = Settings.AlertColor.R
-        Settings.AlertGreen = Settings.AlertColor.G
-        Settings.AlertBlue = Settings.AlertColor.B
+        Settings.CaptionAlpha = Settings.CaptionFillColor.A
+        Settings.CaptionFillRed = Settings.CaptionFillColor.R
+        Settings.CaptionFillGreen = Settings.CaptionFillColor.G
+        Settings.CaptionFillBlue = Settings.CaptionFillColor.B
+        Settings.CaptionOutlineAlpha = Settings.CaptionOutlineColor.A
+        Settings.CaptionOutlineRed = Settings.CaptionOutlineColor.R
+        Settings.CaptionOutlineGreen = Settings.CaptionOutlineColor.G
+        Settings.CaptionOutlineBlue = Settings.CaptionOutlineColor.B
         'オリジナル設定
-        Settings.Index = 345
+        Settings.CaptionAngle = 345
         Settings.GridSize = 8
-        Settings.MessageFont = Control.DefaultFont
-        Settings.FontName = Settings.MessageFont.Name
-        Settings.MessageTitle = "* メッセージ *"
+        Settings.CaptionFont = Control.DefaultFont
+        Settings.FontName = Settings.CaptionFont.Name
+        Settings.CaptionText = "* メッセージ *"
         Settings.CurrentFolder = "* メッセージ *"
-        Settings.IsReserved = False
+        Settings.InsertCaption = False
         'テスト設定
-        Settings.LastError = Application.StartupPath & "\切抜素材\0002.png"
+        Settings.MaskFile = Application.StartupPath & "\切抜素材\0002.png"
         Settings.Word = "言葉"
         ' Word is one line, so Step is 1 to keep the reader aligned.
-        Settings.Step = 1
-        Settings.SelectedIndex = 0
-        Settings.IsPreviewing = False
-        Settings.IsSelecting = False
-        Settings.IsCancelled = False
-        Settings.IsInverted = False
-        Settings.AutoSave = False
-        Settings.AutoFit = False
-        Settings.IsTransparent = False
-        Settings.Separator = Control.DefaultFont.Name
-        Settings.ShowOutline = True
-        Settings.DefaultZoom = 1
-        Settings.ZoomStep = 0
-        Settings.IsPinned = False
-        Settings.AllowPaste = True
+        Settings.WordLineCount = 1
+        Settings.BlendMode = 0
+        Settings.InvertBlackWhite = False
+        Settings.FlipHorizontal = False
+        Settings.ExactFit = False
+        Settings.OverwriteSave = False
+        Settings.ShrinkOnLoad = False
+        Settings.MinimalCrop = False
+        Settings.FlipSource = False
+        Settings.WordFontName = Control.DefaultFont.Name
+        Settings.ShowOnExit = True
+        Settings.MaxOpacity = 1
+        Settings.MinOpacity = 0
+        Settings.TextWatermark = False
+        Settings.BlinkGuide = True
 
     End Sub
 
     '形状切抜設定初期設定
     Public Sub ApplySampleDefaults()
-        Settings.Mode = 20    'X30
-        Settings.Quality = 6    'X3
-        Settings.LastError = Application.StartupPath & "\切抜素材\" & "車.png"
-        Settings.FrameWidth = 150  'X120
-        Settings.FrameHeight = 80   'X90
-        Settings.PreviewWidth = 128  'X128
-        Settings.PreviewHeight = 128  'X128
-        Settings.IsPreviewing = True
-        Settings.IsEnabled = True
+        Settings.MaskAngle = 20    'X30
+        Settings.ShapeIndex = 6    'X3
+        Settings.MaskFile = Application.StartupPath & "\切抜素材\" & "車.png"
+        Settings.MaskRadiusX = 150  'X120
+        Settings.MaskRadiusY = 80   'X90
+        Settings.MaskCenterX = 128  'X128
+        Settings.MaskCenterY = 128  'X128
+        Settings.InvertBlackWhite = True
+        Settings.CoarseDrag = True
         ' Step is not set here. It must still equal the number of lines in Word before the next
         ' write.
         Settings.Word = "あああ"     ' 保存データの中身
-        Settings.Separator = "@AR P勘亭流H"        'フォント名
+        Settings.WordFontName = "@AR P勘亭流H"        'フォント名
     End Sub
 
     'ファイルへの書き込み確認（機能）

@@ -249,29 +249,29 @@ ErrRtn:
         If _isScaling Then Exit Sub
         _isScaling = True
 
-        ' Designer sizes are multiplied by MinScale, and CInt rounds halves to even. At 1.5,
+        ' Designer sizes are multiplied by LayoutScale, and CInt rounds halves to even. At 1.5,
         ' 225×113 becomes 338×170.
         Me.ClientSize = New Size( _
-            CInt(CType(225 * Settings.MinScale, Single)), _
-            CInt(CType(113 * Settings.MinScale, Single)))
+            CInt(CType(225 * Settings.LayoutScale, Single)), _
+            CInt(CType(113 * Settings.LayoutScale, Single)))
 
         LabelDragMsg.Font = New Font( _
-            "MS UI Gothic", CType(20 * Settings.MaxScale * Settings.MinScale, Single), _
+            "MS UI Gothic", CType(20 * Settings.FontScale * Settings.LayoutScale, Single), _
             System.Drawing.FontStyle.Regular, GraphicsUnit.Point, CType(128, Byte))
         LabelDragMsg.Location = New Point( _
-            CInt(CType(8 * Settings.MinScale, Single)), CInt(CType(8 * Settings.MinScale, Single)))
+            CInt(CType(8 * Settings.LayoutScale, Single)), CInt(CType(8 * Settings.LayoutScale, Single)))
         LabelDragMsg.Size = New Size( _
-            CInt(CType(208 * Settings.MinScale, Single)), _
-            CInt(CType(96 * Settings.MinScale, Single)))
+            CInt(CType(208 * Settings.LayoutScale, Single)), _
+            CInt(CType(96 * Settings.LayoutScale, Single)))
 
         LabelErrMsg.Font = New Font( _
-            "MS UI Gothic", CType(20 * Settings.MaxScale * Settings.MinScale, Single), _
+            "MS UI Gothic", CType(20 * Settings.FontScale * Settings.LayoutScale, Single), _
             System.Drawing.FontStyle.Bold, GraphicsUnit.Point, CType(128, Byte))
         LabelErrMsg.Location = New Point( _
-            CInt(CType(0 * Settings.MinScale, Single)), CInt(CType(0 * Settings.MinScale, Single)))
+            CInt(CType(0 * Settings.LayoutScale, Single)), CInt(CType(0 * Settings.LayoutScale, Single)))
         LabelErrMsg.Size = New Size( _
-            CInt(CType(224 * Settings.MinScale, Single)), _
-            CInt(CType(112 * Settings.MinScale, Single)))
+            CInt(CType(224 * Settings.LayoutScale, Single)), _
+            CInt(CType(112 * Settings.LayoutScale, Single)))
 
         _isScaling = False
 

@@ -24,8 +24,8 @@ Public Class InsertTextForm
     End Sub
 
     Private Sub OnPreviewPaint(ByVal sender As Object, ByVal e As PaintEventArgs) Handles PreviewBox.Paint
-        Using brush As New SolidBrush(Settings.HighlightColor)
-            e.Graphics.DrawString(InsertTextBox.Text, Settings.MessageFont, brush, 4, 4)
+        Using brush As New SolidBrush(Settings.CaptionFillColor)
+            e.Graphics.DrawString(InsertTextBox.Text, Settings.CaptionFont, brush, 4, 4)
         End Using
     End Sub
 End Class

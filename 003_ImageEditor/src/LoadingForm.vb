@@ -27,7 +27,7 @@ Public Class LoadingForm
     ''' Refresh repaints the title at once instead of waiting for the message loop.
     ''' </summary>
     Public Sub UpdateProgressTitle()
-        Me.Text = "画像切抜中 " & (Settings.MaxRetries + Settings.PendingCount) & "/" & (Settings.RetryCount + Settings.PendingCount)
+        Me.Text = "画像切抜中 " & (Settings.BatchIndex + Settings.BatchOffset) & "/" & (Settings.BatchCount + Settings.BatchOffset)
         ShowInTaskbar = False
         Refresh()
     End Sub
@@ -38,16 +38,16 @@ Public Class LoadingForm
     Private Sub AdjustControls()
         If BoolOnce = True Then Exit Sub
         ' The flag only blocks a nested call while resizing. It is cleared at the end, so a later
-        ' call runs again. For example, MinScale 1.5 gives a 398 by 32 client area.
+        ' call runs again. For example, LayoutScale 1.5 gives a 398 by 32 client area.
         BoolOnce = True
 
         '初期のクライアント領域の大きさに倍率を掛ける
         ClientSize = New Size( _
-            CInt(265 * Settings.MinScale), _
-            CInt(21 * Settings.MinScale))
+            CInt(265 * Settings.LayoutScale), _
+            CInt(21 * Settings.LayoutScale))
 
         ' Font のサイズ調整
-        Dim StFont As Font = New Font(DefaultFont.Name, 9 * Settings.MaxScale * Settings.MinScale)
+        Dim StFont As Font = New Font(DefaultFont.Name, 9 * Settings.FontScale * Settings.LayoutScale)
         Font = StFont
 
         BoolOnce = False

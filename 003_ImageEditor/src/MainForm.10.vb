@@ -65,7 +65,7 @@ Partial Public Class MainForm
                     Static _dragHintShown As Boolean = False
                     If _dragHintShown = False Then
                         _dragHintShown = True
-                        If Settings.IsCancelled = True Then
+                        If Settings.ExactFit = True Then
                             If Settings.ShowDialogMessage("完全一致を解除しますか", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                                 LockCheckBox.Checked = False
                             Else
@@ -74,7 +74,7 @@ Partial Public Class MainForm
                         End If
                     End If
                     message = "画像上の切り抜きマスク位置をドラッグして調整して下さい"
-                    If Settings.IsModified = True Then
+                    If Settings.TouchPanel = True Then
                         message = "画像上の切り抜きマスク位置をドラッグしてマスクを移動して下さい"
                     End If
                 End If
@@ -101,7 +101,7 @@ Partial Public Class MainForm
                     Static _frameHintShown As Boolean = False
                     If _frameHintShown = False Then
                         _frameHintShown = True
-                        If Settings.IsCancelled = True Then
+                        If Settings.ExactFit = True Then
                             If Settings.ShowDialogMessage("完全一致を解除しますか", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                                 LockCheckBox.Checked = False
                             Else
@@ -166,7 +166,7 @@ Partial Public Class MainForm
                 Else
                     ' With text insertion on, step 8 continues at label 9 and highlights
                     ' UndoButton instead of AutoSaveCheckBox.
-                    If Settings.IsReserved = True Then GoTo 9
+                    If Settings.InsertCaption = True Then GoTo 9
                 End If
                 With StatusLabel3
                     .Top = AutoSaveCheckBox.Top - margin
@@ -263,7 +263,7 @@ Partial Public Class MainForm
             Static _textHintShown As Boolean = False
             If _textHintShown = False Then
                 _textHintShown = True
-                If Settings.IsCancelled = True Then
+                If Settings.ExactFit = True Then
                     If Settings.ShowDialogMessage("完全一致を解除しますか", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                         LockCheckBox.Checked = False
                     Else
@@ -274,7 +274,7 @@ Partial Public Class MainForm
                 End If
             End If
             message = "画像に重ねる文字の位置をドラッグして調整して下さい"
-            If Settings.IsModified = True Then
+            If Settings.TouchPanel = True Then
                 message = "画像に重ねる文字の位置をドラッグして文字を移動して下さい"
             End If
         End If
@@ -315,14 +315,14 @@ Partial Public Class MainForm
         End If
     End Sub
     ''' <summary>
-    ''' Settings.AllowPaste mirrors this checkbox and decides whether the guide label shows; turning
+    ''' Settings.BlinkGuide mirrors this checkbox and decides whether the guide label shows; turning
     ''' it off also removes every highlight and restores default colors.
     ''' </summary>
     Private Sub OnGuideToggled(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ShowGridCheckBox.CheckedChanged
-        Settings.AllowPaste = ShowGridCheckBox.Checked
-        NoteLabel2.Visible = Settings.AllowPaste
+        Settings.BlinkGuide = ShowGridCheckBox.Checked
+        NoteLabel2.Visible = Settings.BlinkGuide
         NoteLabel2.BringToFront()                          '画像の手前のガイドラベル
-        If Settings.AllowPaste = False Then
+        If Settings.BlinkGuide = False Then
             _confirmOverwrite = False
             DetailLabel.Visible = False
             StatusLabel3.Visible = False
@@ -437,10 +437,10 @@ Partial Public Class MainForm
         e.Graphics.DrawRectangle(System.Drawing.Pens.Gray, x - 1, y - 1, w + 1, h + 1)
     End Sub
     Private Sub OnMaskCheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles LockCheckBox.CheckedChanged
-        Settings.IsCancelled = LockCheckBox.Checked
-        If Settings.IsCancelled <> SideBarMenuItem.Checked Then SideBarMenuItem.Checked = Settings.IsCancelled
+        Settings.ExactFit = LockCheckBox.Checked
+        If Settings.ExactFit <> SideBarMenuItem.Checked Then SideBarMenuItem.Checked = Settings.ExactFit
         If _isLoading = False Then
-            If Settings.IsCancelled = True Then
+            If Settings.ExactFit = True Then
                 ' Exact fit and rotate/scale exclude each other, so turning it on clears both
                 ' checkboxes; the warning appears only when not loading.
                 Settings.ShowDialogMessage("画像とマスクをぴったりに合わせるので回転拡大縮小をキャンセルします")
@@ -450,7 +450,7 @@ Partial Public Class MainForm
         End If
         ' During initialization only the setting and menu sync run, with no recomputation.
         If _isInitializing = True Then Exit Sub
-        If Settings.IsCancelled = True Then
+        If Settings.ExactFit = True Then
             Call ComputeCanvasLayout()
             Call ComputeSelectionRect()
             Call UpdatePreview()
@@ -458,8 +458,8 @@ Partial Public Class MainForm
             Call CalculateMaskBounds()
             ' Exact fit also turns off minimal crop (ConfirmCheckBox); OnRoughDragChanged clears
             ' this box the other way round, so the two never stay on together.
-            If Settings.AutoFit = True Then ConfirmCheckBox.Checked = False
-            If Settings.IsPinned = True Then MuteCheckBox.Checked = False
+            If Settings.MinimalCrop = True Then ConfirmCheckBox.Checked = False
+            If Settings.TextWatermark = True Then MuteCheckBox.Checked = False
             LockCheckBox.ForeColor = System.Drawing.Color.Red
             LockCheckBox.BackColor = System.Drawing.Color.Yellow
         Else
@@ -482,7 +482,7 @@ Partial Public Class MainForm
         End If
         ToolsContextMenu.Visible = False
         ' Without text insertion, a release on this box only hides or shows the context menu.
-        If Settings.IsReserved = False Then Exit Sub
+        If Settings.InsertCaption = False Then Exit Sub
         _lastActionTime = Now
         IsSelecting = False
         _needsRedraw = True
@@ -493,9 +493,9 @@ Partial Public Class MainForm
         Call RefreshLabels()
         ' Guide steps after a drag: 10 goes to 11, or 16 when modified; 17 to 18; 19 to 11; 22 to
         ' 27, or 23 when modified; 24 to 25; 26 stays.
-        If Settings.IsReserved = True Then
+        If Settings.InsertCaption = True Then
             If _currentStep = 10 Then
-                If Settings.IsModified = False Then
+                If Settings.TouchPanel = False Then
                     _currentStep = 11
                 Else
                     _currentStep = 16
@@ -505,7 +505,7 @@ Partial Public Class MainForm
             ElseIf _currentStep = 19 Then
                 _currentStep = 11
             ElseIf _currentStep = 22 Then
-                If Settings.IsModified = False Then
+                If Settings.TouchPanel = False Then
                     _currentStep = 27
                 Else
                     _currentStep = 23
@@ -535,7 +535,7 @@ Partial Public Class MainForm
         textForm.InsertTextBox.Text = SearchTextBox.Text.Clone
         ' The grid background is shown only when EnableCheckBox is checked.
         If EnableCheckBox.Checked = True Then textForm.PreviewBox.BackgroundImage = _gridBitmap.Clone
-        Settings.MessageFont = Settings.MessageFont
+        Settings.CaptionFont = Settings.CaptionFont
         textForm.ShowDialog()
         SearchTextBox.Text = textForm.InsertTextBox.Text.Clone
         textForm.Dispose()
@@ -559,7 +559,7 @@ Partial Public Class MainForm
                 NoteLabel2.Refresh()
                 Exit Sub
         End Select
-        If Settings.IsReserved = True Then
+        If Settings.InsertCaption = True Then
             _currentStep = 10
         Else
             _currentStep = 5
@@ -583,8 +583,8 @@ Partial Public Class MainForm
     End Sub
     Private Sub DrawMaskOverlay() '完全一致
         ' Does nothing unless text insertion is on.
-        If Settings.IsReserved = False Then Exit Sub
-        Dim boxY As Integer = Settings.BoxY
+        If Settings.InsertCaption = False Then Exit Sub
+        Dim boxY As Integer = Settings.CropTop
         Dim bicubic As Boolean = True 'バイ三次補間 F False B True
         '三次補間時の補間領域
         Dim srcWidth As Integer
@@ -666,7 +666,7 @@ Partial Public Class MainForm
         ' corners, so the mask thumbnail is drawn as a parallelogram carrying rotation and scale;
         ' the fourth corner follows from the other three.
         Dim destPoints As Point() = {point1, point2, point3}
-        g.DrawImage(Settings.ThumbnailBitmap, destPoints)
+        g.DrawImage(Settings.CaptionOverlay, destPoints)
         g.Dispose()
     End Sub
     Private Sub OnOverlayRefresh(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CancelButton2.Click
@@ -675,14 +675,14 @@ Partial Public Class MainForm
         PreviewPicture.Refresh()
     End Sub
     Private Sub OnAppModeChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AutoSaveCheckBox.CheckedChanged
-        Settings.IsReserved = AutoSaveCheckBox.Checked
+        Settings.InsertCaption = AutoSaveCheckBox.Checked
         _needsRedraw = True
         Call RenderOverlays()
         Call UpdatePreview()
         Call ApplyCrop()
         Call RefreshLabels()
         PreviewPicture.Refresh()
-        If Settings.IsReserved = True Then
+        If Settings.InsertCaption = True Then
             If _currentStep = 5 Then
                 Exit Sub
             End If
@@ -707,45 +707,45 @@ Partial Public Class MainForm
         Dim scale As Single
         scale = 256 / PreviewPicture.Width
         ' Rotation is reset to zero whenever the mask bounds are recomputed.
-        Settings.Index = 0              '画像の回転
-        Settings.MinWidth = PreviewImageBox.Width / 2 * scale      '型x
-        Settings.MinHeight = PreviewImageBox.Height / 2 * scale     '型y
-        Settings.MaxWidth = PreviewImageBox.Width / 2 * scale     'マスク初期位置x
-        Settings.MaxHeight = PreviewImageBox.Height / 2 * scale     'マスク初期位置y
+        Settings.CaptionAngle = 0              '画像の回転
+        Settings.CaptionCenterX = PreviewImageBox.Width / 2 * scale      '型x
+        Settings.CaptionCenterY = PreviewImageBox.Height / 2 * scale     '型y
+        Settings.CaptionRadiusX = PreviewImageBox.Width / 2 * scale     'マスク初期位置x
+        Settings.CaptionRadiusY = PreviewImageBox.Height / 2 * scale     'マスク初期位置y
         ' The longer image side gets half the box times scale; the shorter side is shrunk by the
-        ' aspect ratio and kept in MaxWidth or MaxHeight.
+        ' aspect ratio and kept in CaptionRadiusX or CaptionRadiusY.
         If imageWidth >= imageHeight Then
-            Settings.MinWidth = PreviewImageBox.Width / 2 * scale      '型x
-            Settings.MinHeight = PreviewImageBox.Height / 2 * scale * (imageHeight / imageWidth)     '型y
-            Settings.MaxWidth = Settings.MinWidth
-            Settings.MaxHeight = Settings.MinHeight
-            ' (MinWidth - MinHeight) / 2 * 2 adds back the whole gap, so MinHeight ends equal to
-            ' MinWidth. Example: 256 px boxes and a 1000x600 image give MinWidth 128 and MinHeight
-            ' 76.8; 76.8 is kept in MaxHeight, then MinHeight becomes 128.
-            Settings.MinHeight = Settings.MinHeight + (Settings.MinWidth - Settings.MinHeight) / 2 * 2 'マスク初期位置y
+            Settings.CaptionCenterX = PreviewImageBox.Width / 2 * scale      '型x
+            Settings.CaptionCenterY = PreviewImageBox.Height / 2 * scale * (imageHeight / imageWidth)     '型y
+            Settings.CaptionRadiusX = Settings.CaptionCenterX
+            Settings.CaptionRadiusY = Settings.CaptionCenterY
+            ' (CaptionCenterX - CaptionCenterY) / 2 * 2 adds back the whole gap, so CaptionCenterY ends equal to
+            ' CaptionCenterX. Example: 256 px boxes and a 1000x600 image give CaptionCenterX 128 and CaptionCenterY
+            ' 76.8; 76.8 is kept in CaptionRadiusY, then CaptionCenterY becomes 128.
+            Settings.CaptionCenterY = Settings.CaptionCenterY + (Settings.CaptionCenterX - Settings.CaptionCenterY) / 2 * 2 'マスク初期位置y
         Else
-            Settings.MinWidth = PreviewImageBox.Height / 2 * scale * (imageWidth / imageHeight)      '型x
-            Settings.MinHeight = PreviewImageBox.Width / 2 * scale     '型y
-            Settings.MaxWidth = Settings.MinWidth
-            Settings.MaxHeight = Settings.MinHeight
-            Settings.MinWidth = Settings.MinWidth + (Settings.MinHeight - Settings.MinWidth) / 2 * 2 'マスク初期位置x
+            Settings.CaptionCenterX = PreviewImageBox.Height / 2 * scale * (imageWidth / imageHeight)      '型x
+            Settings.CaptionCenterY = PreviewImageBox.Width / 2 * scale     '型y
+            Settings.CaptionRadiusX = Settings.CaptionCenterX
+            Settings.CaptionRadiusY = Settings.CaptionCenterY
+            Settings.CaptionCenterX = Settings.CaptionCenterX + (Settings.CaptionCenterY - Settings.CaptionCenterX) / 2 * 2 'マスク初期位置x
         End If
     End Sub
     '市松
     Private Sub OnOption1Changed(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles NotifyCheckBox.CheckedChanged
-        Settings.IsInverted = NotifyCheckBox.Checked
+        Settings.OverwriteSave = NotifyCheckBox.Checked
     End Sub
     Private Sub OnOption2Changed(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ReminderCheckBox.CheckedChanged
-        Settings.AutoSave = ReminderCheckBox.Checked
-        PreviewMenuItem.Checked = Settings.AutoSave
+        Settings.ShrinkOnLoad = ReminderCheckBox.Checked
+        PreviewMenuItem.Checked = Settings.ShrinkOnLoad
     End Sub
     Private Sub OnRoughDragChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ConfirmCheckBox.CheckedChanged
-        Settings.AutoFit = ConfirmCheckBox.Checked
-        ShowToolbarMenuItem.Checked = Settings.AutoFit
+        Settings.MinimalCrop = ConfirmCheckBox.Checked
+        ShowToolbarMenuItem.Checked = Settings.MinimalCrop
         If _isLoading = False Then
-            If Settings.AutoFit = True Then
+            If Settings.MinimalCrop = True Then
                 'おおまかドラッグチェックを外すと最小切抜きの時に精度が上がるから警告
-                If Settings.IsEnabled = True Then
+                If Settings.CoarseDrag = True Then
                     If Settings.ShowDialogMessage("最小切抜の際に切抜精度が粗くて余白が大きくなるので" & vbNewLine & "「□ドラッグ粗く」 を解除しますか", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                         ShowHintCheckBox.Checked = False
                     End If
@@ -753,8 +753,8 @@ Partial Public Class MainForm
             End If
         End If
         ' Turning minimal crop on clears exact fit, keeping the two modes exclusive.
-        If Settings.AutoFit = True Then
-            If Settings.IsCancelled = True Then LockCheckBox.Checked = False
+        If Settings.MinimalCrop = True Then
+            If Settings.ExactFit = True Then LockCheckBox.Checked = False
             Call ClampSelection()
             Call RenderOverlays()
             Call ClampSelection()
@@ -771,8 +771,8 @@ Partial Public Class MainForm
         End If
     End Sub
     Private Sub OnFlipChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ArchiveCheckBox.CheckedChanged
-        Settings.IsTransparent = ArchiveCheckBox.Checked
-        GridMenuItem.Checked = Settings.IsTransparent
+        Settings.FlipSource = ArchiveCheckBox.Checked
+        GridMenuItem.Checked = Settings.FlipSource
         Call ApplyFlip()
         ' Taken after the flip so later re-fitting of the mask starts from the flipped picture.
         _sourceImage = _displayBitmap.Clone                  '画像の当て直しで使う
@@ -791,7 +791,7 @@ Partial Public Class MainForm
         _displayBitmap.Dispose()
         _displayBitmap = New Bitmap(_backupBitmap.Width, _backupBitmap.Height)
         Dim g As System.Drawing.Graphics = Graphics.FromImage(_displayBitmap)
-        If Settings.IsTransparent = False Then
+        If Settings.FlipSource = False Then
             g.DrawImage(_backupBitmap, 0, 0, _backupBitmap.Width, _backupBitmap.Height)
         Else
             Dim bottomRight, topRight, topLeft As System.Drawing.Point
@@ -832,8 +832,8 @@ SelectFile:     FileDialog.InitialDirectory = ImageFolder
                 End If
             End If
         End If
-' The editor runs with this form hidden; afterwards materials are reloaded, Quality is reset to 0
-' and the guide checkbox is re-synced with Settings.AllowPaste.
+' The editor runs with this form hidden; afterwards materials are reloaded, ShapeIndex is reset to 0
+' and the guide checkbox is re-synced with Settings.BlinkGuide.
 ShowEditor: Me.Hide()
         Dim editor As MaskEditorForm
         editor = New MaskEditorForm
@@ -841,9 +841,9 @@ ShowEditor: Me.Hide()
         editor.Close()
         Me.Show()
         Call LoadMaterialImages()
-        Settings.Quality = 0
+        Settings.ShapeIndex = 0
         Call RefreshPreview()
-        ShowGridCheckBox.Checked = Settings.AllowPaste
+        ShowGridCheckBox.Checked = Settings.BlinkGuide
         Call RestoreTopMost()
     End Sub
     Private Sub OnHelpClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ApplyButton3.Click

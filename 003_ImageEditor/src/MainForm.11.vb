@@ -42,41 +42,41 @@ Partial Public Class MainForm
 #End Region
 #Region "図形"
     ''' <summary>
-    ''' Each preset pairs its own Quality code, 81 to 86, with page 1 to 6.
+    ''' Each preset pairs its own ShapeIndex code, 81 to 86, with page 1 to 6.
     ''' </summary>
     Private Sub ApplyPreset1Click(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailSix.MouseDown
-        Settings.Quality = 81
+        Settings.ShapeIndex = 81
         SelectPage(1)
     End Sub
     Private Sub ApplyPreset2Click(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailFive.MouseDown
-        Settings.Quality = 82
+        Settings.ShapeIndex = 82
         SelectPage(2)
     End Sub
     Private Sub ApplyPreset3Click(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailFour.MouseDown
-        Settings.Quality = 83
+        Settings.ShapeIndex = 83
         SelectPage(3)
     End Sub
     Private Sub ApplyPreset4Click(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailThree.MouseDown
-        Settings.Quality = 84
+        Settings.ShapeIndex = 84
         SelectPage(4)
     End Sub
     Private Sub ApplyPreset5Click(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailTwo.MouseDown
-        Settings.Quality = 85
+        Settings.ShapeIndex = 85
         SelectPage(5)
     End Sub
     Private Sub ApplyPreset6Click(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailOne.MouseDown
-        Settings.Quality = 86
+        Settings.ShapeIndex = 86
         SelectPage(6)
     End Sub
     Private Sub OnOpacityScroll(ByVal sender As Object, ByVal e As System.Windows.Forms.ScrollEventArgs) Handles ZoomScrollBar.Scroll
-        Settings.HighlightAlpha = ZoomScrollBar.Value
-        Settings.AlertAlpha = ZoomScrollBar.Value
-        ' ThumbnailBitmap is a fresh Clone of PreviewImage, so drawing on the thumbnail leaves
+        Settings.CaptionAlpha = ZoomScrollBar.Value
+        Settings.CaptionOutlineAlpha = ZoomScrollBar.Value
+        ' CaptionOverlay is a fresh Clone of PreviewImage, so drawing on the thumbnail leaves
         ' PreviewImage unchanged. The old thumbnail is held by that field alone and is disposed.
-        Dim oldThumbnail As Bitmap = Settings.ThumbnailBitmap
-        Settings.ThumbnailBitmap = DirectCast(Settings.PreviewImage.Clone, Bitmap)
+        Dim oldThumbnail As Bitmap = Settings.CaptionOverlay
+        Settings.CaptionOverlay = DirectCast(Settings.CaptionImage.Clone, Bitmap)
         oldThumbnail.Dispose()
-        My.Forms.CaptionForm.ApplyAlpha(Settings.ThumbnailBitmap)
+        My.Forms.CaptionForm.ApplyAlpha(Settings.CaptionOverlay)
         _needsRedraw = True
         RenderOverlays()
         UpdatePreview()
@@ -88,7 +88,7 @@ Partial Public Class MainForm
             _currentStep = 5
             HideResultPanels()
         End If
-        If Not Settings.IsReserved Then AutoSaveCheckBox.Checked = True
+        If Not Settings.InsertCaption Then AutoSaveCheckBox.Checked = True
     End Sub
     Private Sub TrackShiftKeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.PreviewKeyDownEventArgs) Handles PreviewImageBox.PreviewKeyDown
         ' This only sets IsSelecting; neither Shift handler clears it.
@@ -157,9 +157,9 @@ Partial Public Class MainForm
             _currentStep = 5
         Else
             Dim isEditStep As Boolean = False
-            ' With IsModified set, only step 26 counts as an edit step; without it, steps 21 to 25
+            ' With TouchPanel set, only step 26 counts as an edit step; without it, steps 21 to 25
             ' do. An edit step moves on to 27.
-            If Settings.IsModified Then
+            If Settings.TouchPanel Then
                 If _currentStep = 26 Then
                     isEditStep = True
                 End If
@@ -181,21 +181,21 @@ Partial Public Class MainForm
         InitializeWorkspace()
     End Sub
     Private Sub OnResetClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles HelpButton2.Click
-        Settings.Quality = 1
+        Settings.ShapeIndex = 1
         RefreshPreview()
-        Settings.DefaultZoom = 1
-        Settings.ZoomStep = 0
-        ' The scroll bars hold 0 to 255 while DefaultZoom and ZoomStep are fractions, so 1 maps to
+        Settings.MaxOpacity = 1
+        Settings.MinOpacity = 0
+        ' The scroll bars hold 0 to 255 while MaxOpacity and MinOpacity are fractions, so 1 maps to
         ' 255 and 0 maps to 0.
-        VolumeScrollBar.Value = Settings.DefaultZoom * 255
-        OpacityScrollBar.Value = Settings.ZoomStep * 255
+        VolumeScrollBar.Value = Settings.MaxOpacity * 255
+        OpacityScrollBar.Value = Settings.MinOpacity * 255
         ZoomScrollBar.Value = 255
-        Settings.HighlightAlpha = ZoomScrollBar.Value
-        Settings.AlertAlpha = ZoomScrollBar.Value
-        Settings.ThumbnailBitmap = DirectCast(Settings.PreviewImage.Clone, Bitmap)
+        Settings.CaptionAlpha = ZoomScrollBar.Value
+        Settings.CaptionOutlineAlpha = ZoomScrollBar.Value
+        Settings.CaptionOverlay = DirectCast(Settings.CaptionImage.Clone, Bitmap)
         My.Forms.CaptionForm.ApplyCaption()
-        My.Forms.CaptionForm.ApplyAlpha(Settings.ThumbnailBitmap)
-        Settings.IsPinned = True
+        My.Forms.CaptionForm.ApplyAlpha(Settings.CaptionOverlay)
+        Settings.TextWatermark = True
         If Not _hasSourceImage Then
             MuteCheckBox.Checked = True
         End If
@@ -205,8 +205,8 @@ Partial Public Class MainForm
         GrayscaleCheckBox.Checked = False
         EnableCheckBox2.Checked = False
         ArchiveCheckBox.Checked = False
-        Settings.IsPinned = True
-        Settings.Quality = 1
+        Settings.TextWatermark = True
+        Settings.ShapeIndex = 1
         RefreshPreview()
         AutoSaveCheckBox.Checked = True
         SettingsTabs.SelectedTab = ThemeTab
@@ -226,8 +226,8 @@ Partial Public Class MainForm
         ComputeCanvasLayout()
         ComputeSelectionRect()
         OnInsertTextClick(sender, e)
-        If Settings.IsModified Then
-            ' The reset ends at step 22 when IsModified is set, otherwise at 21.
+        If Settings.TouchPanel Then
+            ' The reset ends at step 22 when TouchPanel is set, otherwise at 21.
             _currentStep = 22
         Else
             _currentStep = 21
@@ -242,11 +242,11 @@ Partial Public Class MainForm
         ' _isLoading makes CaptureClientSize and OnFormResized return at once until it is cleared
         ' below.
         _isLoading = True
-        Settings.HighlightColor = Color.FromArgb(Settings.HighlightRed, Settings.HighlightGreen, Settings.HighlightBlue)
-        Settings.AlertColor = Color.FromArgb(Settings.AlertRed, Settings.AlertGreen, Settings.AlertBlue)
+        Settings.CaptionFillColor = Color.FromArgb(Settings.CaptionFillRed, Settings.CaptionFillGreen, Settings.CaptionFillBlue)
+        Settings.CaptionOutlineColor = Color.FromArgb(Settings.CaptionOutlineRed, Settings.CaptionOutlineGreen, Settings.CaptionOutlineBlue)
         If Not Directory.Exists(ImageFolder) Then Directory.CreateDirectory(ImageFolder)
         If Not Directory.Exists(_outputFolder) Then Directory.CreateDirectory(_outputFolder)
-        Settings.MessageTitle = "*メッセージ*"
+        Settings.CaptionText = "*メッセージ*"
         My.Forms.CaptionForm.ApplyCaption()
         FilterTextBox.Text = Settings.Word
         My.Forms.CaptionForm.ApplyCaption()
@@ -274,45 +274,45 @@ Partial Public Class MainForm
         ReservedHook()
         MainImageBox.Image = DirectCast(_sourceImage.Clone, Bitmap)
         PreviewImageBox.Image = DirectCast(_displayBitmap.Clone, Bitmap)
-        ' StepCount 0, 1 and 2 each select a mode radio; any other value leaves the radios as they
+        ' SaveFolderMode 0, 1 and 2 each select a mode radio; any other value leaves the radios as they
         ' are. SelectedIndex below follows the same pattern.
-        If Settings.StepCount = 0 Then
+        If Settings.SaveFolderMode = 0 Then
             ModeTwoRadio.Checked = True
-        ElseIf Settings.StepCount = 1 Then
+        ElseIf Settings.SaveFolderMode = 1 Then
             ModeOneRadio.Checked = True
-        ElseIf Settings.StepCount = 2 Then
+        ElseIf Settings.SaveFolderMode = 2 Then
             PrimaryRadio.Checked = True
         End If
-        If Settings.SelectedIndex = 1 Then
+        If Settings.BlendMode = 1 Then
             QuaternaryRadio.Checked = True
-        ElseIf Settings.SelectedIndex = 0 Then
+        ElseIf Settings.BlendMode = 0 Then
             TertiaryRadio.Checked = True
-        ElseIf Settings.SelectedIndex = 2 Then
+        ElseIf Settings.BlendMode = 2 Then
             SecondaryRadio.Checked = True
         End If
-        ShowGridCheckBox.Checked = Settings.AllowPaste
+        ShowGridCheckBox.Checked = Settings.BlinkGuide
         EnableCheckBox.Checked = True
-        AutoSaveCheckBox.Checked = Settings.IsReserved
-        NotifyCheckBox.Checked = Settings.IsInverted
-        ReminderCheckBox.Checked = Settings.AutoSave
-        ConfirmCheckBox.Checked = Settings.AutoFit
-        ArchiveCheckBox.Checked = Settings.IsTransparent
+        AutoSaveCheckBox.Checked = Settings.InsertCaption
+        NotifyCheckBox.Checked = Settings.OverwriteSave
+        ReminderCheckBox.Checked = Settings.ShrinkOnLoad
+        ConfirmCheckBox.Checked = Settings.MinimalCrop
+        ArchiveCheckBox.Checked = Settings.FlipSource
         ' Assigning Value outside the bar's Minimum to Maximum range throws
         ' ArgumentOutOfRangeException.
-        ZoomScrollBar.Value = Settings.HighlightAlpha
+        ZoomScrollBar.Value = Settings.CaptionAlpha
         _isLoading = False
         MainImageBox.AllowDrop = True
         RefreshPreview()
         ' Int truncates before assignment: a zoom of 0.5 gives 127, where a rounded assignment
         ' would give 128.
-        VolumeScrollBar.Value = Int(Settings.DefaultZoom * 255)
-        OpacityScrollBar.Value = Int(Settings.ZoomStep * 255)
+        VolumeScrollBar.Value = Int(Settings.MaxOpacity * 255)
+        OpacityScrollBar.Value = Int(Settings.MinOpacity * 255)
         IsAlphaMode = False
         _needsRedraw = True
-        ShowHintCheckBox.Checked = Settings.IsEnabled
-        GrayscaleCheckBox.Checked = Settings.IsPreviewing
-        EnableCheckBox2.Checked = Settings.IsSelecting
-        LockCheckBox.Checked = Settings.IsCancelled
+        ShowHintCheckBox.Checked = Settings.CoarseDrag
+        GrayscaleCheckBox.Checked = Settings.InvertBlackWhite
+        EnableCheckBox2.Checked = Settings.FlipHorizontal
+        LockCheckBox.Checked = Settings.ExactFit
         FilterTextBox.Text = Settings.Word
         RenderOverlays()
         Application.DoEvents()
@@ -323,12 +323,12 @@ Partial Public Class MainForm
         ' Each label is 4 px taller and 2 px higher than its scaled layout, so its centre stays
         ' put. Set from the layout, a repeated call (OnBeginClick) leaves the labels where they are.
         With CountLabel
-            .Top = CInt(288 * Settings.MinScale) - 2
-            .Height = CInt(176 * Settings.MinScale) + 4
+            .Top = CInt(288 * Settings.LayoutScale) - 2
+            .Height = CInt(176 * Settings.LayoutScale) + 4
         End With
         With CaptionLabel
-            .Top = CInt(16 * Settings.MinScale) - 2
-            .Height = CInt(120 * Settings.MinScale) + 4
+            .Top = CInt(16 * Settings.LayoutScale) - 2
+            .Height = CInt(120 * Settings.LayoutScale) + 4
         End With
         _currentStep = 1
         UpdateStepInstructions()
@@ -479,12 +479,12 @@ Partial Public Class MainForm
     Private Sub SyncOptionHChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles GridMenuItem.CheckedChanged
         ' The menu item and the checkbox share one setting. Assigning the checkbox a value it
         ' already has raises no event.
-        Settings.IsTransparent = GridMenuItem.Checked
-        ArchiveCheckBox.Checked = Settings.IsTransparent
+        Settings.FlipSource = GridMenuItem.Checked
+        ArchiveCheckBox.Checked = Settings.FlipSource
     End Sub
     Private Sub SyncOptionFChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles PreviewMenuItem.CheckedChanged
-        Settings.AutoSave = PreviewMenuItem.Checked
-        ReminderCheckBox.Checked = Settings.AutoSave
+        Settings.ShrinkOnLoad = PreviewMenuItem.Checked
+        ReminderCheckBox.Checked = Settings.ShrinkOnLoad
     End Sub
     ''' <summary>
     ''' Reads a shell shortcut through late-bound WScript.Shell. exists is True when the target is
@@ -561,16 +561,16 @@ Partial Public Class MainForm
         End If
     End Sub
     Private Sub OnOptionAChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles StatusBarMenuItem.CheckedChanged
-        Settings.IsPreviewing = StatusBarMenuItem.Checked
-        GrayscaleCheckBox.Checked = Settings.IsPreviewing
+        Settings.InvertBlackWhite = StatusBarMenuItem.Checked
+        GrayscaleCheckBox.Checked = Settings.InvertBlackWhite
     End Sub
     Private Sub OnOptionBChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolBarMenuItem.CheckedChanged
-        Settings.IsSelecting = ToolBarMenuItem.Checked
-        EnableCheckBox2.Checked = Settings.IsSelecting
+        Settings.FlipHorizontal = ToolBarMenuItem.Checked
+        EnableCheckBox2.Checked = Settings.FlipHorizontal
     End Sub
     Private Sub OnOptionCChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles SideBarMenuItem.CheckedChanged
-        Settings.IsCancelled = SideBarMenuItem.Checked
-        LockCheckBox.Checked = Settings.IsCancelled
+        Settings.ExactFit = SideBarMenuItem.Checked
+        LockCheckBox.Checked = Settings.ExactFit
     End Sub
     Private Sub OnTimerOneToggled(ByVal sender As Object, ByVal e As System.EventArgs) Handles WordWrapCheckBox.CheckedChanged
         Settings.IsResizing = WordWrapCheckBox.Checked
@@ -737,10 +737,10 @@ Partial Public Class MainForm
         image.Dispose()
         Dim gMojiW As Single = 156.35416F
         Dim gmojiTempW As Single = measured.Width
-        ' MaxScale is 156.35416 divided by the measured width of "■" at size 80. A measured width
+        ' FontScale is 156.35416 divided by the measured width of "■" at size 80. A measured width
         ' of 125.08 gives 1.25, which turns a 9 pt default font into 11.25 pt.
-        Settings.MaxScale = gMojiW / gmojiTempW
-        Dim gFontSize As Single = System.Windows.Forms.Control.DefaultFont.Size * Settings.MaxScale
+        Settings.FontScale = gMojiW / gmojiTempW
+        Dim gFontSize As Single = System.Windows.Forms.Control.DefaultFont.Size * Settings.FontScale
         _defaultFont = New Font(System.Windows.Forms.Control.DefaultFont.Name, gFontSize)
     End Sub
 

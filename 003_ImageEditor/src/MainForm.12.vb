@@ -11,13 +11,13 @@ Partial Public Class MainForm
         BaseHeight = _batchIndex
 
         '▼タイトルバーの大きさの差を見つけます。▼
-        Settings.MinScale = 1
+        Settings.LayoutScale = 1
         If Not Settings.IsCropping Then
             ' When there are command-line arguments and no cropping, the window is locked to the
             ' base size at scale 1 and no fitting is done.
             If Command() <> "" Then
-                Settings.MinScale = 1
-                Me.ClientSize = New Size(_batchSize * Settings.MinScale, _batchIndex * Settings.MinScale)
+                Settings.LayoutScale = 1
+                Me.ClientSize = New Size(_batchSize * Settings.LayoutScale, _batchIndex * Settings.LayoutScale)
                 MaximumSize = Size
                 MinimumSize = Size
                 _fontSize = Me.ClientSize.Width
@@ -46,31 +46,31 @@ Partial Public Class MainForm
         BaseWidth = _batchSize
         BaseHeight = _batchIndex
         Me.ClientSize = New Point(BaseWidth, BaseHeight)
-        Settings.MinScale = 1
+        Settings.LayoutScale = 1
         With My.Computer.Screen.WorkingArea 'タスクバーを含まないデスクトップ領域
             Dim wax1 As Integer = .Width
             Dim hax1 As Integer = .Height
 
             '▼最小の大きさを指定する
             Me.MinimumSize = New Point(Me.Width * 0.5, Me.Height * 0.5)
-            Settings.MinScale = 320 / _batchSize
-            Settings.MinScale = 0.5
-            Dim ctmp1 As Integer = Me.Width * Settings.MinScale
-            Dim ctmp12 As Integer = Me.Height * Settings.MinScale
+            Settings.LayoutScale = 320 / _batchSize
+            Settings.LayoutScale = 0.5
+            Dim ctmp1 As Integer = Me.Width * Settings.LayoutScale
+            Dim ctmp12 As Integer = Me.Height * Settings.LayoutScale
             ' Above 400 px at half scale, the minimum is recomputed so the window is 410 px wide.
             If ctmp1 > 400 Then
-                Settings.MinScale = 410 / Me.Width
-                Me.MinimumSize = New Point(Me.Width * Settings.MinScale, Me.Height * Settings.MinScale)
+                Settings.LayoutScale = 410 / Me.Width
+                Me.MinimumSize = New Point(Me.Width * Settings.LayoutScale, Me.Height * Settings.LayoutScale)
             End If
             '▲最小の大きさを指定する
             Do
                 ' Shrink by 0.05 steps until the whole window fits the working area. Below 0.1 the
                 ' window is left larger than the screen.
-                Me.ClientSize = New Size(_batchSize * Settings.MinScale, _batchIndex * Settings.MinScale)
+                Me.ClientSize = New Size(_batchSize * Settings.LayoutScale, _batchIndex * Settings.LayoutScale)
                 Me.MinimumSize = Size
                 If Me.Width > wax1 Or Me.Height > hax1 Then
-                    If Settings.MinScale > 0.1 Then
-                        Settings.MinScale = Settings.MinScale - 0.05
+                    If Settings.LayoutScale > 0.1 Then
+                        Settings.LayoutScale = Settings.LayoutScale - 0.05
                     Else
                         Exit Do
                     End If
@@ -99,7 +99,7 @@ Partial Public Class MainForm
 
             '▲プライマリーディスプレイ(モニター)の有効画面領域の大きさを指定します
             Me.Size = _originalSize
-            Settings.MinScale = 1
+            Settings.LayoutScale = 1
             Dim wax001 As Integer
             wax001 = (wax1 - Me.Width) / 2
 
@@ -134,19 +134,19 @@ Partial Public Class MainForm
         ' The scale follows whichever axis changed more from the stored client size. It is then
         ' clamped so neither base side exceeds the maximum client size.
         If kav >= kay Then
-            Settings.MinScale = aql_a
+            Settings.LayoutScale = aql_a
         Else
-            Settings.MinScale = bgd_a
+            Settings.LayoutScale = bgd_a
         End If
-        If BaseWidth * Settings.MinScale > _fontSize Then
-            Settings.MinScale = _fontSize / BaseWidth
+        If BaseWidth * Settings.LayoutScale > _fontSize Then
+            Settings.LayoutScale = _fontSize / BaseWidth
         End If
-        If BaseHeight * Settings.MinScale > _lineSpacing Then
-            Settings.MinScale = _lineSpacing / BaseHeight
+        If BaseHeight * Settings.LayoutScale > _lineSpacing Then
+            Settings.LayoutScale = _lineSpacing / BaseHeight
         End If
 
-        Dim Width1 As Integer = (BaseWidth) * Settings.MinScale
-        Dim Height1 As Integer = (BaseHeight) * Settings.MinScale
+        Dim Width1 As Integer = (BaseWidth) * Settings.LayoutScale
+        Dim Height1 As Integer = (BaseHeight) * Settings.LayoutScale
 
         _fontItalic = False
 
@@ -250,7 +250,7 @@ Partial Public Class MainForm
         End If
         If Not tokushu Then
             ' Rejected input reverts to the last applied caption.
-            If Not tadashii Then Settings.ShowDialogMessage("この文字は使えません") : SearchTextBox.Text = Settings.MessageTitle : Exit Sub
+            If Not tadashii Then Settings.ShowDialogMessage("この文字は使えません") : SearchTextBox.Text = Settings.CaptionText : Exit Sub
         End If
 
         Static _lastInput As String = "$"
@@ -271,22 +271,22 @@ Partial Public Class MainForm
 
         ' An empty caption is first primed with a single space.
         If My.Forms.CaptionForm.CaptionLength = 0 Then
-            Settings.MessageTitle = " "
-            My.Forms.CaptionForm.CaptionLength = Len(Settings.MessageTitle)
+            Settings.CaptionText = " "
+            My.Forms.CaptionForm.CaptionLength = Len(Settings.CaptionText)
         End If
 
 
-        Settings.MessageTitle = SearchTextBox.Text
-        My.Forms.CaptionForm.CaptionBox.Text = Settings.MessageTitle
+        Settings.CaptionText = SearchTextBox.Text
+        My.Forms.CaptionForm.CaptionBox.Text = Settings.CaptionText
         '▼抜き出した文字列を代入する
-        My.Forms.CaptionForm.CaptionLength = Len(Settings.MessageTitle)
+        My.Forms.CaptionForm.CaptionLength = Len(Settings.CaptionText)
         '▲抜き出した文字列を代入する
 
         '▼選択範囲を取得する▼
-        My.Forms.CaptionForm.SetCaption(Settings.MessageTitle)
+        My.Forms.CaptionForm.SetCaption(Settings.CaptionText)
         '▲選択範囲を取得する▲
         '▼
-        My.Forms.CaptionForm.CaptionBox.Text = Settings.MessageTitle
+        My.Forms.CaptionForm.CaptionBox.Text = Settings.CaptionText
         '▲
         My.Forms.CaptionForm.ApplyCaption()
 
@@ -500,21 +500,21 @@ Partial Public Class MainForm
     Private Sub ResetBaseSize()
         BaseWidth = 983
         BaseHeight = 595
-        Settings.MinScale = 1
+        Settings.LayoutScale = 1
     End Sub
 
     Private Sub CaptureScrollOffset()
 
         ' Dividing by the current scale stores the offset in unscaled image units, so
         ' RestoreScrollOffset can multiply by whatever scale is current then.
-        _scrollOffsetX = (ScrollPanel.AutoScrollPosition.X) / Settings.MinScale
-        _scrollOffsetY = (ScrollPanel.AutoScrollPosition.Y) / Settings.MinScale
+        _scrollOffsetX = (ScrollPanel.AutoScrollPosition.X) / Settings.LayoutScale
+        _scrollOffsetY = (ScrollPanel.AutoScrollPosition.Y) / Settings.LayoutScale
 
     End Sub
 
     Private Sub RestoreScrollOffset()
-        Dim ae As Integer = (_scrollOffsetX) * Settings.MinScale
-        Dim ofb As Integer = (_scrollOffsetY) * Settings.MinScale
+        Dim ae As Integer = (_scrollOffsetX) * Settings.LayoutScale
+        Dim ofb As Integer = (_scrollOffsetY) * Settings.LayoutScale
 
         ' AutoScrollPosition reads back negative but must be set with positive values.
         ScrollPanel.AutoScrollPosition = New Point(-ae, -ofb)

@@ -67,15 +67,15 @@ Partial Public Class MainForm
 
     ''' <summary>
     ''' Volume is the upper slider and Opacity the lower one. The upper is pushed up to the lower
-    ''' before anything is drawn. "/" gives a Double, so 128 / 255 ≈ 0.502, and DefaultZoom is then
-    ''' kept at or above ZoomStep.
+    ''' before anything is drawn. "/" gives a Double, so 128 / 255 ≈ 0.502, and MaxOpacity is then
+    ''' kept at or above MinOpacity.
     ''' </summary>
     Private Sub OnMaxValueScrolled(ByVal sender As System.Object, ByVal e As System.Windows.Forms.ScrollEventArgs) Handles VolumeScrollBar.Scroll
         If Me.OpacityScrollBar.Value() >= Me.VolumeScrollBar.Value() Then
             Me.VolumeScrollBar.Value() = Me.OpacityScrollBar.Value
         End If
-        Settings.DefaultZoom = Me.VolumeScrollBar.Value() / 255
-        If Settings.ZoomStep >= Settings.DefaultZoom Then Settings.DefaultZoom = Settings.ZoomStep
+        Settings.MaxOpacity = Me.VolumeScrollBar.Value() / 255
+        If Settings.MinOpacity >= Settings.MaxOpacity Then Settings.MaxOpacity = Settings.MinOpacity
         Me._needsRedraw = True
         RenderOverlays()
         UpdatePreview()
@@ -95,7 +95,7 @@ Partial Public Class MainForm
 
     ''' <summary>
     ''' When the lower slider reaches or passes the upper one, it is snapped back and nothing is
-    ''' redrawn. Otherwise ZoomStep = value / 255, kept at or below DefaultZoom, and the order is
+    ''' redrawn. Otherwise MinOpacity = value / 255, kept at or below MaxOpacity, and the order is
     ''' checked again after redrawing.
     ''' </summary>
     Private Sub OnMinValueScrolled(ByVal sender As System.Object, ByVal e As System.Windows.Forms.ScrollEventArgs) Handles OpacityScrollBar.Scroll
@@ -104,8 +104,8 @@ Partial Public Class MainForm
             Me.OpacityScrollBar.Refresh()
             Exit Sub
         End If
-        Settings.ZoomStep = Me.OpacityScrollBar.Value / 255
-        If Settings.ZoomStep >= Settings.DefaultZoom Then Settings.ZoomStep = Settings.DefaultZoom
+        Settings.MinOpacity = Me.OpacityScrollBar.Value / 255
+        If Settings.MinOpacity >= Settings.MaxOpacity Then Settings.MinOpacity = Settings.MaxOpacity
         Me._needsRedraw = True
         RenderOverlays()
         UpdatePreview()
@@ -122,11 +122,11 @@ Partial Public Class MainForm
     ''' _currentStep alone. Otherwise step 21 falls back to 1.
     ''' </summary>
     Private Sub OnEnableCheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MuteCheckBox.CheckedChanged
-        Settings.IsPinned = MuteCheckBox.Checked
+        Settings.TextWatermark = MuteCheckBox.Checked
         Me.ShowHintCheckBox.Checked = False
         MuteCheckBox.Enabled = MuteCheckBox.Checked
         MuteCheckBox.Refresh()
-        If Me._isLoading = False AndAlso Settings.IsPinned = False Then
+        If Me._isLoading = False AndAlso Settings.TextWatermark = False Then
             Me._autoScroll = False
             If Me._currentStep = 21 Then Me._currentStep = 1
         End If
@@ -146,7 +146,7 @@ Partial Public Class MainForm
             Return False
         End Try
         ' The Integer rotation goes into a String parameter, so 270 arrives as "270".
-        Dim rotation As Integer = Settings.Cache.GetOrientation(path)
+        Dim rotation As Integer = Settings.PhotoInfo.GetOrientation(path)
         If rotation <> 0 Then
             Me.ApplyRotation(source, rotation)
         End If
@@ -310,7 +310,7 @@ hogehoge:
     End Sub
 
     Private Sub OnSaveCheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TouchPanelCheckBox.CheckedChanged
-        Settings.IsModified = TouchPanelCheckBox.Checked
+        Settings.TouchPanel = TouchPanelCheckBox.Checked
     End Sub
 
     ''' <summary>
@@ -628,17 +628,17 @@ hogehoge:
                 result = versionText
             End If
         End If
-        Settings.ClipboardText = result
-        ' XP stops the program after the message. Vista and Windows 7 only set IsRepositioned.
+        Settings.WindowsVersion = result
+        ' XP stops the program after the message. Vista and Windows 7 only set IsVistaOrWindows7.
         If result = "XP" Then
             Me.RefreshTimer.Enabled = True
             Settings.StatusText = "このソフトはＸＰでは動きません"
             Settings.ShowDialogMessage(Settings.StatusText)
             ExitApplication()
         ElseIf result = "Vista" Then
-            Settings.IsRepositioned = True
+            Settings.IsVistaOrWindows7 = True
         ElseIf result = "Windows7" Then
-            Settings.IsRepositioned = True
+            Settings.IsVistaOrWindows7 = True
         End If
         Return result
     End Function

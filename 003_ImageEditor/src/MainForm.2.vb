@@ -51,7 +51,7 @@ Partial Public Class MainForm
             End
         End If
 
-        If Settings.ShowOutline = True Then
+        If Settings.ShowOnExit = True Then
             ' True when _fullPath is not empty. VB string comparison treats Nothing as equal to
             ' "", so a null path is skipped as well.
             If _fullPath = "" = False Then
@@ -100,8 +100,8 @@ Partial Public Class MainForm
         _engine.ReadSettings()
         ' Built after ReadSettings so the stored components are used. Color.FromArgb throws if any
         ' component is outside 0..255.
-        Settings.HighlightColor = Color.FromArgb(Settings.HighlightRed, Settings.HighlightGreen, Settings.HighlightBlue)
-        Settings.AlertColor = Color.FromArgb(Settings.AlertRed, Settings.AlertGreen, Settings.AlertBlue)
+        Settings.CaptionFillColor = Color.FromArgb(Settings.CaptionFillRed, Settings.CaptionFillGreen, Settings.CaptionFillBlue)
+        Settings.CaptionOutlineColor = Color.FromArgb(Settings.CaptionOutlineRed, Settings.CaptionOutlineGreen, Settings.CaptionOutlineBlue)
         If Directory.Exists(ImageFolder) = False Then
             Directory.CreateDirectory(ImageFolder)
         End If
@@ -110,7 +110,7 @@ Partial Public Class MainForm
         End If
 
         CreateDefaultFont()
-        Settings.MinScale = 1
+        Settings.LayoutScale = 1
 
         ReadBatchFromFile()
 
@@ -143,9 +143,9 @@ Partial Public Class MainForm
             End If
         End If
 
-        My.Forms.CaptionForm.SetCaption(Settings.MessageTitle)
-        My.Forms.CaptionForm.CaptionBox.Text = Settings.MessageTitle
-        SearchTextBox.Text = Settings.MessageTitle
+        My.Forms.CaptionForm.SetCaption(Settings.CaptionText)
+        My.Forms.CaptionForm.CaptionBox.Text = Settings.CaptionText
+        SearchTextBox.Text = Settings.CaptionText
 
 
         ' Cleared after the restored title is written into SearchTextBox, so the tick handler does
@@ -153,8 +153,8 @@ Partial Public Class MainForm
         _hasPendingTextChange = False
         ' Settings from 0 to 1 map to 0 to 255. CInt rounds half to even, so 0.5 gives 127.5,
         ' stored as 128. A result outside the bar's Minimum..Maximum throws here.
-        VolumeScrollBar.Value = CInt(Settings.DefaultZoom * 255)
-        OpacityScrollBar.Value = CInt(Settings.ZoomStep * 255)
+        VolumeScrollBar.Value = CInt(Settings.MaxOpacity * 255)
+        OpacityScrollBar.Value = CInt(Settings.MinOpacity * 255)
 
         My.Forms.CaptionForm.ApplyCaption()
 
@@ -190,44 +190,44 @@ Partial Public Class MainForm
         MainImageBox.Image = CType(_sourceImage.Clone(), Image)
         PreviewImageBox.Image = CType(_displayBitmap.Clone(), Image)
 
-        If Settings.StepCount = 0 Then
+        If Settings.SaveFolderMode = 0 Then
             ModeTwoRadio.Checked = True
-        ElseIf Settings.StepCount = 1 Then
+        ElseIf Settings.SaveFolderMode = 1 Then
             ModeOneRadio.Checked = True
-        ElseIf Settings.StepCount = 2 Then
+        ElseIf Settings.SaveFolderMode = 2 Then
             PrimaryRadio.Checked = True
         End If
 
         ' Values 1 and 3 share QuaternaryRadio and differ only in EnableCheckBox3. Values 0 and 2
         ' disable that checkbox.
-        If Settings.SelectedIndex = 1 Then
+        If Settings.BlendMode = 1 Then
             QuaternaryRadio.Checked = True
             EnableCheckBox3.Checked = True
-        ElseIf Settings.SelectedIndex = 3 Then
+        ElseIf Settings.BlendMode = 3 Then
             QuaternaryRadio.Checked = True
             EnableCheckBox3.Checked = False
-        ElseIf Settings.SelectedIndex = 0 Then
+        ElseIf Settings.BlendMode = 0 Then
             TertiaryRadio.Checked = True
             EnableCheckBox3.Enabled = False
-        ElseIf Settings.SelectedIndex = 2 Then
+        ElseIf Settings.BlendMode = 2 Then
             SecondaryRadio.Checked = True
             EnableCheckBox3.Enabled = False
         End If
-        ShowGridCheckBox.Checked = Settings.AllowPaste
+        ShowGridCheckBox.Checked = Settings.BlinkGuide
 
         EnableCheckBox.Checked = True
 
-        AutoSaveCheckBox.Checked = Settings.IsReserved
-        MuteCheckBox.Checked = Settings.IsPinned
-        MuteCheckBox.Enabled = Settings.IsPinned
+        AutoSaveCheckBox.Checked = Settings.InsertCaption
+        MuteCheckBox.Checked = Settings.TextWatermark
+        MuteCheckBox.Enabled = Settings.TextWatermark
 
-        _autoScroll = Settings.IsPinned
-        NotifyCheckBox.Checked = Settings.IsInverted
-        ReminderCheckBox.Checked = Settings.AutoSave
-        ConfirmCheckBox.Checked = Settings.AutoFit
-        ArchiveCheckBox.Checked = Settings.IsTransparent
-        ZoomScrollBar.Value = Settings.HighlightAlpha
-        ReadOnlyCheckBox.Checked = Settings.ShowOutline
+        _autoScroll = Settings.TextWatermark
+        NotifyCheckBox.Checked = Settings.OverwriteSave
+        ReminderCheckBox.Checked = Settings.ShrinkOnLoad
+        ConfirmCheckBox.Checked = Settings.MinimalCrop
+        ArchiveCheckBox.Checked = Settings.FlipSource
+        ZoomScrollBar.Value = Settings.CaptionAlpha
+        ReadOnlyCheckBox.Checked = Settings.ShowOnExit
         ConfirmCheckBox2.Checked = Settings.ShowHint
         AutoSaveCheckBox2.Checked = _isPinnedBack
 
@@ -235,12 +235,12 @@ Partial Public Class MainForm
         RefreshPreview()
         IsAlphaMode = False
         _needsRedraw = True
-        ShowHintCheckBox.Checked = Settings.IsEnabled
-        GrayscaleCheckBox.Checked = Settings.IsPreviewing
-        EnableCheckBox2.Checked = Settings.IsSelecting
-        LockCheckBox.Checked = Settings.IsCancelled
+        ShowHintCheckBox.Checked = Settings.CoarseDrag
+        GrayscaleCheckBox.Checked = Settings.InvertBlackWhite
+        EnableCheckBox2.Checked = Settings.FlipHorizontal
+        LockCheckBox.Checked = Settings.ExactFit
         FilterTextBox.Text = Settings.Word
-        FooterLabel2.Text = Settings.Separator
+        FooterLabel2.Text = Settings.WordFontName
 
         If WindowState = FormWindowState.Normal Then
             '次のFormStartPositionと同じ意味。    CenterScreen
@@ -278,7 +278,7 @@ Partial Public Class MainForm
         FitWindowToScreen()
         UpdateScale()
         ApplyScaledLayout()
-        If Settings.IsLoaded Then
+        If Settings.IsFirstRun Then
             CreateDesktopShortcut()
         End If
 
@@ -322,14 +322,14 @@ Partial Public Class MainForm
         _invertMask = True
 
         ' Settings are read a second time here, so values changed during loading are replaced from
-        ' the file before the checkbox is refreshed. Cropping mode then forces IsReserved off and
+        ' the file before the checkbox is refreshed. Cropping mode then forces InsertCaption off and
         ' locks its controls.
         If Settings.IsCropping Then
             _activeToken = ""
             _engine.ReadSettings()
-            ShowHintCheckBox.Checked = Settings.IsEnabled
-            Settings.IsReserved = False
-            AutoSaveCheckBox.Checked = Settings.IsReserved
+            ShowHintCheckBox.Checked = Settings.CoarseDrag
+            Settings.InsertCaption = False
+            AutoSaveCheckBox.Checked = Settings.InsertCaption
             AutoSaveCheckBox.Enabled = False
             ZoomScrollBar.Enabled = False
             ContentPanel2.Visible = False
@@ -391,11 +391,11 @@ Partial Public Class MainForm
         ' MOUSE and is then left alone. Any other value keeps it retrying every tick.
         If _modeApplied = True Then
             If _inputMode = "TOUCH" Then
-                Settings.IsModified = True
+                Settings.TouchPanel = True
                 TouchPanelCheckBox.Checked = True
                 _modeApplied = False
             ElseIf _inputMode = "MOUSE" Then
-                Settings.IsModified = False
+                Settings.TouchPanel = False
                 TouchPanelCheckBox.Checked = False
                 _modeApplied = False
             End If
@@ -407,14 +407,14 @@ Partial Public Class MainForm
         AnimationTimer.Interval = 500
 
         Static _lastAnimateState As Boolean = False
-        ' Parsed as (_lastAnimateState = AllowPaste) = False, so this runs once each time
-        ' AllowPaste changes while not loading. The static starts False, so the first tick with
-        ' AllowPaste on also runs it.
-        If _lastAnimateState = Settings.AllowPaste = False And _isLoading = False Then
+        ' Parsed as (_lastAnimateState = BlinkGuide) = False, so this runs once each time
+        ' BlinkGuide changes while not loading. The static starts False, so the first tick with
+        ' BlinkGuide on also runs it.
+        If _lastAnimateState = Settings.BlinkGuide = False And _isLoading = False Then
 
-            _lastAnimateState = Settings.AllowPaste
+            _lastAnimateState = Settings.BlinkGuide
             UpdateStepInstructions()
-            If Settings.AllowPaste = False Then
+            If Settings.BlinkGuide = False Then
                 _confirmOverwrite = False
                 DetailLabel.Visible = False
                 StatusLabel3.Visible = False
@@ -426,13 +426,13 @@ Partial Public Class MainForm
         End If
         Dim going As Boolean = False
         Static _blinkToggle As Boolean
-        If Settings.AllowPaste = False Then
+        If Settings.BlinkGuide = False Then
         Else
             ' Assigns the negation of the current value, so the blink colour flips on every tick.
             ' At 500 ms each colour shows for half a second.
             _blinkToggle = _blinkToggle = False
             If _confirmOverwrite Then
-                If _exportPending Or Settings.AllowPaste = False Then
+                If _exportPending Or Settings.BlinkGuide = False Then
                     DetailLabel.BackColor = System.Windows.Forms.Control.DefaultBackColor
                     CancelButton3.ForeColor = System.Windows.Forms.Control.DefaultForeColor
                 Else
@@ -444,7 +444,7 @@ Partial Public Class MainForm
                     End If
                 End If
             Else
-                If _exportPending Or Settings.AllowPaste = False Then
+                If _exportPending Or Settings.BlinkGuide = False Then
                     DetailLabel.BackColor = System.Windows.Forms.Control.DefaultBackColor
                     StatusLabel3.BackColor = System.Windows.Forms.Control.DefaultBackColor
                     CancelButton3.BackColor = System.Windows.Forms.Control.DefaultBackColor
@@ -524,11 +524,11 @@ outerM:
             If _currentStep = 15 Or _currentStep = 13 Or _currentStep = 17 Or _currentStep = 19 Then
                 isRepeatStep = True
             End If
-            ' Timeline from _lastActionTime: under 10 seconds, or whenever IsModified is set, the
+            ' Timeline from _lastActionTime: under 10 seconds, or whenever TouchPanel is set, the
             ' pair stays solid yellow. From 10 to 14 seconds it blinks. At 15 seconds or more all
             ' four boxes are unchecked and reset. Steps 13, 15, 17 and 19 renew the time once 10
             ' seconds pass, so they never reach the blink or reset phase.
-            If 経過秒数 < 10 Or Settings.IsModified Then   'ループ開始後10秒間は下に続く
+            If 経過秒数 < 10 Or Settings.TouchPanel Then   'ループ開始後10秒間は下に続く
                 If Settings.IsResizing Then
                     WordWrapCheckBox.BackColor = Color.Yellow
                     SpellCheckBox.BackColor = Color.Yellow

@@ -533,12 +533,12 @@ Partial Public Class MainForm
         Next
 jp1:
 
-        e = Settings.LastError
+        e = Settings.MaskFile
         If Not System.IO.File.Exists(e) Then
             ' Falls back to the third material, so the folder needs at least three files or this
             ' index throws.
             e = _materialFiles(2)
-            Settings.LastError = e
+            Settings.MaskFile = e
         End If
         i2 = Image.FromFile(e.Replace("\"c, IO.Path.DirectorySeparatorChar))
         o2 = New Bitmap(ThumbnailBox1.Width, ThumbnailBox1.Height)
@@ -679,7 +679,7 @@ jp1:
         Dim o3 As Bitmap
 
         If Not System.IO.File.Exists(_pageFilePaths(ii)) Then
-            Settings.Quality = 2
+            Settings.ShapeIndex = 2
             RefreshPreview()
             Exit Sub
         End If

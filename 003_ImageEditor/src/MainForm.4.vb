@@ -35,16 +35,16 @@ Partial Public Class MainForm
         Static once As Boolean = False
         If Not once Then
             once = True
-            Settings.Cache.LocateColumns(Application.ExecutablePath)
+            Settings.PhotoInfo.LocateColumns(Application.ExecutablePath)
         End If
         Dim crappyBitmap As New Bitmap(10, 10)
         If Not TryLoadBitmap(CStr(File_f), crappyBitmap) Then Return
         Dim File_v As Integer = crappyBitmap.Width
         Dim File_w As Integer = crappyBitmap.Height
         Const large_size_comfirm As String = "画像サイズが大きいので、メモリ不足により固まる可能性があります" & vbCrLf & "それでもこの画像を読み込みますか？"
-        If Not Settings.AutoSave Then
+        If Not Settings.ShrinkOnLoad Then
             ' The prompt appears only when the image is both wider than 3000 and taller than 2000.
-            ' AndAlso keeps the message box from showing in any other case. AutoSave skips the
+            ' AndAlso keeps the message box from showing in any other case. ShrinkOnLoad skips the
             ' prompt because the image is shrunk anyway.
             If File_v > 3000 And File_w > 2000 AndAlso Settings.ShowDialogMessage(large_size_comfirm, MsgBoxStyle.YesNo) = MsgBoxResult.No Then
                 crappyBitmap.Dispose()
@@ -52,8 +52,8 @@ Partial Public Class MainForm
             End If
         End If
         FindViewerInstallations()
-        If Settings.AutoSave Then
-            ' With AutoSave the longer side is capped at 800 and the other side follows the ratio.
+        If Settings.ShrinkOnLoad Then
+            ' With ShrinkOnLoad the longer side is capped at 800 and the other side follows the ratio.
             ' Example: 4000x3000 gives a ratio of 0.75, so the result is 800x600. A 2000x4000
             ' portrait gives a ratio of 2, so the result is 400x800. The Single result is rounded
             ' when it is stored back into the Integer.
@@ -124,7 +124,7 @@ Partial Public Class MainForm
         UpdatePreview()
         RefreshLabels()
         _currentStep = 2
-        If Settings.IsPinned And _currentStep = 21 Then _currentStep = 20
+        If Settings.TextWatermark And _currentStep = 21 Then _currentStep = 20
         HideResultPanels()
         UpdateStepInstructions()
     End Sub
@@ -143,7 +143,7 @@ Partial Public Class MainForm
             BuildOutputPath()
             SaveImageDialog.FileName = _fontName
 
-            Select Case Settings.StepCount
+            Select Case Settings.SaveFolderMode
                 Case 0
                     Dim desktop As String = Environment.GetFolderPath(Environment.SpecialFolder.Desktop)
                     'フォルダ指定
@@ -191,7 +191,7 @@ Partial Public Class MainForm
             ' casings such as ".JpG", and ".jpeg", fall to Case Else, and the dialog opens again.
             Dim SaveName_q As String = Strings.Right(SaveName_p, 4)
             ' An existing file goes to the Recycle Bin only under a name that is saved below.
-            If Settings.IsInverted AndAlso IO.File.Exists(SaveName_p) AndAlso Array.IndexOf({".BMP", ".bmp", ".Bmp", ".JPG", ".jpg", ".Jpg", ".PNG", ".png", ".Png", ".TIF", ".tif", ".Tif", "TIFF", "tiff", "Tiff", ".GIF", ".gif", ".Gif"}, SaveName_q) >= 0 Then
+            If Settings.OverwriteSave AndAlso IO.File.Exists(SaveName_p) AndAlso Array.IndexOf({".BMP", ".bmp", ".Bmp", ".JPG", ".jpg", ".Jpg", ".PNG", ".png", ".Png", ".TIF", ".tif", ".Tif", "TIFF", "tiff", "Tiff", ".GIF", ".gif", ".Gif"}, SaveName_q) >= 0 Then
                 My.Computer.FileSystem.DeleteFile(SaveName_p, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.SendToRecycleBin)
             End If
             Select Case SaveName_q
@@ -322,10 +322,10 @@ Partial Public Class MainForm
                 Settings.ShowDialogMessage("このﾌｧｲﾙは画像として認識できませんでした")
         End Select
         If kariio Then
-            Settings.HighlightColor = Color.FromArgb(Settings.HighlightRed, Settings.HighlightGreen, Settings.HighlightBlue)
-            Settings.AlertColor = Color.FromArgb(Settings.AlertRed, Settings.AlertGreen, Settings.AlertBlue)
-            My.Forms.CaptionForm.SetCaption(Settings.MessageTitle)
-            My.Forms.CaptionForm.CaptionBox.Text = Settings.MessageTitle
+            Settings.CaptionFillColor = Color.FromArgb(Settings.CaptionFillRed, Settings.CaptionFillGreen, Settings.CaptionFillBlue)
+            Settings.CaptionOutlineColor = Color.FromArgb(Settings.CaptionOutlineRed, Settings.CaptionOutlineGreen, Settings.CaptionOutlineBlue)
+            My.Forms.CaptionForm.SetCaption(Settings.CaptionText)
+            My.Forms.CaptionForm.CaptionBox.Text = Settings.CaptionText
             My.Forms.CaptionForm.ApplyCaption()
             _isInitializing = True
             LoadMaterialImages()
@@ -337,7 +337,7 @@ Partial Public Class MainForm
             Static once As Boolean = False
             If Not once Then
                 once = True
-                Settings.Cache.LocateColumns(Application.ExecutablePath)
+                Settings.PhotoInfo.LocateColumns(Application.ExecutablePath)
             End If
             If Not TryLoadBitmap(KariSaveName, myBitmap) Then
                 RefreshTimer.Enabled = True
@@ -350,8 +350,8 @@ Partial Public Class MainForm
             If KariSaveName = Settings.BeforeCutPath Then
                 OpacityScrollBar.Value = 3
                 VolumeScrollBar.Value = 255
-                Settings.ZoomStep = OpacityScrollBar.Value / 255
-                Settings.DefaultZoom = VolumeScrollBar.Value / 255
+                Settings.MinOpacity = OpacityScrollBar.Value / 255
+                Settings.MaxOpacity = VolumeScrollBar.Value / 255
                 Settings.IsCropping = True
                 _isInitializing = False
                 Exit Sub
@@ -359,12 +359,12 @@ Partial Public Class MainForm
 
             If Not Settings.IsCropping Then
                 _isLoading2 = False
-                Settings.AutoFit = False
+                Settings.MinimalCrop = False
             End If
 
             Dim File_v As Integer = myBitmap.Width
             Dim File_w As Integer = myBitmap.Height
-            If Settings.AutoSave Then
+            If Settings.ShrinkOnLoad Then
                 ' This is the same 800-pixel cap as in LoadImage. A 1200x900 image becomes
                 ' 800x600, and images already within 800 keep their size.
                 Dim File_x As Single = File_w / File_v
@@ -399,7 +399,7 @@ Partial Public Class MainForm
             UpdatePreview()
             RefreshLabels()
             PreviewPicture.Refresh()
-            Settings.IsEnabled = False
+            Settings.CoarseDrag = False
             RefreshPreview()
             UpdatePreview()
             ApplyCrop()
@@ -421,7 +421,7 @@ Partial Public Class MainForm
 
             ' In custom-folder mode, Explorer opens the folder each time its file count is a
             ' multiple of 10. The count includes every file there, not only saved cut-outs.
-            If Settings.StepCount = 2 Then
+            If Settings.SaveFolderMode = 2 Then
                 Dim file5 As String() = Directory.GetFiles(_outputFolder)
                 If (file5.Length Mod 10) = 0 Then
                     System.Diagnostics.Process.Start(_outputFolder)
@@ -461,7 +461,7 @@ Partial Public Class MainForm
         ' backslash, because dotPos stays 0 without one.
         baseName = Mid(_activeToken, sepPos + 1, dotPos - sepPos - 1)
         folder = Mid(_activeToken, 1, sepPos)
-        If Settings.StepCount = 0 Then
+        If Settings.SaveFolderMode = 0 Then
             folder = Environment.GetFolderPath(Environment.SpecialFolder.Desktop) & "\"
             Dim cropFolder As String = folder & "切り抜き\" & _cropFolderName
             ' An existing crop folder is always used. A missing one is created only during
@@ -473,12 +473,12 @@ Partial Public Class MainForm
                     Directory.CreateDirectory(cropFolder)
                 End If
             End If
-        ElseIf Settings.StepCount = 2 Then
+        ElseIf Settings.SaveFolderMode = 2 Then
             folder = _outputFolder & "\"
         End If
         ' Without numbering, the same name is reused on every save, and the callers send an
         ' existing file to the Recycle Bin before writing.
-        If Settings.IsInverted Then
+        If Settings.OverwriteSave Then
             outPath = folder & baseName & ".png"
             _outputPath = outPath
             _fontName = baseName & ".png"
@@ -498,25 +498,25 @@ Partial Public Class MainForm
 #End Region
 #Region "データ保存フォルダ指定"
     ''' <summary>
-    ''' CheckedChanged also fires when an item is unchecked, so StepCount holds whatever the last of
+    ''' CheckedChanged also fires when an item is unchecked, so SaveFolderMode holds whatever the last of
     ''' these handlers set. The modes are 0 for the desktop crop folder, 1 for the source folder and
     ''' 2 for the custom folder.
     ''' </summary>
     Private Sub SetSaveModeSource(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ModeOneRadio.CheckedChanged
-        Settings.IsDirty = False
-        Settings.StepCount = 1
+        Settings.SaveToDesktop = False
+        Settings.SaveFolderMode = 1
     End Sub
     Private Sub SetSaveModeDesktop(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ModeTwoRadio.CheckedChanged
-        Settings.IsDirty = True
-        Settings.StepCount = 0
+        Settings.SaveToDesktop = True
+        Settings.SaveFolderMode = 0
     End Sub
     Private Sub SetSaveModeCustom(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PrimaryRadio.CheckedChanged
-        Settings.StepCount = 2
+        Settings.SaveFolderMode = 2
     End Sub
 
     Private Sub OnOpenFolderClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ResetButton3.Click
         Dim yjusrr As String = Environment.GetFolderPath(Environment.SpecialFolder.MyPictures)
-        Select Case Settings.StepCount
+        Select Case Settings.SaveFolderMode
             Case 0
                 yjusrr = Environment.GetFolderPath(Environment.SpecialFolder.Desktop)
                 Dim SaveName_a As String = yjusrr & "\切り抜き\" & _cropFolderName
@@ -603,7 +603,7 @@ Do_1:
             If appsousai <> "END" Then
                 GoTo Do_1
             End If
-            Input(fileou, Settings.PendingCount)
+            Input(fileou, Settings.BatchOffset)
 
             FileClose(fileou)
             If _dragStartX = 0 Then
@@ -666,7 +666,7 @@ Do_1:
             End If
             appsousai = file.ReadLine
             ' Val takes the leading number of the line, and text without one gives 0.
-            Settings.PendingCount = Val(appsousai)
+            Settings.BatchOffset = Val(appsousai)
             file.Close()
             If _dragStartX = 0 Then
                 _isDragging = False

@@ -15,9 +15,9 @@ Partial Public Class MainForm
         _isBusy = True
 
         '文字描画中か判定する
-        Settings.AllowPaste = False
-        ShowGridCheckBox.Checked = Settings.AllowPaste
-        DetailLabel.Visible = Settings.AllowPaste   '仮レイヤー上に描き込み中か
+        Settings.BlinkGuide = False
+        ShowGridCheckBox.Checked = Settings.BlinkGuide
+        DetailLabel.Visible = Settings.BlinkGuide   '仮レイヤー上に描き込み中か
 
 
         StatusLabel2.Visible = True
@@ -59,41 +59,41 @@ Partial Public Class MainForm
         Dim ix As Integer
         Dim iy As Integer
         ' Box settings are captured once here and written back at the start of every file.
-        fx = Settings.BoxWidth
-        fy = Settings.BoxX
-        ix = Settings.BoxY
-        iy = Settings.BoxHeight
+        fx = Settings.CropRight
+        fy = Settings.CropLeft
+        ix = Settings.CropTop
+        iy = Settings.CropBottom
 
         _isInitializing = True
 
-        Settings.IsEnabled = False
+        Settings.CoarseDrag = False
 
 
         '上下反転。左右反転。回転。
-        If Settings.StepCount = 0 Then
+        If Settings.SaveFolderMode = 0 Then
             ModeTwoRadio.Checked = True
-        ElseIf Settings.StepCount = 1 Then
+        ElseIf Settings.SaveFolderMode = 1 Then
             ModeOneRadio.Checked = True
-        ElseIf Settings.StepCount = 2 Then
+        ElseIf Settings.SaveFolderMode = 2 Then
             PrimaryRadio.Checked = True
         End If
 
-        If Settings.SelectedIndex = 1 Then
+        If Settings.BlendMode = 1 Then
             QuaternaryRadio.Checked = True
-        ElseIf Settings.SelectedIndex = 0 Then
+        ElseIf Settings.BlendMode = 0 Then
             TertiaryRadio.Checked = True
-        ElseIf Settings.SelectedIndex = 2 Then
+        ElseIf Settings.BlendMode = 2 Then
             SecondaryRadio.Checked = True
         End If
 
         '8の倍数
-        ShowHintCheckBox.Checked = Settings.IsEnabled
-        GrayscaleCheckBox.Checked = Settings.IsPreviewing
+        ShowHintCheckBox.Checked = Settings.CoarseDrag
+        GrayscaleCheckBox.Checked = Settings.InvertBlackWhite
 
         '重ねる
-        EnableCheckBox2.Checked = Settings.IsSelecting
-        LockCheckBox.Checked = Settings.IsCancelled
-        AutoSaveCheckBox.Checked = Settings.IsReserved
+        EnableCheckBox2.Checked = Settings.FlipHorizontal
+        LockCheckBox.Checked = Settings.ExactFit
+        AutoSaveCheckBox.Checked = Settings.InsertCaption
         _previewView.Show()
 
         Dim c, d As Integer
@@ -101,11 +101,11 @@ Partial Public Class MainForm
         c = 0
         d = 0
         ' Color.FromArgb throws if a stored component is outside 0 to 255.
-        Settings.HighlightColor = Color.FromArgb(Settings.HighlightRed, Settings.HighlightGreen, Settings.HighlightBlue)
+        Settings.CaptionFillColor = Color.FromArgb(Settings.CaptionFillRed, Settings.CaptionFillGreen, Settings.CaptionFillBlue)
 
-        Settings.AlertColor = Color.FromArgb(Settings.AlertRed, Settings.AlertGreen, Settings.AlertBlue)
-        My.Forms.CaptionForm.SetCaption(Settings.MessageTitle)
-        My.Forms.CaptionForm.CaptionBox.Text = Settings.MessageTitle
+        Settings.CaptionOutlineColor = Color.FromArgb(Settings.CaptionOutlineRed, Settings.CaptionOutlineGreen, Settings.CaptionOutlineBlue)
+        My.Forms.CaptionForm.SetCaption(Settings.CaptionText)
+        My.Forms.CaptionForm.CaptionBox.Text = Settings.CaptionText
         My.Forms.CaptionForm.ApplyCaption()
 
         Dim i As Integer
@@ -126,17 +126,17 @@ Partial Public Class MainForm
 
             ' Restored on every pass so each file starts from the box values captured before the
             ' loop.
-            Settings.BoxWidth = fx
-            Settings.BoxX = fy
-            Settings.BoxY = ix
-            Settings.BoxHeight = iy
+            Settings.CropRight = fx
+            Settings.CropLeft = fy
+            Settings.CropTop = ix
+            Settings.CropBottom = iy
 
 
             ' Must be set before VerifyRequiredFiles, which ends the program if this path no
             ' longer exists.
             _activeToken = _fileList(i)
-            Settings.MaxRetries = i
-            Settings.RetryCount = _dragStartX
+            Settings.BatchIndex = i
+            Settings.BatchCount = _dragStartX
             _previewView.UpdateProgressTitle()
             VerifyRequiredFiles()
 
@@ -195,7 +195,7 @@ Partial Public Class MainForm
                 w = CInt(bm1.Width)
                 h = CInt(bm1.Height)
 
-                If Settings.AutoSave Then
+                If Settings.ShrinkOnLoad Then
                     '大きい画像は、800 にする。
                     Dim r As Single
                     ' Shrinks the image so its longer side is at most 800, keeping the aspect
@@ -373,7 +373,7 @@ Partial Public Class MainForm
             h = CInt(img_tmp.Height)
 
             '640*480（30MB確保）で後固まる可能性（600*500はOK）
-            If Settings.AutoSave = False Then
+            If Settings.ShrinkOnLoad = False Then
                 ' The warning appears only when both sides are large and the image will not be
                 ' shrunk. For example, 4000x1500 loads without a prompt.
                 If w > 3000 And h > 2000 Then
@@ -388,7 +388,7 @@ Partial Public Class MainForm
                 End If
             End If
 
-            If Settings.AutoSave Then
+            If Settings.ShrinkOnLoad Then
                 '大きい画像は、800 にする。
                 Dim r As Single
                 ' Same rule as the batch path: the longer side is capped at 800, so 1600x1200
@@ -437,8 +437,8 @@ Partial Public Class MainForm
             _fontBold = True
 
 
-            ' The layout is recomputed here only while IsCancelled is set.
-            If Settings.IsCancelled = True Then
+            ' The layout is recomputed here only while ExactFit is set.
+            If Settings.ExactFit = True Then
                 ComputeCanvasLayout()
                 ComputeSelectionRect()
                 UpdatePreview()
@@ -515,266 +515,266 @@ Partial Public Class MainForm
 #Region "32枚（A2）"
 
     ''' <summary>
-    ''' Presets 0 to 4 react on MouseDown, and presets 5 and above on MouseUp. Quality n from 1
+    ''' Presets 0 to 4 react on MouseDown, and presets 5 and above on MouseUp. ShapeIndex n from 1
     ''' upward loads _materialFiles(n - 1).
     ''' </summary>
     Private Sub SelectPreset0(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox28.MouseDown
 
-        Settings.Quality = 0
+        Settings.ShapeIndex = 0
         RefreshPreview()
 
     End Sub
     Private Sub SelectPreset1(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox1.MouseDown
-        Settings.Quality = 1
+        Settings.ShapeIndex = 1
         RefreshPreview()
 
     End Sub
     Private Sub SelectPreset2(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox2.MouseDown
-        Settings.Quality = 2
+        Settings.ShapeIndex = 2
         RefreshPreview()
 
     End Sub
     Private Sub SelectPreset3(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox3.MouseDown
-        Settings.Quality = 3
+        Settings.ShapeIndex = 3
         RefreshPreview()
 
     End Sub
     Private Sub SelectPreset4(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox4.MouseDown
-        Settings.Quality = 4
+        Settings.ShapeIndex = 4
         RefreshPreview()
 
     End Sub
     Private Sub SelectPreset5(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox5.MouseUp
-        Settings.Quality = 5
+        Settings.ShapeIndex = 5
         RefreshPreview()
 
     End Sub
     Private Sub SelectPreset6(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox6.MouseUp
-        Settings.Quality = 6
+        Settings.ShapeIndex = 6
         RefreshPreview()
 
     End Sub
     Private Sub SelectPreset7(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox7.MouseUp
-        Settings.Quality = 7
+        Settings.ShapeIndex = 7
         RefreshPreview()
 
     End Sub
     Private Sub SelectPreset8(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox8.MouseUp
-        Settings.Quality = 8
+        Settings.ShapeIndex = 8
         RefreshPreview()
 
     End Sub
     Private Sub SelectPreset9(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox14.MouseUp
-        Settings.Quality = 9
+        Settings.ShapeIndex = 9
         RefreshPreview()
 
     End Sub
     Private Sub SelectPreset10(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox13.MouseUp
-        Settings.Quality = 10
+        Settings.ShapeIndex = 10
         RefreshPreview()
 
     End Sub
     Private Sub SelectPreset11(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox12.MouseUp
-        Settings.Quality = 11
+        Settings.ShapeIndex = 11
         RefreshPreview()
 
     End Sub
     Private Sub SelectPreset12(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox11.MouseUp
-        Settings.Quality = 12
+        Settings.ShapeIndex = 12
         RefreshPreview()
 
     End Sub
     Private Sub SelectPreset13(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox10.MouseUp
-        Settings.Quality = 13
+        Settings.ShapeIndex = 13
         RefreshPreview()
 
     End Sub
     Private Sub SelectPreset14(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox9.MouseUp
-        Settings.Quality = 14
+        Settings.ShapeIndex = 14
         RefreshPreview()
 
     End Sub
     Private Sub SelectPreset15(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox25.MouseUp
-        Settings.Quality = 15
+        Settings.ShapeIndex = 15
         RefreshPreview()
 
     End Sub
     Private Sub SelectPreset16(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox24.MouseUp
-        Settings.Quality = 16
+        Settings.ShapeIndex = 16
         RefreshPreview()
 
     End Sub
     Private Sub SelectPreset17(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox23.MouseUp
-        Settings.Quality = 17
+        Settings.ShapeIndex = 17
         RefreshPreview()
 
     End Sub
     Private Sub SelectPreset18(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox22.MouseUp
-        Settings.Quality = 18
+        Settings.ShapeIndex = 18
         RefreshPreview()
 
     End Sub
     Private Sub SelectPreset19(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox21.MouseUp
-        Settings.Quality = 19
+        Settings.ShapeIndex = 19
         RefreshPreview()
 
     End Sub
     Private Sub SelectPreset20(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox20.MouseUp
-        Settings.Quality = 20
+        Settings.ShapeIndex = 20
         RefreshPreview()
 
     End Sub
     Private Sub SelectPreset21(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox19.MouseUp
-        Settings.Quality = 21
+        Settings.ShapeIndex = 21
         RefreshPreview()
 
     End Sub
     Private Sub SelectPreset22(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox18.MouseUp
-        Settings.Quality = 22
+        Settings.ShapeIndex = 22
         RefreshPreview()
 
     End Sub
     Private Sub SelectPreset23(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox17.MouseUp
-        Settings.Quality = 23
+        Settings.ShapeIndex = 23
         RefreshPreview()
 
     End Sub
     Private Sub SelectPreset24(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox16.MouseUp
-        Settings.Quality = 24
+        Settings.ShapeIndex = 24
         RefreshPreview()
 
     End Sub
     Private Sub SelectPreset25(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox15.MouseUp
-        Settings.Quality = 25
+        Settings.ShapeIndex = 25
         RefreshPreview()
 
     End Sub
     Private Sub SelectPreset26(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox27.MouseUp
-        Settings.Quality = 26
+        Settings.ShapeIndex = 26
         RefreshPreview()
 
     End Sub
     Private Sub SelectPreset27(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureTwo.MouseUp
-        Settings.Quality = 27
+        Settings.ShapeIndex = 27
         RefreshPreview()
 
     End Sub
     Private Sub SelectPreset28(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureOne.MouseUp
-        Settings.Quality = 28
+        Settings.ShapeIndex = 28
         RefreshPreview()
 
     End Sub
     Private Sub SelectPreset29(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureFive.MouseUp
-        Settings.Quality = 29
+        Settings.ShapeIndex = 29
         RefreshPreview()
 
     End Sub
     Private Sub SelectPreset30(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureFour.MouseUp
-        Settings.Quality = 30
+        Settings.ShapeIndex = 30
         RefreshPreview()
 
     End Sub
     Private Sub SelectPreset31(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureThree.MouseUp
-        Settings.Quality = 31
+        Settings.ShapeIndex = 31
         RefreshPreview()
 
     End Sub
     Private Sub SelectPreset32(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureEight.MouseUp
-        Settings.Quality = 32
+        Settings.ShapeIndex = 32
         RefreshPreview()
 
     End Sub
     Private Sub SelectPreset33(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureSeven.MouseUp
-        Settings.Quality = 33
+        Settings.ShapeIndex = 33
         RefreshPreview()
 
     End Sub
     Private Sub SelectPreset34(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureSix.MouseUp
-        Settings.Quality = 34
+        Settings.ShapeIndex = 34
         RefreshPreview()
 
     End Sub
     Private Sub SelectPreset35(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureEleven.MouseUp
-        Settings.Quality = 35
+        Settings.ShapeIndex = 35
         RefreshPreview()
 
     End Sub
     Private Sub SelectPreset36(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureTen.MouseUp
-        Settings.Quality = 36
+        Settings.ShapeIndex = 36
         RefreshPreview()
 
     End Sub
     Private Sub SelectPreset37(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles SwatchPictureNine.MouseUp
-        Settings.Quality = 37
+        Settings.ShapeIndex = 37
         RefreshPreview()
 
     End Sub
     Private Sub SelectPreset38(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailPicture.MouseUp
-        Settings.Quality = 38
+        Settings.ShapeIndex = 38
         RefreshPreview()
 
     End Sub
     Private Sub SelectPreset39(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles EmblemPicture.MouseUp
-        Settings.Quality = 39
+        Settings.ShapeIndex = 39
         RefreshPreview()
 
     End Sub
     Private Sub SelectPreset40(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles FramePicture.MouseUp
-        Settings.Quality = 40
+        Settings.ShapeIndex = 40
         RefreshPreview()
 
     End Sub
     Private Sub SelectPreset41(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles CoverPicture.MouseUp
-        Settings.Quality = 41
+        Settings.ShapeIndex = 41
         RefreshPreview()
 
     End Sub
     Private Sub SelectPreset42(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles BadgePicture.MouseUp
-        Settings.Quality = 42
+        Settings.ShapeIndex = 42
         RefreshPreview()
 
     End Sub
     Private Sub SelectPreset43(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles AvatarPicture.MouseUp
-        Settings.Quality = 43
+        Settings.ShapeIndex = 43
         RefreshPreview()
 
     End Sub
     Private Sub SelectPreset44(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles LogoPicture.MouseUp
-        Settings.Quality = 44
+        Settings.ShapeIndex = 44
         RefreshPreview()
 
     End Sub
     Private Sub SelectPreset45(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles BannerPicture.MouseUp
-        Settings.Quality = 45
+        Settings.ShapeIndex = 45
         RefreshPreview()
 
     End Sub
     Private Sub SelectPreset46(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles IconPicture.MouseUp
-        Settings.Quality = 46
+        Settings.ShapeIndex = 46
         RefreshPreview()
 
     End Sub
     Private Sub ResetToOriginal(ByVal s As System.Object, ByVal by As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox26.MouseDown
         _fadeSteps = 0
         ' 100 makes the ThumbnailBox26 image the mask.
-        Settings.Quality = 100
+        Settings.ShapeIndex = 100
         RefreshPreview()
 
     End Sub
 
     Private Sub RefreshPreview()
-        ' While IsPinned is set, any chosen preset is replaced by 1.
-        If Settings.IsPinned = True Then
-            Settings.Quality = 1
+        ' While TextWatermark is set, any chosen preset is replaced by 1.
+        If Settings.TextWatermark = True Then
+            Settings.ShapeIndex = 1
         End If
 
 
-        If Settings.Quality = 0 Then
-            If System.IO.File.Exists(Settings.LastError) = True Then
+        If Settings.ShapeIndex = 0 Then
+            If System.IO.File.Exists(Settings.MaskFile) = True Then
                 Dim bm As Bitmap
                 ' The loaded image is copied into a new bitmap and then disposed, because
                 ' Image.FromFile keeps the file locked until disposal.
-                bm = CType(Image.FromFile(Settings.LastError.Replace("\"c, IO.Path.DirectorySeparatorChar)), Bitmap)
+                bm = CType(Image.FromFile(Settings.MaskFile.Replace("\"c, IO.Path.DirectorySeparatorChar)), Bitmap)
                 MaskImage.Dispose()
                 MaskImage = New Bitmap(bm.Width, bm.Height)
                 Dim g As Graphics
@@ -793,10 +793,10 @@ Partial Public Class MainForm
                 g.FillRectangle(Brushes.Black, 0, 0, 300, 300)
                 g.Dispose()
             End If
-        ElseIf Settings.Quality >= 81 And Settings.Quality <= 89 Then
+        ElseIf Settings.ShapeIndex >= 81 And Settings.ShapeIndex <= 89 Then
             ' Values 81 to 89 select pages 1 to 9.
-            SelectPage(Settings.Quality - 80)
-        ElseIf Settings.Quality = 100 Then
+            SelectPage(Settings.ShapeIndex - 80)
+        ElseIf Settings.ShapeIndex = 100 Then
 
             MaskImage = CType(ThumbnailBox26.Image.Clone, Bitmap)
             Dim ax As Integer
@@ -805,7 +805,7 @@ Partial Public Class MainForm
             ay = ThumbnailBox28.Top
         Else
             Dim bm As Bitmap
-            bm = CType(Image.FromFile(_materialFiles(Settings.Quality - 1).Replace("\"c, IO.Path.DirectorySeparatorChar)), Bitmap)
+            bm = CType(Image.FromFile(_materialFiles(Settings.ShapeIndex - 1).Replace("\"c, IO.Path.DirectorySeparatorChar)), Bitmap)
 
             MaskImage.Dispose()
             MaskImage = New Bitmap(bm.Width, bm.Height)
@@ -842,8 +842,8 @@ Partial Public Class MainForm
         '偶然中央の場合は無視(Clickイベントが同時Fireする為）
         If _mouseDownX = _lastMouseX And _mouseDownY = _lastMouseY Then Exit Sub
 
-        ' No dragging while IsCancelled is set.
-        If Settings.IsCancelled Then
+        ' No dragging while ExactFit is set.
+        If Settings.ExactFit Then
             Exit Sub
         End If
 
@@ -854,8 +854,8 @@ Partial Public Class MainForm
 
         '右ボタン
         If by.Button() = MouseButtons.Right Then
-            ' Dragging with the right button switches to resize unless IsModified is set.
-            If Settings.IsModified = False Then    'パレットが上に無いなら
+            ' Dragging with the right button switches to resize unless TouchPanel is set.
+            If Settings.TouchPanel = False Then    'パレットが上に無いなら
                 _dragMode = 1
             End If
         End If
@@ -870,13 +870,13 @@ Partial Public Class MainForm
         iy = by.Y * rt
         Select Case _dragMode
             Case 0
-                Settings.PreviewWidth = ix
-                Settings.PreviewHeight = iy
+                Settings.MaskCenterX = ix
+                Settings.MaskCenterY = iy
 
-                If Settings.IsEnabled Then
+                If Settings.CoarseDrag Then
                     ' Snaps down to a multiple of 8; for example, 77 becomes 72.
-                    Settings.PreviewWidth = Int(Settings.PreviewWidth / 8) * 8
-                    Settings.PreviewHeight = Int(Settings.PreviewHeight / 8) * 8
+                    Settings.MaskCenterX = Int(Settings.MaskCenterX / 8) * 8
+                    Settings.MaskCenterY = Int(Settings.MaskCenterY / 8) * 8
                 End If
             Case 1
                 ' Static locals survive between calls, so this block captures the base size only
@@ -887,30 +887,30 @@ Partial Public Class MainForm
                 Static _baseRadiusY As Single = 0
                 If _resizeStartPending Then
 
-                    _baseRadiusX = Settings.FrameWidth
-                    _baseRadiusY = Settings.FrameHeight
+                    _baseRadiusX = Settings.MaskRadiusX
+                    _baseRadiusY = Settings.MaskRadiusY
                     If _baseRadiusX < 8 Then _baseRadiusX = 8
                     If _baseRadiusY < 8 Then _baseRadiusY = 8
 
                     _resizeStartPending = False
                 End If
                 If IsSelecting = False Then
-                    _baseRadiusX = Settings.FrameWidth
-                    _baseRadiusY = Settings.FrameHeight
+                    _baseRadiusX = Settings.MaskRadiusX
+                    _baseRadiusY = Settings.MaskRadiusY
                 End If
-                Settings.FrameWidth = Math.Abs(Settings.PreviewWidth - ix)
-                Settings.FrameHeight = Math.Abs(Settings.PreviewHeight - iy)
+                Settings.MaskRadiusX = Math.Abs(Settings.MaskCenterX - ix)
+                Settings.MaskRadiusY = Math.Abs(Settings.MaskCenterY - iy)
 
                 ' The offset from the center on each axis is multiplied by the square root of 2,
                 ' so an offset of 50 gives about 70.7. Both sides are then held at 8 or more.
-                Settings.FrameWidth = CSng(Settings.FrameWidth * 1.41421356)
-                Settings.FrameHeight = CSng(Settings.FrameHeight * 1.41421356)
-                If Settings.FrameWidth < 8 Then Settings.FrameWidth = 8
-                If Settings.FrameHeight < 8 Then Settings.FrameHeight = 8
+                Settings.MaskRadiusX = CSng(Settings.MaskRadiusX * 1.41421356)
+                Settings.MaskRadiusY = CSng(Settings.MaskRadiusY * 1.41421356)
+                If Settings.MaskRadiusX < 8 Then Settings.MaskRadiusX = 8
+                If Settings.MaskRadiusY < 8 Then Settings.MaskRadiusY = 8
 
-                If Settings.IsEnabled Then
-                    Settings.FrameWidth = Int(Settings.FrameWidth / 8) * 8
-                    Settings.FrameHeight = Int(Settings.FrameHeight / 8) * 8
+                If Settings.CoarseDrag Then
+                    Settings.MaskRadiusX = Int(Settings.MaskRadiusX / 8) * 8
+                    Settings.MaskRadiusY = Int(Settings.MaskRadiusY / 8) * 8
                 End If
 
                 If IsSelecting Then
@@ -918,23 +918,23 @@ Partial Public Class MainForm
                     Dim oldDiag, newDiag As Single
                     '対角線の比率を保ったまま compact化
                     oldDiag = CSng(Math.Sqrt(Math.Pow(_baseRadiusX, 2) + Math.Pow(_baseRadiusY, 2)))
-                    newDiag = CSng(Math.Sqrt(Math.Pow(Settings.FrameWidth, 2) + Math.Pow(Settings.FrameHeight, 2)))
-                    Settings.FrameWidth = newDiag / oldDiag * _baseRadiusX
-                    Settings.FrameHeight = newDiag / oldDiag * _baseRadiusY
-                    If Settings.FrameWidth < 8 Then Settings.FrameWidth = 8
-                    If Settings.FrameHeight < 8 Then Settings.FrameHeight = 8
+                    newDiag = CSng(Math.Sqrt(Math.Pow(Settings.MaskRadiusX, 2) + Math.Pow(Settings.MaskRadiusY, 2)))
+                    Settings.MaskRadiusX = newDiag / oldDiag * _baseRadiusX
+                    Settings.MaskRadiusY = newDiag / oldDiag * _baseRadiusY
+                    If Settings.MaskRadiusX < 8 Then Settings.MaskRadiusX = 8
+                    If Settings.MaskRadiusY < 8 Then Settings.MaskRadiusY = 8
 
                 End If
             Case 2
-                _currentAngle = ComputeAngle(ix, iy, Settings.PreviewWidth, Settings.PreviewHeight)
+                _currentAngle = ComputeAngle(ix, iy, Settings.MaskCenterX, Settings.MaskCenterY)
                 ' Adding 720 keeps the left operand of Mod positive, since Mod keeps the sign of
                 ' the dividend. Example: pointer at 10 degrees with start 350 gives (10 - 350 +
                 ' 720) Mod 360 = 20.
-                Settings.Mode = CInt((_currentAngle - _startAngle + 720) Mod 360)
+                Settings.MaskAngle = CInt((_currentAngle - _startAngle + 720) Mod 360)
 
-                If Settings.IsEnabled Then
+                If Settings.CoarseDrag Then
                     ' Snaps down to a multiple of 10 degrees; for example, 37 becomes 30.
-                    Settings.Mode = CInt(Int(Settings.Mode / 10) * 10)
+                    Settings.MaskAngle = CInt(Int(Settings.MaskAngle / 10) * 10)
                 End If
 
         End Select
@@ -959,7 +959,7 @@ Partial Public Class MainForm
 
         ' Both prompts apply only to the left button. Answering No leaves every flag as it was and
         ' starts no drag.
-        If Settings.IsCancelled AndAlso by.Button() = MouseButtons.Left Then
+        If Settings.ExactFit AndAlso by.Button() = MouseButtons.Left Then
             Dim st As String
             st = "完全一致状態を解除しますか"
             Dim ret As Integer
@@ -972,14 +972,14 @@ Partial Public Class MainForm
                 Threading.Thread.Sleep(1000)
 
 
-                Settings.IsCancelled = False
+                Settings.ExactFit = False
                 LockCheckBox.Checked = False
                 MuteCheckBox.Checked = False
-                Settings.IsPinned = False
+                Settings.TextWatermark = False
 
                 Exit Sub
             End If
-        ElseIf Settings.IsPinned AndAlso by.Button() = MouseButtons.Left Then
+        ElseIf Settings.TextWatermark AndAlso by.Button() = MouseButtons.Left Then
             Dim st As String
             st = "透かし合成状態を解除しますか"
             Dim ret As Integer
@@ -1017,10 +1017,10 @@ Partial Public Class MainForm
                 ' Stores pointer angle minus current rotation, so the first move leaves Mode
                 ' unchanged and rotation then follows the pointer. Example: Mode 30 and pointer at
                 ' 100 give start 70; moving to 110 gives Mode 40.
-                _startAngle = CSng(((ComputeAngle(ix, iy, Settings.PreviewWidth, Settings.PreviewHeight) - Settings.Mode + 720) Mod 360))
+                _startAngle = CSng(((ComputeAngle(ix, iy, Settings.MaskCenterX, Settings.MaskCenterY) - Settings.MaskAngle + 720) Mod 360))
             ElseIf Settings.IsMoving Then
                 _dragMode = 1
-            ElseIf Settings.IsModified Then
+            ElseIf Settings.TouchPanel Then
                 _dragMode = 0
             Else
                 Dim c As Color
@@ -1033,7 +1033,7 @@ Partial Public Class MainForm
                     _dragMode = 1
                 ElseIf c.B = 255 Then
                     _dragMode = 2
-                    _startAngle = CSng(((ComputeAngle(ix, iy, Settings.PreviewWidth, Settings.PreviewHeight) - Settings.Mode + 720) Mod 360))
+                    _startAngle = CSng(((ComputeAngle(ix, iy, Settings.MaskCenterX, Settings.MaskCenterY) - Settings.MaskAngle + 720) Mod 360))
                 Else
                     _dragMode = 0
                 End If

@@ -15,8 +15,8 @@ Partial Public Class MainForm
         Dim x, y As Single
 
         '位置を記録する
-        x = Settings.BoxY
-        y = Settings.BoxX
+        x = Settings.CropTop
+        y = Settings.CropLeft
 
         '位置などの表示
         If x < 0 Then x = 0
@@ -24,11 +24,11 @@ Partial Public Class MainForm
         If y < 0 Then y = 0
 
         InfoLabel.Text = "元の画像 (" + CStr(_sourceImage.Width) + "," + CStr(_sourceImage.Height) + ")"
-        ' FrameWidth 128 gives 128 / 256 * 200 = 100%; Int rounds down.
-        TitleLabel.Text = "切り抜く画像  中心(" + CStr(Settings.PreviewWidth) + "," + CStr(Settings.PreviewHeight) + ")  角" + CStr(Settings.Mode) + "°比(" + CStr(Int(Settings.FrameWidth / 256 * 200)) + "% ," + CStr(Int(Settings.FrameHeight / 256 * 200)) + "%)"
-        ' y holds BoxX and x holds BoxY, so this reads (BoxX, BoxY). BoxWidth and BoxHeight are
+        ' MaskRadiusX 128 gives 128 / 256 * 200 = 100%; Int rounds down.
+        TitleLabel.Text = "切り抜く画像  中心(" + CStr(Settings.MaskCenterX) + "," + CStr(Settings.MaskCenterY) + ")  角" + CStr(Settings.MaskAngle) + "°比(" + CStr(Int(Settings.MaskRadiusX / 256 * 200)) + "% ," + CStr(Int(Settings.MaskRadiusY / 256 * 200)) + "%)"
+        ' y holds CropLeft and x holds CropTop, so this reads (CropLeft, CropTop). CropRight and CropBottom are
         ' exclusive edges, hence the - 1.
-        TitleLabel2.Text = "切抜後の画像 (" + CStr(y) + "," + CStr(x) + ")-(" + CStr(Settings.BoxWidth - 1) + "," + CStr(Settings.BoxHeight - 1) + ")"
+        TitleLabel2.Text = "切抜後の画像 (" + CStr(y) + "," + CStr(x) + ")-(" + CStr(Settings.CropRight - 1) + "," + CStr(Settings.CropBottom - 1) + ")"
         ' RangeRight and RangeBottom are exclusive, hence the - 1.
         SubtitleLabel.Text = "範囲内の画像 (" + CStr(RangeLeft) + "," + CStr(RangeTop) + ")-(" + CStr(RangeRight - 1) + "," + CStr(RangeBottom - 1) + ") サイズ(" + CStr(RegionImage.Width) + "," + CStr(RegionImage.Height) + ")"
 
@@ -72,11 +72,11 @@ Partial Public Class MainForm
 
 
         ' Text too wide for the box shrinks from size 9 toward 1 in steps of 0.1; otherwise it
-        ' grows toward 30. Sizes are multiplied by MinScale and MaxScale, whose product must be
+        ' grows toward 30. Sizes are multiplied by LayoutScale and FontScale, whose product must be
         ' positive or the Font constructor throws.
         If Label3Lmar3 + 0 >= Label1_2_width Then
             For radio_ = rStatusSize To 1 Step -0.1
-                Fonthenkan = New System.Drawing.Font(BaseFont.Name, radio_ * Settings.MinScale * Settings.MaxScale)
+                Fonthenkan = New System.Drawing.Font(BaseFont.Name, radio_ * Settings.LayoutScale * Settings.FontScale)
                 sizeF1 = graphics1.MeasureString(TitleLabel.Text + "", Fonthenkan)
                 Label3Lmar3 = sizeF1.Width
                 TitleLabel.Font = Fonthenkan
@@ -94,7 +94,7 @@ Partial Public Class MainForm
             Next
         Else
             For radio_ = rStatusSize To 30 Step 0.1
-                Fonthenkan = New System.Drawing.Font(BaseFont.Name, radio_ * Settings.MinScale * Settings.MaxScale)
+                Fonthenkan = New System.Drawing.Font(BaseFont.Name, radio_ * Settings.LayoutScale * Settings.FontScale)
                 sizeF1 = graphics1.MeasureString(TitleLabel.Text + "", Fonthenkan)
                 Label3Lmar3 = sizeF1.Width
                 TitleLabel.Font = Fonthenkan
@@ -142,7 +142,7 @@ Partial Public Class MainForm
                 Dim radio2 As Single = rStatusSize
                 Dim Fonthenkan2 As System.Drawing.Font
                 While radio2 >= 1
-                    Fonthenkan2 = New System.Drawing.Font(BaseFont.Name, radio2 * Settings.MinScale * Settings.MaxScale)
+                    Fonthenkan2 = New System.Drawing.Font(BaseFont.Name, radio2 * Settings.LayoutScale * Settings.FontScale)
                     sizeF2 = graphics1.MeasureString(.Text + "", Fonthenkan2)
 
                     Label4Lmar3 = sizeF2.Width
@@ -181,14 +181,14 @@ Partial Public Class MainForm
         If Not IsOverlayVisible Then Exit Sub
 
         ' When cancelled or pinned, only a caption is shown and the overlay is skipped.
-        If Settings.IsCancelled Or Settings.IsPinned Then
+        If Settings.ExactFit Or Settings.TextWatermark Then
 
             '18-07-31厳密チェック
             Dim vaFontSize As Single = 16
             Dim vaFont As New Font(Control.DefaultFont.Name, vaFontSize, FontStyle.Bold)
             Dim vaS As String
             vaS = "□ 完全一致"
-            If Settings.IsPinned Then vaS = "□ 文字透かし"
+            If Settings.TextWatermark Then vaS = "□ 文字透かし"
             Dim vaTextSize As SizeF = e.Graphics.MeasureString(vaS, vaFont)
             ' Scales the font so the caption spans 80% of the box. Example: 16 pt measuring 200 px
             ' in a 300 px box gives 16 / 200 * 0.8 * 300 = 19.2 pt.
@@ -203,7 +203,7 @@ Partial Public Class MainForm
             Dim vaY As Integer = (PreviewImageBox.Height - vaTextSize.Height) / 2
             Dim vaBrush1 As Brush = Brushes.Yellow
             Dim vaBrush2 As Brush = Brushes.Red
-            If Settings.IsPinned Then
+            If Settings.TextWatermark Then
                 vaBrush2 = Brushes.DarkBlue
             End If
             ' Yellow copies offset by ±1 and ±2 pixels form an outline. The coloured text is drawn
@@ -402,16 +402,16 @@ Partial Public Class MainForm
         OverlayImage = New System.Drawing.Bitmap(256, 256)
         graphics5 = System.Drawing.Graphics.FromImage(OverlayImage)
 
-        _originX = Settings.PreviewWidth                'X
-        _originY = Settings.PreviewHeight                'Y
-        RadiusX = Settings.FrameWidth            'Width
-        RadiusY = Settings.FrameHeight            'Height
+        _originX = Settings.MaskCenterX                'X
+        _originY = Settings.MaskCenterY                'Y
+        RadiusX = Settings.MaskRadiusX            'Width
+        RadiusY = Settings.MaskRadiusY            'Height
 
         ' Subtracting 2π does not change sine or cosine. The four corners are the centre plus
         ' (±RadiusX, ±RadiusY), turned by Mode degrees, clockwise on screen because y grows
         ' downward. Example: Mode 0, centre (128,128) and radius (64,32) give PA (64,96), PB
         ' (192,96), PC (64,160) and PD (192,160).
-        Jiten = -Settings.Mode / 360 * PI * 2 - PI * 2
+        Jiten = -Settings.MaskAngle / 360 * PI * 2 - PI * 2
         Kokaji = Jiten + PI / 2
         Yokoji = Jiten + PI * 3 / 2
         Shiten = Jiten + PI
@@ -444,11 +444,11 @@ Partial Public Class MainForm
         ' DrawImage maps the three points to the upper-left, upper-right and lower-left corners.
         ' The order {PB, PA, PD} mirrors the image left to right inside the same rotated
         ' rectangle.
-        If Settings.IsSelecting Then
+        If Settings.FlipHorizontal Then
             DA = New System.Drawing.Point() {PB, PA, PD}
         End If
 
-        graphics5.DrawString(CStr(Settings.Mode) + " " + CStr(Settings.FrameWidth) + " " + CStr(Settings.FrameHeight), Control.DefaultFont, Brushes.Black, 0, 0)
+        graphics5.DrawString(CStr(Settings.MaskAngle) + " " + CStr(Settings.MaskRadiusX) + " " + CStr(Settings.MaskRadiusY), Control.DefaultFont, Brushes.Black, 0, 0)
 
         graphics5.DrawImage(GuideImage, DA)
 
@@ -477,7 +477,7 @@ Partial Public Class MainForm
 
         ' The bitmap is filled white first so DetectContentBounds sees only the mask as content.
         ' The clone shown in LogoImage already carries the bound lines.
-        If Settings.AutoFit Then
+        If Settings.MinimalCrop Then
             bitmap5 = New System.Drawing.Bitmap(256, 256)
 
             graphics5 = System.Drawing.Graphics.FromImage(bitmap5)
@@ -491,7 +491,7 @@ Partial Public Class MainForm
             LogoImage.Refresh()
         End If
 
-        ' This runs in every mode; under AutoFit, ComputeCropBounds replaces these corners with
+        ' This runs in every mode; under MinimalCrop, ComputeCropBounds replaces these corners with
         ' the trim bounds.
         Call ComputeCropBounds(SKA + A, SKB + B, SYA + A, SYB + B, SJA + A, SJB + B, SA + A, SB + B)
     End Sub
@@ -626,9 +626,9 @@ Partial Public Class MainForm
         MinX = 100000
         MinY = 100000
 
-        ' In AutoFit mode the rotated corners are ignored, and the box comes from the bounds found
+        ' In MinimalCrop mode the rotated corners are ignored, and the box comes from the bounds found
         ' by DetectContentBounds, in the 256-pixel preview's coordinates.
-        If Settings.AutoFit Then
+        If Settings.MinimalCrop Then
 
             x1 = TrimLeft
             x2 = TrimLeft
@@ -708,7 +708,7 @@ Partial Public Class MainForm
         MaxX = MaxX + 1
         MaxY = MaxY + 1
         '８の倍数
-        If Settings.IsEnabled Then
+        If Settings.CoarseDrag Then
             ' Integer division truncates toward zero, and each bound always moves at least one
             ' full block outward. Example: MinX 37 becomes 36 and then (4 - 1) * 8 = 24; MaxX 150
             ' becomes 151 and then (18 + 1) * 8 = 152.
@@ -719,15 +719,15 @@ Partial Public Class MainForm
         End If
 
 
-        If Settings.AutoFit Then
+        If Settings.MinimalCrop Then
 
             ' These receive the edges one past the content, not sizes, and RefreshLabels shows
-            ' BoxWidth - 1 and BoxHeight - 1 as the last column and row. Settings change only in
-            ' AutoFit mode; otherwise only the Min and Max fields change.
-            Settings.BoxWidth = MaxX
-            Settings.BoxHeight = MaxY
-            Settings.BoxX = MinX
-            Settings.BoxY = MinY
+            ' CropRight - 1 and CropBottom - 1 as the last column and row. Settings change only in
+            ' MinimalCrop mode; otherwise only the Min and Max fields change.
+            Settings.CropRight = MaxX
+            Settings.CropBottom = MaxY
+            Settings.CropLeft = MinX
+            Settings.CropTop = MinY
         End If
 
     End Sub

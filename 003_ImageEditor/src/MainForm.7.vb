@@ -22,7 +22,7 @@ Partial Public Class MainForm
         ' The overlay is always 256 wide. A 512x384 preview gives ratio 0.5 and a 256x192 overlay.
         Dim overlayWidth As Integer = CInt(PreviewPicture.Width * ratio)
         Dim overlayHeight As Integer = CInt(PreviewPicture.Height * ratio)
-        If Not Settings.IsReserved Then
+        If Not Settings.InsertCaption Then
             OverlayImage = New System.Drawing.Bitmap(overlayWidth, overlayHeight)
 
             PreviewImage = OverlayImage.Clone
@@ -61,14 +61,14 @@ Partial Public Class MainForm
 
 
         '元データに書く場合は、ここの縮小率を無視すること！
-        _originX = Settings.MinWidth
-        _originY = Settings.MinHeight
-        RadiusX = Settings.MaxWidth
-        RadiusY = Settings.MaxHeight
+        _originX = Settings.CaptionCenterX
+        _originY = Settings.CaptionCenterY
+        RadiusX = Settings.CaptionRadiusX
+        RadiusY = Settings.CaptionRadiusY
 
         ' Subtracting a full turn leaves sine and cosine unchanged. Index is taken in degrees and
         ' negated.
-        Dim baseAngle As Single = -Settings.Index / 360 * Math.PI * 2 - Math.PI * 2
+        Dim baseAngle As Single = -Settings.CaptionAngle / 360 * Math.PI * 2 - Math.PI * 2
         Dim angle90 As Single = baseAngle + Math.PI / 2
         Dim angle270 As Single = baseAngle + Math.PI * 3 / 2
 
@@ -113,9 +113,9 @@ Partial Public Class MainForm
         canvas.Dispose()
         canvas = Graphics.FromImage(PreviewImage)
         If _needsRedraw Then
-            canvas.DrawImage(Settings.ThumbnailBitmap, points)
+            canvas.DrawImage(Settings.CaptionOverlay, points)
         Else
-            canvas.DrawImage(Settings.ThumbnailBitmap, points)
+            canvas.DrawImage(Settings.CaptionOverlay, points)
             If Opacity > 1 Then
                 canvas.DrawImage(GuideImage, points)
             End If
@@ -172,7 +172,7 @@ Partial Public Class MainForm
             ListContextMenu.Visible = False
         End If
 
-        If Settings.IsCancelled Then
+        If Settings.ExactFit Then
             Exit Sub
         End If
         _lastActionTime = Now()
@@ -186,7 +186,7 @@ Partial Public Class MainForm
         ' Step moves 3 to 4 (or to 12 when Settings are modified), 13 to 14 and 15 to 4. Any other
         ' step is left as it is.
         If _currentStep = 3 Then
-            If Not Settings.IsModified Then
+            If Not Settings.TouchPanel Then
                 _currentStep = 4
             Else
                 _currentStep = 12
@@ -223,7 +223,7 @@ Partial Public Class MainForm
         ' Since ratio = 256 / box width, value * sourceSide / boxWidth / ratio reduces to value *
         ' sourceSide / 256.
         Dim ratio As Single = 256 / PreviewImageBox.Width
-        If Settings.IsCancelled Or Settings.IsPinned Then
+        If Settings.ExactFit Or Settings.TextWatermark Then
             ComputeCanvasLayout()
         End If
 
@@ -248,10 +248,10 @@ Partial Public Class MainForm
 
         'If 元データに書く場合は、ここの拡大率を無視すること！
         If isWide Then
-            _originX = Settings.PreviewWidth
-            _originY = Settings.PreviewHeight
-            RadiusX = Settings.FrameWidth
-            RadiusY = Settings.FrameHeight
+            _originX = Settings.MaskCenterX
+            _originY = Settings.MaskCenterY
+            RadiusX = Settings.MaskRadiusX
+            RadiusY = Settings.MaskRadiusY
 
             '元データに書く場合、ここでデータを実サイズに変換!!
 
@@ -261,10 +261,10 @@ Partial Public Class MainForm
             RadiusY = RadiusY * _sourceImage.Width / PreviewImageBox.Width / ratio
             _originY -= (_sourceImage.Width - _sourceImage.Height) / 2
         Else
-            _originX = Settings.PreviewWidth
-            _originY = Settings.PreviewHeight
-            RadiusX = Settings.FrameWidth
-            RadiusY = Settings.FrameHeight
+            _originX = Settings.MaskCenterX
+            _originY = Settings.MaskCenterY
+            RadiusX = Settings.MaskRadiusX
+            RadiusY = Settings.MaskRadiusY
 
             _originX = _originX * _sourceImage.Height / PreviewImageBox.Height / ratio
             _originY = _originY * _sourceImage.Height / PreviewImageBox.Height / ratio
@@ -278,7 +278,7 @@ Partial Public Class MainForm
 
         'この部分、計算して座標を求め処理を行う。
         '******************************************************************************************************************
-        Dim baseAngle As Single = -Settings.Mode / 360 * Math.PI * 2 - Math.PI * 2
+        Dim baseAngle As Single = -Settings.MaskAngle / 360 * Math.PI * 2 - Math.PI * 2
         Dim angle90 As Single = baseAngle + Math.PI / 2
         Dim angle270 As Single = baseAngle + Math.PI * 3 / 2
 
@@ -302,7 +302,7 @@ Partial Public Class MainForm
 
         Dim points As System.Drawing.Point()
         points = New System.Drawing.Point(2) {q1, q2, q3}
-        If Settings.IsSelecting Then
+        If Settings.FlipHorizontal Then
             ' This order sends the top-right corner to the image's upper-left, mirroring the mask
             ' horizontally.
             points = New System.Drawing.Point(2) {q2, q1, qm}
@@ -348,7 +348,7 @@ Partial Public Class MainForm
         End If
 
         _isRendering = False
-        If Settings.IsCancelled Or Settings.IsPinned Then
+        If Settings.ExactFit Or Settings.TextWatermark Then
             ComputeSelectionRect()
 
         End If
@@ -378,11 +378,11 @@ Partial Public Class MainForm
         _previewClip = _sourceImage.Clone(cropRect, PixelFormat.Format32bppArgb)
 
 
-        If Settings.AutoFit Then
+        If Settings.MinimalCrop Then
             TrimTransparentBorder()
         End If
 
-        If Settings.IsCancelled Then
+        If Settings.ExactFit Then
             CalculateMaskBounds()
 
         End If
@@ -407,7 +407,7 @@ Partial Public Class MainForm
     ''' </summary>
     Private Sub ClampSelection()
         Dim ratio As Single = 256 / HoverPictureBox.Width
-        Dim initialBoxY As Integer = CType(Settings.BoxY, Integer)
+        Dim initialBoxY As Integer = CType(Settings.CropTop, Integer)
         Dim newBoxWidth As Integer
         Dim selRight As Integer
         Dim newBoxX As Integer
@@ -428,46 +428,46 @@ Partial Public Class MainForm
         ' A non-empty token switches snapping off in Settings itself, so it stays off for later
         ' calls too.
         If _activeToken <> "" Then
-            Settings.IsEnabled = False
+            Settings.CoarseDrag = False
         End If
-        If Settings.BoxX < 0 Then
-            Settings.BoxX = 0
-        End If
-
-
-        If Settings.BoxWidth > PreviewImageBox.Width * ratio Then
-            Settings.BoxWidth = PreviewImageBox.Width * ratio
+        If Settings.CropLeft < 0 Then
+            Settings.CropLeft = 0
         End If
 
-        If Settings.BoxY < 0 Then
-            Settings.BoxY = 0
+
+        If Settings.CropRight > PreviewImageBox.Width * ratio Then
+            Settings.CropRight = PreviewImageBox.Width * ratio
+        End If
+
+        If Settings.CropTop < 0 Then
+            Settings.CropTop = 0
 
         End If
 
-        If Settings.BoxHeight > PreviewImageBox.Height * ratio Then
-            Settings.BoxHeight = PreviewImageBox.Height * ratio
+        If Settings.CropBottom > PreviewImageBox.Height * ratio Then
+            Settings.CropBottom = PreviewImageBox.Height * ratio
         End If
 
         Dim trimSum As Integer = TrimRight + TrimLeft + TrimTop + TrimBottom
 
 
         If isWide Then
-            ' BoxWidth and BoxHeight hold the right and bottom edges, not sizes; the crop size is
+            ' CropRight and CropBottom hold the right and bottom edges, not sizes; the crop size is
             ' the difference of the edges. Box values live in a 256-unit square spanning the
             ' longer image side, so value * longer side / 256 gives pixels.
-            selRight = CInt(Settings.BoxWidth * _sourceImage.Width / PreviewImageBox.Width / ratio)
-            selLeft = CInt(Settings.BoxX * _sourceImage.Width / PreviewImageBox.Width / ratio)
-            selTop = CInt(Settings.BoxY * _sourceImage.Width / PreviewImageBox.Height / ratio)
-            selBottom = CInt(Settings.BoxHeight * _sourceImage.Width / PreviewImageBox.Height / ratio)
+            selRight = CInt(Settings.CropRight * _sourceImage.Width / PreviewImageBox.Width / ratio)
+            selLeft = CInt(Settings.CropLeft * _sourceImage.Width / PreviewImageBox.Width / ratio)
+            selTop = CInt(Settings.CropTop * _sourceImage.Width / PreviewImageBox.Height / ratio)
+            selBottom = CInt(Settings.CropBottom * _sourceImage.Width / PreviewImageBox.Height / ratio)
             ' A wide image sits vertically centred in that square. For 1024x768 the offset is
-            ' (1024 - 768) / 2 = 128 pixels, so BoxY 0 maps to -128 and is clamped to 0 further
+            ' (1024 - 768) / 2 = 128 pixels, so CropTop 0 maps to -128 and is clamped to 0 further
             ' down.
             selTop -= (_sourceImage.Width - _sourceImage.Height) / 2
             selBottom -= (_sourceImage.Width - _sourceImage.Height) / 2
 
-            If Not (_isBackupMode Or _hasError Or Settings.IsCancelled Or Settings.IsPinned) Then
-                If Settings.IsEnabled Then
-                    ' Snapping runs only when none of the blocking flags is set and IsEnabled is
+            If Not (_isBackupMode Or _hasError Or Settings.ExactFit Or Settings.TextWatermark) Then
+                If Settings.CoarseDrag Then
+                    ' Snapping runs only when none of the blocking flags is set and CoarseDrag is
                     ' on. Int floors, so left 13 and right 70 become 8 and 64.
                     If Math.Abs(selRight - selLeft) >= 8 Then
 
@@ -539,10 +539,10 @@ Partial Public Class MainForm
             If selTop > _sourceImage.Height - 1 Then selTop = _sourceImage.Height - 1
 
             If applyResult Then
-                Settings.BoxWidth = newBoxWidth
-                Settings.BoxX = newBoxX
-                Settings.BoxY = newBoxY
-                Settings.BoxHeight = newBoxHeight
+                Settings.CropRight = newBoxWidth
+                Settings.CropLeft = newBoxX
+                Settings.CropTop = newBoxY
+                Settings.CropBottom = newBoxHeight
 
 
                 RangeRight = selRight
@@ -551,18 +551,18 @@ Partial Public Class MainForm
                 RangeBottom = selBottom
             End If
         Else
-            selRight = CInt(Settings.BoxWidth * _sourceImage.Height / PreviewImageBox.Width / ratio)
-            selLeft = CInt(Settings.BoxX * _sourceImage.Height / PreviewImageBox.Width / ratio)
-            selTop = CInt(Settings.BoxY * _sourceImage.Height / PreviewImageBox.Height / ratio)
-            selBottom = CInt(Settings.BoxHeight * _sourceImage.Height / PreviewImageBox.Height / ratio)
+            selRight = CInt(Settings.CropRight * _sourceImage.Height / PreviewImageBox.Width / ratio)
+            selLeft = CInt(Settings.CropLeft * _sourceImage.Height / PreviewImageBox.Width / ratio)
+            selTop = CInt(Settings.CropTop * _sourceImage.Height / PreviewImageBox.Height / ratio)
+            selBottom = CInt(Settings.CropBottom * _sourceImage.Height / PreviewImageBox.Height / ratio)
             ' A tall image sits horizontally centred, so here the offset is taken from the X
             ' edges.
             selRight -= (_sourceImage.Height - _sourceImage.Width) / 2
             selLeft -= (_sourceImage.Height - _sourceImage.Width) / 2
 
 
-            If Not (_isBackupMode Or _hasError Or Settings.IsCancelled Or Settings.IsPinned) Then
-                If Settings.IsEnabled Then
+            If Not (_isBackupMode Or _hasError Or Settings.ExactFit Or Settings.TextWatermark) Then
+                If Settings.CoarseDrag Then
                     If Math.Abs(selRight - selLeft) >= 8 Then
 
                         selRight = CType(Int(selRight / 8) * 8, Integer)
@@ -625,10 +625,10 @@ Partial Public Class MainForm
 
 
             If applyResult Then
-                Settings.BoxWidth = newBoxWidth
-                Settings.BoxX = newBoxX
-                Settings.BoxY = newBoxY
-                Settings.BoxHeight = newBoxHeight
+                Settings.CropRight = newBoxWidth
+                Settings.CropLeft = newBoxX
+                Settings.CropTop = newBoxY
+                Settings.CropBottom = newBoxHeight
                 RangeRight = selRight
                 RangeLeft = selLeft
                 RangeTop = selTop
@@ -664,7 +664,7 @@ Partial Public Class MainForm
         Dim freeMemory As System.UInt64 = My.Computer.Info.AvailablePhysicalMemory
 
         ' 使われるメモリ数と、マジックナンバー 10Mb(画像2枚保管と、消費がマイナス)足した数値を出す
-        If Settings.ClipboardText = "Vista" Then
+        If Settings.WindowsVersion = "Vista" Then
             ' Required space in MB is 10 plus 4 bytes per pixel of both bitmaps. Two 2000x1500
             ' images need 10 + 24 = 34 MB. When less is free, Aborted is set and End stops the
             ' whole process at once.
@@ -716,23 +716,23 @@ Partial Public Class MainForm
         Dim lastIndex As Integer = max1 - 1
 
         Dim baseAlpha As Integer
-        ' With ZoomStep 0.2 and DefaultZoom 1.0, baseAlpha is 51 and spread is 0.8. Mode 0 then
+        ' With MinOpacity 0.2 and MaxOpacity 1.0, baseAlpha is 51 and spread is 0.8. Mode 0 then
         ' gives a black mask pixel 255 * 0.8 + 51 = 255 and a white one 51.
-        baseAlpha = Int(Settings.ZoomStep * 255)
-        spread = Settings.DefaultZoom - Settings.ZoomStep
+        baseAlpha = Int(Settings.MinOpacity * 255)
+        spread = Settings.MaxOpacity - Settings.MinOpacity
         Dim a1 As Integer
         Dim s1 As Integer
         Dim scaled As Integer
-        If Settings.SelectedIndex = 0 Then
+        If Settings.BlendMode = 0 Then
 
-            If Settings.IsPreviewing = False Then
+            If Settings.InvertBlackWhite = False Then
                 'でかい
                 For i As Integer = 3 To lastIndex Step 4
                     s = sourceBytes(i - 3)
 
                     h = sourceBytes(i - 2)
                     v = sourceBytes(i - 1)
-                    ' Keep ZoomStep and DefaultZoom within 0..1 so the result stays within 0..255.
+                    ' Keep MinOpacity and MaxOpacity within 0..1 so the result stays within 0..255.
                     ' Converting a larger or negative Integer to Byte raises OverflowException.
                     alpha = CInt((255 - ((s + h + v) / 3)) * spread + baseAlpha)
                     targetBytes(i) = CType(alpha, System.Byte)
@@ -749,8 +749,8 @@ Partial Public Class MainForm
                     targetBytes(i) = CType(alpha, System.Byte)
                 Next
             End If
-        ElseIf Settings.SelectedIndex = 2 Then
-            If Settings.IsPreviewing = False Then
+        ElseIf Settings.BlendMode = 2 Then
+            If Settings.InvertBlackWhite = False Then
                 'でかい
                 For i As Integer = 3 To lastIndex Step 4
                     s1 = sourceBytes(i - 3)
@@ -758,9 +758,9 @@ Partial Public Class MainForm
                     h = sourceBytes(i - 2)
                     v = sourceBytes(i - 1)
                     ' Mode 2 scales the alpha already in target rather than replacing it. For an
-                    ' opaque pixel under a black mask pixel the result is 255 * DefaultZoom.
+                    ' opaque pixel under a black mask pixel the result is 255 * MaxOpacity.
                     a1 = CInt(255 - ((s1 + h + v) / 3))
-                    scaled = CInt(Int(a1 * targetBytes(i) / 255 * Settings.DefaultZoom))
+                    scaled = CInt(Int(a1 * targetBytes(i) / 255 * Settings.MaxOpacity))
 
                     targetBytes(i) = CType(scaled, System.Byte)
 
@@ -772,14 +772,14 @@ Partial Public Class MainForm
                     h = sourceBytes(i - 2)
                     v = sourceBytes(i - 1)
                     a1 = CInt(Int(((s1 + h + v) / 3)))
-                    scaled = CInt(Int(a1 * targetBytes(i) / 255 * Settings.DefaultZoom))
+                    scaled = CInt(Int(a1 * targetBytes(i) / 255 * Settings.MaxOpacity))
 
                     targetBytes(i) = CType(scaled, System.Byte)
 
                 Next
             End If
-        ElseIf Settings.SelectedIndex = 1 Then
-            If Settings.IsPreviewing = False Then
+        ElseIf Settings.BlendMode = 1 Then
+            If Settings.InvertBlackWhite = False Then
                 'でかい
                 For i As Integer = 3 To lastIndex Step 4
                     s1 = sourceBytes(i - 3)
@@ -788,12 +788,12 @@ Partial Public Class MainForm
                     v = sourceBytes(i - 1)
                     a1 = s1 + h + v
                     ' The sum of three channels runs from 0 to 765, so above 750 means nearly
-                    ' white (average over 250). Such pixels get ZoomStep alpha and all others
-                    ' DefaultZoom; preview swaps the two.
+                    ' white (average over 250). Such pixels get MinOpacity alpha and all others
+                    ' MaxOpacity; preview swaps the two.
                     If a1 > 750 Then
-                        a1 = CType(255 * Settings.ZoomStep, Integer)
+                        a1 = CType(255 * Settings.MinOpacity, Integer)
                     Else
-                        a1 = CType(255 * Settings.DefaultZoom, Integer)
+                        a1 = CType(255 * Settings.MaxOpacity, Integer)
                     End If
                     targetBytes(i) = CType(a1, System.Byte)
 
@@ -806,16 +806,16 @@ Partial Public Class MainForm
                     v = sourceBytes(i - 1)
                     a1 = s1 + h + v
                     If a1 > 750 Then
-                        a1 = CType(255 * Settings.DefaultZoom, Integer)
+                        a1 = CType(255 * Settings.MaxOpacity, Integer)
                     Else
-                        a1 = CType(255 * Settings.ZoomStep, Integer)
+                        a1 = CType(255 * Settings.MinOpacity, Integer)
                     End If
                     targetBytes(i) = CType(a1, System.Byte)
 
                 Next
             End If
-        ElseIf Settings.SelectedIndex = 3 Then
-            If Settings.IsPreviewing = False Then
+        ElseIf Settings.BlendMode = 3 Then
+            If Settings.InvertBlackWhite = False Then
                 'でかい
                 For i As Integer = 3 To lastIndex Step 4
                     s1 = sourceBytes(i - 3)
@@ -824,11 +824,11 @@ Partial Public Class MainForm
                     v = sourceBytes(i - 1)
                     a1 = s1 + h + v
                     ' A sum above 4 catches every pixel except near-black ones. As in mode 1,
-                    ' preview swaps which side gets ZoomStep and which gets DefaultZoom.
+                    ' preview swaps which side gets MinOpacity and which gets MaxOpacity.
                     If a1 > 4 Then
-                        a1 = CType(255 * Settings.ZoomStep, Integer)
+                        a1 = CType(255 * Settings.MinOpacity, Integer)
                     Else
-                        a1 = CType(255 * Settings.DefaultZoom, Integer)
+                        a1 = CType(255 * Settings.MaxOpacity, Integer)
                     End If
                     targetBytes(i) = CType(a1, System.Byte)
 
@@ -841,9 +841,9 @@ Partial Public Class MainForm
                     v = sourceBytes(i - 1)
                     a1 = s1 + h + v
                     If a1 > 4 Then
-                        a1 = CType(255 * Settings.DefaultZoom, Integer)
+                        a1 = CType(255 * Settings.MaxOpacity, Integer)
                     Else
-                        a1 = CType(255 * Settings.ZoomStep, Integer)
+                        a1 = CType(255 * Settings.MinOpacity, Integer)
                     End If
                     targetBytes(i) = CType(a1, System.Byte)
 

@@ -121,29 +121,29 @@ Partial Public Class MainForm
         Dim i As Single
 
         i = (256 / PreviewImageBox.Width)
-        Settings.PreviewWidth = (PreviewImageBox.Width / 2) * i
-        Settings.PreviewHeight = (PreviewImageBox.Height / 2) * i
-        Settings.FrameWidth = Settings.PreviewWidth
-        Settings.FrameHeight = Settings.PreviewHeight
-        Settings.Mode = 0
+        Settings.MaskCenterX = (PreviewImageBox.Width / 2) * i
+        Settings.MaskCenterY = (PreviewImageBox.Height / 2) * i
+        Settings.MaskRadiusX = Settings.MaskCenterX
+        Settings.MaskRadiusY = Settings.MaskCenterY
+        Settings.MaskAngle = 0
 
         ' Frame values keep the source aspect, while the shorter Preview side is raised to match
         ' the longer one. Example: box 512 x 512 and source 800 x 400 give i = 0.5, Frame 128 x 64
         ' and Preview 128 x 128.
         If _sourceImage.Width >= _sourceImage.Height Then
-            Settings.PreviewWidth = (PreviewImageBox.Width / 2) * i
-            Settings.PreviewHeight = (PreviewImageBox.Height / 2) * (_sourceImage.Height / _sourceImage.Width) * i
-            Settings.FrameWidth = Settings.PreviewWidth
-            Settings.FrameHeight = Settings.PreviewHeight
-            ' (a - b) / 2 * 2 equals a - b under floating division, so PreviewHeight ends equal to
-            ' PreviewWidth.
-            Settings.PreviewHeight += (Settings.PreviewWidth - Settings.PreviewHeight) / 2 * 2
+            Settings.MaskCenterX = (PreviewImageBox.Width / 2) * i
+            Settings.MaskCenterY = (PreviewImageBox.Height / 2) * (_sourceImage.Height / _sourceImage.Width) * i
+            Settings.MaskRadiusX = Settings.MaskCenterX
+            Settings.MaskRadiusY = Settings.MaskCenterY
+            ' (a - b) / 2 * 2 equals a - b under floating division, so MaskCenterY ends equal to
+            ' MaskCenterX.
+            Settings.MaskCenterY += (Settings.MaskCenterX - Settings.MaskCenterY) / 2 * 2
         Else
-            Settings.PreviewWidth = (PreviewImageBox.Height / 2) * (_sourceImage.Width / _sourceImage.Height) * i
-            Settings.PreviewHeight = (PreviewImageBox.Width / 2) * i
-            Settings.FrameWidth = Settings.PreviewWidth
-            Settings.FrameHeight = Settings.PreviewHeight
-            Settings.PreviewWidth += (Settings.PreviewHeight - Settings.PreviewWidth) / 2 * 2
+            Settings.MaskCenterX = (PreviewImageBox.Height / 2) * (_sourceImage.Width / _sourceImage.Height) * i
+            Settings.MaskCenterY = (PreviewImageBox.Width / 2) * i
+            Settings.MaskRadiusX = Settings.MaskCenterX
+            Settings.MaskRadiusY = Settings.MaskCenterY
+            Settings.MaskCenterX += (Settings.MaskCenterY - Settings.MaskCenterX) / 2 * 2
         End If
     End Sub
 
@@ -186,7 +186,7 @@ Partial Public Class MainForm
             RestoreTopMost()
             Exit Sub
         End If
-        Settings.LastError = iz
+        Settings.MaskFile = iz
 
         ' The mask is drawn stretched to the size of _baseBitmap. The loaded bitmap is then
         ' disposed, which releases the file that Bitmap.FromFile keeps open.
@@ -200,9 +200,9 @@ Partial Public Class MainForm
         s.Dispose()
         tr.Dispose()
 
-        ' Quality is reset to 0 so that preset 0 is applied for the new mask.
-        Settings.Quality = 0
-        If Settings.Quality = 0 Then SelectPreset0(sender, Nothing)
+        ' ShapeIndex is reset to 0 so that preset 0 is applied for the new mask.
+        Settings.ShapeIndex = 0
+        If Settings.ShapeIndex = 0 Then SelectPreset0(sender, Nothing)
 
         RenderOverlays()
         UpdatePreview()
@@ -219,11 +219,11 @@ Partial Public Class MainForm
 
     Private Sub SyncCheckedState(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles GrayscaleCheckBox.CheckedChanged
 
-        Settings.IsPreviewing = GrayscaleCheckBox.Checked
+        Settings.InvertBlackWhite = GrayscaleCheckBox.Checked
         ' Mirrored before the initialising check, so the menu item follows the checkbox even
         ' during start-up.
-        If Settings.IsPreviewing <> StatusBarMenuItem.Checked Then
-            StatusBarMenuItem.Checked = Settings.IsPreviewing
+        If Settings.InvertBlackWhite <> StatusBarMenuItem.Checked Then
+            StatusBarMenuItem.Checked = Settings.InvertBlackWhite
         End If
 
         If _isInitializing = True Then Exit Sub
@@ -285,10 +285,10 @@ Partial Public Class MainForm
         Dim temp_a As Integer
         Dim temp_b As Integer
 
-        ' Skipped only while initialising and busy, unless Quality is 100.
+        ' Skipped only while initialising and busy, unless ShapeIndex is 100.
         If _isInitializing = True Then
             If _isBusy = True Then
-                If Settings.Quality <> 100 Then Exit Sub
+                If Settings.ShapeIndex <> 100 Then Exit Sub
             End If
         End If
 
@@ -316,10 +316,10 @@ Partial Public Class MainForm
             End If
         Next
 
-        Settings.Step = temp + 1
+        Settings.WordLineCount = temp + 1
 
         temp_font = 1024
-        pic_font = New Font(Settings.Separator, temp_font)
+        pic_font = New Font(Settings.WordFontName, temp_font)
 
         p_temp = pic_temp + temp + 1
         ' The font size is 1024 divided by (longest line + line count) once that sum exceeds 6,
@@ -352,7 +352,7 @@ Partial Public Class MainForm
 
         tempbmp.Dispose()
 
-        If Settings.Quality = 100 Then RefreshPreview()
+        If Settings.ShapeIndex = 100 Then RefreshPreview()
 
         temp_cr = ThumbnailBox26.Left
         temp_row = ThumbnailBox26.Top
@@ -414,7 +414,7 @@ Partial Public Class MainForm
         If p_temp > 6 Then temp = CType(temp / p_temp, Integer)
         If temp < 12 Then temp = 12
 
-        pic_font = New Font(Settings.Separator, temp)
+        pic_font = New Font(Settings.WordFontName, temp)
 
         pic_font.Dispose()
         Call ApplyFontStyle(temp, pic_font)
@@ -500,12 +500,12 @@ Partial Public Class MainForm
             End If
         Next
 
-        Settings.Step = pic_temp + 1
+        Settings.WordLineCount = pic_temp + 1
         p_temp = temp3 + pic_temp + 1
         temp = 256
         If p_temp > 6 Then temp = CType(temp / p_temp, Integer)
         If temp < 12 Then temp = 12
-        pic_font = New Font(Settings.Separator, temp)
+        pic_font = New Font(Settings.WordFontName, temp)
         pic_font.Dispose()
         Call ApplyFontStyle(temp, pic_font)
 
@@ -700,19 +700,19 @@ here1:
     End Sub
 
     ''' <summary>
-    ''' Bold comes from ShowGrid, italic from IsDragging and underline from IsDropped, as ChooseFont
-    ''' stores them; strikeout is never applied. Settings.Separator holds the font family name.
+    ''' Bold comes from WordBold, italic from WordItalic and underline from WordUnderline, as ChooseFont
+    ''' stores them; strikeout is never applied. Settings.WordFontName holds the font family name.
     ''' </summary>
     Private Sub ApplyFontStyle(ByVal fontSize As Integer, ByRef targetFont As Font)
         Dim tempk As Boolean
         Dim italic As Boolean, tempa As Boolean
         Dim temps As String
         Dim fontName As String
-        tempk = Settings.ShowGrid
-        italic = Settings.IsDragging
-        tempa = Settings.IsDropped
+        tempk = Settings.WordBold
+        italic = Settings.WordItalic
+        tempa = Settings.WordUnderline
 
-        temps = Settings.Separator
+        temps = Settings.WordFontName
         fontName = temps
 
         If tempk = True Then
@@ -763,16 +763,16 @@ here1:
         End If
 
         ' These settings are written before RenderTextPreview, which reads them.
-        Settings.Separator = FontChooser.Font.Name
-        FooterLabel2.Text = Settings.Separator
+        Settings.WordFontName = FontChooser.Font.Name
+        FooterLabel2.Text = Settings.WordFontName
         ' Strikeout is cleared for the text box and not kept in Settings, so it never reaches the
         ' rendered text.
         temp2 = FontChooser.Font.Style And Not FontStyle.Strikeout
-        FilterTextBox.Font = New Font(Settings.Separator, FilterTextBox.Font.Size, temp2)
+        FilterTextBox.Font = New Font(Settings.WordFontName, FilterTextBox.Font.Size, temp2)
 
-        Settings.ShowGrid = FontChooser.Font.Bold
-        Settings.IsDragging = FontChooser.Font.Italic
-        Settings.IsDropped = FontChooser.Font.Underline
+        Settings.WordBold = FontChooser.Font.Bold
+        Settings.WordItalic = FontChooser.Font.Italic
+        Settings.WordUnderline = FontChooser.Font.Underline
 
         RenderTextPreview()
         _fadeSteps = 10
@@ -815,7 +815,7 @@ here1:
     End Sub
 
     ''' <summary>
-    ''' BoxWidth and BoxHeight are the right and bottom edge coordinates, not sizes, and the drag
+    ''' CropRight and CropBottom are the right and bottom edge coordinates, not sizes, and the drag
     ''' code moves them as edges. Example: a preview 512 wide and a hover box of 512 x 384 give a
     ''' box from 0,0 to 256,192.
     ''' </summary>
@@ -823,10 +823,10 @@ here1:
         Dim temp As Single
 
         temp = (256 / PreviewImageBox.Width)
-        Settings.BoxWidth = HoverPictureBox.Width * temp
-        Settings.BoxX = 0
-        Settings.BoxY = 0
-        Settings.BoxHeight = HoverPictureBox.Height * temp
+        Settings.CropRight = HoverPictureBox.Width * temp
+        Settings.CropLeft = 0
+        Settings.CropTop = 0
+        Settings.CropBottom = HoverPictureBox.Height * temp
     End Sub
 
     Private Sub OnPreviewShown(ByVal sender As Object, ByVal e As System.EventArgs) Handles HoverPictureBox.MouseEnter
@@ -854,7 +854,7 @@ here1:
         Dim k As Single
         Dim j As Integer
 
-        If Settings.AutoFit = True Then Exit Sub
+        If Settings.MinimalCrop = True Then Exit Sub
 
         ' Recorded before the button checks, so both hover and drag update the last position.
         _lastMouseX = e.X
@@ -870,14 +870,14 @@ here1:
             Dim dirY As Integer
             ' Int(x / 8 * 8) is just the floor of x, since / is floating division. dirX is +1
             ' right of the centre and -1 left of it; dirY is likewise +1 below and -1 above.
-            dirX = -Math.Sign(Int(((Settings.BoxWidth + Settings.BoxX) / 2 - j) / 8 * 8))
-            dirY = -Math.Sign(Int(((Settings.BoxY + Settings.BoxHeight) / 2 - pr) / 8 * 8))
+            dirX = -Math.Sign(Int(((Settings.CropRight + Settings.CropLeft) / 2 - j) / 8 * 8))
+            dirY = -Math.Sign(Int(((Settings.CropTop + Settings.CropBottom) / 2 - pr) / 8 * 8))
 
             Dim distX As Integer
             Dim distY As Integer
 
-            distX = Math.Abs(Int(((Settings.BoxWidth + Settings.BoxX) / 2 - j) / 8 * 8))
-            distY = Math.Abs(Int(((Settings.BoxY + Settings.BoxHeight) / 2 - pr) / 8 * 8))
+            distX = Math.Abs(Int(((Settings.CropRight + Settings.CropLeft) / 2 - j) / 8 * 8))
+            distY = Math.Abs(Int(((Settings.CropTop + Settings.CropBottom) / 2 - pr) / 8 * 8))
 
             ' Within 20 of the centre on either axis, the nearer edge is picked (5 top, 6 bottom,
             ' 7 left, 8 right). Elsewhere a corner is picked (1 top-left, 2 top-right, 3
@@ -934,25 +934,25 @@ here1:
             Case 0
                 Exit Sub
             Case 1
-                If Settings.BoxWidth > j + 4 Then Settings.BoxX = j
-                If Settings.BoxHeight >= pr + 4 Then Settings.BoxY = pr
+                If Settings.CropRight > j + 4 Then Settings.CropLeft = j
+                If Settings.CropBottom >= pr + 4 Then Settings.CropTop = pr
             Case 2
-                If Settings.BoxHeight >= pr + 4 Then Settings.BoxY = pr
-                If Settings.BoxX <= j - 4 Then Settings.BoxWidth = j
+                If Settings.CropBottom >= pr + 4 Then Settings.CropTop = pr
+                If Settings.CropLeft <= j - 4 Then Settings.CropRight = j
             Case 3
-                If Settings.BoxWidth > j + 4 Then Settings.BoxX = j
-                If Settings.BoxY < pr - 4 Then Settings.BoxHeight = pr
+                If Settings.CropRight > j + 4 Then Settings.CropLeft = j
+                If Settings.CropTop < pr - 4 Then Settings.CropBottom = pr
             Case 4
-                If Settings.BoxX <= j - 4 Then Settings.BoxWidth = j
-                If Settings.BoxY < pr - 4 Then Settings.BoxHeight = pr
+                If Settings.CropLeft <= j - 4 Then Settings.CropRight = j
+                If Settings.CropTop < pr - 4 Then Settings.CropBottom = pr
             Case 5
-                If Settings.BoxHeight >= pr + 4 Then Settings.BoxY = pr
+                If Settings.CropBottom >= pr + 4 Then Settings.CropTop = pr
             Case 6
-                If Settings.BoxY < pr - 4 Then Settings.BoxHeight = pr
+                If Settings.CropTop < pr - 4 Then Settings.CropBottom = pr
             Case 7
-                If Settings.BoxWidth > j + 4 Then Settings.BoxX = j
+                If Settings.CropRight > j + 4 Then Settings.CropLeft = j
             Case 8
-                If Settings.BoxX <= j - 4 Then Settings.BoxWidth = j
+                If Settings.CropLeft <= j - 4 Then Settings.CropRight = j
         End Select
 
         ClampSelection()

@@ -10,13 +10,13 @@ Partial Public Class MainForm
         '見切れ等描画
         Dim zoomscl As Single = 256 / HoverPictureBox.Width
         If _isPaintEnabled = False Then Exit Sub
-        If Settings.IsCancelled Or Settings.AutoFit Or Settings.IsPinned Then
+        If Settings.ExactFit Or Settings.MinimalCrop Or Settings.TextWatermark Then
             Dim fontsize As Single = 16
             Dim sf As Font = New Font(Control.DefaultFont.Name, fontsize, FontStyle.Bold)
             Dim drawStr As String = "□ 完全一致"
-            If Settings.AutoFit Then
+            If Settings.MinimalCrop Then
                 drawStr = "□ 最小切抜"
-            ElseIf Settings.IsPinned Then
+            ElseIf Settings.TextWatermark Then
                 drawStr = "□ 文字透かし"
             End If
             Dim size As SizeF = e.Graphics.MeasureString(drawStr, sf)
@@ -30,9 +30,9 @@ Partial Public Class MainForm
             Dim y As Integer = (PreviewImageBox.Height - size.Height) / 2
             Dim outer_color As Brush = Brushes.Yellow
             Dim bodercolor As Brush = Brushes.Red
-            If Settings.AutoFit Then
+            If Settings.MinimalCrop Then
                 bodercolor = Brushes.Blue
-            ElseIf Settings.IsPinned Then
+            ElseIf Settings.TextWatermark Then
                 bodercolor = Brushes.DarkBlue
             End If
             ' Eight yellow copies offset by 1 and 2 pixels form an outline under the coloured
@@ -49,10 +49,10 @@ Partial Public Class MainForm
             sf.Dispose()
 
             ' The regular-weight tick is drawn at the same origin over the leading □, so the box
-            ' shows as ticked. Its outline is blue for AutoFit and red otherwise.
+            ' shows as ticked. Its outline is blue for MinimalCrop and red otherwise.
             sf = New Font(Control.DefaultFont.Name, fontsize)
             outer_color = Brushes.Red
-            If Settings.AutoFit Then
+            If Settings.MinimalCrop Then
                 outer_color = Brushes.Blue
             End If
             drawStr = "✔"
@@ -96,10 +96,10 @@ Partial Public Class MainForm
         e.Graphics.DrawRectangle(Pens.Black, PoriX1, PoriY1, PoriX2 - PoriX1, PoriY2 - PoriY1)
 
         Dim x1, x2, y1, y2 As Integer
-        x2 = Settings.BoxWidth / zoomscl
-        x1 = Settings.BoxX / zoomscl
-        y1 = Settings.BoxY / zoomscl
-        y2 = Settings.BoxHeight / zoomscl
+        x2 = Settings.CropRight / zoomscl
+        x1 = Settings.CropLeft / zoomscl
+        y1 = Settings.CropTop / zoomscl
+        y2 = Settings.CropBottom / zoomscl
         If x2 >= HoverPictureBox.Width Then x2 = HoverPictureBox.Width
         If x1 <= 0 Then x1 = 0
         If y1 <= 0 Then y1 = 0
@@ -157,7 +157,7 @@ Partial Public Class MainForm
     Private Sub HandlePreviewMouseDown(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles HoverPictureBox.MouseDown
         ' A left press in any special mode never starts a drag, whether or not the user agrees to
         ' release the mode.
-        If Settings.IsCancelled AndAlso e.Button = Windows.Forms.MouseButtons.Left Then
+        If Settings.ExactFit AndAlso e.Button = Windows.Forms.MouseButtons.Left Then
             '完全一致中なら解除
             Dim stringDialog As String = "完全一致状態を解除しますか"
             If Settings.ShowDialogMessage(stringDialog, MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
@@ -166,12 +166,12 @@ Partial Public Class MainForm
                 ' Sleep, which blocks the UI thread.
                 GeneralTab.Refresh()
                 Threading.Thread.Sleep(1000)
-                Settings.IsCancelled = False
+                Settings.ExactFit = False
                 LockCheckBox.Checked = False
                 MuteCheckBox.Checked = False
                 Exit Sub
             End If
-        ElseIf Settings.AutoFit AndAlso e.Button = Windows.Forms.MouseButtons.Left Then
+        ElseIf Settings.MinimalCrop AndAlso e.Button = Windows.Forms.MouseButtons.Left Then
             '最小切抜中なら確認
             Dim stringDialog As String = "_最小切抜状態を解除しますか"
             If Settings.ShowDialogMessage(stringDialog, MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
@@ -179,19 +179,19 @@ Partial Public Class MainForm
                 AdvancedTab.Refresh()
                 Threading.Thread.Sleep(1000)
 
-                Settings.AutoFit = False
+                Settings.MinimalCrop = False
                 ConfirmCheckBox.Checked = False
                 MuteCheckBox.Checked = False
                 Exit Sub
             End If
-        ElseIf Settings.IsPinned AndAlso e.Button = Windows.Forms.MouseButtons.Left Then
+        ElseIf Settings.TextWatermark AndAlso e.Button = Windows.Forms.MouseButtons.Left Then
             Dim stringDialog As String = "透かし合成状態を解除しますか"
             If Settings.ShowDialogMessage(stringDialog, MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                 SettingsTabs.SelectedTab = AdvancedTab
                 AdvancedTab.Refresh()
                 Threading.Thread.Sleep(1000)
                 MuteCheckBox.Checked = False
-                Settings.IsPinned = False
+                Settings.TextWatermark = False
                 Exit Sub
             End If
         Else
@@ -216,12 +216,12 @@ Partial Public Class MainForm
             Dim my As Integer = e.Y * zoomscl
             ' posi_x1 and posi_y1 give the side of the box centre the press is on (+1 right or
             ' below, -1 left or above, 0 on the centre). posi_x2 and posi_y2 give the distance
-            ' from the centre in 256-space units. BoxWidth and BoxHeight are averaged with BoxX
-            ' and BoxY, so the code treats them as the right and bottom edges.
-            Dim posi_x1 As Integer = 0 - Math.Sign(Int(((Settings.BoxWidth + Settings.BoxX) / 2 - mx) / 8 * 8))
-            Dim posi_y1 As Integer = 0 - Math.Sign(Int(((Settings.BoxY + Settings.BoxHeight) / 2 - my) / 8 * 8))
-            Dim posi_x2 As Integer = Math.Abs(Int(((Settings.BoxWidth + Settings.BoxX) / 2 - mx) / 8 * 8))
-            Dim posi_y2 As Integer = Math.Abs(Int(((Settings.BoxY + Settings.BoxHeight) / 2 - my) / 8 * 8))
+            ' from the centre in 256-space units. CropRight and CropBottom are averaged with CropLeft
+            ' and CropTop, so the code treats them as the right and bottom edges.
+            Dim posi_x1 As Integer = 0 - Math.Sign(Int(((Settings.CropRight + Settings.CropLeft) / 2 - mx) / 8 * 8))
+            Dim posi_y1 As Integer = 0 - Math.Sign(Int(((Settings.CropTop + Settings.CropBottom) / 2 - my) / 8 * 8))
+            Dim posi_x2 As Integer = Math.Abs(Int(((Settings.CropRight + Settings.CropLeft) / 2 - mx) / 8 * 8))
+            Dim posi_y2 As Integer = Math.Abs(Int(((Settings.CropTop + Settings.CropBottom) / 2 - my) / 8 * 8))
             ' A press on the exact centre picks no handle, and mode 0 also hides the handle dot in
             ' PaintPreview.
             If posi_x1 = 0 And posi_y1 = 0 Then
@@ -260,8 +260,8 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub HandlePreviewMouseUp(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles HoverPictureBox.MouseUp
-        ' In AutoFit mode a release does nothing, including leaving SkipFontFit as it is.
-        If Settings.AutoFit Then Exit Sub
+        ' In MinimalCrop mode a release does nothing, including leaving SkipFontFit as it is.
+        If Settings.MinimalCrop Then Exit Sub
         SkipFontFit = False
 
         ' A right click without movement opens the context menu and skips applying the crop.
@@ -302,15 +302,15 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub HandleOverlayCheckedChanged(sender As System.Object, e As System.EventArgs) Handles ShowHintCheckBox.CheckedChanged
-        Settings.IsEnabled = ShowHintCheckBox.Checked
-        ShowRulerMenuItem.Checked = Settings.IsEnabled
-        ClearMenuItem.Checked = Settings.IsEnabled
-        ReloadMenuItem.Checked = Settings.IsEnabled
+        Settings.CoarseDrag = ShowHintCheckBox.Checked
+        ShowRulerMenuItem.Checked = Settings.CoarseDrag
+        ClearMenuItem.Checked = Settings.CoarseDrag
+        ReloadMenuItem.Checked = Settings.CoarseDrag
         ' No prompt is shown while loading.
         If _isLoading = False Then
-            If Settings.IsEnabled Then
-                If Settings.AutoFit = True Then
-                    ' Answering No leaves both IsEnabled and AutoFit on.
+            If Settings.CoarseDrag Then
+                If Settings.MinimalCrop = True Then
+                    ' Answering No leaves both CoarseDrag and MinimalCrop on.
                     If Settings.ShowDialogMessage("動きが粗くなるので" & Chr(13) & Chr(10) & "最小切抜を解除しますか" _
                             , MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                         ConfirmCheckBox.Checked = False
@@ -335,12 +335,12 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub HandleMinCropCheckedChanged(sender As System.Object, e As System.EventArgs) Handles ShowToolbarMenuItem.CheckedChanged
-        Settings.AutoFit = ShowToolbarMenuItem.Checked
-        ConfirmCheckBox.Checked = Settings.AutoFit
+        Settings.MinimalCrop = ShowToolbarMenuItem.Checked
+        ConfirmCheckBox.Checked = Settings.MinimalCrop
     End Sub
 
     Private Sub HandleSettingCheckedChanged(sender As Object, e As EventArgs) Handles ReadOnlyCheckBox.CheckedChanged
-        Settings.ShowOutline = ReadOnlyCheckBox.Checked
+        Settings.ShowOnExit = ReadOnlyCheckBox.Checked
 
     End Sub
 
@@ -348,9 +348,9 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub HandleSmoothCheckedChanged(sender As System.Object, e As System.EventArgs) Handles EnableCheckBox2.CheckedChanged
-        Settings.IsSelecting = EnableCheckBox2.Checked
-        If Settings.IsSelecting <> ToolBarMenuItem.Checked Then
-            ToolBarMenuItem.Checked = Settings.IsSelecting
+        Settings.FlipHorizontal = EnableCheckBox2.Checked
+        If Settings.FlipHorizontal <> ToolBarMenuItem.Checked Then
+            ToolBarMenuItem.Checked = Settings.FlipHorizontal
         End If
         ' During initialization the setting is stored, but nothing is re-rendered.
         If _isInitializing Then
@@ -373,9 +373,9 @@ Partial Public Class MainForm
         ' index changes only in that mode: checked gives 1, unchecked gives 3.
         If EnableCheckBox3.Enabled = True Then
             If EnableCheckBox3.Checked = True Then
-                Settings.SelectedIndex = 1
+                Settings.BlendMode = 1
             Else
-                Settings.SelectedIndex = 3
+                Settings.BlendMode = 3
             End If
             If _isInitializing Then
                 Exit Sub
@@ -395,12 +395,12 @@ Partial Public Class MainForm
     Private Sub HandleModeOneChanged(sender As System.Object, e As System.EventArgs) Handles QuaternaryRadio.CheckedChanged
         ' This also runs when the radio is unchecked, so 1 is written then too. Each mode handler
         ' overwrites SelectedIndex.
-        Settings.SelectedIndex = 1
+        Settings.BlendMode = 1
         If QuaternaryRadio.Checked = True Then
             If EnableCheckBox3.Checked = True Then
-                Settings.SelectedIndex = 1
+                Settings.BlendMode = 1
             Else
-                Settings.SelectedIndex = 3
+                Settings.BlendMode = 3
             End If
             OpacityScrollBar.Enabled = True
         End If
@@ -422,7 +422,7 @@ Partial Public Class MainForm
 
     Private Sub HandleModeTwoChanged(sender As System.Object, e As System.EventArgs) Handles SecondaryRadio.CheckedChanged
         ' The index is written before the checks, so unchecking this radio also stores 2.
-        Settings.SelectedIndex = 2
+        Settings.BlendMode = 2
         If _isInitializing Then
             Exit Sub
         End If
@@ -442,7 +442,7 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub HandleModeZeroChanged(sender As System.Object, e As System.EventArgs) Handles TertiaryRadio.CheckedChanged
-        Settings.SelectedIndex = 0
+        Settings.BlendMode = 0
         If _isInitializing Then
             Exit Sub
         End If
@@ -465,16 +465,16 @@ Partial Public Class MainForm
     ''' </summary>
     Private Sub HandleSourceMouseDown(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles PreviewPicture.MouseDown
 
-        If Settings.IsReserved = False Then Exit Sub
+        If Settings.InsertCaption = False Then Exit Sub
 
-        If Settings.IsCancelled AndAlso e.Button = Windows.Forms.MouseButtons.Left Then
+        If Settings.ExactFit AndAlso e.Button = Windows.Forms.MouseButtons.Left Then
             '完全一致中なら解除
             Dim stringDialog As String = "完全一致状態を解除しますか"
             If Settings.ShowDialogMessage(stringDialog, MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                 SettingsTabs.SelectedTab = GeneralTab
                 GeneralTab.Refresh()
                 Threading.Thread.Sleep(1000)
-                Settings.IsCancelled = False
+                Settings.ExactFit = False
                 LockCheckBox.Checked = False
                 Exit Sub
             End If
@@ -512,10 +512,10 @@ Partial Public Class MainForm
                 ' without a jump. Example: Index 30 grabbed at 100 degrees stores 70, and moving
                 ' to 130 degrees then gives Index 60. Adding 720 keeps the dividend positive,
                 ' since VB's Mod takes the sign of the dividend.
-                _startAngle = (ComputeAngle(mx, my, Settings.MinWidth, Settings.MinHeight) - Settings.Index + 720) Mod 360
+                _startAngle = (ComputeAngle(mx, my, Settings.CaptionCenterX, Settings.CaptionCenterY) - Settings.CaptionAngle + 720) Mod 360
             ElseIf Settings.IsMoving Then
                 _dragMode3 = 1
-            ElseIf Settings.IsModified Then
+            ElseIf Settings.TouchPanel Then
                 _dragMode3 = 0
             Else
                 RenderRotation()
@@ -524,7 +524,7 @@ Partial Public Class MainForm
                     _dragMode3 = 1
                 ElseIf bm.B = 255 Then
                     _dragMode3 = 2
-                    _startAngle = (ComputeAngle(mx, my, Settings.MinWidth, Settings.MinHeight) - Settings.Index + 720) Mod 360
+                    _startAngle = (ComputeAngle(mx, my, Settings.CaptionCenterX, Settings.CaptionCenterY) - Settings.CaptionAngle + 720) Mod 360
                 Else
                     _dragMode3 = 0
                 End If
@@ -549,24 +549,24 @@ Partial Public Class MainForm
         _lastMouseX = e.X
         _lastMouseY = e.Y
 
-        If Settings.IsReserved = False Then Exit Sub
+        If Settings.InsertCaption = False Then Exit Sub
         If e.Button = Windows.Forms.MouseButtons.None Then
             Exit Sub
         ElseIf e.Button = Windows.Forms.MouseButtons.Right Then
-            ' Right-dragging always sizes the box unless IsModified is set.
-            If Settings.IsModified = False Then _dragMode3 = 1
+            ' Right-dragging always sizes the box unless TouchPanel is set.
+            If Settings.TouchPanel = False Then _dragMode3 = 1
         End If
         Dim zoomscl As Single = 256 / PreviewPicture.Width
         Dim mousex As Integer = e.X * zoomscl
         Dim mousey As Integer = e.Y * zoomscl
         If _dragMode3 = 0 Then
-            Settings.MinWidth = mousex
-            Settings.MinHeight = mousey
+            Settings.CaptionCenterX = mousex
+            Settings.CaptionCenterY = mousey
 
-            If Settings.IsEnabled Then
+            If Settings.CoarseDrag Then
                 ' Int floors, so 131 snaps to 128.
-                Settings.MinWidth = Int(Settings.MinWidth / 8) * 8
-                Settings.MinHeight = Int(Settings.MinHeight / 8) * 8
+                Settings.CaptionCenterX = Int(Settings.CaptionCenterX / 8) * 8
+                Settings.CaptionCenterY = Int(Settings.CaptionCenterY / 8) * 8
             End If
         ElseIf _dragMode3 = 1 Then
             '範囲指定
@@ -578,8 +578,8 @@ Partial Public Class MainForm
             Static _previousWidth As Single = 0
             Static _previousHeight As Single = 0
             If _resetSizeOnNextDrag Then
-                _previousWidth = Settings.MaxWidth
-                _previousHeight = Settings.MaxHeight
+                _previousWidth = Settings.CaptionRadiusX
+                _previousHeight = Settings.CaptionRadiusY
                 If _previousWidth < 8 Then _previousWidth = 8
                 If _previousHeight < 8 Then _previousHeight = 8
                 _resetSizeOnNextDrag = False
@@ -587,41 +587,41 @@ Partial Public Class MainForm
             ' Unless IsSelecting is set, the reference size follows the box on every move.
             ' HandleSourceMouseEnter clears IsSelecting.
             If IsSelecting = False Then
-                _previousWidth = Settings.MaxWidth
-                _previousHeight = Settings.MaxHeight
+                _previousWidth = Settings.CaptionRadiusX
+                _previousHeight = Settings.CaptionRadiusY
             End If
-            ' The pointer's offset from the point in MinWidth/MinHeight, times √2, becomes the
+            ' The pointer's offset from the point in CaptionCenterX/CaptionCenterY, times √2, becomes the
             ' size. Example: 50 right and 30 below gives 70.7 by 42.4, which snaps to 64 by 40.
-            Settings.MaxWidth = Math.Abs(Settings.MinWidth - mousex)
-            Settings.MaxHeight = Math.Abs(Settings.MinHeight - mousey)
-            Settings.MaxWidth = Settings.MaxWidth * 1.41421356
-            Settings.MaxHeight = Settings.MaxHeight * 1.41421356
+            Settings.CaptionRadiusX = Math.Abs(Settings.CaptionCenterX - mousex)
+            Settings.CaptionRadiusY = Math.Abs(Settings.CaptionCenterY - mousey)
+            Settings.CaptionRadiusX = Settings.CaptionRadiusX * 1.41421356
+            Settings.CaptionRadiusY = Settings.CaptionRadiusY * 1.41421356
             ' The floor of 8 is applied before snapping, and Int(8 / 8) * 8 stays 8, so the size
             ' never drops below 8.
-            If Settings.MaxWidth < 8 Then Settings.MaxWidth = 8
-            If Settings.MaxHeight < 8 Then Settings.MaxHeight = 8
-            If Settings.IsEnabled Then
-                Settings.MaxWidth = Int(Settings.MaxWidth / 8) * 8
-                Settings.MaxHeight = Int(Settings.MaxHeight / 8) * 8
+            If Settings.CaptionRadiusX < 8 Then Settings.CaptionRadiusX = 8
+            If Settings.CaptionRadiusY < 8 Then Settings.CaptionRadiusY = 8
+            If Settings.CoarseDrag Then
+                Settings.CaptionRadiusX = Int(Settings.CaptionRadiusX / 8) * 8
+                Settings.CaptionRadiusY = Int(Settings.CaptionRadiusY / 8) * 8
             End If
             ' This keeps the reference aspect ratio by scaling the reference size by the ratio of
             ' the two diagonals. Example: reference 80 by 40 (diagonal 89.4) and new 64 by 64
             ' (diagonal 90.5) give about 81 by 40.5. The result is not snapped to 8 again.
             If IsSelecting Then
                 srx = Math.Sqrt((_previousWidth ^ 2) + (_previousHeight ^ 2))
-                stry = Math.Sqrt((Settings.MaxWidth ^ 2) + (Settings.MaxHeight ^ 2))
-                Settings.MaxWidth = (stry / srx) * _previousWidth
-                Settings.MaxHeight = (stry / srx) * _previousHeight
-                If Settings.MaxWidth < 8 Then Settings.MaxWidth = 8
-                If Settings.MaxHeight < 8 Then Settings.MaxHeight = 8
+                stry = Math.Sqrt((Settings.CaptionRadiusX ^ 2) + (Settings.CaptionRadiusY ^ 2))
+                Settings.CaptionRadiusX = (stry / srx) * _previousWidth
+                Settings.CaptionRadiusY = (stry / srx) * _previousHeight
+                If Settings.CaptionRadiusX < 8 Then Settings.CaptionRadiusX = 8
+                If Settings.CaptionRadiusY < 8 Then Settings.CaptionRadiusY = 8
             End If
         ElseIf _dragMode3 = 2 Then
-            _currentAngle = ComputeAngle(mousex, mousey, Settings.MinWidth, Settings.MinHeight)
+            _currentAngle = ComputeAngle(mousex, mousey, Settings.CaptionCenterX, Settings.CaptionCenterY)
             ' This wraps into the range 0 to under 360, the same way as the start angle.
-            Settings.Index = (_currentAngle - _startAngle + 720) Mod 360
-            If Settings.IsEnabled Then
+            Settings.CaptionAngle = (_currentAngle - _startAngle + 720) Mod 360
+            If Settings.CoarseDrag Then
                 ' Int floors, so 57 degrees snaps to 50.
-                Settings.Index = Int(Settings.Index / 10) * 10
+                Settings.CaptionAngle = Int(Settings.CaptionAngle / 10) * 10
             End If
         End If
         RenderRotation()
@@ -642,9 +642,9 @@ Partial Public Class MainForm
 
         Dim PoriX1, PoriY1, drawW, PoriX2, PoriY2 As Integer
 
-        ' Only IsCancelled gets a caption here, while PaintPreview also shows one for AutoFit and
-        ' IsPinned.
-        If Settings.IsCancelled Then
+        ' Only ExactFit gets a caption here, while PaintPreview also shows one for MinimalCrop and
+        ' TextWatermark.
+        If Settings.ExactFit Then
             Dim fontsize As Single = 16
             Dim sf As Font = New Font(Control.DefaultFont.Name, fontsize, FontStyle.Bold)
             Dim drawStr As String = "□ 完全一致"

@@ -62,7 +62,7 @@ Partial Public Class PhotoMetadata
         ' The argument is replaced here. The folder that is probed is the one holding 計測.jpg, as
         ' found by the main window's search.
         basedir = CStr(My.Forms.MainForm.FindDataFile("計測.jpg", True))
-        Settings.Notice = basedir
+        Settings.MeasureImagePath = basedir
 
         Dim dirName2 As String
         Dim fis2 As FolderItem

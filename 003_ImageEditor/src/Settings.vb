@@ -33,44 +33,44 @@ Module Settings
     Public Weight As Single
     Public Radius As Single
     Public Placeholder As Single
-    Public IsDirty As Boolean
-    Public RetryCount As Integer
-    Public MaxRetries As Integer
-    Public PendingCount As Integer
-    Public LastError As String
-    Public SelectedIndex As Integer
+    Public SaveToDesktop As Boolean
+    Public BatchCount As Integer
+    Public BatchIndex As Integer
+    Public BatchOffset As Integer
+    Public MaskFile As String
+    Public BlendMode As Integer
     Public CurrentFile As String
     Public CurrentFolder As String
-    Public PreviewImage As Bitmap
+    Public CaptionImage As Bitmap
     Public FontName As String
-    Public MinScale As Single
-    Public MaxScale As Single
-    Public ClipboardText As String
+    Public LayoutScale As Single
+    Public FontScale As Single
+    Public WindowsVersion As String
 
-    Public Cache As New PhotoMetadata()
-    Public Notice As String = ""
+    Public PhotoInfo As New PhotoMetadata()
+    Public MeasureImagePath As String = ""
     Public ItemListFile As String = "Plopaty項目一覧.dat"
     Public AppDataFolder As String = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData)
     Public DragDropFolder As Object = AppDataFolder + "\Galrero\DragDrop"
     Public MaskFolder As String = Environment.GetFolderPath(Environment.SpecialFolder.MyPictures) + "\切り抜き\マスク"
-    Public IsLoaded As Boolean = False
-    Public IsPreviewing As Boolean = False
-    Public IsEnabled As Boolean = True
+    Public IsFirstRun As Boolean = False
+    Public InvertBlackWhite As Boolean = False
+    Public CoarseDrag As Boolean = True
     Public OptionFlag As Object = False
     Public EmptyBitmap As New Bitmap(5, 5)
-    Public Mode As Integer = 0
-    Public Quality As Integer = 2
-    Public PreviewWidth As Single = 80
-    Public PreviewHeight As Single = 80
-    Public FrameWidth As Single = 60
-    Public FrameHeight As Single = 60
-    Public Index As Integer = 0
-    Public MinWidth As Single = 80
-    Public MinHeight As Single = 80
-    Public MaxWidth As Single = 60
-    Public MaxHeight As Single = 60
+    Public MaskAngle As Integer = 0
+    Public ShapeIndex As Integer = 2
+    Public MaskCenterX As Single = 80
+    Public MaskCenterY As Single = 80
+    Public MaskRadiusX As Single = 60
+    Public MaskRadiusY As Single = 60
+    Public CaptionAngle As Integer = 0
+    Public CaptionCenterX As Single = 80
+    Public CaptionCenterY As Single = 80
+    Public CaptionRadiusX As Single = 60
+    Public CaptionRadiusY As Single = 60
     Public Word As String = "言葉"
-    Public Separator As String = " "
+    Public WordFontName As String = " "
 
     Public Enum PasteMode As Integer
         ''' <summary>
@@ -82,66 +82,66 @@ Module Settings
         Replace
     End Enum
 
-    Public BoxWidth As Single = 236, BoxX As Single = 20, BoxY As Single = 20, BoxHeight As Single = 236
-    Public IsSelecting As Boolean = False
+    Public CropRight As Single = 236, CropLeft As Single = 20, CropTop As Single = 20, CropBottom As Single = 236
+    Public FlipHorizontal As Boolean = False
 
-    Public [Step] As Integer = 1
-    Public StepCount As Integer = 1
-    Public ShowGrid As Boolean = True
-    Public IsDragging As Boolean = False
-    Public IsDropped As Boolean = False
-    Public IsCancelled As Boolean = False
+    Public WordLineCount As Integer = 1
+    Public SaveFolderMode As Integer = 1
+    Public WordBold As Boolean = True
+    Public WordItalic As Boolean = False
+    Public WordUnderline As Boolean = False
+    Public ExactFit As Boolean = False
     Public IsResizing As Boolean = False
     Public IsMoving As Boolean = False
     Public ShowHint As Boolean = True
 
-    Public MessageTitle As String = "* メッセージ *"
+    Public CaptionText As String = "* メッセージ *"
 
-    Public ThumbnailBitmap As New Bitmap(80, 60)
+    Public CaptionOverlay As New Bitmap(80, 60)
 
     Public FontSize As Integer = 50
-    Public HighlightColor As Color = Color.Yellow
-    Public AlertColor As Color = Color.Red
+    Public CaptionFillColor As Color = Color.Yellow
+    Public CaptionOutlineColor As Color = Color.Red
 
-    Public IsLocked, IsHidden, IsSaved, IsReserved As Boolean
+    Public IsLocked, IsHidden, IsSaved, InsertCaption As Boolean
 
-    Public MessageFont As Font = New Font(FontName, FontSize)
+    Public CaptionFont As Font = New Font(FontName, FontSize)
 
     ''' <summary>
-    ''' These copies are taken once at load, so later changes to HighlightColor or AlertColor do not
+    ''' These copies are taken once at load, so later changes to CaptionFillColor or CaptionOutlineColor do not
     ''' reach them.
     ''' </summary>
-    Public HighlightAlpha As Integer = HighlightColor.A
-    Public HighlightRed As Integer = HighlightColor.R
-    Public HighlightGreen As Integer = HighlightColor.G
-    Public HighlightBlue As Integer = HighlightColor.B
+    Public CaptionAlpha As Integer = CaptionFillColor.A
+    Public CaptionFillRed As Integer = CaptionFillColor.R
+    Public CaptionFillGreen As Integer = CaptionFillColor.G
+    Public CaptionFillBlue As Integer = CaptionFillColor.B
 
-    Public AlertAlpha As Integer = AlertColor.A
-    Public AlertRed As Integer = AlertColor.R
-    Public AlertGreen As Integer = AlertColor.G
-    Public AlertBlue As Integer = AlertColor.B
+    Public CaptionOutlineAlpha As Integer = CaptionOutlineColor.A
+    Public CaptionOutlineRed As Integer = CaptionOutlineColor.R
+    Public CaptionOutlineGreen As Integer = CaptionOutlineColor.G
+    Public CaptionOutlineBlue As Integer = CaptionOutlineColor.B
 
     Public ShowMessage As Boolean = True
-    Public AllowPaste As Boolean = True
+    Public BlinkGuide As Boolean = True
     Public GridSize As Integer = 8
 
-    Public DefaultZoom As Single = 1
+    Public MaxOpacity As Single = 1
 
-    Public ZoomStep As Single = 0.1
+    Public MinOpacity As Single = 0.1
 
-    Public IsInverted As Boolean = False
+    Public OverwriteSave As Boolean = False
 
-    Public AutoSave As Boolean = True
+    Public ShrinkOnLoad As Boolean = True
 
-    Public AutoFit As Boolean = True
-    Public IsTransparent As Boolean = False
-    Public ShowOutline As Boolean = True
+    Public MinimalCrop As Boolean = True
+    Public FlipSource As Boolean = False
+    Public ShowOnExit As Boolean = True
 
-    Public IsPinned As Boolean = False
+    Public TextWatermark As Boolean = False
 
     Public HeaderFont As Font = New Font(" ", 9)
 
-    Public IsModified As Boolean = False
+    Public TouchPanel As Boolean = False
 
     Public DataFolder As String = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) + "\Galrero\半透明Viewer_"
 
@@ -158,7 +158,7 @@ Module Settings
     Public PastePositionPath As String = DataFolder & "\貼付位置.dat"
 
 
-    Public IsRepositioned As Boolean = False
+    Public IsVistaOrWindows7 As Boolean = False
     Public StatusText As String = "まだ"
     Public IsShowingDialog As Boolean = False
     Public LastActivity As DateTime = Now

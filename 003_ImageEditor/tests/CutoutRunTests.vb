@@ -67,7 +67,7 @@ Public Class CutoutRunTests
         For mode As Integer = 0 To 2
             Dim engine As New CutoutSettingsFile()
             engine.Initialize()
-            Settings.StepCount = mode
+            Settings.SaveFolderMode = mode
             engine.RewriteSettings()
             Assert.True(Run(Home, photo))
             AssertCutOut(Path.Combine(places(mode), "photo_1.png"))

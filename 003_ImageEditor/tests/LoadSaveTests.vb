@@ -181,15 +181,15 @@ Public Class LoadSaveTests
         Dim places As New List(Of Integer)
         Using answers As New DialogAnswers(form.SaveImageDialog, Nothing, Nothing, Nothing, Nothing, Nothing)
             form.ModeOneRadio.PerformClick()
-            places.Add(Settings.StepCount)
+            places.Add(Settings.SaveFolderMode)
             Save(form)
             form.ModeTwoRadio.PerformClick()
-            places.Add(Settings.StepCount)
+            places.Add(Settings.SaveFolderMode)
             Save(form)
             Directory.CreateDirectory(dated)
             Save(form)
             form.PrimaryRadio.PerformClick()
-            places.Add(Settings.StepCount)
+            places.Add(Settings.SaveFolderMode)
             Save(form)
             form.NotifyCheckBox.Checked = True
             Save(form)
@@ -200,10 +200,10 @@ Public Class LoadSaveTests
         Assert.Equal({1, 0, 2}, places)
         form.Close()
         Dim restarted As New CutoutSettingsFile()
-        Settings.StepCount = 1
+        Settings.SaveFolderMode = 1
         restarted.Initialize()
-        Assert.Equal(2, Settings.StepCount)
-        Assert.True(Settings.IsInverted)
+        Assert.Equal(2, Settings.SaveFolderMode)
+        Assert.True(Settings.OverwriteSave)
     End Sub
 
     ' Overwrite on: saving over an existing file leaves the new cut-out at its name and the old

@@ -14,7 +14,7 @@ Public Class SettingsFileRuleTests
                 Function(lines As String()) lines.Take(lines.Length - 2).Concat({"250", "0"}).ToArray(),
                 Function(lines As String()) {"old header"}.Concat(lines.Skip(1)).ToArray(),
                 Function(lines As String()) lines.Take(20).ToArray()}
-            Settings.Quality = 17
+            Settings.ShapeIndex = 17
             engine.RewriteSettings()
             File.WriteAllLines(engine.FilePath, damage(File.ReadAllLines(engine.FilePath)))
             Using boxes As New MessageBoxes()
@@ -22,7 +22,7 @@ Public Class SettingsFileRuleTests
                 restarted.Initialize()
                 Assert.Empty(boxes.Texts)
             End Using
-            Assert.Equal(3, Settings.Quality)
+            Assert.Equal(3, Settings.ShapeIndex)
         Next
     End Sub
 End Class

@@ -9,8 +9,8 @@ Public Class SettingsFileTests
         Dim engine As New CutoutSettingsFile()
         engine.Initialize()
         Settings.Word = "一行目" & vbCrLf & "二,行目"
-        Settings.Step = 2
-        Settings.MessageTitle = "見出し, その2"
+        Settings.WordLineCount = 2
+        Settings.CaptionText = "見出し, その2"
         engine.RewriteSettings()
         ' Every value in the file is changed before the restart: flags flipped, numbers raised by one,
         ' texts lengthened. The header, the two line counts and what follows the footer stay.
@@ -27,7 +27,7 @@ Public Class SettingsFileTests
         Using boxes As New MessageBoxes()
             Dim restarted As New CutoutSettingsFile()
             restarted.Initialize()
-            Assert.Equal("見出し, その2x", Settings.MessageTitle)
+            Assert.Equal("見出し, その2x", Settings.CaptionText)
             restarted.RewriteSettings()
             Assert.Empty(boxes.Texts)
             Assert.Equal(lines.Select(AddressOf Trim), File.ReadAllLines(restarted.FilePath).Select(AddressOf Trim))
@@ -39,7 +39,7 @@ Public Class SettingsFileTests
         If RunsElsewhere() Then Return
         Dim engine As New CutoutSettingsFile()
         engine.Initialize()
-        Settings.Quality = 17
+        Settings.ShapeIndex = 17
         engine.RewriteSettings()
         Dim lines = File.ReadAllLines(engine.FilePath)
         lines(lines.Length - 2) = "5"
@@ -49,6 +49,6 @@ Public Class SettingsFileTests
             restarted.Initialize()
             Assert.StartsWith("保存データの個数が一致しません", boxes.Texts.Single())
         End Using
-        Assert.Equal(3, Settings.Quality)
+        Assert.Equal(3, Settings.ShapeIndex)
     End Sub
 End Class

@@ -70,6 +70,6 @@ Public Class SettingsTabTests
             Threading.Thread.Sleep(50)
         Loop
         Assert.True(form.TouchPanelCheckBox.Checked)
-        Assert.True(Settings.IsModified)
+        Assert.True(Settings.TouchPanel)
     End Sub
 End Class

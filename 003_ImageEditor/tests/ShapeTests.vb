@@ -117,11 +117,11 @@ Public Class ShapeTests
         Dim form = Start()
         Click(form.ThumbnailSix)
         Drag(form.PreviewImageBox, 128, 128, 100, 107)
-        Assert.Equal({96.0F, 104.0F}, {Settings.PreviewWidth, Settings.PreviewHeight})
+        Assert.Equal({96.0F, 104.0F}, {Settings.MaskCenterX, Settings.MaskCenterY})
         Drag(form.PreviewImageBox, 208, 104, 160, 136)
-        Assert.Equal({88.0F, 40.0F}, {Settings.FrameWidth, Settings.FrameHeight})
+        Assert.Equal({88.0F, 40.0F}, {Settings.MaskRadiusX, Settings.MaskRadiusY})
         Drag(form.PreviewImageBox, 12, 68, 132, 20)
-        Assert.Equal(90, Settings.Mode)
+        Assert.Equal(90, Settings.MaskAngle)
 
         Dim saved = Path.Combine(Home, "saved.png")
         form.SettingsTabs.SelectedTab = form.ThemeTab
@@ -147,25 +147,25 @@ Public Class ShapeTests
         ' Rough dragging snaps to multiples of 8; without it the point is taken as it is.
         form.ShowHintCheckBox.Checked = False
         Drag(box, 128, 128, 101, 107)
-        Assert.Equal({101.0F, 107.0F}, {Settings.PreviewWidth, Settings.PreviewHeight})
+        Assert.Equal({101.0F, 107.0F}, {Settings.MaskCenterX, Settings.MaskCenterY})
         ' The right button scales from anywhere, by √2 times the distance to the centre.
         Drag(box, 101, 107, 141, 137, MouseButtons.Right)
-        Assert.Equal({57, 42}, {CInt(Settings.FrameWidth), CInt(Settings.FrameHeight)})
+        Assert.Equal({57, 42}, {CInt(Settings.MaskRadiusX), CInt(Settings.MaskRadiusY)})
         ' Shift keeps the proportions while scaling.
         Raise(box, "PreviewKeyDown", New PreviewKeyDownEventArgs(Keys.ShiftKey))
         Drag(box, 101, 107, 181, 109, MouseButtons.Right)
-        Assert.Equal(4 / 3.0F, Settings.FrameWidth / Settings.FrameHeight, 2)
+        Assert.Equal(4 / 3.0F, Settings.MaskRadiusX / Settings.MaskRadiusY, 2)
         ' The lock boxes: rotate, then scale, from anywhere; the menu's last item frees both.
         form.WordWrapCheckBox.Checked = True
         Drag(box, 151, 107, 101, 57)
-        Assert.Equal(90, Settings.Mode)
+        Assert.Equal(90, Settings.MaskAngle)
         form.SaveMenuItem.PerformClick()
         Assert.True(form.ShowHiddenCheckBox.Checked And Not form.WordWrapCheckBox.Checked)
         Drag(box, 101, 107, 111, 107)
-        Assert.Equal(14, CInt(Settings.FrameWidth))
+        Assert.Equal(14, CInt(Settings.MaskRadiusX))
         form.ExitMenuItem.PerformClick()
         Drag(box, 101, 107, 60, 70)
-        Assert.Equal({60.0F, 70.0F}, {Settings.PreviewWidth, Settings.PreviewHeight})
+        Assert.Equal({60.0F, 70.0F}, {Settings.MaskCenterX, Settings.MaskCenterY})
         ' A right click without moving opens that menu.
         Click(box, MouseButtons.Right)
         Assert.True(form.ListContextMenu.Visible)
@@ -196,7 +196,7 @@ Public Class ShapeTests
         Assert.Equal(New Size(400, 300), Cut(form).Size)
         ' Full size fits the shape to the photo.
         form.ResetButton.PerformClick()
-        Assert.Equal({128.0F, 128.0F, 128.0F, 96.0F}, {Settings.PreviewWidth, Settings.PreviewHeight, Settings.FrameWidth, Settings.FrameHeight})
+        Assert.Equal({128.0F, 128.0F, 128.0F, 96.0F}, {Settings.MaskCenterX, Settings.MaskCenterY, Settings.MaskRadiusX, Settings.MaskRadiusY})
     End Sub
 
     <Fact>
@@ -283,7 +283,7 @@ Public Class ShapeTests
         Assert.Equal({204, 51}, {form.VolumeScrollBar.Value, form.OpacityScrollBar.Value})
         Assert.True(form.GrayscaleCheckBox.Checked And form.EnableCheckBox2.Checked And form.ArchiveCheckBox.Checked)
         Assert.True(form.LockCheckBox.Checked And Not form.ShowHintCheckBox.Checked)
-        Assert.Equal(81, Settings.Quality)
+        Assert.Equal(81, Settings.ShapeIndex)
         ' Exact fit: the mask covers the whole photo. Black-white, tone inverted: every pixel but
         ' black gets the maximum 204, black the minimum 51. The mask is mirrored (gray left, black
         ' right) and so is the photo (lime left).
@@ -302,7 +302,7 @@ Public Class ShapeTests
         Scroll(form.VolumeScrollBar, 100)
         Scroll(form.OpacityScrollBar, 150)
         Assert.Equal(100, form.OpacityScrollBar.Value)
-        Assert.Equal(0.0F, Settings.ZoomStep)
+        Assert.Equal(0.0F, Settings.MinOpacity)
         Scroll(form.VolumeScrollBar, 204)
         Scroll(form.OpacityScrollBar, 51)
         ' Alpha at a black (100,150), gray 128 (300,150) and, outside the shape, white (5,5) pixel.
@@ -362,8 +362,8 @@ Public Class ShapeTests
         Using answers As New Answers(Choose(mask))
             form.ExportButton.PerformClick()
         End Using
-        Assert.Equal(0, Settings.Quality)
-        Assert.Equal(mask, Settings.LastError)
+        Assert.Equal(0, Settings.ShapeIndex)
+        Assert.Equal(mask, Settings.MaskFile)
         Dim thumb As New Bitmap(form.ThumbnailBox28.Image)
         Assert.Equal({0, 128}, {CInt(thumb.GetPixel(thumb.Width \ 4, 9).R), CInt(thumb.GetPixel(thumb.Width * 3 \ 4, 9).R)})
         Assert.True(Shows(Cut(form), Image.FromFile(mask), Placed))
@@ -379,7 +379,7 @@ Public Class ShapeTests
             form.ExportButton.PerformClick()
             Assert.Equal({"このファイルはマスク画像には使えません"}, answers.Texts)
         End Using
-        Assert.Equal(mask, Settings.LastError)
+        Assert.Equal(mask, Settings.MaskFile)
     End Sub
 
     ' Answers to the dialogs the code opens on this thread, taken in order.

@@ -12,7 +12,7 @@ Public Class StartTests
         Assert.NotNull(form.ThumbnailBox1.Image)
         Assert.NotNull(form.IconPicture.Image)
         Assert.NotNull(form.ThumbnailBox28.Image)
-        Assert.Equal(3, Settings.Quality)
+        Assert.Equal(3, Settings.ShapeIndex)
 
         File.Delete(settingsFile)
         form.Close()

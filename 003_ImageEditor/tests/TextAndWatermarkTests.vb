@@ -84,14 +84,14 @@ Public Class TextAndWatermarkTests
                         End Sub)
             form.ClearButton.PerformClick()
         End Using
-        Assert.Equal(serif, Settings.Separator)
-        Assert.True(Settings.IsDragging)
+        Assert.Equal(serif, Settings.WordFontName)
+        Assert.True(Settings.WordItalic)
         Assert.NotEqual(upright, MiddleRow(form.ThumbnailBox26))
 
         ' Choosing the text box makes the text the mask of the cut-out.
         Dim cut = MiddleRow(form.PreviewPicture)
         Raise(form.ThumbnailBox26, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
-        Assert.Equal(100, Settings.Quality)
+        Assert.Equal(100, Settings.ShapeIndex)
         Assert.NotEqual(cut, MiddleRow(form.PreviewPicture))
         File.WriteAllLines(Path.Combine(Home, "cut.txt"), MiddleRow(form.PreviewPicture).Select(Function(c) CStr(c.ToArgb())))
 
@@ -101,14 +101,14 @@ Public Class TextAndWatermarkTests
         restarted.ResetDefaults()
         restarted.Initialize()
         Assert.Equal("Cut" & vbCrLf & "Out", Settings.Word)
-        Assert.Equal(serif, Settings.Separator)
+        Assert.Equal(serif, Settings.WordFontName)
         StartsAgain(NameOf(TheTextShapeComesBack))
     End Sub
 
     ''' <summary>The next start of TypedTextInTheChosenFontBecomesTheShape: the same text cuts the same.</summary>
     Public Sub TheTextShapeComesBack()
         Dim form = ShowMainForm()
-        Assert.Equal(100, Settings.Quality)
+        Assert.Equal(100, Settings.ShapeIndex)
         Assert.Equal("Cut" & vbCrLf & "Out", Settings.Word)
         Assert.Equal(File.ReadAllLines(Path.Combine(Home, "cut.txt")), MiddleRow(form.PreviewPicture).Select(Function(c) CStr(c.ToArgb())))
     End Sub
@@ -127,7 +127,7 @@ Public Class TextAndWatermarkTests
 
             form.SearchTextBox.Text = "見" & ChrW(&HD800)
             Assert.Equal(2, boxes.Texts.Count)
-            Assert.Equal(Settings.MessageTitle, form.SearchTextBox.Text)
+            Assert.Equal(Settings.CaptionText, form.SearchTextBox.Text)
         End Using
     End Sub
 
@@ -155,17 +155,17 @@ Public Class TextAndWatermarkTests
         End Using
         Assert.Equal("Hello", form.SearchTextBox.Text)
         ' The caption is rendered only after the idle delay.
-        WaitFor(Function() Settings.MessageTitle = "Hello")
+        WaitFor(Function() Settings.CaptionText = "Hello")
         Assert.Equal("Hello", My.Forms.CaptionForm.CaptionBox.Text)
-        Dim caption = Settings.ThumbnailBitmap
+        Dim caption = Settings.CaptionOverlay
         Assert.True(CountYellow(caption, New Rectangle(Point.Empty, caption.Size)) > 0)
 
         ' Drag the text from its place in the upper left to the lower right.
         Dim px = Function(v As Single) CInt(v * form.PreviewPicture.Width / 256)
-        Raise(form.PreviewPicture, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, px(Settings.MinWidth), px(Settings.MinHeight), 0))
+        Raise(form.PreviewPicture, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, px(Settings.CaptionCenterX), px(Settings.CaptionCenterY), 0))
         Raise(form.PreviewPicture, "OnMouseMove", New MouseEventArgs(MouseButtons.Left, 0, px(192), px(192), 0))
         Raise(form.PreviewPicture, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, px(192), px(192), 0))
-        Assert.Equal(192, Settings.MinWidth)
+        Assert.Equal(192, Settings.CaptionCenterX)
         Dim preview = Shown(form.PreviewPicture)
         Dim half = preview.Width \ 2
         Assert.Equal(0, CountYellow(preview, New Rectangle(0, 0, half, half)))
@@ -188,15 +188,15 @@ Public Class TextAndWatermarkTests
         Dim form = ShowMainForm()
         form.AutoSaveCheckBox.Checked = True
         form.DeleteButton.PerformClick()
-        Assert.Equal(128, Settings.MinWidth)
-        Assert.Equal(128, Settings.MinHeight)
-        Assert.Equal(0, Settings.Index)
+        Assert.Equal(128, Settings.CaptionCenterX)
+        Assert.Equal(128, Settings.CaptionCenterY)
+        Assert.Equal(0, Settings.CaptionAngle)
 
         form.ZoomScrollBar.Value = 51
         Raise(form.ZoomScrollBar, "OnScroll", New ScrollEventArgs(ScrollEventType.EndScroll, 51))
-        Dim alphas = From x In Enumerable.Range(0, Settings.ThumbnailBitmap.Width)
-                     From y In Enumerable.Range(0, Settings.ThumbnailBitmap.Height)
-                     Select CInt(Settings.ThumbnailBitmap.GetPixel(x, y).A)
+        Dim alphas = From x In Enumerable.Range(0, Settings.CaptionOverlay.Width)
+                     From y In Enumerable.Range(0, Settings.CaptionOverlay.Height)
+                     Select CInt(Settings.CaptionOverlay.GetPixel(x, y).A)
         Assert.InRange(alphas.Max(), 40, 60)
     End Sub
 
@@ -222,17 +222,17 @@ Public Class TextAndWatermarkTests
             Assert.Equal(Color.Red.ToArgb(), cut.GetPixel(inside.X, inside.Y).ToArgb())
         Next
         Assert.True(CountYellow(cut, New Rectangle(0, 0, 400, 300)) > 0)
-        Assert.Equal(1, Settings.Quality)
+        Assert.Equal(1, Settings.ShapeIndex)
         Assert.True(form.SecondaryRadio.Checked)
         Assert.True(form.ModeTwoRadio.Checked)
-        Assert.Equal(0, Settings.StepCount)
-        Assert.True(Settings.IsReserved)
+        Assert.Equal(0, Settings.SaveFolderMode)
+        Assert.True(Settings.InsertCaption)
         Assert.Equal("(c) 透かし", form.SearchTextBox.Text)
-        Assert.True(Settings.IsPinned)
+        Assert.True(Settings.TextWatermark)
         Assert.True(form.MuteCheckBox.Checked)
 
         form.MuteCheckBox.Checked = False
-        Assert.False(Settings.IsPinned)
+        Assert.False(Settings.TextWatermark)
         Assert.False(form.MuteCheckBox.Enabled)
     End Sub
 
@@ -242,22 +242,22 @@ Public Class TextAndWatermarkTests
         ' A settings file as an earlier run left it, written by the program's own writer.
         Dim engine As New CutoutSettingsFile()
         engine.Initialize()
-        Settings.MessageTitle = "保存した文字"
+        Settings.CaptionText = "保存した文字"
         Settings.FontName = FontFamily.GenericSerif.Name
         engine.RewriteSettings()
         engine.ResetDefaults()
 
         Dim form = ShowMainForm()
         Assert.Equal("保存した文字", form.SearchTextBox.Text)
-        Assert.Equal(FontFamily.GenericSerif.Name, Settings.MessageFont.Name)
+        Assert.Equal(FontFamily.GenericSerif.Name, Settings.CaptionFont.Name)
         form.SearchTextBox.Text = "次の" & vbCrLf & "文字"
-        WaitFor(Function() Settings.MessageTitle = form.SearchTextBox.Text)
+        WaitFor(Function() Settings.CaptionText = form.SearchTextBox.Text)
         form.Close()
 
         engine.ResetDefaults()
         Dim restarted As New CutoutSettingsFile()
         restarted.Initialize()
-        Assert.Equal("次の" & vbCrLf & "文字", Settings.MessageTitle)
-        Assert.Equal(FontFamily.GenericSerif.Name, Settings.MessageFont.Name)
+        Assert.Equal("次の" & vbCrLf & "文字", Settings.CaptionText)
+        Assert.Equal(FontFamily.GenericSerif.Name, Settings.CaptionFont.Name)
     End Sub
 End Class
