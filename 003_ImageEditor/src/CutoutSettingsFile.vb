@@ -112,8 +112,8 @@ Partial Public Class CutoutSettingsFile
         FileOpen(fileNo, FilePath, OpenMode.Output)
         'セーブファイルヘッダ
         PrintLine(fileNo, headerText)
-        ' Step is written twice. This first copy is read back only into imageCount. The copy
-        ' before Word sets Step.
+        ' WordLineCount is written twice. This first copy is read back only into imageCount. The
+        ' copy before Word sets WordLineCount.
         PrintLine(fileNo, Settings.WordLineCount)      '保存データ数
         'Darw
         PrintLine(fileNo, Settings.SaveToDesktop)
@@ -128,7 +128,7 @@ Partial Public Class CutoutSettingsFile
         PrintLine(fileNo, Settings.InvertBlackWhite)
         PrintLine(fileNo, Settings.CoarseDrag)
         PrintLine(fileNo, Settings.WordLineCount)
-        ' Word may span several lines. The Step written just above must equal its line count, or
+        ' Word may span several lines. The WordLineCount written just above must equal its line count, or
         ' every later field is read one or more lines off.
         PrintLine(fileNo, Settings.Word)      ' 保存データの中身
         PrintLine(fileNo, Settings.WordFontName)      ' フォント名
@@ -251,8 +251,8 @@ Partial Public Class CutoutSettingsFile
             Input(fileNo, value)
             Settings.WordLineCount = CInt(value)
             text = ""
-            ' With Step = 2 and lines "a" and "b", Word becomes "a" & vbCrLf & "b", with no break
-            ' after the last line. With Step = 0 no line is consumed.
+            ' With WordLineCount = 2 and lines "a" and "b", Word becomes "a" & vbCrLf & "b", with no
+            ' break after the last line. With WordLineCount = 0 no line is consumed.
             For i = 1 To CInt(value)
                 buffer = LineInput(fileNo)
                 text = text & buffer
@@ -407,7 +407,7 @@ Partial Public Class CutoutSettingsFile
                     Input(fileNo, buffer)
                     '保存された設定数をカウント
                     count = count + 1
-                    ' The first item after the header is the first Step line.
+                    ' The first item after the header is the first WordLineCount line.
                     If count = 1 Then
                         '画像総数
                         imageCount = Val(buffer)
@@ -525,7 +525,7 @@ Partial Public Class CutoutSettingsFile
         'テスト設定
         Settings.MaskFile = Application.StartupPath & "\切抜素材\0002.png"
         Settings.Word = "言葉"
-        ' Word is one line, so Step is 1 to keep the reader aligned.
+        ' Word is one line, so WordLineCount is 1 to keep the reader aligned.
         Settings.WordLineCount = 1
         Settings.BlendMode = 0
         Settings.InvertBlackWhite = False
@@ -555,8 +555,8 @@ Partial Public Class CutoutSettingsFile
         Settings.MaskCenterY = 128  'X128
         Settings.InvertBlackWhite = True
         Settings.CoarseDrag = True
-        ' Step is not set here. It must still equal the number of lines in Word before the next
-        ' write.
+        ' WordLineCount is not set here. It must still equal the number of lines in Word before the
+        ' next write.
         Settings.Word = "あああ"     ' 保存データの中身
         Settings.WordFontName = "@AR P勘亭流H"        'フォント名
     End Sub

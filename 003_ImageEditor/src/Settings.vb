@@ -108,8 +108,8 @@ Module Settings
     Public CaptionFont As Font = New Font(FontName, FontSize)
 
     ''' <summary>
-    ''' These copies are taken once at load, so later changes to CaptionFillColor or CaptionOutlineColor do not
-    ''' reach them.
+    ''' These copies are taken once at load, so later changes to CaptionFillColor or
+    ''' CaptionOutlineColor do not reach them.
     ''' </summary>
     Public CaptionAlpha As Integer = CaptionFillColor.A
     Public CaptionFillRed As Integer = CaptionFillColor.R
