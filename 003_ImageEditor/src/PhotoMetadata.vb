@@ -43,11 +43,11 @@ Partial Public Class PhotoMetadata
     Private FnameRating As String = "うんこ"
     Private FnameDimensions As String = "うんこ"
     Private FnameTags As String = "うんこ"
-    Private FnameOriantation As String = "うんこ"
+    Private FnameOrientation As String = "うんこ"
     Private FnameRating7 As String = "うんこ"
     Private FnameDimensions7 As String = "うんこ"
     Private FnameTags7 As String = "うんこ"
-    Private FnameOriantation7 As String = "うんこ"
+    Private FnameOrientation7 As String = "うんこ"
 
     ''' <summary>
     ''' Visual Basic array bounds are inclusive, so this table is 51 rows by 4 columns.
@@ -57,31 +57,31 @@ Partial Public Class PhotoMetadata
     ''' <summary>
     ''' フォルダ内部分類名を徹底検討
     ''' </summary>
-    Public Sub LocateColumns(ByVal basedir As String)
+    Public Sub LocateColumns(ByVal filePath As String)
 
         ' The argument is replaced here. The folder that is probed is the one holding 計測.jpg, as
         ' found by the main window's search.
-        basedir = CStr(My.Forms.MainForm.FindDataFile("計測.jpg", True))
-        Settings.MeasureImagePath = basedir
+        filePath = CStr(My.Forms.MainForm.FindDataFile("計測.jpg", True))
+        Settings.MeasureImagePath = filePath
 
         Dim dirName2 As String
-        Dim fis2 As FolderItem
-        Dim fss2 As Folder
-        Dim oya As String
-        Dim item As String
+        Dim fileItem As FolderItem
+        Dim shellFolder As Folder
+        Dim folderPath As String
+        Dim fileName As String
         Dim con As Integer
         Dim index As Integer
 
-        oya = IO.Path.GetDirectoryName(basedir)
-        item = IO.Path.GetFileName(basedir)
-        fss2 = shell.NameSpace(CType(oya, Object))
-        fis2 = fss2.ParseName(item)
+        folderPath = IO.Path.GetDirectoryName(filePath)
+        fileName = IO.Path.GetFileName(filePath)
+        shellFolder = shell.NameSpace(CType(folderPath, Object))
+        fileItem = shellFolder.ParseName(fileName)
 
         ' rate
         con = 0
         ' Given the folder's Items instead of a single item, GetDetailsOf returns the header name
         ' of the column, not a value.
-        Dim dirName As String = fss2.GetDetailsOf(fss2.Items(), 19).ToString
+        Dim dirName As String = shellFolder.GetDetailsOf(shellFolder.Items(), 19).ToString
         ' Column 19 is tried first. On a miss, 16 to 30 and then 0 to 600 are scanned, and the
         ' first match wins.
         If dirName = FnameRating Then
@@ -97,7 +97,7 @@ Partial Public Class PhotoMetadata
             ' 標準= 0 - 評価 なし=-1, 星 1=1, 2=2, 3=3, 4=4, 5=5
             For index = 16 To 30
                 ' Rating name
-                dirName2 = fss2.GetDetailsOf(fss2.Items(), index)
+                dirName2 = shellFolder.GetDetailsOf(shellFolder.Items(), index)
                 If dirName2.ToString = FnameRating Then
                     RatingColumnIndex = index
                     con = con + 1
@@ -121,7 +121,7 @@ Partial Public Class PhotoMetadata
                 con = 0
                 For index = 0 To 600
                     ' Rating name
-                    dirName2 = fss2.GetDetailsOf(fss2.Items(), index)
+                    dirName2 = shellFolder.GetDetailsOf(shellFolder.Items(), index)
                     If dirName2.ToString = FnameRating Then
                         RatingColumnIndex = index
                         con = con + 1
@@ -149,7 +149,7 @@ Partial Public Class PhotoMetadata
         End If
 
         ' dimensions
-        dirName = fss2.GetDetailsOf(fss2.Items(), 31).ToString
+        dirName = shellFolder.GetDetailsOf(shellFolder.Items(), 31).ToString
         ' Column 31 first, then 16 to 32, then 0 to 600.
         If dirName = FnameDimensions Then
             DimensionsColumnIndex = 31
@@ -163,7 +163,7 @@ Partial Public Class PhotoMetadata
             con = 0
             For index = 16 To 32
                 ' Dimensions name
-                dirName2 = fss2.GetDetailsOf(fss2.Items(), index)
+                dirName2 = shellFolder.GetDetailsOf(shellFolder.Items(), index)
                 If dirName2.ToString = FnameDimensions Then
                     DimensionsColumnIndex = index
                     con = con + 1
@@ -186,7 +186,7 @@ Partial Public Class PhotoMetadata
                 con = 0
                 For index = 0 To 600
                     ' Dimensions name
-                    dirName2 = fss2.GetDetailsOf(fss2.Items(), index)
+                    dirName2 = shellFolder.GetDetailsOf(shellFolder.Items(), index)
                     If dirName2.ToString = FnameDimensions Then
                         DimensionsColumnIndex = index
                         con = con + 1
@@ -213,7 +213,7 @@ Partial Public Class PhotoMetadata
 
 
         ' tag
-        dirName = fss2.GetDetailsOf(fss2.Items(), 18).ToString
+        dirName = shellFolder.GetDetailsOf(shellFolder.Items(), 18).ToString
         ' Column 18 first, then 16 to 30, then 0 to 600.
         If dirName = FnameTags Then
             TagsColumnIndex = 18
@@ -227,7 +227,7 @@ Partial Public Class PhotoMetadata
             con = 0
             For index = 16 To 30
                 ' Tags name
-                dirName2 = fss2.GetDetailsOf(fss2.Items(), index)
+                dirName2 = shellFolder.GetDetailsOf(shellFolder.Items(), index)
                 If dirName2.ToString = FnameTags Then
                     TagsColumnIndex = index
                     con = con + 1
@@ -250,7 +250,7 @@ Partial Public Class PhotoMetadata
                 con = 0
                 For index = 0 To 600
                     ' Tags name
-                    dirName2 = fss2.GetDetailsOf(fss2.Items(), index)
+                    dirName2 = shellFolder.GetDetailsOf(shellFolder.Items(), index)
                     If dirName2.ToString = FnameTags Then
                         TagsColumnIndex = index
                         con = con + 1
@@ -276,11 +276,11 @@ Partial Public Class PhotoMetadata
         End If
 
         ' Orientation
-        dirName = fss2.GetDetailsOf(fss2.Items(), 241).ToString
+        dirName = shellFolder.GetDetailsOf(shellFolder.Items(), 241).ToString
         ' Column 241 first, then 238 to 250, then 0 to 600.
-        If dirName = FnameOriantation Then
+        If dirName = FnameOrientation Then
             OrientationColumnIndex = 241
-        ElseIf dirName = FnameOriantation7 Then
+        ElseIf dirName = FnameOrientation7 Then
             OrientationColumnIndex = 241
         ElseIf dirName = "向き" Then
             OrientationColumnIndex = 241
@@ -291,12 +291,12 @@ Partial Public Class PhotoMetadata
             con = 0
             For index = 238 To 250
                 ' Orientation Wild card
-                dirName2 = fss2.GetDetailsOf(fss2.Items(), index)
-                If dirName2.ToString = FnameOriantation Then
+                dirName2 = shellFolder.GetDetailsOf(shellFolder.Items(), index)
+                If dirName2.ToString = FnameOrientation Then
                     OrientationColumnIndex = index
                     con = con + 1
                     Exit For
-                ElseIf dirName2.ToString = FnameOriantation7 Then
+                ElseIf dirName2.ToString = FnameOrientation7 Then
                     OrientationColumnIndex = index
                     con = con + 1
                     Exit For
@@ -315,12 +315,12 @@ Partial Public Class PhotoMetadata
                 ' Orientation Wild card
                 For index = 0 To 600
                     ' Orientation name
-                    dirName2 = fss2.GetDetailsOf(fss2.Items(), index)
-                    If dirName2.ToString = FnameOriantation Then
+                    dirName2 = shellFolder.GetDetailsOf(shellFolder.Items(), index)
+                    If dirName2.ToString = FnameOrientation Then
                         OrientationColumnIndex = index
                         con = con + 1
                         Exit For
-                    ElseIf dirName2.ToString = FnameOriantation7 Then
+                    ElseIf dirName2.ToString = FnameOrientation7 Then
                         OrientationColumnIndex = index
                         con = con + 1
                         Exit For
@@ -347,30 +347,30 @@ Partial Public Class PhotoMetadata
     ''' <summary>
     ''' 画像の向きを取得する
     ''' </summary>
-    Public Function GetOrientation(ByVal basedir As String) As Integer
+    Public Function GetOrientation(ByVal filePath As String) As Integer
 
         ' This path also resets OrientationValue. A missing file returns 0 but keeps the value
         ' from the previous call.
         If OrientationColumnIndex < 0 Then OrientationValue = CStr(0) : Return 0
-        If Not IO.File.Exists(basedir) Then Return 0
+        If Not IO.File.Exists(filePath) Then Return 0
 
         Dim index As Integer
 
-        Dim oya As String
-        Dim item As String
+        Dim folderPath As String
+        Dim fileName As String
         Dim dirName As String
 
-        Dim fis2 As FolderItem
-        Dim fss2 As Folder
+        Dim fileItem As FolderItem
+        Dim shellFolder As Folder
 
-        oya = IO.Path.GetDirectoryName(basedir)
-        item = IO.Path.GetFileName(basedir)
-        fss2 = shell.NameSpace(CType(oya, Object))
-        fis2 = fss2.ParseName(item)
+        folderPath = IO.Path.GetDirectoryName(filePath)
+        fileName = IO.Path.GetFileName(filePath)
+        shellFolder = shell.NameSpace(CType(folderPath, Object))
+        fileItem = shellFolder.ParseName(fileName)
 
         'アイテムのプロパティを取得する
         ' oriantation
-        dirName = fss2.GetDetailsOf(fis2, OrientationColumnIndex).ToString
+        dirName = shellFolder.GetDetailsOf(fileItem, OrientationColumnIndex).ToString
         If dirName = "標準" Then
             OrientationValue = CStr(0)
         Else
@@ -398,28 +398,28 @@ Partial Public Class PhotoMetadata
     ''' <summary>
     ''' 評価・タグ・画像サイズ・日時の読込
     ''' </summary>
-    Public Function ReadFileInfo(ByVal basedir As String) As Integer
+    Public Function ReadFileInfo(ByVal filePath As String) As Integer
 
         Dim index As Integer
         Dim dirName As String
         Dim dirName2 As String
-        Dim hankaku As String = Nothing
+        Dim ltrMark As String = Nothing
 
-        Dim oya As String
-        Dim item As String
-        Dim fis2 As FolderItem = Nothing
-        Dim fss2 As Folder = Nothing
+        Dim folderPath As String
+        Dim fileName As String
+        Dim fileItem As FolderItem = Nothing
+        Dim shellFolder As Folder = Nothing
 
         ' With no rating column, Rating is 0 and the file-existence check below is skipped; the
         ' item is still looked up for the tags and dimensions below.
         If RatingColumnIndex < 0 Then
             Rating = 0
-            fss2 = shell.NameSpace(CType(IO.Path.GetDirectoryName(basedir), Object))
-            fis2 = fss2.ParseName(IO.Path.GetFileName(basedir))
+            shellFolder = shell.NameSpace(CType(IO.Path.GetDirectoryName(filePath), Object))
+            fileItem = shellFolder.ParseName(IO.Path.GetFileName(filePath))
         Else
             ' A missing file gives empty tags, a 0 by 0 size, rating 0 and both dates set twenty
             ' years before now, and the function returns before any shell call.
-            If Not IO.File.Exists(basedir) Then
+            If Not IO.File.Exists(filePath) Then
                 Tags = ""
                 Width = 0
                 Height = 0
@@ -432,17 +432,17 @@ Partial Public Class PhotoMetadata
                 Return Rating
             End If
 
-            oya = IO.Path.GetDirectoryName(basedir)
-            item = IO.Path.GetFileName(basedir)
-            fss2 = shell.NameSpace(CType(oya, Object))
-            fis2 = fss2.ParseName(item)
+            folderPath = IO.Path.GetDirectoryName(filePath)
+            fileName = IO.Path.GetFileName(filePath)
+            shellFolder = shell.NameSpace(CType(folderPath, Object))
+            fileItem = shellFolder.ParseName(fileName)
 
             ' rate
-            hankaku = ChrW(&H200E)
+            ltrMark = ChrW(&H200E)
             ' The detail text may start with U+200E, the left-to-right mark. It is dropped, and
             ' then only the first character is kept, so for example "3..." reads as 3.
-            dirName = fss2.GetDetailsOf(fis2, RatingColumnIndex).ToString
-            If Mid(dirName, 1, 1) = hankaku Then
+            dirName = shellFolder.GetDetailsOf(fileItem, RatingColumnIndex).ToString
+            If Mid(dirName, 1, 1) = ltrMark Then
                 dirName = Mid(dirName, 2, 1)
             End If
             dirName = Mid(dirName, 1, 1)
@@ -462,7 +462,7 @@ Partial Public Class PhotoMetadata
         ' Tag読込 ''
         If TagsColumnIndex > 0 Then
             ' The text is stored as the shell returns it, with no splitting or trimming.
-            dirName2 = fss2.GetDetailsOf(fis2, TagsColumnIndex).ToString
+            dirName2 = shellFolder.GetDetailsOf(fileItem, TagsColumnIndex).ToString
             Try
                 Tags = dirName2
             Catch ex As Exception
@@ -473,8 +473,8 @@ Partial Public Class PhotoMetadata
         'アイテムのプロパティを取得する
         ' dimensions
         If DimensionsColumnIndex > 0 Then
-            dirName = fss2.GetDetailsOf(fis2, DimensionsColumnIndex).ToString
-            If Mid(dirName, 1, 1) = hankaku Then
+            dirName = shellFolder.GetDetailsOf(fileItem, DimensionsColumnIndex).ToString
+            If Mid(dirName, 1, 1) = ltrMark Then
                 dirName = Mid(dirName, 2)
             End If
 
@@ -510,7 +510,7 @@ Partial Public Class PhotoMetadata
             ' decode failure leaves 0 by 0.
             If wid_buf = 0 And hei_buf = 0 Then
                 Try
-                    Dim img2 As Bitmap = CType(Bitmap.FromFile(basedir), Bitmap)
+                    Dim img2 As Bitmap = CType(Bitmap.FromFile(filePath), Bitmap)
                     Width = img2.Width
                     Height = img2.Height
                     img2.Dispose()
@@ -523,8 +523,8 @@ Partial Public Class PhotoMetadata
 
         ' The dates are read on every call that reaches this point, whether or not a tags or
         ' dimensions column was found.
-        Dim f2 As DateTime = System.IO.File.GetLastWriteTime(basedir)
-        Dim fc As DateTime = System.IO.File.GetCreationTime(basedir)
+        Dim f2 As DateTime = System.IO.File.GetLastWriteTime(filePath)
+        Dim fc As DateTime = System.IO.File.GetCreationTime(filePath)
         ModifiedDate = FormatTimestamp(f2)
         CreatedDate = FormatTimestamp(fc)
 
