@@ -573,11 +573,11 @@ Partial Public Class MainForm
         LockCheckBox.Checked = Settings.ExactFit
     End Sub
     Private Sub OnTimerOneToggled(ByVal sender As Object, ByVal e As System.EventArgs) Handles WordWrapCheckBox.CheckedChanged
-        Settings.IsResizing = WordWrapCheckBox.Checked
-        ' WordWrapCheckBox and SpellCheckBox both mirror IsResizing. Assigning Checked the value
+        Settings.AllowRotate = WordWrapCheckBox.Checked
+        ' WordWrapCheckBox and SpellCheckBox both mirror AllowRotate. Assigning Checked the value
         ' it already has raises no CheckedChanged, so this cross-update stops after one round.
-        If Settings.IsResizing <> SpellCheckBox.Checked Then SpellCheckBox.Checked = Settings.IsResizing
-        If Settings.IsResizing Then
+        If Settings.AllowRotate <> SpellCheckBox.Checked Then SpellCheckBox.Checked = Settings.AllowRotate
+        If Settings.AllowRotate Then
             _lastActionTime = Now
             ' Step 12 advances to 13 only when this flag is switched on.
             If _currentStep = 12 Then
@@ -591,20 +591,20 @@ Partial Public Class MainForm
             WordWrapCheckBox.BackColor = Control.DefaultBackColor
             SpellCheckBox.BackColor = Control.DefaultBackColor
         End If
-        ' IsResizing and IsMoving are kept exclusive. Switching one on while the other is on
+        ' AllowRotate and AllowScale are kept exclusive. Switching one on while the other is on
         ' unchecks the other box, and that box's handler clears its flag.
-        If Settings.IsResizing And Settings.IsMoving Then ShowHiddenCheckBox.Checked = False
-        OpenMenuItem.Checked = Settings.IsResizing
-        SaveMenuItem.Checked = Settings.IsMoving
-        SpellCheckBox.Checked = Settings.IsResizing
-        LineNumbersCheckBox.Checked = Settings.IsMoving
+        If Settings.AllowRotate And Settings.AllowScale Then ShowHiddenCheckBox.Checked = False
+        OpenMenuItem.Checked = Settings.AllowRotate
+        SaveMenuItem.Checked = Settings.AllowScale
+        SpellCheckBox.Checked = Settings.AllowRotate
+        LineNumbersCheckBox.Checked = Settings.AllowScale
     End Sub
     Private Sub OnTimerTwoToggled(ByVal sender As Object, ByVal e As System.EventArgs) Handles ShowHiddenCheckBox.CheckedChanged
-        Settings.IsMoving = ShowHiddenCheckBox.Checked
-        ' ShowHiddenCheckBox and LineNumbersCheckBox both mirror IsMoving. Step 14 advances to 15
+        Settings.AllowScale = ShowHiddenCheckBox.Checked
+        ' ShowHiddenCheckBox and LineNumbersCheckBox both mirror AllowScale. Step 14 advances to 15
         ' only when it is switched on.
-        If Settings.IsMoving <> LineNumbersCheckBox.Checked Then LineNumbersCheckBox.Checked = Settings.IsMoving
-        If Settings.IsMoving Then
+        If Settings.AllowScale <> LineNumbersCheckBox.Checked Then LineNumbersCheckBox.Checked = Settings.AllowScale
+        If Settings.AllowScale Then
             _lastActionTime = Now
             If _currentStep = 14 Then
                 _currentStep = 15
@@ -617,16 +617,16 @@ Partial Public Class MainForm
             ShowHiddenCheckBox.BackColor = Control.DefaultBackColor
             LineNumbersCheckBox.BackColor = Control.DefaultBackColor
         End If
-        If Settings.IsResizing And Settings.IsMoving Then WordWrapCheckBox.Checked = False
-        OpenMenuItem.Checked = Settings.IsResizing
-        SaveMenuItem.Checked = Settings.IsMoving
+        If Settings.AllowRotate And Settings.AllowScale Then WordWrapCheckBox.Checked = False
+        OpenMenuItem.Checked = Settings.AllowRotate
+        SaveMenuItem.Checked = Settings.AllowScale
     End Sub
     Private Sub OnTimerThreeToggled(ByVal sender As Object, ByVal e As System.EventArgs) Handles SpellCheckBox.CheckedChanged
-        Settings.IsResizing = SpellCheckBox.Checked
-        If Settings.IsResizing <> WordWrapCheckBox.Checked Then WordWrapCheckBox.Checked = Settings.IsResizing
-        If Settings.IsResizing Then
+        Settings.AllowRotate = SpellCheckBox.Checked
+        If Settings.AllowRotate <> WordWrapCheckBox.Checked Then WordWrapCheckBox.Checked = Settings.AllowRotate
+        If Settings.AllowRotate Then
             _lastActionTime = Now
-            ' Steps 16 and 23 advance to 17 and 24 only when IsResizing is switched on.
+            ' Steps 16 and 23 advance to 17 and 24 only when AllowRotate is switched on.
             If _currentStep = 16 Then
                 _currentStep = 17
                 UpdateStepInstructions()
@@ -644,18 +644,18 @@ Partial Public Class MainForm
             WordWrapCheckBox.BackColor = Control.DefaultBackColor
             SpellCheckBox.BackColor = Control.DefaultBackColor
         End If
-        If Settings.IsResizing And Settings.IsMoving Then ShowHiddenCheckBox.Checked = False
-        FindMenuItem.Checked = Settings.IsResizing
-        ReplaceMenuItem.Checked = Settings.IsMoving
-        WordWrapCheckBox.Checked = Settings.IsResizing
-        ShowHiddenCheckBox.Checked = Settings.IsMoving
+        If Settings.AllowRotate And Settings.AllowScale Then ShowHiddenCheckBox.Checked = False
+        FindMenuItem.Checked = Settings.AllowRotate
+        ReplaceMenuItem.Checked = Settings.AllowScale
+        WordWrapCheckBox.Checked = Settings.AllowRotate
+        ShowHiddenCheckBox.Checked = Settings.AllowScale
     End Sub
     Private Sub OnTimerFourToggled(ByVal sender As Object, ByVal e As System.EventArgs) Handles LineNumbersCheckBox.CheckedChanged
-        Settings.IsMoving = LineNumbersCheckBox.Checked
-        If Settings.IsMoving <> ShowHiddenCheckBox.Checked Then ShowHiddenCheckBox.Checked = Settings.IsMoving
-        If Settings.IsMoving Then
+        Settings.AllowScale = LineNumbersCheckBox.Checked
+        If Settings.AllowScale <> ShowHiddenCheckBox.Checked Then ShowHiddenCheckBox.Checked = Settings.AllowScale
+        If Settings.AllowScale Then
             _lastActionTime = Now
-            ' Steps 18 and 25 advance to 19 and 26 only when IsMoving is switched on.
+            ' Steps 18 and 25 advance to 19 and 26 only when AllowScale is switched on.
             If _currentStep = 18 Then
                 _currentStep = 19
                 UpdateStepInstructions()
@@ -673,11 +673,11 @@ Partial Public Class MainForm
             ShowHiddenCheckBox.BackColor = Control.DefaultBackColor
             LineNumbersCheckBox.BackColor = Control.DefaultBackColor
         End If
-        If Settings.IsResizing And Settings.IsMoving Then WordWrapCheckBox.Checked = False
-        FindMenuItem.Checked = Settings.IsResizing
-        ReplaceMenuItem.Checked = Settings.IsMoving
-        WordWrapCheckBox.Checked = Settings.IsResizing
-        ShowHiddenCheckBox.Checked = Settings.IsMoving
+        If Settings.AllowRotate And Settings.AllowScale Then WordWrapCheckBox.Checked = False
+        FindMenuItem.Checked = Settings.AllowRotate
+        ReplaceMenuItem.Checked = Settings.AllowScale
+        WordWrapCheckBox.Checked = Settings.AllowRotate
+        ShowHiddenCheckBox.Checked = Settings.AllowScale
     End Sub
     Private Sub StartBackgroundWorker()
         '全画面ボタン

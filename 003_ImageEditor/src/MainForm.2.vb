@@ -515,7 +515,7 @@ Partial Public Class MainForm
         End If
 outerM:
         If going Then
-        ElseIf Settings.IsResizing Or Settings.IsMoving Then
+        ElseIf Settings.AllowRotate Or Settings.AllowScale Then
             Dim bj As Color = System.Windows.Forms.Control.DefaultBackColor
             If _blinkToggle Then bj = Color.Yellow
             Dim bm As Date = Now
@@ -529,14 +529,14 @@ outerM:
             ' four boxes are unchecked and reset. Steps 13, 15, 17 and 19 renew the time once 10
             ' seconds pass, so they never reach the blink or reset phase.
             If 経過秒数 < 10 Or Settings.TouchPanel Then   'ループ開始後10秒間は下に続く
-                If Settings.IsResizing Then
+                If Settings.AllowRotate Then
                     WordWrapCheckBox.BackColor = Color.Yellow
                     SpellCheckBox.BackColor = Color.Yellow
                     bj = System.Windows.Forms.Control.DefaultBackColor
                     ShowHiddenCheckBox.BackColor = bj
                     LineNumbersCheckBox.BackColor = bj
                 End If
-                If Settings.IsMoving Then
+                If Settings.AllowScale Then
                     ShowHiddenCheckBox.BackColor = Color.Yellow
                     LineNumbersCheckBox.BackColor = Color.Yellow
                     bj = System.Windows.Forms.Control.DefaultBackColor
@@ -546,14 +546,14 @@ outerM:
             ElseIf isRepeatStep Then
                 _lastActionTime = Now()
             ElseIf 経過秒数 < 15 Then
-                If Settings.IsResizing Then
+                If Settings.AllowRotate Then
                     WordWrapCheckBox.BackColor = bj
                     SpellCheckBox.BackColor = bj
                     bj = System.Windows.Forms.Control.DefaultBackColor
                     ShowHiddenCheckBox.BackColor = bj
                     LineNumbersCheckBox.BackColor = bj
                 End If
-                If Settings.IsMoving Then
+                If Settings.AllowScale Then
                     ShowHiddenCheckBox.BackColor = bj
                     LineNumbersCheckBox.BackColor = bj
                     bj = System.Windows.Forms.Control.DefaultBackColor

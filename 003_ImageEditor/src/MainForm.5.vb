@@ -1012,13 +1012,13 @@ Partial Public Class MainForm
             If iy >= OverlayImage.Height Then Exit Sub
             '選択されたモードにより動作が異なる
 
-            If Settings.IsResizing Then
+            If Settings.AllowRotate Then
                 _dragMode = 2
                 ' Stores pointer angle minus current rotation, so the first move leaves Mode
                 ' unchanged and rotation then follows the pointer. Example: Mode 30 and pointer at
                 ' 100 give start 70; moving to 110 gives Mode 40.
                 _startAngle = CSng(((ComputeAngle(ix, iy, Settings.MaskCenterX, Settings.MaskCenterY) - Settings.MaskAngle + 720) Mod 360))
-            ElseIf Settings.IsMoving Then
+            ElseIf Settings.AllowScale Then
                 _dragMode = 1
             ElseIf Settings.TouchPanel Then
                 _dragMode = 0

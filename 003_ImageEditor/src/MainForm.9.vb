@@ -506,14 +506,14 @@ Partial Public Class MainForm
             ' The flags take priority over the hit test. Only when none is set is OverlayImage
             ' redrawn and sampled: red 255 means size (mode 1), otherwise blue 255 means rotate
             ' (mode 2), and anything else places the point (mode 0).
-            If Settings.IsResizing Then
+            If Settings.AllowRotate Then
                 _dragMode3 = 2
                 ' The grab offset is stored so the rotation carries on from the current Index
                 ' without a jump. Example: Index 30 grabbed at 100 degrees stores 70, and moving
                 ' to 130 degrees then gives Index 60. Adding 720 keeps the dividend positive,
                 ' since VB's Mod takes the sign of the dividend.
                 _startAngle = (ComputeAngle(mx, my, Settings.CaptionCenterX, Settings.CaptionCenterY) - Settings.CaptionAngle + 720) Mod 360
-            ElseIf Settings.IsMoving Then
+            ElseIf Settings.AllowScale Then
                 _dragMode3 = 1
             ElseIf Settings.TouchPanel Then
                 _dragMode3 = 0

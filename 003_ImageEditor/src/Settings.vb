@@ -91,8 +91,8 @@ Module Settings
     Public WordItalic As Boolean = False
     Public WordUnderline As Boolean = False
     Public ExactFit As Boolean = False
-    Public IsResizing As Boolean = False
-    Public IsMoving As Boolean = False
+    Public AllowRotate As Boolean = False
+    Public AllowScale As Boolean = False
     Public ShowHint As Boolean = True
 
     Public CaptionText As String = "* メッセージ *"
