@@ -249,29 +249,29 @@ ErrRtn:
         If _isScaling Then Exit Sub
         _isScaling = True
 
-        ' Designer sizes are multiplied by MinScale, and CInt rounds halves to even. At 1.5,
+        ' Designer sizes are multiplied by LayoutScale, and CInt rounds halves to even. At 1.5,
         ' 225×113 becomes 338×170.
         Me.ClientSize = New Size( _
-            CInt(225 * Settings.MinScale), _
-            CInt(113 * Settings.MinScale))
+            CInt(225 * Settings.LayoutScale), _
+            CInt(113 * Settings.LayoutScale))
 
         LabelDragMsg.Font = New Font( _
-            "MS UI Gothic", 20 * Settings.MaxScale * Settings.MinScale, _
+            "MS UI Gothic", 20 * Settings.FontScale * Settings.LayoutScale, _
             System.Drawing.FontStyle.Regular, GraphicsUnit.Point, CType(128, Byte))
         LabelDragMsg.Location = New Point( _
-            CInt(8 * Settings.MinScale), CInt(8 * Settings.MinScale))
+            CInt(8 * Settings.LayoutScale), CInt(8 * Settings.LayoutScale))
         LabelDragMsg.Size = New Size( _
-            CInt(208 * Settings.MinScale), _
-            CInt(96 * Settings.MinScale))
+            CInt(208 * Settings.LayoutScale), _
+            CInt(96 * Settings.LayoutScale))
 
         LabelErrMsg.Font = New Font( _
-            "MS UI Gothic", 20 * Settings.MaxScale * Settings.MinScale, _
+            "MS UI Gothic", 20 * Settings.FontScale * Settings.LayoutScale, _
             System.Drawing.FontStyle.Bold, GraphicsUnit.Point, CType(128, Byte))
         LabelErrMsg.Location = New Point( _
-            CInt(0 * Settings.MinScale), CInt(0 * Settings.MinScale))
+            CInt(0 * Settings.LayoutScale), CInt(0 * Settings.LayoutScale))
         LabelErrMsg.Size = New Size( _
-            CInt(224 * Settings.MinScale), _
-            CInt(112 * Settings.MinScale))
+            CInt(224 * Settings.LayoutScale), _
+            CInt(112 * Settings.LayoutScale))
 
         _isScaling = False
 

@@ -42,41 +42,41 @@ Partial Public Class MainForm
 #End Region
 #Region "図形"
     ''' <summary>
-    ''' Each preset pairs its own Quality code, 81 to 86, with page 1 to 6.
+    ''' Each preset pairs its own ShapeIndex code, 81 to 86, with page 1 to 6.
     ''' </summary>
     Private Sub OnPageThumbnail1Click(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PageThumbnail1.MouseDown
-        Settings.Quality = 81
+        Settings.ShapeIndex = 81
         SelectPage(1)
     End Sub
     Private Sub OnPageThumbnail2Click(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PageThumbnail2.MouseDown
-        Settings.Quality = 82
+        Settings.ShapeIndex = 82
         SelectPage(2)
     End Sub
     Private Sub OnPageThumbnail3Click(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PageThumbnail3.MouseDown
-        Settings.Quality = 83
+        Settings.ShapeIndex = 83
         SelectPage(3)
     End Sub
     Private Sub OnPageThumbnail4Click(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PageThumbnail4.MouseDown
-        Settings.Quality = 84
+        Settings.ShapeIndex = 84
         SelectPage(4)
     End Sub
     Private Sub OnPageThumbnail5Click(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PageThumbnail5.MouseDown
-        Settings.Quality = 85
+        Settings.ShapeIndex = 85
         SelectPage(5)
     End Sub
     Private Sub OnPageThumbnail6Click(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PageThumbnail6.MouseDown
-        Settings.Quality = 86
+        Settings.ShapeIndex = 86
         SelectPage(6)
     End Sub
     Private Sub OnOpacityScroll(ByVal sender As Object, ByVal e As System.Windows.Forms.ScrollEventArgs) Handles TextOpacityScrollBar.Scroll
-        Settings.HighlightAlpha = TextOpacityScrollBar.Value
-        Settings.AlertAlpha = TextOpacityScrollBar.Value
-        ' ThumbnailBitmap is a fresh Clone of PreviewImage, so drawing on the thumbnail leaves
+        Settings.CaptionAlpha = TextOpacityScrollBar.Value
+        Settings.CaptionOutlineAlpha = TextOpacityScrollBar.Value
+        ' CaptionOverlay is a fresh Clone of PreviewImage, so drawing on the thumbnail leaves
         ' PreviewImage unchanged. The old thumbnail is held by that field alone and is disposed.
-        Dim oldThumbnail As Bitmap = Settings.ThumbnailBitmap
-        Settings.ThumbnailBitmap = DirectCast(Settings.PreviewImage.Clone, Bitmap)
+        Dim oldThumbnail As Bitmap = Settings.CaptionOverlay
+        Settings.CaptionOverlay = DirectCast(Settings.CaptionImage.Clone, Bitmap)
         oldThumbnail.Dispose()
-        My.Forms.CaptionForm.ApplyAlpha(Settings.ThumbnailBitmap)
+        My.Forms.CaptionForm.ApplyAlpha(Settings.CaptionOverlay)
         _needsRedraw = True
         RenderOverlays()
         UpdatePreview()
@@ -88,7 +88,7 @@ Partial Public Class MainForm
             _currentStep = 5
             HideResultPanels()
         End If
-        If Not Settings.IsReserved Then InsertTextCheckBox.Checked = True
+        If Not Settings.InsertCaption Then InsertTextCheckBox.Checked = True
     End Sub
     Private Sub TrackShiftKeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.PreviewKeyDownEventArgs) Handles PreviewImageBox.PreviewKeyDown
         ' This only sets IsSelecting; neither Shift handler clears it.
@@ -157,9 +157,9 @@ Partial Public Class MainForm
             _currentStep = 5
         Else
             Dim isEditStep As Boolean = False
-            ' With IsModified set, only step 26 counts as an edit step; without it, steps 21 to 25
+            ' With TouchPanel set, only step 26 counts as an edit step; without it, steps 21 to 25
             ' do. An edit step moves on to 27.
-            If Settings.IsModified Then
+            If Settings.TouchPanel Then
                 If _currentStep = 26 Then
                     isEditStep = True
                 End If
@@ -181,21 +181,21 @@ Partial Public Class MainForm
         InitializeWorkspace()
     End Sub
     Private Sub OnWatermarkClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles WatermarkButton.Click
-        Settings.Quality = 1
+        Settings.ShapeIndex = 1
         LoadSelectedMask()
-        Settings.DefaultZoom = 1
-        Settings.ZoomStep = 0
-        ' The scroll bars hold 0 to 255 while DefaultZoom and ZoomStep are fractions, so 1 maps to
+        Settings.MaxOpacity = 1
+        Settings.MinOpacity = 0
+        ' The scroll bars hold 0 to 255 while MaxOpacity and MinOpacity are fractions, so 1 maps to
         ' 255 and 0 maps to 0.
-        ImageOpacityMaxScrollBar.Value = Settings.DefaultZoom * 255
-        ImageOpacityMinScrollBar.Value = Settings.ZoomStep * 255
+        ImageOpacityMaxScrollBar.Value = Settings.MaxOpacity * 255
+        ImageOpacityMinScrollBar.Value = Settings.MinOpacity * 255
         TextOpacityScrollBar.Value = 255
-        Settings.HighlightAlpha = TextOpacityScrollBar.Value
-        Settings.AlertAlpha = TextOpacityScrollBar.Value
-        Settings.ThumbnailBitmap = DirectCast(Settings.PreviewImage.Clone, Bitmap)
+        Settings.CaptionAlpha = TextOpacityScrollBar.Value
+        Settings.CaptionOutlineAlpha = TextOpacityScrollBar.Value
+        Settings.CaptionOverlay = DirectCast(Settings.CaptionImage.Clone, Bitmap)
         My.Forms.CaptionForm.ApplyCaption()
-        My.Forms.CaptionForm.ApplyAlpha(Settings.ThumbnailBitmap)
-        Settings.IsPinned = True
+        My.Forms.CaptionForm.ApplyAlpha(Settings.CaptionOverlay)
+        Settings.TextWatermark = True
         If Not _hasSourceImage Then
             TextWatermarkCheckBox.Checked = True
         End If
@@ -205,8 +205,8 @@ Partial Public Class MainForm
         InvertCheckBox.Checked = False
         MirrorCheckBox.Checked = False
         FlipOriginalCheckBox.Checked = False
-        Settings.IsPinned = True
-        Settings.Quality = 1
+        Settings.TextWatermark = True
+        Settings.ShapeIndex = 1
         LoadSelectedMask()
         InsertTextCheckBox.Checked = True
         MainTabs.SelectedTab = LoadSaveTab
@@ -226,8 +226,8 @@ Partial Public Class MainForm
         ComputeCanvasLayout()
         ComputeSelectionRect()
         OnInsertTextClick(sender, e)
-        If Settings.IsModified Then
-            ' The reset ends at step 22 when IsModified is set, otherwise at 21.
+        If Settings.TouchPanel Then
+            ' The reset ends at step 22 when TouchPanel is set, otherwise at 21.
             _currentStep = 22
         Else
             _currentStep = 21
@@ -242,11 +242,11 @@ Partial Public Class MainForm
         ' _isLoading makes CaptureClientSize and OnFormResized return at once until it is cleared
         ' below.
         _isLoading = True
-        Settings.HighlightColor = Color.FromArgb(Settings.HighlightRed, Settings.HighlightGreen, Settings.HighlightBlue)
-        Settings.AlertColor = Color.FromArgb(Settings.AlertRed, Settings.AlertGreen, Settings.AlertBlue)
+        Settings.CaptionFillColor = Color.FromArgb(Settings.CaptionFillRed, Settings.CaptionFillGreen, Settings.CaptionFillBlue)
+        Settings.CaptionOutlineColor = Color.FromArgb(Settings.CaptionOutlineRed, Settings.CaptionOutlineGreen, Settings.CaptionOutlineBlue)
         If Not Directory.Exists(ImageFolder) Then Directory.CreateDirectory(ImageFolder)
         If Not Directory.Exists(_outputFolder) Then Directory.CreateDirectory(_outputFolder)
-        Settings.MessageTitle = "*メッセージ*"
+        Settings.CaptionText = "*メッセージ*"
         My.Forms.CaptionForm.ApplyCaption()
         MaskTextBox.Text = Settings.Word
         My.Forms.CaptionForm.ApplyCaption()
@@ -274,45 +274,45 @@ Partial Public Class MainForm
         ReservedHook()
         MainImageBox.Image = DirectCast(_sourceImage.Clone, Bitmap)
         PreviewImageBox.Image = DirectCast(_displayBitmap.Clone, Bitmap)
-        ' StepCount 0, 1 and 2 each select a mode radio; any other value leaves the radios as they
+        ' SaveFolderMode 0, 1 and 2 each select a mode radio; any other value leaves the radios as they
         ' are. SelectedIndex below follows the same pattern.
-        If Settings.StepCount = 0 Then
+        If Settings.SaveFolderMode = 0 Then
             SaveToDesktopRadio.Checked = True
-        ElseIf Settings.StepCount = 1 Then
+        ElseIf Settings.SaveFolderMode = 1 Then
             SaveBesideOriginalRadio.Checked = True
-        ElseIf Settings.StepCount = 2 Then
+        ElseIf Settings.SaveFolderMode = 2 Then
             SaveToFolderRadio.Checked = True
         End If
-        If Settings.SelectedIndex = 1 Then
+        If Settings.BlendMode = 1 Then
             BlackWhiteBlendRadio.Checked = True
-        ElseIf Settings.SelectedIndex = 0 Then
+        ElseIf Settings.BlendMode = 0 Then
             NormalBlendRadio.Checked = True
-        ElseIf Settings.SelectedIndex = 2 Then
+        ElseIf Settings.BlendMode = 2 Then
             MultiplyBlendRadio.Checked = True
         End If
-        GuideCheckBox.Checked = Settings.AllowPaste
+        GuideCheckBox.Checked = Settings.BlinkGuide
         CheckerboardCheckBox.Checked = True
-        InsertTextCheckBox.Checked = Settings.IsReserved
-        OverwriteCheckBox.Checked = Settings.IsInverted
-        ShrinkOnLoadCheckBox.Checked = Settings.AutoSave
-        MinimalCropCheckBox.Checked = Settings.AutoFit
-        FlipOriginalCheckBox.Checked = Settings.IsTransparent
+        InsertTextCheckBox.Checked = Settings.InsertCaption
+        OverwriteCheckBox.Checked = Settings.OverwriteSave
+        ShrinkOnLoadCheckBox.Checked = Settings.ShrinkOnLoad
+        MinimalCropCheckBox.Checked = Settings.MinimalCrop
+        FlipOriginalCheckBox.Checked = Settings.FlipSource
         ' Assigning Value outside the bar's Minimum to Maximum range throws
         ' ArgumentOutOfRangeException.
-        TextOpacityScrollBar.Value = Settings.HighlightAlpha
+        TextOpacityScrollBar.Value = Settings.CaptionAlpha
         _isLoading = False
         MainImageBox.AllowDrop = True
         LoadSelectedMask()
         ' Int truncates before assignment: a zoom of 0.5 gives 127, where a rounded assignment
         ' would give 128.
-        ImageOpacityMaxScrollBar.Value = Int(Settings.DefaultZoom * 255)
-        ImageOpacityMinScrollBar.Value = Int(Settings.ZoomStep * 255)
+        ImageOpacityMaxScrollBar.Value = Int(Settings.MaxOpacity * 255)
+        ImageOpacityMinScrollBar.Value = Int(Settings.MinOpacity * 255)
         IsAlphaMode = False
         _needsRedraw = True
-        RoughDragCheckBox.Checked = Settings.IsEnabled
-        InvertCheckBox.Checked = Settings.IsPreviewing
-        MirrorCheckBox.Checked = Settings.IsSelecting
-        ExactMatchCheckBox.Checked = Settings.IsCancelled
+        RoughDragCheckBox.Checked = Settings.CoarseDrag
+        InvertCheckBox.Checked = Settings.InvertBlackWhite
+        MirrorCheckBox.Checked = Settings.FlipHorizontal
+        ExactMatchCheckBox.Checked = Settings.ExactFit
         MaskTextBox.Text = Settings.Word
         RenderOverlays()
         Application.DoEvents()
@@ -323,12 +323,12 @@ Partial Public Class MainForm
         ' Each label is 4 px taller and 2 px higher than its scaled layout, so its centre stays
         ' put. Set from the layout, a repeated call (OnResetSettingsClick) leaves the labels where they are.
         With TextFrameLabel
-            .Top = CInt(288 * Settings.MinScale) - 2
-            .Height = CInt(176 * Settings.MinScale) + 4
+            .Top = CInt(288 * Settings.LayoutScale) - 2
+            .Height = CInt(176 * Settings.LayoutScale) + 4
         End With
         With LoadSaveFrameLabel
-            .Top = CInt(16 * Settings.MinScale) - 2
-            .Height = CInt(120 * Settings.MinScale) + 4
+            .Top = CInt(16 * Settings.LayoutScale) - 2
+            .Height = CInt(120 * Settings.LayoutScale) + 4
         End With
         _currentStep = 1
         UpdateStepInstructions()
@@ -479,12 +479,12 @@ Partial Public Class MainForm
     Private Sub OnFlipOriginalMenuChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles FlipOriginalMenuItem.CheckedChanged
         ' The menu item and the checkbox share one setting. Assigning the checkbox a value it
         ' already has raises no event.
-        Settings.IsTransparent = FlipOriginalMenuItem.Checked
-        FlipOriginalCheckBox.Checked = Settings.IsTransparent
+        Settings.FlipSource = FlipOriginalMenuItem.Checked
+        FlipOriginalCheckBox.Checked = Settings.FlipSource
     End Sub
     Private Sub OnShrinkOnLoadMenuChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ShrinkOnLoadMenuItem.CheckedChanged
-        Settings.AutoSave = ShrinkOnLoadMenuItem.Checked
-        ShrinkOnLoadCheckBox.Checked = Settings.AutoSave
+        Settings.ShrinkOnLoad = ShrinkOnLoadMenuItem.Checked
+        ShrinkOnLoadCheckBox.Checked = Settings.ShrinkOnLoad
     End Sub
     ''' <summary>
     ''' Reads a shell shortcut through late-bound WScript.Shell. exists is True when the target is
@@ -561,23 +561,23 @@ Partial Public Class MainForm
         End If
     End Sub
     Private Sub OnInvertMenuChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles InvertMenuItem.CheckedChanged
-        Settings.IsPreviewing = InvertMenuItem.Checked
-        InvertCheckBox.Checked = Settings.IsPreviewing
+        Settings.InvertBlackWhite = InvertMenuItem.Checked
+        InvertCheckBox.Checked = Settings.InvertBlackWhite
     End Sub
     Private Sub OnMirrorMenuChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles MirrorMenuItem.CheckedChanged
-        Settings.IsSelecting = MirrorMenuItem.Checked
-        MirrorCheckBox.Checked = Settings.IsSelecting
+        Settings.FlipHorizontal = MirrorMenuItem.Checked
+        MirrorCheckBox.Checked = Settings.FlipHorizontal
     End Sub
     Private Sub OnExactMatchMenuChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ExactMatchMenuItem.CheckedChanged
-        Settings.IsCancelled = ExactMatchMenuItem.Checked
-        ExactMatchCheckBox.Checked = Settings.IsCancelled
+        Settings.ExactFit = ExactMatchMenuItem.Checked
+        ExactMatchCheckBox.Checked = Settings.ExactFit
     End Sub
     Private Sub OnMaskRotateChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles MaskRotateCheckBox.CheckedChanged
-        Settings.IsResizing = MaskRotateCheckBox.Checked
-        ' MaskRotateCheckBox and TextRotateCheckBox both mirror IsResizing. Assigning Checked the value
+        Settings.AllowRotate = MaskRotateCheckBox.Checked
+        ' MaskRotateCheckBox and TextRotateCheckBox both mirror AllowRotate. Assigning Checked the value
         ' it already has raises no CheckedChanged, so this cross-update stops after one round.
-        If Settings.IsResizing <> TextRotateCheckBox.Checked Then TextRotateCheckBox.Checked = Settings.IsResizing
-        If Settings.IsResizing Then
+        If Settings.AllowRotate <> TextRotateCheckBox.Checked Then TextRotateCheckBox.Checked = Settings.AllowRotate
+        If Settings.AllowRotate Then
             _lastActionTime = Now
             ' Step 12 advances to 13 only when this flag is switched on.
             If _currentStep = 12 Then
@@ -591,20 +591,20 @@ Partial Public Class MainForm
             MaskRotateCheckBox.BackColor = Control.DefaultBackColor
             TextRotateCheckBox.BackColor = Control.DefaultBackColor
         End If
-        ' IsResizing and IsMoving are kept exclusive. Switching one on while the other is on
+        ' AllowRotate and AllowScale are kept exclusive. Switching one on while the other is on
         ' unchecks the other box, and that box's handler clears its flag.
-        If Settings.IsResizing And Settings.IsMoving Then MaskScaleCheckBox.Checked = False
-        MaskRotateMenuItem.Checked = Settings.IsResizing
-        MaskScaleMenuItem.Checked = Settings.IsMoving
-        TextRotateCheckBox.Checked = Settings.IsResizing
-        TextScaleCheckBox.Checked = Settings.IsMoving
+        If Settings.AllowRotate And Settings.AllowScale Then MaskScaleCheckBox.Checked = False
+        MaskRotateMenuItem.Checked = Settings.AllowRotate
+        MaskScaleMenuItem.Checked = Settings.AllowScale
+        TextRotateCheckBox.Checked = Settings.AllowRotate
+        TextScaleCheckBox.Checked = Settings.AllowScale
     End Sub
     Private Sub OnMaskScaleChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles MaskScaleCheckBox.CheckedChanged
-        Settings.IsMoving = MaskScaleCheckBox.Checked
-        ' MaskScaleCheckBox and TextScaleCheckBox both mirror IsMoving. Step 14 advances to 15
+        Settings.AllowScale = MaskScaleCheckBox.Checked
+        ' MaskScaleCheckBox and TextScaleCheckBox both mirror AllowScale. Step 14 advances to 15
         ' only when it is switched on.
-        If Settings.IsMoving <> TextScaleCheckBox.Checked Then TextScaleCheckBox.Checked = Settings.IsMoving
-        If Settings.IsMoving Then
+        If Settings.AllowScale <> TextScaleCheckBox.Checked Then TextScaleCheckBox.Checked = Settings.AllowScale
+        If Settings.AllowScale Then
             _lastActionTime = Now
             If _currentStep = 14 Then
                 _currentStep = 15
@@ -617,16 +617,16 @@ Partial Public Class MainForm
             MaskScaleCheckBox.BackColor = Control.DefaultBackColor
             TextScaleCheckBox.BackColor = Control.DefaultBackColor
         End If
-        If Settings.IsResizing And Settings.IsMoving Then MaskRotateCheckBox.Checked = False
-        MaskRotateMenuItem.Checked = Settings.IsResizing
-        MaskScaleMenuItem.Checked = Settings.IsMoving
+        If Settings.AllowRotate And Settings.AllowScale Then MaskRotateCheckBox.Checked = False
+        MaskRotateMenuItem.Checked = Settings.AllowRotate
+        MaskScaleMenuItem.Checked = Settings.AllowScale
     End Sub
     Private Sub OnTextRotateChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles TextRotateCheckBox.CheckedChanged
-        Settings.IsResizing = TextRotateCheckBox.Checked
-        If Settings.IsResizing <> MaskRotateCheckBox.Checked Then MaskRotateCheckBox.Checked = Settings.IsResizing
-        If Settings.IsResizing Then
+        Settings.AllowRotate = TextRotateCheckBox.Checked
+        If Settings.AllowRotate <> MaskRotateCheckBox.Checked Then MaskRotateCheckBox.Checked = Settings.AllowRotate
+        If Settings.AllowRotate Then
             _lastActionTime = Now
-            ' Steps 16 and 23 advance to 17 and 24 only when IsResizing is switched on.
+            ' Steps 16 and 23 advance to 17 and 24 only when AllowRotate is switched on.
             If _currentStep = 16 Then
                 _currentStep = 17
                 UpdateStepInstructions()
@@ -644,18 +644,18 @@ Partial Public Class MainForm
             MaskRotateCheckBox.BackColor = Control.DefaultBackColor
             TextRotateCheckBox.BackColor = Control.DefaultBackColor
         End If
-        If Settings.IsResizing And Settings.IsMoving Then MaskScaleCheckBox.Checked = False
-        TextRotateMenuItem.Checked = Settings.IsResizing
-        TextScaleMenuItem.Checked = Settings.IsMoving
-        MaskRotateCheckBox.Checked = Settings.IsResizing
-        MaskScaleCheckBox.Checked = Settings.IsMoving
+        If Settings.AllowRotate And Settings.AllowScale Then MaskScaleCheckBox.Checked = False
+        TextRotateMenuItem.Checked = Settings.AllowRotate
+        TextScaleMenuItem.Checked = Settings.AllowScale
+        MaskRotateCheckBox.Checked = Settings.AllowRotate
+        MaskScaleCheckBox.Checked = Settings.AllowScale
     End Sub
     Private Sub OnTextScaleChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles TextScaleCheckBox.CheckedChanged
-        Settings.IsMoving = TextScaleCheckBox.Checked
-        If Settings.IsMoving <> MaskScaleCheckBox.Checked Then MaskScaleCheckBox.Checked = Settings.IsMoving
-        If Settings.IsMoving Then
+        Settings.AllowScale = TextScaleCheckBox.Checked
+        If Settings.AllowScale <> MaskScaleCheckBox.Checked Then MaskScaleCheckBox.Checked = Settings.AllowScale
+        If Settings.AllowScale Then
             _lastActionTime = Now
-            ' Steps 18 and 25 advance to 19 and 26 only when IsMoving is switched on.
+            ' Steps 18 and 25 advance to 19 and 26 only when AllowScale is switched on.
             If _currentStep = 18 Then
                 _currentStep = 19
                 UpdateStepInstructions()
@@ -673,11 +673,11 @@ Partial Public Class MainForm
             MaskScaleCheckBox.BackColor = Control.DefaultBackColor
             TextScaleCheckBox.BackColor = Control.DefaultBackColor
         End If
-        If Settings.IsResizing And Settings.IsMoving Then MaskRotateCheckBox.Checked = False
-        TextRotateMenuItem.Checked = Settings.IsResizing
-        TextScaleMenuItem.Checked = Settings.IsMoving
-        MaskRotateCheckBox.Checked = Settings.IsResizing
-        MaskScaleCheckBox.Checked = Settings.IsMoving
+        If Settings.AllowRotate And Settings.AllowScale Then MaskRotateCheckBox.Checked = False
+        TextRotateMenuItem.Checked = Settings.AllowRotate
+        TextScaleMenuItem.Checked = Settings.AllowScale
+        MaskRotateCheckBox.Checked = Settings.AllowRotate
+        MaskScaleCheckBox.Checked = Settings.AllowScale
     End Sub
     Private Sub StartBackgroundWorker()
         '全画面ボタン
@@ -737,10 +737,10 @@ Partial Public Class MainForm
         image.Dispose()
         Dim gMojiW As Single = 156.35416F
         Dim gmojiTempW As Single = measured.Width
-        ' MaxScale is 156.35416 divided by the measured width of "■" at size 80. A measured width
+        ' FontScale is 156.35416 divided by the measured width of "■" at size 80. A measured width
         ' of 125.08 gives 1.25, which turns a 9 pt default font into 11.25 pt.
-        Settings.MaxScale = gMojiW / gmojiTempW
-        Dim gFontSize As Single = System.Windows.Forms.Control.DefaultFont.Size * Settings.MaxScale
+        Settings.FontScale = gMojiW / gmojiTempW
+        Dim gFontSize As Single = System.Windows.Forms.Control.DefaultFont.Size * Settings.FontScale
         _defaultFont = New Font(System.Windows.Forms.Control.DefaultFont.Name, gFontSize)
     End Sub
 

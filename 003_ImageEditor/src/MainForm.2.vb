@@ -51,7 +51,7 @@ Partial Public Class MainForm
             End
         End If
 
-        If Settings.ShowOutline = True Then
+        If Settings.ShowOnExit = True Then
             ' True when _savedFilePath is not empty. VB string comparison treats Nothing as equal to
             ' "", so a null path is skipped as well.
             If _savedFilePath = "" = False Then
@@ -99,8 +99,8 @@ Partial Public Class MainForm
         _settingsFile.ReadSettings()
         ' Built after ReadSettings so the stored components are used. Color.FromArgb throws if any
         ' component is outside 0..255.
-        Settings.HighlightColor = Color.FromArgb(Settings.HighlightRed, Settings.HighlightGreen, Settings.HighlightBlue)
-        Settings.AlertColor = Color.FromArgb(Settings.AlertRed, Settings.AlertGreen, Settings.AlertBlue)
+        Settings.CaptionFillColor = Color.FromArgb(Settings.CaptionFillRed, Settings.CaptionFillGreen, Settings.CaptionFillBlue)
+        Settings.CaptionOutlineColor = Color.FromArgb(Settings.CaptionOutlineRed, Settings.CaptionOutlineGreen, Settings.CaptionOutlineBlue)
         If Directory.Exists(ImageFolder) = False Then
             Directory.CreateDirectory(ImageFolder)
         End If
@@ -109,7 +109,7 @@ Partial Public Class MainForm
         End If
 
         CreateDefaultFont()
-        Settings.MinScale = 1
+        Settings.LayoutScale = 1
 
         ReadBatchFromFile()
 
@@ -142,9 +142,9 @@ Partial Public Class MainForm
             End If
         End If
 
-        My.Forms.CaptionForm.SetCaption(Settings.MessageTitle)
-        My.Forms.CaptionForm.CaptionBox.Text = Settings.MessageTitle
-        InsertTextBox.Text = Settings.MessageTitle
+        My.Forms.CaptionForm.SetCaption(Settings.CaptionText)
+        My.Forms.CaptionForm.CaptionBox.Text = Settings.CaptionText
+        InsertTextBox.Text = Settings.CaptionText
 
 
         ' Cleared after the restored title is written into InsertTextBox, so the tick handler does
@@ -152,8 +152,8 @@ Partial Public Class MainForm
         _hasPendingTextChange = False
         ' Settings from 0 to 1 map to 0 to 255. CInt rounds half to even, so 0.5 gives 127.5,
         ' stored as 128. A result outside the bar's Minimum..Maximum throws here.
-        ImageOpacityMaxScrollBar.Value = CInt(Settings.DefaultZoom * 255)
-        ImageOpacityMinScrollBar.Value = CInt(Settings.ZoomStep * 255)
+        ImageOpacityMaxScrollBar.Value = CInt(Settings.MaxOpacity * 255)
+        ImageOpacityMinScrollBar.Value = CInt(Settings.MinOpacity * 255)
 
         My.Forms.CaptionForm.ApplyCaption()
 
@@ -189,44 +189,44 @@ Partial Public Class MainForm
         MainImageBox.Image = CType(_sourceImage.Clone(), Image)
         PreviewImageBox.Image = CType(_displayBitmap.Clone(), Image)
 
-        If Settings.StepCount = 0 Then
+        If Settings.SaveFolderMode = 0 Then
             SaveToDesktopRadio.Checked = True
-        ElseIf Settings.StepCount = 1 Then
+        ElseIf Settings.SaveFolderMode = 1 Then
             SaveBesideOriginalRadio.Checked = True
-        ElseIf Settings.StepCount = 2 Then
+        ElseIf Settings.SaveFolderMode = 2 Then
             SaveToFolderRadio.Checked = True
         End If
 
         ' Values 1 and 3 share BlackWhiteBlendRadio and differ only in DarkenCheckBox. Values 0 and 2
         ' disable that checkbox.
-        If Settings.SelectedIndex = 1 Then
+        If Settings.BlendMode = 1 Then
             BlackWhiteBlendRadio.Checked = True
             DarkenCheckBox.Checked = True
-        ElseIf Settings.SelectedIndex = 3 Then
+        ElseIf Settings.BlendMode = 3 Then
             BlackWhiteBlendRadio.Checked = True
             DarkenCheckBox.Checked = False
-        ElseIf Settings.SelectedIndex = 0 Then
+        ElseIf Settings.BlendMode = 0 Then
             NormalBlendRadio.Checked = True
             DarkenCheckBox.Enabled = False
-        ElseIf Settings.SelectedIndex = 2 Then
+        ElseIf Settings.BlendMode = 2 Then
             MultiplyBlendRadio.Checked = True
             DarkenCheckBox.Enabled = False
         End If
-        GuideCheckBox.Checked = Settings.AllowPaste
+        GuideCheckBox.Checked = Settings.BlinkGuide
 
         CheckerboardCheckBox.Checked = True
 
-        InsertTextCheckBox.Checked = Settings.IsReserved
-        TextWatermarkCheckBox.Checked = Settings.IsPinned
-        TextWatermarkCheckBox.Enabled = Settings.IsPinned
+        InsertTextCheckBox.Checked = Settings.InsertCaption
+        TextWatermarkCheckBox.Checked = Settings.TextWatermark
+        TextWatermarkCheckBox.Enabled = Settings.TextWatermark
 
-        _watermarkAfterOpen = Settings.IsPinned
-        OverwriteCheckBox.Checked = Settings.IsInverted
-        ShrinkOnLoadCheckBox.Checked = Settings.AutoSave
-        MinimalCropCheckBox.Checked = Settings.AutoFit
-        FlipOriginalCheckBox.Checked = Settings.IsTransparent
-        TextOpacityScrollBar.Value = Settings.HighlightAlpha
-        ShowOnExitCheckBox.Checked = Settings.ShowOutline
+        _watermarkAfterOpen = Settings.TextWatermark
+        OverwriteCheckBox.Checked = Settings.OverwriteSave
+        ShrinkOnLoadCheckBox.Checked = Settings.ShrinkOnLoad
+        MinimalCropCheckBox.Checked = Settings.MinimalCrop
+        FlipOriginalCheckBox.Checked = Settings.FlipSource
+        TextOpacityScrollBar.Value = Settings.CaptionAlpha
+        ShowOnExitCheckBox.Checked = Settings.ShowOnExit
         ToolTipCheckBox.Checked = Settings.ShowHint
         TopMostCheckBox.Checked = _keepOnTop
 
@@ -234,12 +234,12 @@ Partial Public Class MainForm
         LoadSelectedMask()
         IsAlphaMode = False
         _needsRedraw = True
-        RoughDragCheckBox.Checked = Settings.IsEnabled
-        InvertCheckBox.Checked = Settings.IsPreviewing
-        MirrorCheckBox.Checked = Settings.IsSelecting
-        ExactMatchCheckBox.Checked = Settings.IsCancelled
+        RoughDragCheckBox.Checked = Settings.CoarseDrag
+        InvertCheckBox.Checked = Settings.InvertBlackWhite
+        MirrorCheckBox.Checked = Settings.FlipHorizontal
+        ExactMatchCheckBox.Checked = Settings.ExactFit
         MaskTextBox.Text = Settings.Word
-        FontNameLabel.Text = Settings.Separator
+        FontNameLabel.Text = Settings.WordFontName
 
         If WindowState = FormWindowState.Normal Then
             '次のFormStartPositionと同じ意味。    CenterScreen
@@ -277,7 +277,7 @@ Partial Public Class MainForm
         FitWindowToScreen()
         UpdateScale()
         ApplyScaledLayout()
-        If Settings.IsLoaded Then
+        If Settings.IsFirstRun Then
             CreateDesktopShortcut()
         End If
 
@@ -321,14 +321,14 @@ Partial Public Class MainForm
         _startupDone = True
 
         ' Settings are read a second time here, so values changed during loading are replaced from
-        ' the file before the checkbox is refreshed. Cropping mode then forces IsReserved off and
+        ' the file before the checkbox is refreshed. Cropping mode then forces InsertCaption off and
         ' locks its controls.
         If Settings.IsCropping Then
             _sourcePath = ""
             _settingsFile.ReadSettings()
-            RoughDragCheckBox.Checked = Settings.IsEnabled
-            Settings.IsReserved = False
-            InsertTextCheckBox.Checked = Settings.IsReserved
+            RoughDragCheckBox.Checked = Settings.CoarseDrag
+            Settings.InsertCaption = False
+            InsertTextCheckBox.Checked = Settings.InsertCaption
             InsertTextCheckBox.Enabled = False
             TextOpacityScrollBar.Enabled = False
             ContentPanel2.Visible = False
@@ -390,11 +390,11 @@ Partial Public Class MainForm
         ' MOUSE and is then left alone. Any other value keeps it retrying every tick.
         If _modeApplied = True Then
             If _inputMode = "TOUCH" Then
-                Settings.IsModified = True
+                Settings.TouchPanel = True
                 TouchPanelCheckBox.Checked = True
                 _modeApplied = False
             ElseIf _inputMode = "MOUSE" Then
-                Settings.IsModified = False
+                Settings.TouchPanel = False
                 TouchPanelCheckBox.Checked = False
                 _modeApplied = False
             End If
@@ -406,14 +406,14 @@ Partial Public Class MainForm
         AnimationTimer.Interval = 500
 
         Static _lastAnimateState As Boolean = False
-        ' Parsed as (_lastAnimateState = AllowPaste) = False, so this runs once each time
-        ' AllowPaste changes while not loading. The static starts False, so the first tick with
-        ' AllowPaste on also runs it.
-        If _lastAnimateState = Settings.AllowPaste = False And _isLoading = False Then
+        ' Parsed as (_lastAnimateState = BlinkGuide) = False, so this runs once each time
+        ' BlinkGuide changes while not loading. The static starts False, so the first tick with
+        ' BlinkGuide on also runs it.
+        If _lastAnimateState = Settings.BlinkGuide = False And _isLoading = False Then
 
-            _lastAnimateState = Settings.AllowPaste
+            _lastAnimateState = Settings.BlinkGuide
             UpdateStepInstructions()
-            If Settings.AllowPaste = False Then
+            If Settings.BlinkGuide = False Then
                 _confirmOverwrite = False
                 HighlightLabel.Visible = False
                 LoadSaveTabHighlightLabel.Visible = False
@@ -425,13 +425,13 @@ Partial Public Class MainForm
         End If
         Dim going As Boolean = False
         Static _blinkToggle As Boolean
-        If Settings.AllowPaste = False Then
+        If Settings.BlinkGuide = False Then
         Else
             ' Assigns the negation of the current value, so the blink colour flips on every tick.
             ' At 500 ms each colour shows for half a second.
             _blinkToggle = _blinkToggle = False
             If _confirmOverwrite Then
-                If _isTextDialogOpen Or Settings.AllowPaste = False Then
+                If _isTextDialogOpen Or Settings.BlinkGuide = False Then
                     HighlightLabel.BackColor = System.Windows.Forms.Control.DefaultBackColor
                     NextButton.ForeColor = System.Windows.Forms.Control.DefaultForeColor
                 Else
@@ -443,7 +443,7 @@ Partial Public Class MainForm
                     End If
                 End If
             Else
-                If _isTextDialogOpen Or Settings.AllowPaste = False Then
+                If _isTextDialogOpen Or Settings.BlinkGuide = False Then
                     HighlightLabel.BackColor = System.Windows.Forms.Control.DefaultBackColor
                     LoadSaveTabHighlightLabel.BackColor = System.Windows.Forms.Control.DefaultBackColor
                     NextButton.BackColor = System.Windows.Forms.Control.DefaultBackColor
@@ -514,7 +514,7 @@ Partial Public Class MainForm
         End If
 outerM:
         If going Then
-        ElseIf Settings.IsResizing Or Settings.IsMoving Then
+        ElseIf Settings.AllowRotate Or Settings.AllowScale Then
             Dim bj As Color = System.Windows.Forms.Control.DefaultBackColor
             If _blinkToggle Then bj = Color.Yellow
             Dim bm As Date = Now
@@ -523,19 +523,19 @@ outerM:
             If _currentStep = 15 Or _currentStep = 13 Or _currentStep = 17 Or _currentStep = 19 Then
                 isRepeatStep = True
             End If
-            ' Timeline from _lastActionTime: under 10 seconds, or whenever IsModified is set, the
+            ' Timeline from _lastActionTime: under 10 seconds, or whenever TouchPanel is set, the
             ' pair stays solid yellow. From 10 to 14 seconds it blinks. At 15 seconds or more all
             ' four boxes are unchecked and reset. Steps 13, 15, 17 and 19 renew the time once 10
             ' seconds pass, so they never reach the blink or reset phase.
-            If 経過秒数 < 10 Or Settings.IsModified Then   'ループ開始後10秒間は下に続く
-                If Settings.IsResizing Then
+            If 経過秒数 < 10 Or Settings.TouchPanel Then   'ループ開始後10秒間は下に続く
+                If Settings.AllowRotate Then
                     MaskRotateCheckBox.BackColor = Color.Yellow
                     TextRotateCheckBox.BackColor = Color.Yellow
                     bj = System.Windows.Forms.Control.DefaultBackColor
                     MaskScaleCheckBox.BackColor = bj
                     TextScaleCheckBox.BackColor = bj
                 End If
-                If Settings.IsMoving Then
+                If Settings.AllowScale Then
                     MaskScaleCheckBox.BackColor = Color.Yellow
                     TextScaleCheckBox.BackColor = Color.Yellow
                     bj = System.Windows.Forms.Control.DefaultBackColor
@@ -545,14 +545,14 @@ outerM:
             ElseIf isRepeatStep Then
                 _lastActionTime = Now()
             ElseIf 経過秒数 < 15 Then
-                If Settings.IsResizing Then
+                If Settings.AllowRotate Then
                     MaskRotateCheckBox.BackColor = bj
                     TextRotateCheckBox.BackColor = bj
                     bj = System.Windows.Forms.Control.DefaultBackColor
                     MaskScaleCheckBox.BackColor = bj
                     TextScaleCheckBox.BackColor = bj
                 End If
-                If Settings.IsMoving Then
+                If Settings.AllowScale Then
                     MaskScaleCheckBox.BackColor = bj
                     TextScaleCheckBox.BackColor = bj
                     bj = System.Windows.Forms.Control.DefaultBackColor

@@ -34,16 +34,16 @@ Partial Public Class MainForm
         Static once As Boolean = False
         If Not once Then
             once = True
-            Settings.Cache.LocateColumns(Application.ExecutablePath)
+            Settings.PhotoInfo.LocateColumns(Application.ExecutablePath)
         End If
         Dim loadedBitmap As New Bitmap(10, 10)
         If Not TryLoadBitmap(CStr(imagePath), loadedBitmap) Then Return
         Dim imageWidth As Integer = loadedBitmap.Width
         Dim imageHeight As Integer = loadedBitmap.Height
         Const large_size_comfirm As String = "画像サイズが大きいので、メモリ不足により固まる可能性があります" & vbCrLf & "それでもこの画像を読み込みますか？"
-        If Not Settings.AutoSave Then
+        If Not Settings.ShrinkOnLoad Then
             ' The prompt appears only when the image is both wider than 3000 and taller than 2000.
-            ' AndAlso keeps the message box from showing in any other case. AutoSave skips the
+            ' AndAlso keeps the message box from showing in any other case. ShrinkOnLoad skips the
             ' prompt because the image is shrunk anyway.
             If imageWidth > 3000 And imageHeight > 2000 AndAlso Settings.ShowDialogMessage(large_size_comfirm, MsgBoxStyle.YesNo) = MsgBoxResult.No Then
                 loadedBitmap.Dispose()
@@ -51,8 +51,8 @@ Partial Public Class MainForm
             End If
         End If
         FindViewerInstallations()
-        If Settings.AutoSave Then
-            ' With AutoSave the longer side is capped at 800 and the other side follows the ratio.
+        If Settings.ShrinkOnLoad Then
+            ' With ShrinkOnLoad the longer side is capped at 800 and the other side follows the ratio.
             ' Example: 4000x3000 gives a ratio of 0.75, so the result is 800x600. A 2000x4000
             ' portrait gives a ratio of 2, so the result is 400x800. The Single result is rounded
             ' when it is stored back into the Integer.
@@ -123,7 +123,7 @@ Partial Public Class MainForm
         UpdatePreview()
         RefreshLabels()
         _currentStep = 2
-        If Settings.IsPinned And _currentStep = 21 Then _currentStep = 20
+        If Settings.TextWatermark And _currentStep = 21 Then _currentStep = 20
         HideResultPanels()
         UpdateStepInstructions()
     End Sub
@@ -142,7 +142,7 @@ Partial Public Class MainForm
             BuildOutputPath()
             SaveImageDialog.FileName = _outputFileName
 
-            Select Case Settings.StepCount
+            Select Case Settings.SaveFolderMode
                 Case 0
                     Dim desktop As String = Environment.GetFolderPath(Environment.SpecialFolder.Desktop)
                     'フォルダ指定
@@ -190,7 +190,7 @@ Partial Public Class MainForm
             ' casings such as ".JpG", and ".jpeg", fall to Case Else, and the dialog opens again.
             Dim extension As String = Strings.Right(savePath, 4)
             ' An existing file goes to the Recycle Bin only under a name that is saved below.
-            If Settings.IsInverted AndAlso IO.File.Exists(savePath) AndAlso Array.IndexOf({".BMP", ".bmp", ".Bmp", ".JPG", ".jpg", ".Jpg", ".PNG", ".png", ".Png", ".TIF", ".tif", ".Tif", "TIFF", "tiff", "Tiff", ".GIF", ".gif", ".Gif"}, extension) >= 0 Then
+            If Settings.OverwriteSave AndAlso IO.File.Exists(savePath) AndAlso Array.IndexOf({".BMP", ".bmp", ".Bmp", ".JPG", ".jpg", ".Jpg", ".PNG", ".png", ".Png", ".TIF", ".tif", ".Tif", "TIFF", "tiff", "Tiff", ".GIF", ".gif", ".Gif"}, extension) >= 0 Then
                 My.Computer.FileSystem.DeleteFile(savePath, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.SendToRecycleBin)
             End If
             Select Case extension
@@ -321,10 +321,10 @@ Partial Public Class MainForm
                 Settings.ShowDialogMessage("このﾌｧｲﾙは画像として認識できませんでした")
         End Select
         If isImage Then
-            Settings.HighlightColor = Color.FromArgb(Settings.HighlightRed, Settings.HighlightGreen, Settings.HighlightBlue)
-            Settings.AlertColor = Color.FromArgb(Settings.AlertRed, Settings.AlertGreen, Settings.AlertBlue)
-            My.Forms.CaptionForm.SetCaption(Settings.MessageTitle)
-            My.Forms.CaptionForm.CaptionBox.Text = Settings.MessageTitle
+            Settings.CaptionFillColor = Color.FromArgb(Settings.CaptionFillRed, Settings.CaptionFillGreen, Settings.CaptionFillBlue)
+            Settings.CaptionOutlineColor = Color.FromArgb(Settings.CaptionOutlineRed, Settings.CaptionOutlineGreen, Settings.CaptionOutlineBlue)
+            My.Forms.CaptionForm.SetCaption(Settings.CaptionText)
+            My.Forms.CaptionForm.CaptionBox.Text = Settings.CaptionText
             My.Forms.CaptionForm.ApplyCaption()
             _isAutoProcessing = True
             LoadMaterialImages()
@@ -336,7 +336,7 @@ Partial Public Class MainForm
             Static once As Boolean = False
             If Not once Then
                 once = True
-                Settings.Cache.LocateColumns(Application.ExecutablePath)
+                Settings.PhotoInfo.LocateColumns(Application.ExecutablePath)
             End If
             If Not TryLoadBitmap(imagePath, myBitmap) Then
                 ExitTimer.Enabled = True
@@ -349,8 +349,8 @@ Partial Public Class MainForm
             If imagePath = Settings.BeforeCutPath Then
                 ImageOpacityMinScrollBar.Value = 3
                 ImageOpacityMaxScrollBar.Value = 255
-                Settings.ZoomStep = ImageOpacityMinScrollBar.Value / 255
-                Settings.DefaultZoom = ImageOpacityMaxScrollBar.Value / 255
+                Settings.MinOpacity = ImageOpacityMinScrollBar.Value / 255
+                Settings.MaxOpacity = ImageOpacityMaxScrollBar.Value / 255
                 Settings.IsCropping = True
                 _isAutoProcessing = False
                 Exit Sub
@@ -358,12 +358,12 @@ Partial Public Class MainForm
 
             If Not Settings.IsCropping Then
                 _isLoading2 = False
-                Settings.AutoFit = False
+                Settings.MinimalCrop = False
             End If
 
             Dim imageWidth As Integer = myBitmap.Width
             Dim imageHeight As Integer = myBitmap.Height
-            If Settings.AutoSave Then
+            If Settings.ShrinkOnLoad Then
                 ' This is the same 800-pixel cap as in LoadImage. A 1200x900 image becomes
                 ' 800x600, and images already within 800 keep their size.
                 Dim ratio As Single = imageHeight / imageWidth
@@ -398,7 +398,7 @@ Partial Public Class MainForm
             UpdatePreview()
             RefreshLabels()
             PreviewPicture.Refresh()
-            Settings.IsEnabled = False
+            Settings.CoarseDrag = False
             LoadSelectedMask()
             UpdatePreview()
             ApplyCrop()
@@ -420,7 +420,7 @@ Partial Public Class MainForm
 
             ' In custom-folder mode, Explorer opens the folder each time its file count is a
             ' multiple of 10. The count includes every file there, not only saved cut-outs.
-            If Settings.StepCount = 2 Then
+            If Settings.SaveFolderMode = 2 Then
                 Dim files As String() = Directory.GetFiles(_outputFolder)
                 If (files.Length Mod 10) = 0 Then
                     System.Diagnostics.Process.Start(_outputFolder)
@@ -460,7 +460,7 @@ Partial Public Class MainForm
         ' backslash, because dotPos stays 0 without one.
         baseName = Mid(_sourcePath, sepPos + 1, dotPos - sepPos - 1)
         folder = Mid(_sourcePath, 1, sepPos)
-        If Settings.StepCount = 0 Then
+        If Settings.SaveFolderMode = 0 Then
             folder = Environment.GetFolderPath(Environment.SpecialFolder.Desktop) & "\"
             Dim cropFolder As String = folder & "切り抜き\" & _cropFolderName
             ' An existing crop folder is always used. A missing one is created only during
@@ -472,12 +472,12 @@ Partial Public Class MainForm
                     Directory.CreateDirectory(cropFolder)
                 End If
             End If
-        ElseIf Settings.StepCount = 2 Then
+        ElseIf Settings.SaveFolderMode = 2 Then
             folder = _outputFolder & "\"
         End If
         ' Without numbering, the same name is reused on every save, and the callers send an
         ' existing file to the Recycle Bin before writing.
-        If Settings.IsInverted Then
+        If Settings.OverwriteSave Then
             outPath = folder & baseName & ".png"
             _outputPath = outPath
             _outputFileName = baseName & ".png"
@@ -497,25 +497,25 @@ Partial Public Class MainForm
 #End Region
 #Region "データ保存フォルダ指定"
     ''' <summary>
-    ''' CheckedChanged also fires when an item is unchecked, so StepCount holds whatever the last of
+    ''' CheckedChanged also fires when an item is unchecked, so SaveFolderMode holds whatever the last of
     ''' these handlers set. The modes are 0 for the desktop crop folder, 1 for the source folder and
     ''' 2 for the custom folder.
     ''' </summary>
     Private Sub SetSaveModeSource(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SaveBesideOriginalRadio.CheckedChanged
-        Settings.IsDirty = False
-        Settings.StepCount = 1
+        Settings.SaveToDesktop = False
+        Settings.SaveFolderMode = 1
     End Sub
     Private Sub SetSaveModeDesktop(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SaveToDesktopRadio.CheckedChanged
-        Settings.IsDirty = True
-        Settings.StepCount = 0
+        Settings.SaveToDesktop = True
+        Settings.SaveFolderMode = 0
     End Sub
     Private Sub SetSaveModeCustom(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SaveToFolderRadio.CheckedChanged
-        Settings.StepCount = 2
+        Settings.SaveFolderMode = 2
     End Sub
 
     Private Sub OnOpenFolderClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OpenFolderButton.Click
         Dim folder As String = Environment.GetFolderPath(Environment.SpecialFolder.MyPictures)
-        Select Case Settings.StepCount
+        Select Case Settings.SaveFolderMode
             Case 0
                 folder = Environment.GetFolderPath(Environment.SpecialFolder.Desktop)
                 Dim cropFolder As String = folder & "\切り抜き\" & _cropFolderName
@@ -602,7 +602,7 @@ Do_1:
             If entry <> "END" Then
                 GoTo Do_1
             End If
-            Input(fileNumber, Settings.PendingCount)
+            Input(fileNumber, Settings.BatchOffset)
 
             FileClose(fileNumber)
             If _batchCount = 0 Then
@@ -665,7 +665,7 @@ Do_1:
             End If
             line = reader.ReadLine
             ' Val takes the leading number of the line, and text without one gives 0.
-            Settings.PendingCount = Val(line)
+            Settings.BatchOffset = Val(line)
             reader.Close()
             If _batchCount = 0 Then
                 _isBatchRun = False

@@ -121,29 +121,29 @@ Partial Public Class MainForm
         Dim unitScale As Single
 
         unitScale = (256 / PreviewImageBox.Width)
-        Settings.PreviewWidth = (PreviewImageBox.Width / 2) * unitScale
-        Settings.PreviewHeight = (PreviewImageBox.Height / 2) * unitScale
-        Settings.FrameWidth = Settings.PreviewWidth
-        Settings.FrameHeight = Settings.PreviewHeight
-        Settings.Mode = 0
+        Settings.MaskCenterX = (PreviewImageBox.Width / 2) * unitScale
+        Settings.MaskCenterY = (PreviewImageBox.Height / 2) * unitScale
+        Settings.MaskRadiusX = Settings.MaskCenterX
+        Settings.MaskRadiusY = Settings.MaskCenterY
+        Settings.MaskAngle = 0
 
         ' Frame values keep the source aspect, while the shorter Preview side is raised to match
         ' the longer one. Example: box 512 x 512 and source 800 x 400 give unitScale = 0.5, Frame
         ' 128 x 64 and Preview 128 x 128.
         If _sourceImage.Width >= _sourceImage.Height Then
-            Settings.PreviewWidth = (PreviewImageBox.Width / 2) * unitScale
-            Settings.PreviewHeight = (PreviewImageBox.Height / 2) * (_sourceImage.Height / _sourceImage.Width) * unitScale
-            Settings.FrameWidth = Settings.PreviewWidth
-            Settings.FrameHeight = Settings.PreviewHeight
-            ' (a - b) / 2 * 2 equals a - b under floating division, so PreviewHeight ends equal to
-            ' PreviewWidth.
-            Settings.PreviewHeight += (Settings.PreviewWidth - Settings.PreviewHeight) / 2 * 2
+            Settings.MaskCenterX = (PreviewImageBox.Width / 2) * unitScale
+            Settings.MaskCenterY = (PreviewImageBox.Height / 2) * (_sourceImage.Height / _sourceImage.Width) * unitScale
+            Settings.MaskRadiusX = Settings.MaskCenterX
+            Settings.MaskRadiusY = Settings.MaskCenterY
+            ' (a - b) / 2 * 2 equals a - b under floating division, so MaskCenterY ends equal to
+            ' MaskCenterX.
+            Settings.MaskCenterY += (Settings.MaskCenterX - Settings.MaskCenterY) / 2 * 2
         Else
-            Settings.PreviewWidth = (PreviewImageBox.Height / 2) * (_sourceImage.Width / _sourceImage.Height) * unitScale
-            Settings.PreviewHeight = (PreviewImageBox.Width / 2) * unitScale
-            Settings.FrameWidth = Settings.PreviewWidth
-            Settings.FrameHeight = Settings.PreviewHeight
-            Settings.PreviewWidth += (Settings.PreviewHeight - Settings.PreviewWidth) / 2 * 2
+            Settings.MaskCenterX = (PreviewImageBox.Height / 2) * (_sourceImage.Width / _sourceImage.Height) * unitScale
+            Settings.MaskCenterY = (PreviewImageBox.Width / 2) * unitScale
+            Settings.MaskRadiusX = Settings.MaskCenterX
+            Settings.MaskRadiusY = Settings.MaskCenterY
+            Settings.MaskCenterX += (Settings.MaskCenterY - Settings.MaskCenterX) / 2 * 2
         End If
     End Sub
 
@@ -186,7 +186,7 @@ Partial Public Class MainForm
             RestoreTopMost()
             Exit Sub
         End If
-        Settings.LastError = maskPath
+        Settings.MaskFile = maskPath
 
         ' The mask is drawn stretched to the size of _baseBitmap. The loaded bitmap is then
         ' disposed, which releases the file that Bitmap.FromFile keeps open.
@@ -200,9 +200,9 @@ Partial Public Class MainForm
         maskSource.Dispose()
         stretched.Dispose()
 
-        ' Quality is reset to 0 so that preset 0 is applied for the new mask.
-        Settings.Quality = 0
-        If Settings.Quality = 0 Then SelectPreset0(sender, Nothing)
+        ' ShapeIndex is reset to 0 so that preset 0 is applied for the new mask.
+        Settings.ShapeIndex = 0
+        If Settings.ShapeIndex = 0 Then SelectPreset0(sender, Nothing)
 
         RenderOverlays()
         UpdatePreview()
@@ -219,11 +219,11 @@ Partial Public Class MainForm
 
     Private Sub OnInvertChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles InvertCheckBox.CheckedChanged
 
-        Settings.IsPreviewing = InvertCheckBox.Checked
+        Settings.InvertBlackWhite = InvertCheckBox.Checked
         ' Mirrored before the initialising check, so the menu item follows the checkbox even
         ' during start-up.
-        If Settings.IsPreviewing <> InvertMenuItem.Checked Then
-            InvertMenuItem.Checked = Settings.IsPreviewing
+        If Settings.InvertBlackWhite <> InvertMenuItem.Checked Then
+            InvertMenuItem.Checked = Settings.InvertBlackWhite
         End If
 
         If _isAutoProcessing = True Then Exit Sub
@@ -285,10 +285,10 @@ Partial Public Class MainForm
         Dim thumbHeight As Integer
         Dim measuredHeight As Integer
 
-        ' Skipped only while initialising and busy, unless Quality is 100.
+        ' Skipped only while initialising and busy, unless ShapeIndex is 100.
         If _isAutoProcessing = True Then
             If _isBusy = True Then
-                If Settings.Quality <> 100 Then Exit Sub
+                If Settings.ShapeIndex <> 100 Then Exit Sub
             End If
         End If
 
@@ -316,10 +316,10 @@ Partial Public Class MainForm
             End If
         Next
 
-        Settings.Step = lineBreaks + 1
+        Settings.WordLineCount = lineBreaks + 1
 
         pointSize = 1024
-        textFont = New Font(Settings.Separator, pointSize)
+        textFont = New Font(Settings.WordFontName, pointSize)
 
         p_temp = longestLine + lineBreaks + 1
         ' The font size is 1024 divided by (longest line + line count) once that sum exceeds 6,
@@ -352,7 +352,7 @@ Partial Public Class MainForm
 
         tempbmp.Dispose()
 
-        If Settings.Quality = 100 Then LoadSelectedMask()
+        If Settings.ShapeIndex = 100 Then LoadSelectedMask()
 
         thumbLeft = TextMaskBox.Left
         thumbTop = TextMaskBox.Top
@@ -414,7 +414,7 @@ Partial Public Class MainForm
         If p_temp > 6 Then temp = CType(temp / p_temp, Integer)
         If temp < 12 Then temp = 12
 
-        textFont = New Font(Settings.Separator, temp)
+        textFont = New Font(Settings.WordFontName, temp)
 
         textFont.Dispose()
         Call ApplyFontStyle(temp, textFont)
@@ -500,12 +500,12 @@ Partial Public Class MainForm
             End If
         Next
 
-        Settings.Step = lineBreaks + 1
+        Settings.WordLineCount = lineBreaks + 1
         p_temp = longestLine + lineBreaks + 1
         pointSize = 256
         If p_temp > 6 Then pointSize = CType(pointSize / p_temp, Integer)
         If pointSize < 12 Then pointSize = 12
-        textFont = New Font(Settings.Separator, pointSize)
+        textFont = New Font(Settings.WordFontName, pointSize)
         textFont.Dispose()
         Call ApplyFontStyle(pointSize, textFont)
 
@@ -700,18 +700,18 @@ here1:
     End Sub
 
     ''' <summary>
-    ''' Bold comes from ShowGrid, italic from IsDragging and underline from IsDropped, as ChooseFont
-    ''' stores them; strikeout is never applied. Settings.Separator holds the font family name.
+    ''' Bold comes from WordBold, italic from WordItalic and underline from WordUnderline, as ChooseFont
+    ''' stores them; strikeout is never applied. Settings.WordFontName holds the font family name.
     ''' </summary>
     Private Sub ApplyFontStyle(ByVal fontSize As Integer, ByRef targetFont As Font)
         Dim bold As Boolean
         Dim italic As Boolean, underline As Boolean
         Dim fontName As String
-        bold = Settings.ShowGrid
-        italic = Settings.IsDragging
-        underline = Settings.IsDropped
+        bold = Settings.WordBold
+        italic = Settings.WordItalic
+        underline = Settings.WordUnderline
 
-        fontName = Settings.Separator
+        fontName = Settings.WordFontName
 
         If bold = True Then
             If italic = True Then
@@ -761,16 +761,16 @@ here1:
         End If
 
         ' These settings are written before RenderTextPreview, which reads them.
-        Settings.Separator = FontChooser.Font.Name
-        FontNameLabel.Text = Settings.Separator
+        Settings.WordFontName = FontChooser.Font.Name
+        FontNameLabel.Text = Settings.WordFontName
         ' Strikeout is cleared for the text box and not kept in Settings, so it never reaches the
         ' rendered text.
         boxStyle = FontChooser.Font.Style And Not FontStyle.Strikeout
-        MaskTextBox.Font = New Font(Settings.Separator, MaskTextBox.Font.Size, boxStyle)
+        MaskTextBox.Font = New Font(Settings.WordFontName, MaskTextBox.Font.Size, boxStyle)
 
-        Settings.ShowGrid = FontChooser.Font.Bold
-        Settings.IsDragging = FontChooser.Font.Italic
-        Settings.IsDropped = FontChooser.Font.Underline
+        Settings.WordBold = FontChooser.Font.Bold
+        Settings.WordItalic = FontChooser.Font.Italic
+        Settings.WordUnderline = FontChooser.Font.Underline
 
         RenderTextPreview()
         _fadeSteps = 10
@@ -813,7 +813,7 @@ here1:
     End Sub
 
     ''' <summary>
-    ''' BoxWidth and BoxHeight are the right and bottom edge coordinates, not sizes, and the drag
+    ''' CropRight and CropBottom are the right and bottom edge coordinates, not sizes, and the drag
     ''' code moves them as edges. Example: a preview 512 wide and a hover box of 512 x 384 give a
     ''' box from 0,0 to 256,192.
     ''' </summary>
@@ -821,10 +821,10 @@ here1:
         Dim unitScale As Single
 
         unitScale = (256 / PreviewImageBox.Width)
-        Settings.BoxWidth = HoverPictureBox.Width * unitScale
-        Settings.BoxX = 0
-        Settings.BoxY = 0
-        Settings.BoxHeight = HoverPictureBox.Height * unitScale
+        Settings.CropRight = HoverPictureBox.Width * unitScale
+        Settings.CropLeft = 0
+        Settings.CropTop = 0
+        Settings.CropBottom = HoverPictureBox.Height * unitScale
     End Sub
 
     Private Sub OnPreviewShown(ByVal sender As Object, ByVal e As System.EventArgs) Handles HoverPictureBox.MouseEnter
@@ -852,7 +852,7 @@ here1:
         Dim unitScale As Single
         Dim pointerX As Integer
 
-        If Settings.AutoFit = True Then Exit Sub
+        If Settings.MinimalCrop = True Then Exit Sub
 
         ' Recorded before the button checks, so both hover and drag update the last position.
         _lastMouseX = e.X
@@ -868,14 +868,14 @@ here1:
             Dim dirY As Integer
             ' Int(x / 8 * 8) is just the floor of x, since / is floating division. dirX is +1
             ' right of the centre and -1 left of it; dirY is likewise +1 below and -1 above.
-            dirX = -Math.Sign(Int(((Settings.BoxWidth + Settings.BoxX) / 2 - pointerX) / 8 * 8))
-            dirY = -Math.Sign(Int(((Settings.BoxY + Settings.BoxHeight) / 2 - pointerY) / 8 * 8))
+            dirX = -Math.Sign(Int(((Settings.CropRight + Settings.CropLeft) / 2 - pointerX) / 8 * 8))
+            dirY = -Math.Sign(Int(((Settings.CropTop + Settings.CropBottom) / 2 - pointerY) / 8 * 8))
 
             Dim distX As Integer
             Dim distY As Integer
 
-            distX = Math.Abs(Int(((Settings.BoxWidth + Settings.BoxX) / 2 - pointerX) / 8 * 8))
-            distY = Math.Abs(Int(((Settings.BoxY + Settings.BoxHeight) / 2 - pointerY) / 8 * 8))
+            distX = Math.Abs(Int(((Settings.CropRight + Settings.CropLeft) / 2 - pointerX) / 8 * 8))
+            distY = Math.Abs(Int(((Settings.CropTop + Settings.CropBottom) / 2 - pointerY) / 8 * 8))
 
             ' Within 20 of the centre on either axis, the nearer edge is picked (5 top, 6 bottom,
             ' 7 left, 8 right). Elsewhere a corner is picked (1 top-left, 2 top-right, 3
@@ -932,25 +932,25 @@ here1:
             Case 0
                 Exit Sub
             Case 1
-                If Settings.BoxWidth > pointerX + 4 Then Settings.BoxX = pointerX
-                If Settings.BoxHeight >= pointerY + 4 Then Settings.BoxY = pointerY
+                If Settings.CropRight > pointerX + 4 Then Settings.CropLeft = pointerX
+                If Settings.CropBottom >= pointerY + 4 Then Settings.CropTop = pointerY
             Case 2
-                If Settings.BoxHeight >= pointerY + 4 Then Settings.BoxY = pointerY
-                If Settings.BoxX <= pointerX - 4 Then Settings.BoxWidth = pointerX
+                If Settings.CropBottom >= pointerY + 4 Then Settings.CropTop = pointerY
+                If Settings.CropLeft <= pointerX - 4 Then Settings.CropRight = pointerX
             Case 3
-                If Settings.BoxWidth > pointerX + 4 Then Settings.BoxX = pointerX
-                If Settings.BoxY < pointerY - 4 Then Settings.BoxHeight = pointerY
+                If Settings.CropRight > pointerX + 4 Then Settings.CropLeft = pointerX
+                If Settings.CropTop < pointerY - 4 Then Settings.CropBottom = pointerY
             Case 4
-                If Settings.BoxX <= pointerX - 4 Then Settings.BoxWidth = pointerX
-                If Settings.BoxY < pointerY - 4 Then Settings.BoxHeight = pointerY
+                If Settings.CropLeft <= pointerX - 4 Then Settings.CropRight = pointerX
+                If Settings.CropTop < pointerY - 4 Then Settings.CropBottom = pointerY
             Case 5
-                If Settings.BoxHeight >= pointerY + 4 Then Settings.BoxY = pointerY
+                If Settings.CropBottom >= pointerY + 4 Then Settings.CropTop = pointerY
             Case 6
-                If Settings.BoxY < pointerY - 4 Then Settings.BoxHeight = pointerY
+                If Settings.CropTop < pointerY - 4 Then Settings.CropBottom = pointerY
             Case 7
-                If Settings.BoxWidth > pointerX + 4 Then Settings.BoxX = pointerX
+                If Settings.CropRight > pointerX + 4 Then Settings.CropLeft = pointerX
             Case 8
-                If Settings.BoxX <= pointerX - 4 Then Settings.BoxWidth = pointerX
+                If Settings.CropLeft <= pointerX - 4 Then Settings.CropRight = pointerX
         End Select
 
         ClampSelection()
