@@ -256,15 +256,15 @@ ExeFound:
     End Sub
 
     '<---------------- フォルダ内の該当ファイルを順に実行するサブ ----------------->
-    Private Sub SonzaiChk(ByVal LoopFile As Object)
+    Private Sub RunFolder(ByVal LoopFile As Object)
 
         Dim FolderName As String()
         FolderName = System.IO.Directory.GetDirectories(LoopFile)
 
-        ' If any subfolder exists, FolderChk takes over and the files directly in this folder are
+        ' If any subfolder exists, RunFolderTree takes over and the files directly in this folder are
         ' not run here.
         If FolderName.Length >= 1 Then
-            FolderChk(LoopFile)
+            RunFolderTree(LoopFile)
             Exit Sub
         End If
 
@@ -275,7 +275,7 @@ ExeFound:
     End Sub
 
     '<---------------- サブフォルダも含め、フォルダ内の該当ファイルを順に実行するサブ ----------------->
-    Private Sub FolderChk(ByVal LoopFile As Object)
+    Private Sub RunFolderTree(ByVal LoopFile As Object)
 
         FileListRun(System.IO.Directory.GetFiles(LoopFile, "*", System.IO.SearchOption.AllDirectories))
 
@@ -481,7 +481,7 @@ TryNext:
 
         '----- フオルダの場合は中のファイルを順に実行
         If FolderGiven = True Then
-            SonzaiChk(LoopFile)
+            RunFolder(LoopFile)
         Else
             '------ ファイルの場合は1回だけ実行
             ExeRun(LoopFile)
