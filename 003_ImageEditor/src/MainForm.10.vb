@@ -113,10 +113,10 @@ Partial Public Class MainForm
                     MaskScaleCheckBox.Checked = False
                 End If
                 With HighlightLabel
-                    .Top = HoverPictureBox.Top - margin
-                    .Left = HoverPictureBox.Left - margin
-                    .Width = HoverPictureBox.Width + margin * 2
-                    .Height = HoverPictureBox.Height + margin * 2
+                    .Top = CroppedImageBox.Top - margin
+                    .Left = CroppedImageBox.Left - margin
+                    .Width = CroppedImageBox.Width + margin * 2
+                    .Height = CroppedImageBox.Height + margin * 2
                     .Visible = True
                 End With
                 message = "型で切り抜いた画像の使用する範囲をドラッグして選択して下さい"
@@ -150,13 +150,13 @@ Partial Public Class MainForm
                     MainTabs.SelectedTab = MaskTab
                 End If
                 With MaskTabHighlightLabel
-                    .Top = ThumbnailBox1.Top - margin
-                    .Left = ThumbnailBox1.Left - margin
-                    ' The frame spans from ThumbnailBox1 to the far edge of ThumbnailBox4 plus
+                    .Top = MaskThumbnail1.Top - margin
+                    .Left = MaskThumbnail1.Left - margin
+                    ' The frame spans from MaskThumbnail1 to the far edge of MaskThumbnail4 plus
                     ' margins. Example: box 1 at 10, box 4 at 200 and 60 wide, margin 8 give a
                     ' width of 266.
-                    .Width = ThumbnailBox4.Left - ThumbnailBox1.Left + ThumbnailBox4.Width + margin * 2
-                    .Height = ThumbnailBox4.Top - ThumbnailBox1.Top + ThumbnailBox4.Height + margin * 2
+                    .Width = MaskThumbnail4.Left - MaskThumbnail1.Left + MaskThumbnail4.Width + margin * 2
+                    .Height = MaskThumbnail4.Top - MaskThumbnail1.Top + MaskThumbnail4.Height + margin * 2
                     .Visible = True
                 End With
                 message = "切り抜きに使うマスクを選択して下さい"
@@ -195,7 +195,7 @@ Partial Public Class MainForm
                 message = "切り抜いた画像上に重ねる文字を設定します　文字を合成しないのなら「次へ」をクリックして下さい"
                 GoTo 6
             Case 10
-                ' Step 10 shares the text-drag hint at label 3 and then highlights PreviewPicture.
+                ' Step 10 shares the text-drag hint at label 3 and then highlights FinalImageBox.
                 GoTo 3
             Case 16
                 MainTabs.SelectedTab = LoadSaveTab
@@ -248,12 +248,12 @@ Partial Public Class MainForm
                 GoTo 6
         End Select
         ' Reached only by steps 3, 13 and 15, which leave the Select without a GoTo; they
-        ' highlight PreviewImageBox.
+        ' highlight MaskOverlayBox.
         With HighlightLabel
-            .Top = PreviewImageBox.Top - margin
-            .Left = PreviewImageBox.Left - margin
-            .Width = PreviewImageBox.Width + margin * 2
-            .Height = PreviewImageBox.Height + margin * 2
+            .Top = MaskOverlayBox.Top - margin
+            .Left = MaskOverlayBox.Left - margin
+            .Width = MaskOverlayBox.Width + margin * 2
+            .Height = MaskOverlayBox.Height + margin * 2
             .Visible = True
         End With
         ' Jumps over labels 3, 4, 7 and 2 so only the common tail runs.
@@ -279,10 +279,10 @@ Partial Public Class MainForm
             End If
         End If
 4:      With HighlightLabel
-            .Top = PreviewPicture.Top - margin
-            .Left = PreviewPicture.Left - margin
-            .Width = PreviewPicture.Width + margin * 2
-            .Height = PreviewPicture.Height + margin * 2
+            .Top = FinalImageBox.Top - margin
+            .Left = FinalImageBox.Left - margin
+            .Width = FinalImageBox.Width + margin * 2
+            .Height = FinalImageBox.Height + margin * 2
             .Visible = True
         End With
         GoTo 6
@@ -355,18 +355,18 @@ Partial Public Class MainForm
         ' Each box gets its own clone, so disposing canvas afterwards leaves the shown images
         ' intact.
         MainImageBox.Image = canvas.Clone
-        PreviewImageBox.Image = canvas.Clone
+        MaskOverlayBox.Image = canvas.Clone
         g.Dispose()
         canvas.Dispose()
         canvas = New Bitmap(newWidth, newHeight)
         g = Graphics.FromImage(canvas)
         g.DrawImage(_backupImage, 0, 0, newWidth, newHeight)
         g.Dispose()
-        HoverPictureBox.Image = canvas.Clone
+        CroppedImageBox.Image = canvas.Clone
         canvas.Dispose()
         MainImageBox.Refresh()
-        PreviewImageBox.Refresh()
-        HoverPictureBox.Refresh()
+        MaskOverlayBox.Refresh()
+        CroppedImageBox.Refresh()
     End Sub
     ''' <summary>
     ''' Same sizing as ResizeImagePreviews, but the third box shows overlay instead of _backupImage;
@@ -389,18 +389,18 @@ Partial Public Class MainForm
         g = Graphics.FromImage(canvas)
         g.DrawImage(_displayBitmap, 0, 0, newWidth, newHeight)
         MainImageBox.Image = canvas.Clone
-        PreviewImageBox.Image = canvas.Clone
+        MaskOverlayBox.Image = canvas.Clone
         g.Dispose()
         canvas.Dispose()
         canvas = New Bitmap(newWidth, newHeight)
         g = Graphics.FromImage(canvas)
         g.DrawImage(overlay, 0, 0, newWidth, newHeight)
         g.Dispose()
-        HoverPictureBox.Image = canvas.Clone
+        CroppedImageBox.Image = canvas.Clone
         canvas.Dispose()
         MainImageBox.Refresh()
-        PreviewImageBox.Refresh()
-        HoverPictureBox.Refresh()
+        MaskOverlayBox.Refresh()
+        CroppedImageBox.Refresh()
     End Sub
     Private Sub OnPreviewResized(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ShrinkButton.Click
         ResizeImagePreviews()
@@ -411,7 +411,7 @@ Partial Public Class MainForm
         _settingsFile.VerifyRoundTrip(sample, verified)
         _settingsFile.VerifyRoundTrip(Settings.Word, verified)
     End Sub
-    Private Sub OnPreviewPaint2(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles MyBase.Paint
+    Private Sub OnFormPaint(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles MyBase.Paint
         Dim x, y, w, h As Integer
         x = MainImageBox.Left
         y = MainImageBox.Top
@@ -420,20 +420,20 @@ Partial Public Class MainForm
         ' The rectangle covers x-1 to x+w, one pixel outside the box on every side; a box at 10
         ' that is 100 wide gets lines at 9 and 110.
         e.Graphics.DrawRectangle(System.Drawing.Pens.Gray, x - 1, y - 1, w + 1, h + 1)
-        x = PreviewImageBox.Left
-        y = PreviewImageBox.Top
-        w = PreviewImageBox.Width
-        h = PreviewImageBox.Height
+        x = MaskOverlayBox.Left
+        y = MaskOverlayBox.Top
+        w = MaskOverlayBox.Width
+        h = MaskOverlayBox.Height
         e.Graphics.DrawRectangle(System.Drawing.Pens.Gray, x - 1, y - 1, w + 1, h + 1)
-        x = HoverPictureBox.Left
-        y = HoverPictureBox.Top
-        w = HoverPictureBox.Width
-        h = HoverPictureBox.Height
+        x = CroppedImageBox.Left
+        y = CroppedImageBox.Top
+        w = CroppedImageBox.Width
+        h = CroppedImageBox.Height
         e.Graphics.DrawRectangle(System.Drawing.Pens.Gray, x - 1, y - 1, w + 1, h + 1)
-        x = PreviewPicture.Left
-        y = PreviewPicture.Top
-        w = PreviewPicture.Width
-        h = PreviewPicture.Height
+        x = FinalImageBox.Left
+        y = FinalImageBox.Top
+        w = FinalImageBox.Width
+        h = FinalImageBox.Height
         e.Graphics.DrawRectangle(System.Drawing.Pens.Gray, x - 1, y - 1, w + 1, h + 1)
     End Sub
     Private Sub OnExactMatchChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExactMatchCheckBox.CheckedChanged
@@ -471,7 +471,7 @@ Partial Public Class MainForm
         Call RefreshLabels()
         ResizeImagePreviews()
     End Sub
-    Private Sub OnPreviewMouseUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PreviewPicture.MouseUp
+    Private Sub OnFinalImageMouseUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles FinalImageBox.MouseUp
         SkipFontFit = False
         ' A right-button press released where it started opens the context menu and leaves the
         ' guide step unchanged.
@@ -519,7 +519,7 @@ Partial Public Class MainForm
         End If
         Call HideResultPanels()
         Call RenderRotation()
-        PreviewPicture.Refresh()
+        FinalImageBox.Refresh()
     End Sub
     Private Sub OnInsertTextClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles InsertTextButton.Click
         Dim previousText As String = GuideLabel.Text
@@ -545,7 +545,7 @@ Partial Public Class MainForm
         Call UpdatePreview()
         Call ApplyCrop()
         Call RefreshLabels()
-        PreviewPicture.Refresh()
+        FinalImageBox.Refresh()
         Settings.ShowMessage = False
         Call RestoreTopMost()
         ' Only steps 7, 8 and 9 advance the guide; from any other step the previous guide text is
@@ -596,15 +596,15 @@ Partial Public Class MainForm
         Dim wide As Boolean = False '長い辺を基準にする
         If RegionImage.Width >= RegionImage.Height Then wide = True
         Dim scale As Single
-        ' scale maps PreviewPicture pixels onto a 256-unit space; a 256 px wide PreviewPicture
+        ' scale maps FinalImageBox pixels onto a 256-unit space; a 256 px wide FinalImageBox
         ' gives 1.
-        scale = 256 / PreviewPicture.Width
+        scale = 256 / FinalImageBox.Width
         '補間前の大きさ
         srcWidth = RegionImage.Width
         srcHeight = RegionImage.Height
         Dim typeX, typeY As Object
-        typeX = PreviewImageBox.Width / 2 * scale   '補間後の型の大きさx
-        typeY = PreviewImageBox.Height / 2 * scale  '補間後の型の大きさy
+        typeX = MaskOverlayBox.Width / 2 * scale   '補間後の型の大きさx
+        typeY = MaskOverlayBox.Height / 2 * scale  '補間後の型の大きさy
         Dim typeX2 As Object = typeX
         Dim typeY2 As Object = typeY
         If wide = True Then
@@ -614,25 +614,25 @@ Partial Public Class MainForm
             sizeX2 = typeX2
             sizeY2 = typeY2
             '拡大率を求める
-            sizeX = sizeX * srcWidth / PreviewImageBox.Width / scale
-            sizeY = sizeY * srcWidth / PreviewImageBox.Width / scale
-            sizeX2 = sizeX2 * srcWidth / PreviewImageBox.Width / scale
-            sizeY2 = sizeY2 * srcWidth / PreviewImageBox.Width / scale
+            sizeX = sizeX * srcWidth / MaskOverlayBox.Width / scale
+            sizeY = sizeY * srcWidth / MaskOverlayBox.Width / scale
+            sizeX2 = sizeX2 * srcWidth / MaskOverlayBox.Width / scale
+            sizeY2 = sizeY2 * srcWidth / MaskOverlayBox.Width / scale
             sizeY = sizeY - (srcWidth - srcHeight) / 2
             'マスク座標
-            maskX1 = _cornerX1 * srcWidth / PreviewImageBox.Width / scale
-            maskX2 = _cornerX2 * srcWidth / PreviewImageBox.Width / scale
-            maskX3 = _cornerX3 * srcWidth / PreviewImageBox.Width / scale
-            maskX4 = _cornerX4 * srcWidth / PreviewImageBox.Width / scale
+            maskX1 = _cornerX1 * srcWidth / MaskOverlayBox.Width / scale
+            maskX2 = _cornerX2 * srcWidth / MaskOverlayBox.Width / scale
+            maskX3 = _cornerX3 * srcWidth / MaskOverlayBox.Width / scale
+            maskX4 = _cornerX4 * srcWidth / MaskOverlayBox.Width / scale
             ' In the wide branch every coordinate is scaled by srcWidth over the preview width,
             ' and y is shifted up by half the width-height difference so the image sits centered
             ' in the square preview. Example: RegionImage 1000x600 with both previews 256 wide
             ' gives scale 1 and factor 3.90625; a handle at y 128 maps to 128*3.90625-200 = 300,
             ' the middle row.
-            maskY1 = _cornerY1 * srcWidth / PreviewImageBox.Width / scale - (srcWidth - srcHeight) / 2
-            maskY2 = _cornerY2 * srcWidth / PreviewImageBox.Width / scale - (srcWidth - srcHeight) / 2
-            maskY3 = _cornerY3 * srcWidth / PreviewImageBox.Width / scale - (srcWidth - srcHeight) / 2
-            maskY4 = _cornerY4 * srcWidth / PreviewImageBox.Width / scale - (srcWidth - srcHeight) / 2
+            maskY1 = _cornerY1 * srcWidth / MaskOverlayBox.Width / scale - (srcWidth - srcHeight) / 2
+            maskY2 = _cornerY2 * srcWidth / MaskOverlayBox.Width / scale - (srcWidth - srcHeight) / 2
+            maskY3 = _cornerY3 * srcWidth / MaskOverlayBox.Width / scale - (srcWidth - srcHeight) / 2
+            maskY4 = _cornerY4 * srcWidth / MaskOverlayBox.Width / scale - (srcWidth - srcHeight) / 2
         Else
             '長方形
             sizeX = typeX
@@ -640,20 +640,20 @@ Partial Public Class MainForm
             sizeX2 = typeX2
             sizeY2 = typeY2
             '拡大率を求める
-            sizeX = sizeX * srcHeight / PreviewImageBox.Height / scale
-            sizeY = sizeY * srcHeight / PreviewImageBox.Height / scale
-            sizeX2 = sizeX2 * srcHeight / PreviewImageBox.Height / scale
-            sizeY2 = sizeY2 * srcHeight / PreviewImageBox.Height / scale
+            sizeX = sizeX * srcHeight / MaskOverlayBox.Height / scale
+            sizeY = sizeY * srcHeight / MaskOverlayBox.Height / scale
+            sizeX2 = sizeX2 * srcHeight / MaskOverlayBox.Height / scale
+            sizeY2 = sizeY2 * srcHeight / MaskOverlayBox.Height / scale
             sizeX = sizeX - (srcHeight - srcWidth) / 2
             'マスク座標
-            maskX1 = _cornerX1 * srcHeight / PreviewImageBox.Height / scale - (srcHeight - srcWidth) / 2
-            maskX2 = _cornerX2 * srcHeight / PreviewImageBox.Height / scale - (srcHeight - srcWidth) / 2
-            maskX3 = _cornerX3 * srcHeight / PreviewImageBox.Height / scale - (srcHeight - srcWidth) / 2
-            maskX4 = _cornerX4 * srcHeight / PreviewImageBox.Height / scale - (srcHeight - srcWidth) / 2
-            maskY1 = _cornerY1 * srcHeight / PreviewImageBox.Height / scale
-            maskY2 = _cornerY2 * srcHeight / PreviewImageBox.Height / scale
-            maskY3 = _cornerY3 * srcHeight / PreviewImageBox.Height / scale
-            maskY4 = _cornerY4 * srcHeight / PreviewImageBox.Height / scale
+            maskX1 = _cornerX1 * srcHeight / MaskOverlayBox.Height / scale - (srcHeight - srcWidth) / 2
+            maskX2 = _cornerX2 * srcHeight / MaskOverlayBox.Height / scale - (srcHeight - srcWidth) / 2
+            maskX3 = _cornerX3 * srcHeight / MaskOverlayBox.Height / scale - (srcHeight - srcWidth) / 2
+            maskX4 = _cornerX4 * srcHeight / MaskOverlayBox.Height / scale - (srcHeight - srcWidth) / 2
+            maskY1 = _cornerY1 * srcHeight / MaskOverlayBox.Height / scale
+            maskY2 = _cornerY2 * srcHeight / MaskOverlayBox.Height / scale
+            maskY3 = _cornerY3 * srcHeight / MaskOverlayBox.Height / scale
+            maskY4 = _cornerY4 * srcHeight / MaskOverlayBox.Height / scale
         End If
         ' Draws in place onto RegionImage; each call adds to what is already there.
         Dim g As Graphics = Graphics.FromImage(RegionImage)
@@ -671,8 +671,8 @@ Partial Public Class MainForm
     End Sub
     Private Sub OnOverlayRefresh(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ZoomInButton.Click
         DrawMaskOverlay()
-        PreviewPicture.Image = RegionImage
-        PreviewPicture.Refresh()
+        FinalImageBox.Image = RegionImage
+        FinalImageBox.Refresh()
     End Sub
     Private Sub OnInsertTextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles InsertTextCheckBox.CheckedChanged
         Settings.InsertCaption = InsertTextCheckBox.Checked
@@ -681,7 +681,7 @@ Partial Public Class MainForm
         Call UpdatePreview()
         Call ApplyCrop()
         Call RefreshLabels()
-        PreviewPicture.Refresh()
+        FinalImageBox.Refresh()
         If Settings.InsertCaption = True Then
             If _currentStep = 5 Then
                 Exit Sub
@@ -698,25 +698,25 @@ Partial Public Class MainForm
         Call UpdatePreview()
         Call ApplyCrop()
         Call RefreshLabels()
-        PreviewPicture.Refresh()
+        FinalImageBox.Refresh()
     End Sub
     Public Sub CalculateMaskBounds()
         Dim imageWidth, imageHeight As Integer
         imageWidth = RegionImage.Width
         imageHeight = RegionImage.Height
         Dim scale As Single
-        scale = 256 / PreviewPicture.Width
+        scale = 256 / FinalImageBox.Width
         ' Rotation is reset to zero whenever the mask bounds are recomputed.
         Settings.CaptionAngle = 0              '画像の回転
-        Settings.CaptionCenterX = PreviewImageBox.Width / 2 * scale      '型x
-        Settings.CaptionCenterY = PreviewImageBox.Height / 2 * scale     '型y
-        Settings.CaptionRadiusX = PreviewImageBox.Width / 2 * scale     'マスク初期位置x
-        Settings.CaptionRadiusY = PreviewImageBox.Height / 2 * scale     'マスク初期位置y
+        Settings.CaptionCenterX = MaskOverlayBox.Width / 2 * scale      '型x
+        Settings.CaptionCenterY = MaskOverlayBox.Height / 2 * scale     '型y
+        Settings.CaptionRadiusX = MaskOverlayBox.Width / 2 * scale     'マスク初期位置x
+        Settings.CaptionRadiusY = MaskOverlayBox.Height / 2 * scale     'マスク初期位置y
         ' The longer image side gets half the box times scale; the shorter side is shrunk by the
         ' aspect ratio and kept in CaptionRadiusX or CaptionRadiusY.
         If imageWidth >= imageHeight Then
-            Settings.CaptionCenterX = PreviewImageBox.Width / 2 * scale      '型x
-            Settings.CaptionCenterY = PreviewImageBox.Height / 2 * scale * (imageHeight / imageWidth)     '型y
+            Settings.CaptionCenterX = MaskOverlayBox.Width / 2 * scale      '型x
+            Settings.CaptionCenterY = MaskOverlayBox.Height / 2 * scale * (imageHeight / imageWidth)     '型y
             Settings.CaptionRadiusX = Settings.CaptionCenterX
             Settings.CaptionRadiusY = Settings.CaptionCenterY
             ' (CaptionCenterX - CaptionCenterY) / 2 * 2 adds back the whole gap, so CaptionCenterY ends equal to
@@ -724,8 +724,8 @@ Partial Public Class MainForm
             ' 76.8; 76.8 is kept in CaptionRadiusY, then CaptionCenterY becomes 128.
             Settings.CaptionCenterY = Settings.CaptionCenterY + (Settings.CaptionCenterX - Settings.CaptionCenterY) / 2 * 2 'マスク初期位置y
         Else
-            Settings.CaptionCenterX = PreviewImageBox.Height / 2 * scale * (imageWidth / imageHeight)      '型x
-            Settings.CaptionCenterY = PreviewImageBox.Width / 2 * scale     '型y
+            Settings.CaptionCenterX = MaskOverlayBox.Height / 2 * scale * (imageWidth / imageHeight)      '型x
+            Settings.CaptionCenterY = MaskOverlayBox.Width / 2 * scale     '型y
             Settings.CaptionRadiusX = Settings.CaptionCenterX
             Settings.CaptionRadiusY = Settings.CaptionCenterY
             Settings.CaptionCenterX = Settings.CaptionCenterX + (Settings.CaptionCenterY - Settings.CaptionCenterX) / 2 * 2 'マスク初期位置x

@@ -90,11 +90,11 @@ Partial Public Class MainForm
         End If
         If Not Settings.InsertCaption Then InsertTextCheckBox.Checked = True
     End Sub
-    Private Sub TrackShiftKeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.PreviewKeyDownEventArgs) Handles PreviewImageBox.PreviewKeyDown
+    Private Sub TrackMaskOverlayShiftKey(ByVal sender As Object, ByVal e As System.Windows.Forms.PreviewKeyDownEventArgs) Handles MaskOverlayBox.PreviewKeyDown
         ' This only sets IsSelecting; neither Shift handler clears it.
         If e.KeyCode = Keys.ShiftKey Then IsSelecting = True
     End Sub
-    Private Sub TrackShiftKeyDownAlt(ByVal sender As Object, ByVal e As System.Windows.Forms.PreviewKeyDownEventArgs) Handles PreviewPicture.PreviewKeyDown
+    Private Sub TrackFinalImageShiftKey(ByVal sender As Object, ByVal e As System.Windows.Forms.PreviewKeyDownEventArgs) Handles FinalImageBox.PreviewKeyDown
         If e.KeyCode = Keys.ShiftKey Then IsSelecting = True
     End Sub
 #End Region
@@ -210,7 +210,7 @@ Partial Public Class MainForm
         LoadSelectedMask()
         InsertTextCheckBox.Checked = True
         MainTabs.SelectedTab = LoadSaveTab
-        PreviewPicture.Refresh()
+        FinalImageBox.Refresh()
         _currentStep = 21
         HideResultPanels()
         UpdateStepInstructions()
@@ -261,19 +261,19 @@ Partial Public Class MainForm
         End If
         LoadMaterialImages()
         RenderOverlays()
-        OverlayImage = New Bitmap(PreviewImageBox.Width, PreviewImageBox.Height)
-        PreviewImage = New Bitmap(PreviewImageBox.Width, PreviewImageBox.Height)
+        OverlayImage = New Bitmap(MaskOverlayBox.Width, MaskOverlayBox.Height)
+        PreviewImage = New Bitmap(MaskOverlayBox.Width, MaskOverlayBox.Height)
         ' MaskImage takes its size from _baseBitmap, which must be set by this point. The two
-        ' bitmaps above match PreviewImageBox.
+        ' bitmaps above match MaskOverlayBox.
         MaskImage = New Bitmap(_baseBitmap.Width, _baseBitmap.Height)
-        _baseWidth = PreviewPicture.Width
-        _baseHeight = PreviewPicture.Height
+        _baseWidth = FinalImageBox.Width
+        _baseHeight = FinalImageBox.Height
         MaskTabHighlightLabel.Visible = False
         HighlightLabel.Visible = False
         HighlightLabel.BackColor = Control.DefaultBackColor
         ReservedHook()
         MainImageBox.Image = DirectCast(_sourceImage.Clone, Bitmap)
-        PreviewImageBox.Image = DirectCast(_displayBitmap.Clone, Bitmap)
+        MaskOverlayBox.Image = DirectCast(_displayBitmap.Clone, Bitmap)
         ' SaveFolderMode 0, 1 and 2 each select a mode radio; any other value leaves the radios as they
         ' are. SelectedIndex below follows the same pattern.
         If Settings.SaveFolderMode = 0 Then

@@ -210,7 +210,7 @@ Partial Public Class MainForm
 
     End Sub
 
-    Private Sub OnCaptionTextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles InsertTextBox.MouseLeave
+    Private Sub OnInsertTextMouseLeave(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles InsertTextBox.MouseLeave
         ' Seeded with "$" so the first MouseLeave applies unless the text is exactly "$". After
         ' that it applies only when the text changed since the last apply.
         Static _lastCaption As String = "$"
@@ -289,7 +289,7 @@ Partial Public Class MainForm
         My.Forms.CaptionForm.ApplyCaption()
 
         RenderRotation() '表示
-        PreviewPicture.Refresh() '更新
+        FinalImageBox.Refresh() '更新
 
         '★▼表示を変える▼
         _needsRedraw = True
@@ -303,7 +303,7 @@ Partial Public Class MainForm
 
         _needsRedraw = False
         RenderRotation()
-        PreviewPicture.Refresh() '更新
+        FinalImageBox.Refresh() '更新
 
 
         InsertTextBox.BackColor = Control.DefaultBackColor

@@ -45,8 +45,8 @@ Partial Public Class MainForm
         ShrinkOnLoadMenuItem.Size = New Size(246 * Settings.LayoutScale, 34 * Settings.LayoutScale)
         FlipOriginalMenuItem.Size = New Size(246 * Settings.LayoutScale, 34 * Settings.LayoutScale)
 
-        PreviewImageBox.Location = New Point(16 * Settings.LayoutScale, 312 * Settings.LayoutScale)
-        PreviewImageBox.Size = New Size(256 * Settings.LayoutScale, 256 * Settings.LayoutScale)
+        MaskOverlayBox.Location = New Point(16 * Settings.LayoutScale, 312 * Settings.LayoutScale)
+        MaskOverlayBox.Size = New Size(256 * Settings.LayoutScale, 256 * Settings.LayoutScale)
 
         ' Each item is one pixel narrower than its menu at base scale (386 inside 387).
         ' TextContextMenu follows the same rule (366 inside 367).
@@ -102,20 +102,20 @@ Partial Public Class MainForm
 
         ' Thumbnail cells sit 64 pixels apart: 56 wide plus an 8-pixel gap. Here that gives x 16,
         ' 80, 144; in the larger grid below it gives x 8, 72, 136.
-        ThumbnailBox1.Location = New Point(16 * Settings.LayoutScale, 192 * Settings.LayoutScale)
-        ThumbnailBox1.Size = New Size(56 * Settings.LayoutScale, 56 * Settings.LayoutScale)
+        MaskThumbnail1.Location = New Point(16 * Settings.LayoutScale, 192 * Settings.LayoutScale)
+        MaskThumbnail1.Size = New Size(56 * Settings.LayoutScale, 56 * Settings.LayoutScale)
 
-        ThumbnailBox2.Location = New Point(80 * Settings.LayoutScale, 192 * Settings.LayoutScale)
-        ThumbnailBox2.Size = New Size(56 * Settings.LayoutScale, 56 * Settings.LayoutScale)
+        MaskThumbnail2.Location = New Point(80 * Settings.LayoutScale, 192 * Settings.LayoutScale)
+        MaskThumbnail2.Size = New Size(56 * Settings.LayoutScale, 56 * Settings.LayoutScale)
 
-        ThumbnailBox3.Location = New Point(144 * Settings.LayoutScale, 192 * Settings.LayoutScale)
-        ThumbnailBox3.Size = New Size(56 * Settings.LayoutScale, 56 * Settings.LayoutScale)
+        MaskThumbnail3.Location = New Point(144 * Settings.LayoutScale, 192 * Settings.LayoutScale)
+        MaskThumbnail3.Size = New Size(56 * Settings.LayoutScale, 56 * Settings.LayoutScale)
 
-        ThumbnailBox4.Location = New Point(144 * Settings.LayoutScale, 256 * Settings.LayoutScale)
-        ThumbnailBox4.Size = New Size(56 * Settings.LayoutScale, 56 * Settings.LayoutScale)
+        MaskThumbnail4.Location = New Point(144 * Settings.LayoutScale, 256 * Settings.LayoutScale)
+        MaskThumbnail4.Size = New Size(56 * Settings.LayoutScale, 56 * Settings.LayoutScale)
 
-        HoverPictureBox.Location = New Point(288 * Settings.LayoutScale, 24 * Settings.LayoutScale)
-        HoverPictureBox.Size = New Size(256 * Settings.LayoutScale, 256 * Settings.LayoutScale)
+        CroppedImageBox.Location = New Point(288 * Settings.LayoutScale, 24 * Settings.LayoutScale)
+        CroppedImageBox.Size = New Size(256 * Settings.LayoutScale, 256 * Settings.LayoutScale)
 
         CropContextMenu.Font = New Font("メイリオ", 20 * Settings.FontScale * Settings.LayoutScale)
         CropContextMenu.Size = New Size(387 * Settings.LayoutScale, 140 * Settings.LayoutScale)
@@ -220,71 +220,71 @@ Partial Public Class MainForm
         MaskThumbnail27.Location = New Point(72 * Settings.LayoutScale, 466 * Settings.LayoutScale)
         MaskThumbnail27.Size = New Size(56 * Settings.LayoutScale, 56 * Settings.LayoutScale)
 
-        ThumbnailBox27.Location = New Point(8 * Settings.LayoutScale, 466 * Settings.LayoutScale)
-        ThumbnailBox27.Size = New Size(56 * Settings.LayoutScale, 56 * Settings.LayoutScale)
+        MaskThumbnail26.Location = New Point(8 * Settings.LayoutScale, 466 * Settings.LayoutScale)
+        MaskThumbnail26.Size = New Size(56 * Settings.LayoutScale, 56 * Settings.LayoutScale)
 
-        ThumbnailBox15.Location = New Point(136 * Settings.LayoutScale, 400 * Settings.LayoutScale)
-        ThumbnailBox15.Size = New Size(56 * Settings.LayoutScale, 56 * Settings.LayoutScale)
+        MaskThumbnail25.Location = New Point(136 * Settings.LayoutScale, 400 * Settings.LayoutScale)
+        MaskThumbnail25.Size = New Size(56 * Settings.LayoutScale, 56 * Settings.LayoutScale)
 
-        ThumbnailBox16.Location = New Point(72 * Settings.LayoutScale, 400 * Settings.LayoutScale)
-        ThumbnailBox16.Size = New Size(56 * Settings.LayoutScale, 56 * Settings.LayoutScale)
+        MaskThumbnail24.Location = New Point(72 * Settings.LayoutScale, 400 * Settings.LayoutScale)
+        MaskThumbnail24.Size = New Size(56 * Settings.LayoutScale, 56 * Settings.LayoutScale)
 
-        ThumbnailBox17.Location = New Point(8 * Settings.LayoutScale, 400 * Settings.LayoutScale)
-        ThumbnailBox17.Size = New Size(56 * Settings.LayoutScale, 56 * Settings.LayoutScale)
+        MaskThumbnail23.Location = New Point(8 * Settings.LayoutScale, 400 * Settings.LayoutScale)
+        MaskThumbnail23.Size = New Size(56 * Settings.LayoutScale, 56 * Settings.LayoutScale)
 
-        ThumbnailBox18.Location = New Point(136 * Settings.LayoutScale, 332 * Settings.LayoutScale)
-        ThumbnailBox18.Size = New Size(56 * Settings.LayoutScale, 56 * Settings.LayoutScale)
+        MaskThumbnail22.Location = New Point(136 * Settings.LayoutScale, 332 * Settings.LayoutScale)
+        MaskThumbnail22.Size = New Size(56 * Settings.LayoutScale, 56 * Settings.LayoutScale)
 
-        ThumbnailBox19.Location = New Point(72 * Settings.LayoutScale, 332 * Settings.LayoutScale)
-        ThumbnailBox19.Size = New Size(56 * Settings.LayoutScale, 56 * Settings.LayoutScale)
+        MaskThumbnail21.Location = New Point(72 * Settings.LayoutScale, 332 * Settings.LayoutScale)
+        MaskThumbnail21.Size = New Size(56 * Settings.LayoutScale, 56 * Settings.LayoutScale)
 
-        ThumbnailBox7.Location = New Point(136 * Settings.LayoutScale, 9 * Settings.LayoutScale)
-        ThumbnailBox7.Size = New Size(56 * Settings.LayoutScale, 56 * Settings.LayoutScale)
+        MaskThumbnail7.Location = New Point(136 * Settings.LayoutScale, 9 * Settings.LayoutScale)
+        MaskThumbnail7.Size = New Size(56 * Settings.LayoutScale, 56 * Settings.LayoutScale)
 
-        ThumbnailBox20.Location = New Point(8 * Settings.LayoutScale, 332 * Settings.LayoutScale)
-        ThumbnailBox20.Size = New Size(56 * Settings.LayoutScale, 56 * Settings.LayoutScale)
+        MaskThumbnail20.Location = New Point(8 * Settings.LayoutScale, 332 * Settings.LayoutScale)
+        MaskThumbnail20.Size = New Size(56 * Settings.LayoutScale, 56 * Settings.LayoutScale)
 
-        ThumbnailBox21.Location = New Point(136 * Settings.LayoutScale, 268 * Settings.LayoutScale)
-        ThumbnailBox21.Size = New Size(56 * Settings.LayoutScale, 56 * Settings.LayoutScale)
+        MaskThumbnail19.Location = New Point(136 * Settings.LayoutScale, 268 * Settings.LayoutScale)
+        MaskThumbnail19.Size = New Size(56 * Settings.LayoutScale, 56 * Settings.LayoutScale)
 
-        ThumbnailBox22.Location = New Point(72 * Settings.LayoutScale, 268 * Settings.LayoutScale)
-        ThumbnailBox22.Size = New Size(56 * Settings.LayoutScale, 56 * Settings.LayoutScale)
+        MaskThumbnail18.Location = New Point(72 * Settings.LayoutScale, 268 * Settings.LayoutScale)
+        MaskThumbnail18.Size = New Size(56 * Settings.LayoutScale, 56 * Settings.LayoutScale)
 
-        ThumbnailBox23.Location = New Point(8 * Settings.LayoutScale, 268 * Settings.LayoutScale)
-        ThumbnailBox23.Size = New Size(56 * Settings.LayoutScale, 56 * Settings.LayoutScale)
+        MaskThumbnail17.Location = New Point(8 * Settings.LayoutScale, 268 * Settings.LayoutScale)
+        MaskThumbnail17.Size = New Size(56 * Settings.LayoutScale, 56 * Settings.LayoutScale)
 
-        ThumbnailBox24.Location = New Point(136 * Settings.LayoutScale, 204 * Settings.LayoutScale)
-        ThumbnailBox24.Size = New Size(56 * Settings.LayoutScale, 56 * Settings.LayoutScale)
+        MaskThumbnail16.Location = New Point(136 * Settings.LayoutScale, 204 * Settings.LayoutScale)
+        MaskThumbnail16.Size = New Size(56 * Settings.LayoutScale, 56 * Settings.LayoutScale)
 
-        ThumbnailBox6.Location = New Point(72 * Settings.LayoutScale, 9 * Settings.LayoutScale)
-        ThumbnailBox6.Size = New Size(56 * Settings.LayoutScale, 56 * Settings.LayoutScale)
+        MaskThumbnail6.Location = New Point(72 * Settings.LayoutScale, 9 * Settings.LayoutScale)
+        MaskThumbnail6.Size = New Size(56 * Settings.LayoutScale, 56 * Settings.LayoutScale)
 
-        ThumbnailBox25.Location = New Point(72 * Settings.LayoutScale, 204 * Settings.LayoutScale)
-        ThumbnailBox25.Size = New Size(56 * Settings.LayoutScale, 56 * Settings.LayoutScale)
+        MaskThumbnail15.Location = New Point(72 * Settings.LayoutScale, 204 * Settings.LayoutScale)
+        MaskThumbnail15.Size = New Size(56 * Settings.LayoutScale, 56 * Settings.LayoutScale)
 
-        ThumbnailBox5.Location = New Point(8 * Settings.LayoutScale, 9 * Settings.LayoutScale)
-        ThumbnailBox5.Size = New Size(56 * Settings.LayoutScale, 56 * Settings.LayoutScale)
+        MaskThumbnail5.Location = New Point(8 * Settings.LayoutScale, 9 * Settings.LayoutScale)
+        MaskThumbnail5.Size = New Size(56 * Settings.LayoutScale, 56 * Settings.LayoutScale)
 
-        ThumbnailBox9.Location = New Point(8 * Settings.LayoutScale, 204 * Settings.LayoutScale)
-        ThumbnailBox9.Size = New Size(56 * Settings.LayoutScale, 56 * Settings.LayoutScale)
+        MaskThumbnail14.Location = New Point(8 * Settings.LayoutScale, 204 * Settings.LayoutScale)
+        MaskThumbnail14.Size = New Size(56 * Settings.LayoutScale, 56 * Settings.LayoutScale)
 
-        ThumbnailBox10.Location = New Point(136 * Settings.LayoutScale, 136 * Settings.LayoutScale)
-        ThumbnailBox10.Size = New Size(56 * Settings.LayoutScale, 56 * Settings.LayoutScale)
+        MaskThumbnail13.Location = New Point(136 * Settings.LayoutScale, 136 * Settings.LayoutScale)
+        MaskThumbnail13.Size = New Size(56 * Settings.LayoutScale, 56 * Settings.LayoutScale)
 
-        ThumbnailBox11.Location = New Point(72 * Settings.LayoutScale, 136 * Settings.LayoutScale)
-        ThumbnailBox11.Size = New Size(56 * Settings.LayoutScale, 56 * Settings.LayoutScale)
+        MaskThumbnail12.Location = New Point(72 * Settings.LayoutScale, 136 * Settings.LayoutScale)
+        MaskThumbnail12.Size = New Size(56 * Settings.LayoutScale, 56 * Settings.LayoutScale)
 
-        ThumbnailBox12.Location = New Point(8 * Settings.LayoutScale, 136 * Settings.LayoutScale)
-        ThumbnailBox12.Size = New Size(56 * Settings.LayoutScale, 56 * Settings.LayoutScale)
+        MaskThumbnail11.Location = New Point(8 * Settings.LayoutScale, 136 * Settings.LayoutScale)
+        MaskThumbnail11.Size = New Size(56 * Settings.LayoutScale, 56 * Settings.LayoutScale)
 
-        ThumbnailBox13.Location = New Point(136 * Settings.LayoutScale, 73 * Settings.LayoutScale)
-        ThumbnailBox13.Size = New Size(56 * Settings.LayoutScale, 56 * Settings.LayoutScale)
+        MaskThumbnail10.Location = New Point(136 * Settings.LayoutScale, 73 * Settings.LayoutScale)
+        MaskThumbnail10.Size = New Size(56 * Settings.LayoutScale, 56 * Settings.LayoutScale)
 
-        ThumbnailBox14.Location = New Point(72 * Settings.LayoutScale, 73 * Settings.LayoutScale)
-        ThumbnailBox14.Size = New Size(56 * Settings.LayoutScale, 56 * Settings.LayoutScale)
+        MaskThumbnail9.Location = New Point(72 * Settings.LayoutScale, 73 * Settings.LayoutScale)
+        MaskThumbnail9.Size = New Size(56 * Settings.LayoutScale, 56 * Settings.LayoutScale)
 
-        ThumbnailBox8.Location = New Point(8 * Settings.LayoutScale, 73 * Settings.LayoutScale)
-        ThumbnailBox8.Size = New Size(56 * Settings.LayoutScale, 56 * Settings.LayoutScale)
+        MaskThumbnail8.Location = New Point(8 * Settings.LayoutScale, 73 * Settings.LayoutScale)
+        MaskThumbnail8.Size = New Size(56 * Settings.LayoutScale, 56 * Settings.LayoutScale)
 
         BaseMaskBox.Location = New Point(16 * Settings.LayoutScale, 256 * Settings.LayoutScale)
         BaseMaskBox.Size = New Size(56 * Settings.LayoutScale, 56 * Settings.LayoutScale)
@@ -312,8 +312,8 @@ Partial Public Class MainForm
         SelectAllButton.Location = New Point(224 * Settings.LayoutScale, 64 * Settings.LayoutScale)
         SelectAllButton.Size = New Size(144 * Settings.LayoutScale, 40 * Settings.LayoutScale)
 
-        PreviewPicture.Location = New Point(288 * Settings.LayoutScale, 312 * Settings.LayoutScale)
-        PreviewPicture.Size = New Size(256 * Settings.LayoutScale, 256 * Settings.LayoutScale)
+        FinalImageBox.Location = New Point(288 * Settings.LayoutScale, 312 * Settings.LayoutScale)
+        FinalImageBox.Size = New Size(256 * Settings.LayoutScale, 256 * Settings.LayoutScale)
 
         TextContextMenu.Font = New Font("メイリオ", 20 * Settings.FontScale * Settings.LayoutScale)
         TextContextMenu.Size = New Size(367 * Settings.LayoutScale, 310 * Settings.LayoutScale)
@@ -510,8 +510,8 @@ Partial Public Class MainForm
         MeasureRadio.Location = New Point(24 * Settings.LayoutScale, 96 * Settings.LayoutScale)
         MeasureRadio.Size = New Size(14 * Settings.LayoutScale, 13 * Settings.LayoutScale)
 
-        ContentPanel2.Location = New Point(16 * Settings.LayoutScale, 144 * Settings.LayoutScale)
-        ContentPanel2.Size = New Size(392 * Settings.LayoutScale, 136 * Settings.LayoutScale)
+        SavePlacePanel.Location = New Point(16 * Settings.LayoutScale, 144 * Settings.LayoutScale)
+        SavePlacePanel.Size = New Size(392 * Settings.LayoutScale, 136 * Settings.LayoutScale)
 
         SavePlaceLabel.Font = New Font("MS UI Gothic", 18 * Settings.FontScale * Settings.LayoutScale, FontStyle.Regular, GraphicsUnit.Point, CType(128, Byte))
         SavePlaceLabel.Location = New Point(8 * Settings.LayoutScale, 8 * Settings.LayoutScale)

@@ -10,7 +10,7 @@ Partial Class MainForm
     Friend WithEvents SelectAllButton As System.Windows.Forms.Button
     Friend WithEvents CroppedImageLabel As System.Windows.Forms.Label
     Friend WithEvents RangeImageLabel As System.Windows.Forms.Label
-    Friend WithEvents PreviewPicture As System.Windows.Forms.PictureBox
+    Friend WithEvents FinalImageBox As System.Windows.Forms.PictureBox
     Friend WithEvents ZoomInButton As System.Windows.Forms.Button
     Friend WithEvents MaskThumbnail28 As System.Windows.Forms.PictureBox
     Friend WithEvents MaskThumbnail27 As System.Windows.Forms.PictureBox

@@ -168,14 +168,14 @@ Partial Public Class MainForm
 
         RenderOverlays()
 
-        OverlayImage = New Bitmap(PreviewImageBox.Width, PreviewImageBox.Height)
-        PreviewImage = New Bitmap(PreviewImageBox.Width, PreviewImageBox.Height)
+        OverlayImage = New Bitmap(MaskOverlayBox.Width, MaskOverlayBox.Height)
+        PreviewImage = New Bitmap(MaskOverlayBox.Width, MaskOverlayBox.Height)
         ' _baseBitmap must be assigned by this point. The Bitmap constructor throws for a zero
         ' width or height.
         MaskImage = New Bitmap(_baseBitmap.Width, _baseBitmap.Height)
 
-        _baseWidth = PreviewPicture.Width
-        _baseHeight = PreviewPicture.Height
+        _baseWidth = FinalImageBox.Width
+        _baseHeight = FinalImageBox.Height
 
         MaskTabHighlightLabel.Visible = False
         HighlightLabel.Visible = False
@@ -187,7 +187,7 @@ Partial Public Class MainForm
         ' Clones give each picture box its own bitmap, so later drawing into _sourceImage or
         ' _displayBitmap does not change what is shown.
         MainImageBox.Image = CType(_sourceImage.Clone(), Image)
-        PreviewImageBox.Image = CType(_displayBitmap.Clone(), Image)
+        MaskOverlayBox.Image = CType(_displayBitmap.Clone(), Image)
 
         If Settings.SaveFolderMode = 0 Then
             SaveToDesktopRadio.Checked = True
@@ -331,7 +331,7 @@ Partial Public Class MainForm
             InsertTextCheckBox.Checked = Settings.InsertCaption
             InsertTextCheckBox.Enabled = False
             TextOpacityScrollBar.Enabled = False
-            ContentPanel2.Visible = False
+            SavePlacePanel.Visible = False
             TextFrameLabel.BringToFront()
         End If
 

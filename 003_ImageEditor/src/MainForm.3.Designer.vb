@@ -2,7 +2,7 @@ Namespace ImageEditor
 Partial Class MainForm
     Inherits System.Windows.Forms.Form
 
-    Friend WithEvents ContentPanel2 As System.Windows.Forms.Panel
+    Friend WithEvents SavePlacePanel As System.Windows.Forms.Panel
     Friend WithEvents ShowHelpButton As System.Windows.Forms.Button
     Friend WithEvents PageThumbnail6 As System.Windows.Forms.PictureBox
     Friend WithEvents PageThumbnail5 As System.Windows.Forms.PictureBox

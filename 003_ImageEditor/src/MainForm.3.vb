@@ -18,10 +18,10 @@ Partial Public Class MainForm
         't1
         bmg.FillRectangle(Brushes.White, 0, 0, _canvasWidth, _canvasHeight)
         bmg.FillEllipse(Brushes.Black, 1, 1, _canvasWidth - 2, _canvasHeight - 2)
-        ThumbnailBox1.Image = _baseBitmap.Clone
+        MaskThumbnail1.Image = _baseBitmap.Clone
 
         'Onion枠用
-        ThumbnailBox7.Image = _baseBitmap.Clone
+        MaskThumbnail7.Image = _baseBitmap.Clone
 
         'Onion円（ぼかし円）
         _gradientImage = New Bitmap(_canvasWidth, _canvasHeight)
@@ -46,7 +46,7 @@ Partial Public Class MainForm
             bmg.DrawEllipse(pn, ccx - i, ccy - i, i + i, i + i)
             pn.Dispose()
         Next
-        ThumbnailBox2.Image = _gradientImage.Clone
+        MaskThumbnail2.Image = _gradientImage.Clone
 
         'Onion四角（ぼかし四角）
         _cornerArcImage = New Bitmap(_canvasWidth, _canvasHeight)
@@ -95,9 +95,9 @@ Partial Public Class MainForm
             bmg.DrawArc(pn, ccx - i, jj + ccy - i, ii, jj, 90, 90)
             pn.Dispose()
         Next
-        ThumbnailBox3.Image = _cornerArcImage.Clone
+        MaskThumbnail3.Image = _cornerArcImage.Clone
 
-        PreviewImageBox.Image = _cornerArcImage.Clone
+        MaskOverlayBox.Image = _cornerArcImage.Clone
 
         'Blur円（白四角ベース）
         _ringOfDotsImage = New Bitmap(_canvasWidth, _canvasHeight)
@@ -113,9 +113,9 @@ Partial Public Class MainForm
             bmg.FillEllipse(Brushes.Black, rx - cr0, ry - cr0, cr0 * 2, cr0 * 2)
             bmg.FillEllipse(Brushes.Black, ccx - cr0, ccy - cr0, cr0 * 2, cr0 * 2)
         Next
-        ThumbnailBox4.Image = _ringOfDotsImage.Clone
+        MaskThumbnail4.Image = _ringOfDotsImage.Clone
 
-        PreviewImageBox.Image = _ringOfDotsImage.Clone
+        MaskOverlayBox.Image = _ringOfDotsImage.Clone
 
         'Onion円（白四角ベース）
         _orbitImage = New Bitmap(_canvasWidth, _canvasHeight)
@@ -133,9 +133,9 @@ Partial Public Class MainForm
             bmg.FillEllipse(Brushes.Black, ccx - cr2, ccy - cr2, cr2 * 2, cr2 * 2)
         Next
         Me.Show()
-        ThumbnailBox5.Image = _orbitImage.Clone
+        MaskThumbnail5.Image = _orbitImage.Clone
 
-        PreviewImageBox.Image = _orbitImage.Clone
+        MaskOverlayBox.Image = _orbitImage.Clone
 
         'Onion中心筋（白四角ベース）
         _swirlImage = New Bitmap(_canvasWidth, _canvasHeight)
@@ -174,9 +174,9 @@ Partial Public Class MainForm
             bmg.FillEllipse(Brushes.White, nx2 - cr3, ny2 - cr3, cr3 * 2, cr3 * 2)
             bmg.FillEllipse(Brushes.Black, ccx - cr4, ccy - cr4, cr4 * 2, cr4 * 2)
         Next
-        ThumbnailBox6.Image = _swirlImage.Clone
+        MaskThumbnail6.Image = _swirlImage.Clone
 
-        PreviewImageBox.Image = _swirlImage.Clone
+        MaskOverlayBox.Image = _swirlImage.Clone
 
         'ズレ線（白四角ベース）
         Dim patternImage As New Bitmap(_canvasWidth, _canvasHeight)
@@ -193,9 +193,9 @@ Partial Public Class MainForm
         ' past the bottom edge is clipped.
         bmg.FillRectangle(Brushes.Black, ccx - l, ccy, ccx, ccy * 2)
         Me.Show()
-        PreviewImageBox.Image = patternImage.Clone
+        MaskOverlayBox.Image = patternImage.Clone
 
-        ThumbnailBox7.Image = patternImage.Clone
+        MaskThumbnail7.Image = patternImage.Clone
 
         _displayBitmap = patternImage.Clone
         _sourceImage = patternImage.Clone
@@ -230,9 +230,9 @@ Partial Public Class MainForm
 
         Next
         Me.Show()
-        PreviewImageBox.Image = patternImage.Clone
+        MaskOverlayBox.Image = patternImage.Clone
 
-        ThumbnailBox8.Image = patternImage.Clone
+        MaskThumbnail8.Image = patternImage.Clone
 
         _displayBitmap = patternImage.Clone
         _sourceImage = patternImage.Clone
@@ -259,9 +259,9 @@ Partial Public Class MainForm
             Next
         Next
         Me.Show()
-        PreviewImageBox.Image = patternImage.Clone
+        MaskOverlayBox.Image = patternImage.Clone
 
-        ThumbnailBox14.Image = patternImage.Clone
+        MaskThumbnail9.Image = patternImage.Clone
 
         _displayBitmap = patternImage.Clone
         _sourceImage = patternImage.Clone
@@ -299,9 +299,9 @@ Partial Public Class MainForm
         Next
 
         Me.Show()
-        PreviewImageBox.Image = patternImage.Clone
+        MaskOverlayBox.Image = patternImage.Clone
 
-        ThumbnailBox13.Image = patternImage.Clone
+        MaskThumbnail10.Image = patternImage.Clone
 
         _displayBitmap = patternImage.Clone
         _sourceImage = patternImage.Clone
@@ -346,9 +346,9 @@ Partial Public Class MainForm
         Next
 
         Me.Show()
-        PreviewImageBox.Image = patternImage.Clone
+        MaskOverlayBox.Image = patternImage.Clone
 
-        ThumbnailBox12.Image = patternImage.Clone
+        MaskThumbnail11.Image = patternImage.Clone
 
         ' These are the last assignments in this method, so this ellipse pattern is what both
         ' fields hold afterwards.
@@ -372,34 +372,34 @@ Partial Public Class MainForm
         patternImage.Save(f & "0" & f2)
 
         '中円
-        ThumbnailBox1.Image.Save(f & "1" & f2)
+        MaskThumbnail1.Image.Save(f & "1" & f2)
 
         'Onion円
-        ThumbnailBox2.Image.Save(f & "2" & f2)
+        MaskThumbnail2.Image.Save(f & "2" & f2)
 
         'Onion四角
-        ThumbnailBox3.Image.Save(f & "3" & f2)
+        MaskThumbnail3.Image.Save(f & "3" & f2)
 
         'Onion丸四角
-        ThumbnailBox4.Image.Save(f & "4" & f2)
+        MaskThumbnail4.Image.Save(f & "4" & f2)
 
         'Blur円（白四角ベース）
-        ThumbnailBox5.Image.Save(f & "5" & f2)
+        MaskThumbnail5.Image.Save(f & "5" & f2)
 
         'Onion中心筋（白四角ベース）
-        ThumbnailBox6.Image.Save(f & "6" & f2)
+        MaskThumbnail6.Image.Save(f & "6" & f2)
 
         '水平縦横均等８方向線
-        ThumbnailBox7.Image.Save(f & "7" & f2)
+        MaskThumbnail7.Image.Save(f & "7" & f2)
 
         'ズレ線（白四角ベース）
-        ThumbnailBox8.Image.Save(f & "8" & f2)
+        MaskThumbnail8.Image.Save(f & "8" & f2)
 
-        ThumbnailBox14.Image.Save(f & "9" & f2)
+        MaskThumbnail9.Image.Save(f & "9" & f2)
 
-        ThumbnailBox13.Image.Save(f & "10" & f2)
+        MaskThumbnail10.Image.Save(f & "10" & f2)
 
-        ThumbnailBox12.Image.Save(f & "11" & f2)
+        MaskThumbnail11.Image.Save(f & "11" & f2)
 
     End Sub
 
@@ -426,66 +426,66 @@ Partial Public Class MainForm
             f = _materialFiles(i)
 
             i2 = Image.FromFile(f.Replace("\"c, IO.Path.DirectorySeparatorChar))
-            o2 = New Bitmap(ThumbnailBox1.Width, ThumbnailBox1.Height)
+            o2 = New Bitmap(MaskThumbnail1.Width, MaskThumbnail1.Height)
             Dim bmg As Graphics = Graphics.FromImage(o2)
             bmg.DrawImage(i2, 0, 0, o2.Width, o2.Height)
             bmg.Dispose()
 
             Select Case i + 1
                 Case 1
-                    ThumbnailBox1.Image = o2.Clone
+                    MaskThumbnail1.Image = o2.Clone
                     _baseBitmap = i2.Clone
                     BaseMaskBox.Image = i2.Clone
                 Case 2
-                    ThumbnailBox2.Image = o2.Clone
+                    MaskThumbnail2.Image = o2.Clone
                 Case 3
-                    ThumbnailBox3.Image = o2.Clone
+                    MaskThumbnail3.Image = o2.Clone
                 Case 4
-                    ThumbnailBox4.Image = o2.Clone
+                    MaskThumbnail4.Image = o2.Clone
                 Case 5
-                    ThumbnailBox5.Image = o2.Clone
+                    MaskThumbnail5.Image = o2.Clone
                 Case 6
-                    ThumbnailBox6.Image = o2.Clone
+                    MaskThumbnail6.Image = o2.Clone
                 Case 7
-                    ThumbnailBox7.Image = o2.Clone
+                    MaskThumbnail7.Image = o2.Clone
                 Case 8
-                    ThumbnailBox8.Image = o2.Clone
+                    MaskThumbnail8.Image = o2.Clone
                 Case 9
-                    ThumbnailBox14.Image = o2.Clone
+                    MaskThumbnail9.Image = o2.Clone
                 Case 10
-                    ThumbnailBox13.Image = o2.Clone
+                    MaskThumbnail10.Image = o2.Clone
                 Case 11
-                    ThumbnailBox12.Image = o2.Clone
+                    MaskThumbnail11.Image = o2.Clone
                 Case 12
-                    ThumbnailBox11.Image = o2.Clone
+                    MaskThumbnail12.Image = o2.Clone
                 Case 13
-                    ThumbnailBox10.Image = o2.Clone
+                    MaskThumbnail13.Image = o2.Clone
                 Case 14
-                    ThumbnailBox9.Image = o2.Clone
+                    MaskThumbnail14.Image = o2.Clone
                 Case 15
-                    ThumbnailBox25.Image = o2.Clone
+                    MaskThumbnail15.Image = o2.Clone
                 Case 16
-                    ThumbnailBox24.Image = o2.Clone
+                    MaskThumbnail16.Image = o2.Clone
                 Case 17
-                    ThumbnailBox23.Image = o2.Clone
+                    MaskThumbnail17.Image = o2.Clone
                 Case 18
-                    ThumbnailBox22.Image = o2.Clone
+                    MaskThumbnail18.Image = o2.Clone
                 Case 19
-                    ThumbnailBox21.Image = o2.Clone
+                    MaskThumbnail19.Image = o2.Clone
                 Case 20
-                    ThumbnailBox20.Image = o2.Clone
+                    MaskThumbnail20.Image = o2.Clone
                 Case 21
-                    ThumbnailBox19.Image = o2.Clone
+                    MaskThumbnail21.Image = o2.Clone
                 Case 22
-                    ThumbnailBox18.Image = o2.Clone
+                    MaskThumbnail22.Image = o2.Clone
                 Case 23
-                    ThumbnailBox17.Image = o2.Clone
+                    MaskThumbnail23.Image = o2.Clone
                 Case 24
-                    ThumbnailBox16.Image = o2.Clone
+                    MaskThumbnail24.Image = o2.Clone
                 Case 25
-                    ThumbnailBox15.Image = o2.Clone
+                    MaskThumbnail25.Image = o2.Clone
                 Case 26
-                    ThumbnailBox27.Image = o2.Clone
+                    MaskThumbnail26.Image = o2.Clone
                 Case 27
                     MaskThumbnail27.Image = o2.Clone
                 Case 28
@@ -541,7 +541,7 @@ jp1:
             Settings.MaskFile = e
         End If
         i2 = Image.FromFile(e.Replace("\"c, IO.Path.DirectorySeparatorChar))
-        o2 = New Bitmap(ThumbnailBox1.Width, ThumbnailBox1.Height)
+        o2 = New Bitmap(MaskThumbnail1.Width, MaskThumbnail1.Height)
         Dim bmg2 As Graphics = Graphics.FromImage(o2)
         bmg2.DrawImage(i2, 0, 0, o2.Width, o2.Height)
         bmg2.Dispose()
@@ -631,7 +631,7 @@ jp1:
         If _isAutoProcessing Then GoTo jp1
 
         i2 = Image.FromFile(filePath.Replace("\"c, IO.Path.DirectorySeparatorChar))
-        thumb = New Bitmap(ThumbnailBox1.Width, ThumbnailBox1.Height)
+        thumb = New Bitmap(MaskThumbnail1.Width, MaskThumbnail1.Height)
         Dim bmg As Graphics = Graphics.FromImage(thumb)
         bmg.DrawImage(i2, 0, 0, thumb.Width, thumb.Height)
         bmg.Dispose()
@@ -706,7 +706,7 @@ jp1:
 
         RenderOverlays()
 
-        If Not _isBusy Then PreviewImageBox.Refresh()
+        If Not _isBusy Then MaskOverlayBox.Refresh()
 
 
         UpdatePreview()

@@ -397,7 +397,7 @@ Partial Public Class MainForm
             RenderOverlays()
             UpdatePreview()
             RefreshLabels()
-            PreviewPicture.Refresh()
+            FinalImageBox.Refresh()
             Settings.CoarseDrag = False
             LoadSelectedMask()
             UpdatePreview()

@@ -42,9 +42,9 @@ Partial Public Class MainForm
         InsertTextCheckBox.Enabled = False
         SavePlaceLabel.Enabled = False
         MainImageBox.Enabled = False
-        PreviewImageBox.Enabled = False
-        HoverPictureBox.Enabled = False
-        PreviewPicture.Enabled = False
+        MaskOverlayBox.Enabled = False
+        CroppedImageBox.Enabled = False
+        FinalImageBox.Enabled = False
 
         MainTabs.Enabled = False
         NextButton.Enabled = False
@@ -462,7 +462,7 @@ Partial Public Class MainForm
             ApplyCrop()
             RenderOverlays()
             RefreshLabels()
-            PreviewImageBox.Refresh()
+            MaskOverlayBox.Refresh()
 
 
             ' Step 2 marks a loaded image; LoadSelectedMask moves it to 3 on the next mask pick.
@@ -499,16 +499,16 @@ Partial Public Class MainForm
         ' share one blank 5x5 bitmap.
         If w = True Then
             MainImageBox.BackgroundImage = CType(_gridBitmap.Clone, Bitmap)
-            PreviewImageBox.BackgroundImage = CType(_gridBitmap.Clone, Bitmap)
-            HoverPictureBox.BackgroundImage = CType(_gridBitmap.Clone, Bitmap)
-            PreviewPicture.BackgroundImage = CType(_gridBitmap.Clone, Bitmap)
+            MaskOverlayBox.BackgroundImage = CType(_gridBitmap.Clone, Bitmap)
+            CroppedImageBox.BackgroundImage = CType(_gridBitmap.Clone, Bitmap)
+            FinalImageBox.BackgroundImage = CType(_gridBitmap.Clone, Bitmap)
         Else
             Dim bm As Bitmap
             bm = New Bitmap(5, 5)
             MainImageBox.BackgroundImage = bm
-            PreviewImageBox.BackgroundImage = bm
-            HoverPictureBox.BackgroundImage = bm
-            PreviewPicture.BackgroundImage = bm
+            MaskOverlayBox.BackgroundImage = bm
+            CroppedImageBox.BackgroundImage = bm
+            FinalImageBox.BackgroundImage = bm
         End If
     End Sub
 
@@ -524,132 +524,132 @@ Partial Public Class MainForm
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset1(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox1.MouseDown
+    Private Sub SelectPreset1(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MaskThumbnail1.MouseDown
         Settings.ShapeIndex = 1
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset2(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox2.MouseDown
+    Private Sub SelectPreset2(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MaskThumbnail2.MouseDown
         Settings.ShapeIndex = 2
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset3(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox3.MouseDown
+    Private Sub SelectPreset3(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MaskThumbnail3.MouseDown
         Settings.ShapeIndex = 3
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset4(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox4.MouseDown
+    Private Sub SelectPreset4(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MaskThumbnail4.MouseDown
         Settings.ShapeIndex = 4
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset5(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox5.MouseUp
+    Private Sub SelectPreset5(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MaskThumbnail5.MouseUp
         Settings.ShapeIndex = 5
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset6(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox6.MouseUp
+    Private Sub SelectPreset6(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MaskThumbnail6.MouseUp
         Settings.ShapeIndex = 6
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset7(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox7.MouseUp
+    Private Sub SelectPreset7(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MaskThumbnail7.MouseUp
         Settings.ShapeIndex = 7
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset8(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox8.MouseUp
+    Private Sub SelectPreset8(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MaskThumbnail8.MouseUp
         Settings.ShapeIndex = 8
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset9(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox14.MouseUp
+    Private Sub SelectPreset9(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MaskThumbnail9.MouseUp
         Settings.ShapeIndex = 9
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset10(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox13.MouseUp
+    Private Sub SelectPreset10(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MaskThumbnail10.MouseUp
         Settings.ShapeIndex = 10
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset11(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox12.MouseUp
+    Private Sub SelectPreset11(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MaskThumbnail11.MouseUp
         Settings.ShapeIndex = 11
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset12(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox11.MouseUp
+    Private Sub SelectPreset12(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MaskThumbnail12.MouseUp
         Settings.ShapeIndex = 12
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset13(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox10.MouseUp
+    Private Sub SelectPreset13(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MaskThumbnail13.MouseUp
         Settings.ShapeIndex = 13
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset14(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox9.MouseUp
+    Private Sub SelectPreset14(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MaskThumbnail14.MouseUp
         Settings.ShapeIndex = 14
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset15(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox25.MouseUp
+    Private Sub SelectPreset15(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MaskThumbnail15.MouseUp
         Settings.ShapeIndex = 15
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset16(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox24.MouseUp
+    Private Sub SelectPreset16(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MaskThumbnail16.MouseUp
         Settings.ShapeIndex = 16
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset17(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox23.MouseUp
+    Private Sub SelectPreset17(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MaskThumbnail17.MouseUp
         Settings.ShapeIndex = 17
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset18(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox22.MouseUp
+    Private Sub SelectPreset18(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MaskThumbnail18.MouseUp
         Settings.ShapeIndex = 18
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset19(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox21.MouseUp
+    Private Sub SelectPreset19(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MaskThumbnail19.MouseUp
         Settings.ShapeIndex = 19
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset20(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox20.MouseUp
+    Private Sub SelectPreset20(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MaskThumbnail20.MouseUp
         Settings.ShapeIndex = 20
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset21(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox19.MouseUp
+    Private Sub SelectPreset21(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MaskThumbnail21.MouseUp
         Settings.ShapeIndex = 21
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset22(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox18.MouseUp
+    Private Sub SelectPreset22(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MaskThumbnail22.MouseUp
         Settings.ShapeIndex = 22
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset23(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox17.MouseUp
+    Private Sub SelectPreset23(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MaskThumbnail23.MouseUp
         Settings.ShapeIndex = 23
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset24(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox16.MouseUp
+    Private Sub SelectPreset24(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MaskThumbnail24.MouseUp
         Settings.ShapeIndex = 24
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset25(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox15.MouseUp
+    Private Sub SelectPreset25(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MaskThumbnail25.MouseUp
         Settings.ShapeIndex = 25
         LoadSelectedMask()
 
     End Sub
-    Private Sub SelectPreset26(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ThumbnailBox27.MouseUp
+    Private Sub SelectPreset26(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MaskThumbnail26.MouseUp
         Settings.ShapeIndex = 26
         LoadSelectedMask()
 
@@ -823,7 +823,7 @@ Partial Public Class MainForm
         _needsRedraw = True
         RenderOverlays()
         If _isBusy = False Then
-            PreviewImageBox.Refresh()
+            MaskOverlayBox.Refresh()
         End If
         UpdatePreview()
 
@@ -836,7 +836,7 @@ Partial Public Class MainForm
         End If
 
     End Sub
-    Private Sub HandleMouseDrag(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PreviewImageBox.MouseMove
+    Private Sub OnMaskOverlayMouseMove(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MaskOverlayBox.MouseMove
         _lastMouseX = e.X
         _lastMouseY = e.Y
         '偶然中央の場合は無視(Clickイベントが同時Fireする為）
@@ -865,7 +865,7 @@ Partial Public Class MainForm
         Dim ix, iy As Integer
         ' Maps control pixels to a space 256 units wide. Example: a 512-pixel-wide box gives rt
         ' 0.5, so X 300 becomes 150. The Single product is rounded when stored in an Integer.
-        rt = 256 / PreviewImageBox.Width
+        rt = 256 / MaskOverlayBox.Width
         ix = e.X * rt
         iy = e.Y * rt
         Select Case _dragMode
@@ -940,11 +940,11 @@ Partial Public Class MainForm
         End Select
 
         RenderOverlays()
-        PreviewImageBox.Refresh()
+        MaskOverlayBox.Refresh()
         RefreshLabels()
 
     End Sub
-    Private Sub HandleMouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PreviewImageBox.MouseDown
+    Private Sub OnMaskOverlayMouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MaskOverlayBox.MouseDown
         _mouseDownX = e.X
         _mouseDownY = e.Y
 
@@ -1000,7 +1000,7 @@ Partial Public Class MainForm
             SkipFontFit = True
             Dim rt As Single
             Dim ix, iy As Integer
-            rt = 256 / PreviewImageBox.Width
+            rt = 256 / MaskOverlayBox.Width
             ix = e.X * rt
             iy = e.Y * rt
 
@@ -1042,7 +1042,7 @@ Partial Public Class MainForm
             _needsRedraw = False
 
             RenderOverlays()
-            PreviewImageBox.Refresh()
+            MaskOverlayBox.Refresh()
             Opacity = 1
             RefreshLabels()
 

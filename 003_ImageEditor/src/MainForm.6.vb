@@ -7,7 +7,7 @@ Partial Public Class MainForm
 
     ''' <summary>
     ''' Rewrites the four labels. Unless SkipFontFit is set, it then resizes the fonts of CutImageLabel
-    ''' and RangeImageLabel to fit the width of PreviewImageBox. BaseFont, _sourceImage and
+    ''' and RangeImageLabel to fit the width of MaskOverlayBox. BaseFont, _sourceImage and
     ''' RegionImage must be set first.
     ''' </summary>
     Private Sub RefreshLabels()
@@ -66,7 +66,7 @@ Partial Public Class MainForm
         rStatusSize = 9
         ' The Width * 0 term drops out, leaving the measured text width.
         Label3Lmar3 = CutImageLabel.Width * 0 + sizeF1.Width * 1
-        Label1_2_width = PreviewImageBox.Width
+        Label1_2_width = MaskOverlayBox.Width
         Label3Lmar2 = CutImageLabel.Width
         StatusStr3_width = sizeF1.Width
 
@@ -131,7 +131,7 @@ Partial Public Class MainForm
 
             sizeF2 = graphics1.MeasureString(.Text + "", BaseFont)
             Label4Lmar3 = .Width * 0 + sizeF2.Width * 1
-            Label4_width = PreviewImageBox.Width
+            Label4_width = MaskOverlayBox.Width
             Label4Lmar2 = .Width
             StatusStr4_width = sizeF2.Width
 
@@ -169,14 +169,14 @@ Partial Public Class MainForm
 
     End Sub
 
-    Private Sub OnPreviewPaint(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles PreviewImageBox.Paint
+    Private Sub OnMaskOverlayPaint(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles MaskOverlayBox.Paint
 
         Dim ba As Single
 
         ' bb scales the 256-pixel preview to the box width; a 512-wide box gives bb = 2.
-        ba = 256 / PreviewImageBox.Width
+        ba = 256 / MaskOverlayBox.Width
         Dim bb As Single
-        bb = PreviewImageBox.Width / 256
+        bb = MaskOverlayBox.Width / 256
 
         If Not IsOverlayVisible Then Exit Sub
 
@@ -192,15 +192,15 @@ Partial Public Class MainForm
             Dim vaTextSize As SizeF = e.Graphics.MeasureString(vaS, vaFont)
             ' Scales the font so the caption spans 80% of the box. Example: 16 pt measuring 200 px
             ' in a 300 px box gives 16 / 200 * 0.8 * 300 = 19.2 pt.
-            vaFontSize = (vaFontSize / vaTextSize.Width) * 0.8 * PreviewImageBox.Width
+            vaFontSize = (vaFontSize / vaTextSize.Width) * 0.8 * MaskOverlayBox.Width
 
 
             '大きな文字
             vaFont.Dispose()
             vaFont = New Font(Control.DefaultFont.Name, vaFontSize, FontStyle.Bold)
             vaTextSize = e.Graphics.MeasureString(vaS, vaFont)
-            Dim vaX As Integer = (PreviewImageBox.Width - vaTextSize.Width) / 2
-            Dim vaY As Integer = (PreviewImageBox.Height - vaTextSize.Height) / 2
+            Dim vaX As Integer = (MaskOverlayBox.Width - vaTextSize.Width) / 2
+            Dim vaY As Integer = (MaskOverlayBox.Height - vaTextSize.Height) / 2
             Dim vaBrush1 As Brush = Brushes.Yellow
             Dim vaBrush2 As Brush = Brushes.Red
             If Settings.TextWatermark Then
@@ -327,20 +327,20 @@ Partial Public Class MainForm
     ''' Runs on MouseLeave: it hides the overlay and rebuilds the preview from the mask without the
     ''' guide.
     ''' </summary>
-    Private Sub OnMaskOverlayMouseLeave(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PreviewImageBox.MouseLeave
+    Private Sub OnMaskOverlayMouseLeave(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MaskOverlayBox.MouseLeave
 
         IsOverlayVisible = False
         IsAlphaMode = False
         _needsRedraw = True
         Me.RenderOverlays()
-        PreviewImageBox.Refresh()
+        MaskOverlayBox.Refresh()
     End Sub
 
     ''' <summary>
     ''' Runs on MouseEnter and is ignored while loading. Opacity 100 makes the paint use alpha 200
     ''' and draw the guide over the mask.
     ''' </summary>
-    Private Sub OnMaskOverlayMouseEnter(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PreviewImageBox.MouseEnter
+    Private Sub OnMaskOverlayMouseEnter(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MaskOverlayBox.MouseEnter
 
         If _isLoading Then Exit Sub
         IsOverlayVisible = True
@@ -349,13 +349,13 @@ Partial Public Class MainForm
         IsAlphaMode = True
         _needsRedraw = False
         Me.RenderOverlays()
-        PreviewImageBox.Refresh()
-        PreviewImageBox.Focus()
+        MaskOverlayBox.Refresh()
+        MaskOverlayBox.Focus()
     End Sub
 
     ''' <summary>
     ''' Builds the guide ring, the rotated overlay and PreviewImage, then recomputes the crop box.
-    ''' OnPreviewPaint draws the PreviewImage made here.
+    ''' OnMaskOverlayPaint draws the PreviewImage made here.
     ''' </summary>
     Private Sub RenderOverlays()
 

@@ -18,10 +18,10 @@ Partial Public Class MainForm
     ''' </summary>
     Private Sub RenderRotation()
         '縮小率
-        Dim ratio As Single = 256 / PreviewPicture.Width
+        Dim ratio As Single = 256 / FinalImageBox.Width
         ' The overlay is always 256 wide. A 512x384 preview gives ratio 0.5 and a 256x192 overlay.
-        Dim overlayWidth As Integer = CInt(PreviewPicture.Width * ratio)
-        Dim overlayHeight As Integer = CInt(PreviewPicture.Height * ratio)
+        Dim overlayWidth As Integer = CInt(FinalImageBox.Width * ratio)
+        Dim overlayHeight As Integer = CInt(FinalImageBox.Height * ratio)
         If Not Settings.InsertCaption Then
             OverlayImage = New System.Drawing.Bitmap(overlayWidth, overlayHeight)
 
@@ -159,7 +159,7 @@ Partial Public Class MainForm
     ''' <summary>
     ''' クリックポイントの座標・角度を取得
     ''' </summary>
-    Private Sub OnImageMouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PreviewImageBox.MouseUp
+    Private Sub OnMaskOverlayMouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MaskOverlayBox.MouseUp
         'drawerectangleを表示するか
         SkipFontFit = False
 
@@ -198,7 +198,7 @@ Partial Public Class MainForm
         End If
         HideResultPanels()
         RenderOverlays()
-        PreviewImageBox.Refresh()
+        MaskOverlayBox.Refresh()
 
     End Sub
 
@@ -222,7 +222,7 @@ Partial Public Class MainForm
 
         ' Since ratio = 256 / box width, value * sourceSide / boxWidth / ratio reduces to value *
         ' sourceSide / 256.
-        Dim ratio As Single = 256 / PreviewImageBox.Width
+        Dim ratio As Single = 256 / MaskOverlayBox.Width
         If Settings.ExactFit Or Settings.TextWatermark Then
             ComputeCanvasLayout()
         End If
@@ -255,10 +255,10 @@ Partial Public Class MainForm
 
             '元データに書く場合、ここでデータを実サイズに変換!!
 
-            _originX = _originX * _sourceImage.Width / PreviewImageBox.Width / ratio
-            _originY = _originY * _sourceImage.Width / PreviewImageBox.Width / ratio
-            RadiusX = RadiusX * _sourceImage.Width / PreviewImageBox.Width / ratio
-            RadiusY = RadiusY * _sourceImage.Width / PreviewImageBox.Width / ratio
+            _originX = _originX * _sourceImage.Width / MaskOverlayBox.Width / ratio
+            _originY = _originY * _sourceImage.Width / MaskOverlayBox.Width / ratio
+            RadiusX = RadiusX * _sourceImage.Width / MaskOverlayBox.Width / ratio
+            RadiusY = RadiusY * _sourceImage.Width / MaskOverlayBox.Width / ratio
             _originY -= (_sourceImage.Width - _sourceImage.Height) / 2
         Else
             _originX = Settings.MaskCenterX
@@ -266,10 +266,10 @@ Partial Public Class MainForm
             RadiusX = Settings.MaskRadiusX
             RadiusY = Settings.MaskRadiusY
 
-            _originX = _originX * _sourceImage.Height / PreviewImageBox.Height / ratio
-            _originY = _originY * _sourceImage.Height / PreviewImageBox.Height / ratio
-            RadiusX = RadiusX * _sourceImage.Height / PreviewImageBox.Height / ratio
-            RadiusY = RadiusY * _sourceImage.Height / PreviewImageBox.Height / ratio
+            _originX = _originX * _sourceImage.Height / MaskOverlayBox.Height / ratio
+            _originY = _originY * _sourceImage.Height / MaskOverlayBox.Height / ratio
+            RadiusX = RadiusX * _sourceImage.Height / MaskOverlayBox.Height / ratio
+            RadiusY = RadiusY * _sourceImage.Height / MaskOverlayBox.Height / ratio
 
             _originX -= (_sourceImage.Height - _sourceImage.Width) / 2
 
@@ -324,8 +324,8 @@ Partial Public Class MainForm
         maskBitmap.Dispose()
 
         If Not _isBusy Then
-            HoverPictureBox.Refresh()
-            PreviewImageBox.Refresh()
+            CroppedImageBox.Refresh()
+            MaskOverlayBox.Refresh()
             ResizeImagePreviews()
         End If
     End Sub
@@ -392,7 +392,7 @@ Partial Public Class MainForm
 
         If Not _isBusy Then
 
-            PreviewPicture.Image = CType(RegionImage.Clone(), System.Drawing.Bitmap)
+            FinalImageBox.Image = CType(RegionImage.Clone(), System.Drawing.Bitmap)
         End If
 
         ' _isRendering is false for the whole crop and true only once every preview has been
@@ -406,7 +406,7 @@ Partial Public Class MainForm
     ''' 最終的な座標を決定します
     ''' </summary>
     Private Sub ClampSelection()
-        Dim ratio As Single = 256 / HoverPictureBox.Width
+        Dim ratio As Single = 256 / CroppedImageBox.Width
         Dim initialBoxY As Integer = CType(Settings.CropTop, Integer)
         Dim newBoxWidth As Integer
         Dim selRight As Integer
@@ -435,8 +435,8 @@ Partial Public Class MainForm
         End If
 
 
-        If Settings.CropRight > PreviewImageBox.Width * ratio Then
-            Settings.CropRight = PreviewImageBox.Width * ratio
+        If Settings.CropRight > MaskOverlayBox.Width * ratio Then
+            Settings.CropRight = MaskOverlayBox.Width * ratio
         End If
 
         If Settings.CropTop < 0 Then
@@ -444,8 +444,8 @@ Partial Public Class MainForm
 
         End If
 
-        If Settings.CropBottom > PreviewImageBox.Height * ratio Then
-            Settings.CropBottom = PreviewImageBox.Height * ratio
+        If Settings.CropBottom > MaskOverlayBox.Height * ratio Then
+            Settings.CropBottom = MaskOverlayBox.Height * ratio
         End If
 
         Dim trimSum As Integer = TrimRight + TrimLeft + TrimTop + TrimBottom
@@ -455,10 +455,10 @@ Partial Public Class MainForm
             ' CropRight and CropBottom hold the right and bottom edges, not sizes; the crop size is
             ' the difference of the edges. Box values live in a 256-unit square spanning the
             ' longer image side, so value * longer side / 256 gives pixels.
-            selRight = CInt(Settings.CropRight * _sourceImage.Width / PreviewImageBox.Width / ratio)
-            selLeft = CInt(Settings.CropLeft * _sourceImage.Width / PreviewImageBox.Width / ratio)
-            selTop = CInt(Settings.CropTop * _sourceImage.Width / PreviewImageBox.Height / ratio)
-            selBottom = CInt(Settings.CropBottom * _sourceImage.Width / PreviewImageBox.Height / ratio)
+            selRight = CInt(Settings.CropRight * _sourceImage.Width / MaskOverlayBox.Width / ratio)
+            selLeft = CInt(Settings.CropLeft * _sourceImage.Width / MaskOverlayBox.Width / ratio)
+            selTop = CInt(Settings.CropTop * _sourceImage.Width / MaskOverlayBox.Height / ratio)
+            selBottom = CInt(Settings.CropBottom * _sourceImage.Width / MaskOverlayBox.Height / ratio)
             ' A wide image sits vertically centred in that square. For 1024x768 the offset is
             ' (1024 - 768) / 2 = 128 pixels, so CropTop 0 maps to -128 and is clamped to 0 further
             ' down.
@@ -527,10 +527,10 @@ Partial Public Class MainForm
 
             Dim unscaledBoxY As Integer = newBoxY
 
-            newBoxWidth = CInt(newBoxWidth / (_sourceImage.Width / PreviewImageBox.Width / ratio))
-            newBoxX = CInt(newBoxX / (_sourceImage.Width / PreviewImageBox.Width / ratio))
-            newBoxY = CInt(newBoxY / (_sourceImage.Width / PreviewImageBox.Height / ratio))
-            newBoxHeight = CInt(newBoxHeight / (_sourceImage.Width / PreviewImageBox.Height / ratio))
+            newBoxWidth = CInt(newBoxWidth / (_sourceImage.Width / MaskOverlayBox.Width / ratio))
+            newBoxX = CInt(newBoxX / (_sourceImage.Width / MaskOverlayBox.Width / ratio))
+            newBoxY = CInt(newBoxY / (_sourceImage.Width / MaskOverlayBox.Height / ratio))
+            newBoxHeight = CInt(newBoxHeight / (_sourceImage.Width / MaskOverlayBox.Height / ratio))
             ' Only the padded axis is clamped. Top stays within 0..height-1 and bottom within
             ' 1..height, so the crop keeps at least one row inside the image.
             If selTop < 0 Then selTop = 0
@@ -551,10 +551,10 @@ Partial Public Class MainForm
                 RangeBottom = selBottom
             End If
         Else
-            selRight = CInt(Settings.CropRight * _sourceImage.Height / PreviewImageBox.Width / ratio)
-            selLeft = CInt(Settings.CropLeft * _sourceImage.Height / PreviewImageBox.Width / ratio)
-            selTop = CInt(Settings.CropTop * _sourceImage.Height / PreviewImageBox.Height / ratio)
-            selBottom = CInt(Settings.CropBottom * _sourceImage.Height / PreviewImageBox.Height / ratio)
+            selRight = CInt(Settings.CropRight * _sourceImage.Height / MaskOverlayBox.Width / ratio)
+            selLeft = CInt(Settings.CropLeft * _sourceImage.Height / MaskOverlayBox.Width / ratio)
+            selTop = CInt(Settings.CropTop * _sourceImage.Height / MaskOverlayBox.Height / ratio)
+            selBottom = CInt(Settings.CropBottom * _sourceImage.Height / MaskOverlayBox.Height / ratio)
             ' A tall image sits horizontally centred, so here the offset is taken from the X
             ' edges.
             selRight -= (_sourceImage.Height - _sourceImage.Width) / 2
@@ -614,10 +614,10 @@ Partial Public Class MainForm
             newBoxY = selTop
             newBoxHeight = selBottom
 
-            newBoxWidth = CInt(newBoxWidth / (_sourceImage.Height / PreviewImageBox.Width / ratio))
-            newBoxX = CInt(newBoxX / (_sourceImage.Height / PreviewImageBox.Width / ratio))
-            newBoxY = CInt(newBoxY / (_sourceImage.Height / PreviewImageBox.Height / ratio))
-            newBoxHeight = CInt(newBoxHeight / (_sourceImage.Height / PreviewImageBox.Height / ratio))
+            newBoxWidth = CInt(newBoxWidth / (_sourceImage.Height / MaskOverlayBox.Width / ratio))
+            newBoxX = CInt(newBoxX / (_sourceImage.Height / MaskOverlayBox.Width / ratio))
+            newBoxY = CInt(newBoxY / (_sourceImage.Height / MaskOverlayBox.Height / ratio))
+            newBoxHeight = CInt(newBoxHeight / (_sourceImage.Height / MaskOverlayBox.Height / ratio))
             If selLeft < 0 Then selLeft = 0
             If selRight > _sourceImage.Width Then selRight = _sourceImage.Width
             If selRight < 1 Then selRight = 1

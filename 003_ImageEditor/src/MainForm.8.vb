@@ -120,9 +120,9 @@ Partial Public Class MainForm
 
         Dim unitScale As Single
 
-        unitScale = (256 / PreviewImageBox.Width)
-        Settings.MaskCenterX = (PreviewImageBox.Width / 2) * unitScale
-        Settings.MaskCenterY = (PreviewImageBox.Height / 2) * unitScale
+        unitScale = (256 / MaskOverlayBox.Width)
+        Settings.MaskCenterX = (MaskOverlayBox.Width / 2) * unitScale
+        Settings.MaskCenterY = (MaskOverlayBox.Height / 2) * unitScale
         Settings.MaskRadiusX = Settings.MaskCenterX
         Settings.MaskRadiusY = Settings.MaskCenterY
         Settings.MaskAngle = 0
@@ -131,16 +131,16 @@ Partial Public Class MainForm
         ' the longer one. Example: box 512 x 512 and source 800 x 400 give unitScale = 0.5, Frame
         ' 128 x 64 and Preview 128 x 128.
         If _sourceImage.Width >= _sourceImage.Height Then
-            Settings.MaskCenterX = (PreviewImageBox.Width / 2) * unitScale
-            Settings.MaskCenterY = (PreviewImageBox.Height / 2) * (_sourceImage.Height / _sourceImage.Width) * unitScale
+            Settings.MaskCenterX = (MaskOverlayBox.Width / 2) * unitScale
+            Settings.MaskCenterY = (MaskOverlayBox.Height / 2) * (_sourceImage.Height / _sourceImage.Width) * unitScale
             Settings.MaskRadiusX = Settings.MaskCenterX
             Settings.MaskRadiusY = Settings.MaskCenterY
             ' (a - b) / 2 * 2 equals a - b under floating division, so MaskCenterY ends equal to
             ' MaskCenterX.
             Settings.MaskCenterY += (Settings.MaskCenterX - Settings.MaskCenterY) / 2 * 2
         Else
-            Settings.MaskCenterX = (PreviewImageBox.Height / 2) * (_sourceImage.Width / _sourceImage.Height) * unitScale
-            Settings.MaskCenterY = (PreviewImageBox.Width / 2) * unitScale
+            Settings.MaskCenterX = (MaskOverlayBox.Height / 2) * (_sourceImage.Width / _sourceImage.Height) * unitScale
+            Settings.MaskCenterY = (MaskOverlayBox.Width / 2) * unitScale
             Settings.MaskRadiusX = Settings.MaskCenterX
             Settings.MaskRadiusY = Settings.MaskCenterY
             Settings.MaskCenterX += (Settings.MaskCenterY - Settings.MaskCenterX) / 2 * 2
@@ -820,33 +820,33 @@ here1:
     Private Sub ComputeSelectionRect()
         Dim unitScale As Single
 
-        unitScale = (256 / PreviewImageBox.Width)
-        Settings.CropRight = HoverPictureBox.Width * unitScale
+        unitScale = (256 / MaskOverlayBox.Width)
+        Settings.CropRight = CroppedImageBox.Width * unitScale
         Settings.CropLeft = 0
         Settings.CropTop = 0
-        Settings.CropBottom = HoverPictureBox.Height * unitScale
+        Settings.CropBottom = CroppedImageBox.Height * unitScale
     End Sub
 
-    Private Sub OnPreviewShown(ByVal sender As Object, ByVal e As System.EventArgs) Handles HoverPictureBox.MouseEnter
+    Private Sub OnCroppedImageMouseEnter(ByVal sender As Object, ByVal e As System.EventArgs) Handles CroppedImageBox.MouseEnter
 
         If _isLoading = True Then Exit Sub
         RenderOverlays()
 
-        PreviewImageBox.Refresh()
+        MaskOverlayBox.Refresh()
 
         _isPaintEnabled = True
         ResizeImagePreviews()
 
     End Sub
 
-    Private Sub OnPreviewHidden(ByVal sender As Object, ByVal e As System.EventArgs) Handles HoverPictureBox.MouseLeave
+    Private Sub OnCroppedImageMouseLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles CroppedImageBox.MouseLeave
 
         _isPaintEnabled = False
         ResizeImagePreviews()
 
     End Sub
 
-    Private Sub OnCanvasMouseMove(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles HoverPictureBox.MouseMove
+    Private Sub OnCroppedImageMouseMove(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles CroppedImageBox.MouseMove
 
         Dim pointerY As Integer
         Dim unitScale As Single
@@ -908,7 +908,7 @@ here1:
                 _dragMode2 = 1
             End If
 
-            HoverPictureBox.Refresh()
+            CroppedImageBox.Refresh()
             Exit Sub
         End If
 
@@ -916,13 +916,13 @@ here1:
 
         ' Drag positions are scaled to the 256-unit space and clamped to the box, so x stays in
         ' 0..256.
-        unitScale = 256 / HoverPictureBox.Width
+        unitScale = 256 / CroppedImageBox.Width
 
         pointerX = e.X * unitScale : pointerY = e.Y * unitScale
         If pointerX < 0 Then pointerX = 0
-        If pointerX > HoverPictureBox.Width * unitScale Then pointerX = HoverPictureBox.Width * unitScale
+        If pointerX > CroppedImageBox.Width * unitScale Then pointerX = CroppedImageBox.Width * unitScale
         If pointerY < 0 Then pointerY = 0
-        If pointerY > HoverPictureBox.Height * unitScale Then pointerY = HoverPictureBox.Height * unitScale
+        If pointerY > CroppedImageBox.Height * unitScale Then pointerY = CroppedImageBox.Height * unitScale
 
         ClampSelection()
 
@@ -960,7 +960,7 @@ here1:
         RefreshLabels()
         CroppedImageLabel.Refresh()
 
-        HoverPictureBox.Refresh()
+        CroppedImageBox.Refresh()
 
     End Sub
 

@@ -6,9 +6,9 @@ Partial Public Class MainForm
     ''' Draws the letterboxed image frame, the crop box and the active handle, or only a status
     ''' caption when a special mode is on.
     ''' </summary>
-    Private Sub PaintPreview(sender As System.Object, e As System.Windows.Forms.PaintEventArgs) Handles HoverPictureBox.Paint
+    Private Sub OnCroppedImagePaint(sender As System.Object, e As System.Windows.Forms.PaintEventArgs) Handles CroppedImageBox.Paint
         '見切れ等描画
-        Dim zoomscl As Single = 256 / HoverPictureBox.Width
+        Dim zoomscl As Single = 256 / CroppedImageBox.Width
         If _isPaintEnabled = False Then Exit Sub
         If Settings.ExactFit Or Settings.MinimalCrop Or Settings.TextWatermark Then
             Dim fontsize As Single = 16
@@ -20,14 +20,14 @@ Partial Public Class MainForm
                 drawStr = "□ 文字透かし"
             End If
             Dim size As SizeF = e.Graphics.MeasureString(drawStr, sf)
-            ' The font is rescaled so the caption spans 80% of PreviewImageBox's width. Example: a
+            ' The font is rescaled so the caption spans 80% of MaskOverlayBox's width. Example: a
             ' caption 100 pixels wide at 16 points in a 300-pixel box gives 38.4 points.
-            fontsize = fontsize / size.Width * 0.8 * PreviewImageBox.Width
+            fontsize = fontsize / size.Width * 0.8 * MaskOverlayBox.Width
             sf.Dispose()
             sf = New Font(Control.DefaultFont.Name, fontsize, FontStyle.Bold)
             size = e.Graphics.MeasureString(drawStr, sf)
-            Dim x As Integer = (PreviewImageBox.Width - size.Width) / 2
-            Dim y As Integer = (PreviewImageBox.Height - size.Height) / 2
+            Dim x As Integer = (MaskOverlayBox.Width - size.Width) / 2
+            Dim y As Integer = (MaskOverlayBox.Height - size.Height) / 2
             Dim outer_color As Brush = Brushes.Yellow
             Dim bodercolor As Brush = Brushes.Red
             If Settings.MinimalCrop Then
@@ -100,10 +100,10 @@ Partial Public Class MainForm
         x1 = Settings.CropLeft / zoomscl
         y1 = Settings.CropTop / zoomscl
         y2 = Settings.CropBottom / zoomscl
-        If x2 >= HoverPictureBox.Width Then x2 = HoverPictureBox.Width
+        If x2 >= CroppedImageBox.Width Then x2 = CroppedImageBox.Width
         If x1 <= 0 Then x1 = 0
         If y1 <= 0 Then y1 = 0
-        If y2 >= HoverPictureBox.Height Then y2 = HoverPictureBox.Height
+        If y2 >= CroppedImageBox.Height Then y2 = CroppedImageBox.Height
         ' The black frame is drawn one pixel inside and the white one one pixel outside, so at
         ' least one shows on any background.
         e.Graphics.DrawRectangle(Pens.Black, x1, y1, x2 - x1 - 1, y2 - y1 - 1)
@@ -113,7 +113,7 @@ Partial Public Class MainForm
         If _dragMode2 <> 0 Then
             Dim cx As Integer = (x2 + x1) / 2
             Dim cy As Integer = (y1 + y2) / 2
-            ' These handle numbers match HandlePreviewMouseDown: 1 top-left, 2 top-right, 3
+            ' These handle numbers match OnCroppedImageMouseDown: 1 top-left, 2 top-right, 3
             ' bottom-left, 4 bottom-right, 5 top, 6 bottom, 7 left, 8 right.
             Select Case _dragMode2
                 Case 5
@@ -154,7 +154,7 @@ Partial Public Class MainForm
     ''' A left press in a special mode offers to release that mode. Any other press is recorded and
     ''' picks the handle for a drag.
     ''' </summary>
-    Private Sub HandlePreviewMouseDown(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles HoverPictureBox.MouseDown
+    Private Sub OnCroppedImageMouseDown(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles CroppedImageBox.MouseDown
         ' A left press in any special mode never starts a drag, whether or not the user agrees to
         ' release the mode.
         If Settings.ExactFit AndAlso e.Button = Windows.Forms.MouseButtons.Left Then
@@ -198,7 +198,7 @@ Partial Public Class MainForm
 
             SkipFontFit = True
             ' On release, the press point is compared with _lastMouseX/_lastMouseY, which
-            ' OnCanvasMouseMove records on every move over this box.
+            ' OnCroppedImageMouseMove records on every move over this box.
             _mouseDownX = e.X
             _mouseDownY = e.Y
             CropContextMenu.Visible = False
@@ -211,7 +211,7 @@ Partial Public Class MainForm
                 _isRightButton = False
             End If
 
-            Dim zoomscl As Single = 256 / HoverPictureBox.Width
+            Dim zoomscl As Single = 256 / CroppedImageBox.Width
             Dim mx As Integer = e.X * zoomscl
             Dim my As Integer = e.Y * zoomscl
             ' posi_x1 and posi_y1 give the side of the box centre the press is on (+1 right or
@@ -223,7 +223,7 @@ Partial Public Class MainForm
             Dim posi_x2 As Integer = Math.Abs(Int(((Settings.CropRight + Settings.CropLeft) / 2 - mx) / 8 * 8))
             Dim posi_y2 As Integer = Math.Abs(Int(((Settings.CropTop + Settings.CropBottom) / 2 - my) / 8 * 8))
             ' A press on the exact centre picks no handle, and mode 0 also hides the handle dot in
-            ' PaintPreview.
+            ' OnCroppedImagePaint.
             If posi_x1 = 0 And posi_y1 = 0 Then
                 _dragMode2 = 0
             ElseIf posi_x2 < 20 Or posi_y2 < 20 Then
@@ -259,7 +259,7 @@ Partial Public Class MainForm
         End If
     End Sub
 
-    Private Sub HandlePreviewMouseUp(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles HoverPictureBox.MouseUp
+    Private Sub OnCroppedImageMouseUp(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles CroppedImageBox.MouseUp
         ' In MinimalCrop mode a release does nothing, including leaving SkipFontFit as it is.
         If Settings.MinimalCrop Then Exit Sub
         SkipFontFit = False
@@ -274,7 +274,7 @@ Partial Public Class MainForm
 
         ApplyCrop()
         RefreshLabels()
-        HoverPictureBox.Refresh()
+        CroppedImageBox.Refresh()
         RenderOverlays()
 
         ' Cropping suppresses the message, so the step logic below takes the second branch.
@@ -330,7 +330,7 @@ Partial Public Class MainForm
         HelpToolTip.Active = Settings.ShowHint
     End Sub
 
-    Private Sub HandlePlaceholderEvent(sender As System.Object, e As System.EventArgs) Handles CropRoughDragMenuItem.CheckedChanged
+    Private Sub OnCropRoughDragMenuChanged(sender As System.Object, e As System.EventArgs) Handles CropRoughDragMenuItem.CheckedChanged
 
     End Sub
 
@@ -463,7 +463,7 @@ Partial Public Class MainForm
     ''' <summary>
     ''' Picks the drag mode for the source preview: place the point, size, or rotate.
     ''' </summary>
-    Private Sub HandleSourceMouseDown(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles PreviewPicture.MouseDown
+    Private Sub OnFinalImageMouseDown(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles FinalImageBox.MouseDown
 
         If Settings.InsertCaption = False Then Exit Sub
 
@@ -490,7 +490,7 @@ Partial Public Class MainForm
                 _isRightButton = False
             End If
 
-            Dim zoomscl As Single = 256 / PreviewPicture.Width
+            Dim zoomscl As Single = 256 / FinalImageBox.Width
             Dim mx As Integer = e.X * zoomscl
             Dim my As Integer = e.Y * zoomscl
             ' A press outside OverlayImage in 256-space sets no new drag mode, but SkipFontFit and
@@ -529,10 +529,10 @@ Partial Public Class MainForm
                     _dragMode3 = 0
                 End If
             End If
-            ' Any positive Opacity makes PaintSource draw the preview at alpha 140 of 255.
+            ' Any positive Opacity makes OnFinalImagePaint draw the preview at alpha 140 of 255.
             _needsRedraw = False
             RenderRotation()
-            PreviewPicture.Refresh()
+            FinalImageBox.Refresh()
             Opacity = 1
             RefreshLabels()
         End If
@@ -542,10 +542,10 @@ Partial Public Class MainForm
     ''' <summary>
     ''' While a button is held, updates the point, size or rotation in 256-space.
     ''' </summary>
-    Private Sub HandleSourceMouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles PreviewPicture.MouseMove
+    Private Sub OnFinalImageMouseMove(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles FinalImageBox.MouseMove
 
         ' The position is recorded before the enabled check, so the click test in
-        ' OnPreviewMouseUp still sees the last position.
+        ' OnFinalImageMouseUp still sees the last position.
         _lastMouseX = e.X
         _lastMouseY = e.Y
 
@@ -556,7 +556,7 @@ Partial Public Class MainForm
             ' Right-dragging always sizes the box unless TouchPanel is set.
             If Settings.TouchPanel = False Then _dragMode3 = 1
         End If
-        Dim zoomscl As Single = 256 / PreviewPicture.Width
+        Dim zoomscl As Single = 256 / FinalImageBox.Width
         Dim mousex As Integer = e.X * zoomscl
         Dim mousey As Integer = e.Y * zoomscl
         If _dragMode3 = 0 Then
@@ -585,7 +585,7 @@ Partial Public Class MainForm
                 _resetSizeOnNextDrag = False
             End If
             ' Unless IsSelecting is set, the reference size follows the box on every move.
-            ' HandleSourceMouseEnter clears IsSelecting.
+            ' OnFinalImageMouseEnter clears IsSelecting.
             If IsSelecting = False Then
                 _previousWidth = Settings.CaptionRadiusX
                 _previousHeight = Settings.CaptionRadiusY
@@ -625,36 +625,36 @@ Partial Public Class MainForm
             End If
         End If
         RenderRotation()
-        PreviewPicture.Refresh()
+        FinalImageBox.Refresh()
         RefreshLabels()
     End Sub
 
     ''' <summary>
     ''' Draws the frame and, while the pointer is over the control, the translucent preview.
     ''' </summary>
-    Private Sub PaintSource(sender As Object, e As System.Windows.Forms.PaintEventArgs) Handles PreviewPicture.Paint
+    Private Sub OnFinalImagePaint(sender As Object, e As System.Windows.Forms.PaintEventArgs) Handles FinalImageBox.Paint
         '切抜き描画
 
         If _isPreviewActive = False Then Exit Sub
 
-        Dim zoomscl As Single = 256 / PreviewPicture.Width
-        Dim unzoomscl As Single = PreviewPicture.Width / 256
+        Dim zoomscl As Single = 256 / FinalImageBox.Width
+        Dim unzoomscl As Single = FinalImageBox.Width / 256
 
         Dim PoriX1, PoriY1, drawW, PoriX2, PoriY2 As Integer
 
-        ' Only ExactFit gets a caption here, while PaintPreview also shows one for MinimalCrop and
+        ' Only ExactFit gets a caption here, while OnCroppedImagePaint also shows one for MinimalCrop and
         ' TextWatermark.
         If Settings.ExactFit Then
             Dim fontsize As Single = 16
             Dim sf As Font = New Font(Control.DefaultFont.Name, fontsize, FontStyle.Bold)
             Dim drawStr As String = "□ 完全一致"
             Dim size As SizeF = e.Graphics.MeasureString(drawStr, sf)
-            fontsize = fontsize / size.Width * 0.8 * PreviewImageBox.Width
+            fontsize = fontsize / size.Width * 0.8 * MaskOverlayBox.Width
             sf.Dispose()
             sf = New Font(Control.DefaultFont.Name, fontsize, FontStyle.Bold)
             size = e.Graphics.MeasureString(drawStr, sf)
-            Dim x As Integer = (PreviewImageBox.Width - size.Width) / 2
-            Dim y As Integer = (PreviewImageBox.Height - size.Height) / 2
+            Dim x As Integer = (MaskOverlayBox.Width - size.Width) / 2
+            Dim y As Integer = (MaskOverlayBox.Height - size.Height) / 2
             Dim outer_color As Brush = Brushes.Yellow
             Dim bodercolor As Brush = Brushes.Red
             e.Graphics.DrawString(drawStr, sf, outer_color, x - 1, y - 0)
@@ -749,30 +749,30 @@ Partial Public Class MainForm
         End If
     End Sub
 
-    Private Sub HandleSourceMouseEnter(sender As Object, e As EventArgs) Handles PreviewPicture.MouseEnter
+    Private Sub OnFinalImageMouseEnter(sender As Object, e As EventArgs) Handles FinalImageBox.MouseEnter
         ' While loading, entering the preview changes no state.
         If _isLoading Then Exit Sub
         IsSelecting = False
         _isPreviewActive = True
-        PreviewPicture.Refresh()
-        PreviewPicture.Focus()
+        FinalImageBox.Refresh()
+        FinalImageBox.Focus()
         Opacity = 100
         IsAlphaMode = True
         _needsRedraw = False
         RenderRotation()
-        PreviewPicture.Refresh()
+        FinalImageBox.Refresh()
         RenderOverlays()
     End Sub
 
-    Private Sub HandleSourceMouseLeave(sender As Object, e As EventArgs) Handles PreviewPicture.MouseLeave
-        ' _isPreviewActive is cleared before the refresh, so PaintSource exits and the frame
+    Private Sub OnFinalImageMouseLeave(sender As Object, e As EventArgs) Handles FinalImageBox.MouseLeave
+        ' _isPreviewActive is cleared before the refresh, so OnFinalImagePaint exits and the frame
         ' disappears.
         _isPreviewActive = False
-        PreviewPicture.Refresh()
+        FinalImageBox.Refresh()
         IsAlphaMode = False
         _needsRedraw = True
         RenderOverlays()
-        PreviewImageBox.Refresh()
+        MaskOverlayBox.Refresh()
     End Sub
 
     ''' <summary>

@@ -20,37 +20,37 @@ Partial Class MainForm
         Me.DeleteMaskDialog.Filter = "マスク画像|*.png;*.jpg"
 
         Me.MainImageBox = New PictureBox
-        Me.PreviewImageBox = New PictureBox
-        Me.HoverPictureBox = New PictureBox
-        Me.PreviewPicture = New PictureBox
+        Me.MaskOverlayBox = New PictureBox
+        Me.CroppedImageBox = New PictureBox
+        Me.FinalImageBox = New PictureBox
         Me.ContentBoundsBox = New PictureBox
-        Me.ThumbnailBox1 = New PictureBox
-        Me.ThumbnailBox2 = New PictureBox
-        Me.ThumbnailBox3 = New PictureBox
-        Me.ThumbnailBox4 = New PictureBox
-        Me.ThumbnailBox5 = New PictureBox
-        Me.ThumbnailBox6 = New PictureBox
-        Me.ThumbnailBox7 = New PictureBox
-        Me.ThumbnailBox8 = New PictureBox
-        Me.ThumbnailBox9 = New PictureBox
-        Me.ThumbnailBox10 = New PictureBox
-        Me.ThumbnailBox11 = New PictureBox
-        Me.ThumbnailBox12 = New PictureBox
-        Me.ThumbnailBox13 = New PictureBox
-        Me.ThumbnailBox14 = New PictureBox
-        Me.ThumbnailBox15 = New PictureBox
-        Me.ThumbnailBox16 = New PictureBox
-        Me.ThumbnailBox17 = New PictureBox
-        Me.ThumbnailBox18 = New PictureBox
-        Me.ThumbnailBox19 = New PictureBox
-        Me.ThumbnailBox20 = New PictureBox
-        Me.ThumbnailBox21 = New PictureBox
-        Me.ThumbnailBox22 = New PictureBox
-        Me.ThumbnailBox23 = New PictureBox
-        Me.ThumbnailBox24 = New PictureBox
-        Me.ThumbnailBox25 = New PictureBox
+        Me.MaskThumbnail1 = New PictureBox
+        Me.MaskThumbnail2 = New PictureBox
+        Me.MaskThumbnail3 = New PictureBox
+        Me.MaskThumbnail4 = New PictureBox
+        Me.MaskThumbnail5 = New PictureBox
+        Me.MaskThumbnail6 = New PictureBox
+        Me.MaskThumbnail7 = New PictureBox
+        Me.MaskThumbnail8 = New PictureBox
+        Me.MaskThumbnail14 = New PictureBox
+        Me.MaskThumbnail13 = New PictureBox
+        Me.MaskThumbnail12 = New PictureBox
+        Me.MaskThumbnail11 = New PictureBox
+        Me.MaskThumbnail10 = New PictureBox
+        Me.MaskThumbnail9 = New PictureBox
+        Me.MaskThumbnail25 = New PictureBox
+        Me.MaskThumbnail24 = New PictureBox
+        Me.MaskThumbnail23 = New PictureBox
+        Me.MaskThumbnail22 = New PictureBox
+        Me.MaskThumbnail21 = New PictureBox
+        Me.MaskThumbnail20 = New PictureBox
+        Me.MaskThumbnail19 = New PictureBox
+        Me.MaskThumbnail18 = New PictureBox
+        Me.MaskThumbnail17 = New PictureBox
+        Me.MaskThumbnail16 = New PictureBox
+        Me.MaskThumbnail15 = New PictureBox
         Me.TextMaskBox = New PictureBox
-        Me.ThumbnailBox27 = New PictureBox
+        Me.MaskThumbnail26 = New PictureBox
         Me.BaseMaskBox = New PictureBox
         Me.MaskThumbnail28 = New PictureBox
         Me.MaskThumbnail27 = New PictureBox
@@ -181,7 +181,7 @@ Partial Class MainForm
         Me.ImageOpacityMinScrollBar = New HScrollBar
         Me.ScrollPanel = New Panel
         Me.ContentPanel = New Panel
-        Me.ContentPanel2 = New Panel
+        Me.SavePlacePanel = New Panel
         Me.ButtonPanel = New Panel
         Me.MainTabs = New TabControl
         Me.MaskTab = New TabPage
@@ -221,17 +221,17 @@ Partial Class MainForm
         Me.TextMoveMenuItem = New ToolStripMenuItem
 
         ' Start-up reads these sizes before the first ApplyScaledLayout: the thumbnails are drawn at
-        ' ThumbnailBox1's size, and the preview base (_baseWidth) is PreviewPicture's.
+        ' MaskThumbnail1's size, and the preview base (_baseWidth) is FinalImageBox's.
         Me.ClientSize = New Size(1008, 595)
         Me.MainImageBox.Size = New Size(256, 256)
-        Me.PreviewImageBox.Size = New Size(256, 256)
-        Me.HoverPictureBox.Size = New Size(256, 256)
-        Me.PreviewPicture.Size = New Size(256, 256)
+        Me.MaskOverlayBox.Size = New Size(256, 256)
+        Me.CroppedImageBox.Size = New Size(256, 256)
+        Me.FinalImageBox.Size = New Size(256, 256)
         ' The cut-out, the mask text and the custom mask are given at full size and shown whole.
-        Me.PreviewPicture.SizeMode = PictureBoxSizeMode.Zoom
+        Me.FinalImageBox.SizeMode = PictureBoxSizeMode.Zoom
         Me.TextMaskBox.SizeMode = PictureBoxSizeMode.Zoom
         Me.BaseMaskBox.SizeMode = PictureBoxSizeMode.Zoom
-        Me.ThumbnailBox1.Size = New Size(56, 56)
+        Me.MaskThumbnail1.Size = New Size(56, 56)
 
         Me.Text = "即切抜"
         Me.LoadImageButton.Text = "画像読込"
@@ -348,28 +348,28 @@ Partial Class MainForm
         Me.CropContextMenu.Items.AddRange(New ToolStripItem() {Me.CropFrameDragMenuItem, Me.CropRoughDragMenuItem, Me.MinimalCropMenuItem, Me.CropInnerDragMenuItem})
         Me.TextContextMenu.Items.AddRange(New ToolStripItem() {Me.InsertTextMenuItem, Me.TextSettingsMenuItem, Me.CenterTextMenuItem, Me.ShowInViewerMenuItem, Me.TextRoughDragMenuItem, Me.TextRightDragMenuItem, Me.TextRotateMenuItem, Me.TextScaleMenuItem, Me.TextMoveMenuItem})
         Me.MainImageBox.ContextMenuStrip = Me.LoadContextMenu
-        Me.PreviewImageBox.ContextMenuStrip = Me.MaskContextMenu
-        Me.HoverPictureBox.ContextMenuStrip = Me.CropContextMenu
-        Me.PreviewPicture.ContextMenuStrip = Me.TextContextMenu
+        Me.MaskOverlayBox.ContextMenuStrip = Me.MaskContextMenu
+        Me.CroppedImageBox.ContextMenuStrip = Me.CropContextMenu
+        Me.FinalImageBox.ContextMenuStrip = Me.TextContextMenu
         ' Tooltips (shown while ツールチップ is checked): the step guide's sentence for the control it frames,
         ' or the text of the context-menu item that does the same.
         Me.HelpToolTip.SetToolTip(Me.LoadImageButton, "加工する画像を読み込みます")
         Me.HelpToolTip.SetToolTip(Me.MainImageBox, "加工する画像を読み込みます")
         Me.HelpToolTip.SetToolTip(Me.ScrollPanel, "切り抜きに使うマスクを選択して下さい")
-        Me.HelpToolTip.SetToolTip(Me.ThumbnailBox1, "切り抜きに使うマスクを選択して下さい")
-        Me.HelpToolTip.SetToolTip(Me.ThumbnailBox2, "切り抜きに使うマスクを選択して下さい")
-        Me.HelpToolTip.SetToolTip(Me.ThumbnailBox3, "切り抜きに使うマスクを選択して下さい")
-        Me.HelpToolTip.SetToolTip(Me.ThumbnailBox4, "切り抜きに使うマスクを選択して下さい")
-        Me.HelpToolTip.SetToolTip(Me.PreviewImageBox, "画像上の切り抜きマスク位置をドラッグして調整して下さい")
+        Me.HelpToolTip.SetToolTip(Me.MaskThumbnail1, "切り抜きに使うマスクを選択して下さい")
+        Me.HelpToolTip.SetToolTip(Me.MaskThumbnail2, "切り抜きに使うマスクを選択して下さい")
+        Me.HelpToolTip.SetToolTip(Me.MaskThumbnail3, "切り抜きに使うマスクを選択して下さい")
+        Me.HelpToolTip.SetToolTip(Me.MaskThumbnail4, "切り抜きに使うマスクを選択して下さい")
+        Me.HelpToolTip.SetToolTip(Me.MaskOverlayBox, "画像上の切り抜きマスク位置をドラッグして調整して下さい")
         Me.HelpToolTip.SetToolTip(Me.MaskRotateCheckBox, "回転のチェックを入れて回転モードにして下さい")
         Me.HelpToolTip.SetToolTip(Me.TextRotateCheckBox, "回転のチェックを入れて回転モードにして下さい")
         Me.HelpToolTip.SetToolTip(Me.MaskScaleCheckBox, "拡縮のチェックを入れて拡大縮小モードにして下さい")
         Me.HelpToolTip.SetToolTip(Me.TextScaleCheckBox, "拡縮のチェックを入れて拡大縮小モードにして下さい")
-        Me.HelpToolTip.SetToolTip(Me.HoverPictureBox, "型で切り抜いた画像の使用する範囲をドラッグして選択して下さい")
+        Me.HelpToolTip.SetToolTip(Me.CroppedImageBox, "型で切り抜いた画像の使用する範囲をドラッグして選択して下さい")
         Me.HelpToolTip.SetToolTip(Me.SaveImageButton, "完成した画像を名前を付けて保存します")
         Me.HelpToolTip.SetToolTip(Me.InsertTextCheckBox, "切り抜いた画像上に重ねる文字を設定します　文字を合成しないのなら「次へ」をクリックして下さい")
         Me.HelpToolTip.SetToolTip(Me.InsertTextButton, "切り抜いた画像上に重ねる文字を設定します　文字を合成しないのなら「次へ」をクリックして下さい")
-        Me.HelpToolTip.SetToolTip(Me.PreviewPicture, "画像に重ねる文字の位置をドラッグして調整して下さい")
+        Me.HelpToolTip.SetToolTip(Me.FinalImageBox, "画像に重ねる文字の位置をドラッグして調整して下さい")
         Me.HelpToolTip.SetToolTip(Me.TextOpacityLabel, "画像に重ねる挿入文字の透明度を調整して下さい")
         Me.HelpToolTip.SetToolTip(Me.InvertCheckBox, "白黒反転")
         Me.HelpToolTip.SetToolTip(Me.MirrorCheckBox, "左右反転")
@@ -382,15 +382,15 @@ Partial Class MainForm
         Me.HelpToolTip.SetToolTip(Me.ShowInViewerButton, "Viewer表示")
 
         ' Earlier in a list is in front: highlight labels lie behind what they frame, frames behind all.
-        Me.ScrollPanel.Controls.AddRange(New Control() {Me.ThumbnailBox5, Me.ThumbnailBox6, Me.ThumbnailBox7, Me.ThumbnailBox8, Me.ThumbnailBox14, Me.ThumbnailBox13, Me.ThumbnailBox12, Me.ThumbnailBox11, Me.ThumbnailBox10, Me.ThumbnailBox9, Me.ThumbnailBox25, Me.ThumbnailBox24, Me.ThumbnailBox23, Me.ThumbnailBox22, Me.ThumbnailBox21, Me.ThumbnailBox20, Me.ThumbnailBox19, Me.ThumbnailBox18, Me.ThumbnailBox17, Me.ThumbnailBox16, Me.ThumbnailBox15, Me.ThumbnailBox27, Me.MaskThumbnail27, Me.MaskThumbnail28, Me.MaskThumbnail29, Me.MaskThumbnail30, Me.MaskThumbnail31, Me.MaskThumbnail32, Me.MaskThumbnail33, Me.MaskThumbnail34, Me.MaskThumbnail35, Me.MaskThumbnail36, Me.MaskThumbnail37, Me.MaskThumbnail38, Me.MaskThumbnail39, Me.MaskThumbnail40, Me.MaskThumbnail41, Me.MaskThumbnail42, Me.MaskThumbnail43, Me.MaskThumbnail44, Me.MaskThumbnail45, Me.MaskThumbnail46, Me.PageThumbnail1, Me.PageThumbnail2, Me.PageThumbnail3, Me.PageThumbnail4, Me.PageThumbnail5, Me.PageThumbnail6, Me.TotalLabel})
-        Me.MaskTab.Controls.AddRange(New Control() {Me.ScrollPanel, Me.ThumbnailBox1, Me.ThumbnailBox2, Me.ThumbnailBox3, Me.ThumbnailBox4, Me.BaseMaskBox, Me.TextMaskBox, Me.MaskRotateCheckBox, Me.MaskScaleCheckBox, Me.InvertCheckBox, Me.MirrorCheckBox, Me.ExactMatchCheckBox, Me.LoadMaskButton, Me.CreateMaskButton, Me.FontButton, Me.FontNameLabel, Me.MaskTextBox, Me.BlackWhiteBlendRadio, Me.DarkenCheckBox, Me.NormalBlendRadio, Me.MultiplyBlendRadio, Me.SearchLabel, Me.MaskTabHighlightLabel, Me.StatusLabel, Me.UnitLabel, Me.ValueLabel2, Me.CaptionLabel2})
-        Me.ContentPanel2.Controls.AddRange(New Control() {Me.SaveBesideOriginalRadio, Me.SaveToDesktopRadio, Me.SaveToFolderRadio, Me.ShowInViewerButton, Me.OpenFolderButton, Me.SavePlaceLabel, Me.MeasureRadio})
-        Me.LoadSaveTab.Controls.AddRange(New Control() {Me.LoadImageButton, Me.SaveImageButton, Me.ImageOpacityMinScrollBar, Me.ImageOpacityMaxScrollBar, Me.ContentPanel2, Me.InsertTextCheckBox, Me.InsertTextButton, Me.TextRotateCheckBox, Me.TextScaleCheckBox, Me.CenterTextButton, Me.InsertTextBox, Me.TextOpacityScrollBar, Me.TextOpacityLabel, Me.LoadSaveTabHighlightLabel, Me.ImageOpacityLabel, Me.LoadSaveFrameLabel, Me.TextFrameLabel})
+        Me.ScrollPanel.Controls.AddRange(New Control() {Me.MaskThumbnail5, Me.MaskThumbnail6, Me.MaskThumbnail7, Me.MaskThumbnail8, Me.MaskThumbnail9, Me.MaskThumbnail10, Me.MaskThumbnail11, Me.MaskThumbnail12, Me.MaskThumbnail13, Me.MaskThumbnail14, Me.MaskThumbnail15, Me.MaskThumbnail16, Me.MaskThumbnail17, Me.MaskThumbnail18, Me.MaskThumbnail19, Me.MaskThumbnail20, Me.MaskThumbnail21, Me.MaskThumbnail22, Me.MaskThumbnail23, Me.MaskThumbnail24, Me.MaskThumbnail25, Me.MaskThumbnail26, Me.MaskThumbnail27, Me.MaskThumbnail28, Me.MaskThumbnail29, Me.MaskThumbnail30, Me.MaskThumbnail31, Me.MaskThumbnail32, Me.MaskThumbnail33, Me.MaskThumbnail34, Me.MaskThumbnail35, Me.MaskThumbnail36, Me.MaskThumbnail37, Me.MaskThumbnail38, Me.MaskThumbnail39, Me.MaskThumbnail40, Me.MaskThumbnail41, Me.MaskThumbnail42, Me.MaskThumbnail43, Me.MaskThumbnail44, Me.MaskThumbnail45, Me.MaskThumbnail46, Me.PageThumbnail1, Me.PageThumbnail2, Me.PageThumbnail3, Me.PageThumbnail4, Me.PageThumbnail5, Me.PageThumbnail6, Me.TotalLabel})
+        Me.MaskTab.Controls.AddRange(New Control() {Me.ScrollPanel, Me.MaskThumbnail1, Me.MaskThumbnail2, Me.MaskThumbnail3, Me.MaskThumbnail4, Me.BaseMaskBox, Me.TextMaskBox, Me.MaskRotateCheckBox, Me.MaskScaleCheckBox, Me.InvertCheckBox, Me.MirrorCheckBox, Me.ExactMatchCheckBox, Me.LoadMaskButton, Me.CreateMaskButton, Me.FontButton, Me.FontNameLabel, Me.MaskTextBox, Me.BlackWhiteBlendRadio, Me.DarkenCheckBox, Me.NormalBlendRadio, Me.MultiplyBlendRadio, Me.SearchLabel, Me.MaskTabHighlightLabel, Me.StatusLabel, Me.UnitLabel, Me.ValueLabel2, Me.CaptionLabel2})
+        Me.SavePlacePanel.Controls.AddRange(New Control() {Me.SaveBesideOriginalRadio, Me.SaveToDesktopRadio, Me.SaveToFolderRadio, Me.ShowInViewerButton, Me.OpenFolderButton, Me.SavePlaceLabel, Me.MeasureRadio})
+        Me.LoadSaveTab.Controls.AddRange(New Control() {Me.LoadImageButton, Me.SaveImageButton, Me.ImageOpacityMinScrollBar, Me.ImageOpacityMaxScrollBar, Me.SavePlacePanel, Me.InsertTextCheckBox, Me.InsertTextButton, Me.TextRotateCheckBox, Me.TextScaleCheckBox, Me.CenterTextButton, Me.InsertTextBox, Me.TextOpacityScrollBar, Me.TextOpacityLabel, Me.LoadSaveTabHighlightLabel, Me.ImageOpacityLabel, Me.LoadSaveFrameLabel, Me.TextFrameLabel})
         Me.ContentPanel.Controls.AddRange(New Control() {Me.MinimalCropCheckBox, Me.ShrinkOnLoadCheckBox, Me.FlipOriginalCheckBox, Me.OverwriteCheckBox, Me.TextWatermarkCheckBox, Me.TouchPanelCheckBox, Me.CheckerboardCheckBox, Me.RoughDragCheckBox, Me.ToolTipCheckBox, Me.ShowOnExitCheckBox, Me.LargeSizeButton, Me.MediumSizeButton, Me.SmallSizeButton, Me.FullSizeButton, Me.SelectAllButton, Me.ShowHelpButton, Me.ManualButton, Me.WatermarkButton, Me.LauncherSettingsButton, Me.ResetSettingsButton})
         Me.SettingsTab.Controls.Add(Me.ContentPanel)
         Me.MainTabs.TabPages.AddRange(New TabPage() {Me.LoadSaveTab, Me.MaskTab, Me.SettingsTab})
         Me.ButtonPanel.Controls.AddRange(New Control() {Me.HelpButton, Me.OkButton, Me.BrowseButton, Me.ExportButton2, Me.ImportButton, Me.RefreshButton, Me.CloseButton, Me.DetailLabel2, Me.DescriptionLabel, Me.FooterLabel, Me.MessageLabel, Me.WarningLabel, Me.InfoLabel2})
-        Me.Controls.AddRange(New Control() {Me.AutoCutoutLabel, Me.GuideLabel, Me.FileNameLabel, Me.MainImageBox, Me.PreviewImageBox, Me.HoverPictureBox, Me.PreviewPicture, Me.OriginalImageLabel, Me.CutImageLabel, Me.CroppedImageLabel, Me.RangeImageLabel, Me.MainTabs, Me.NextButton, Me.GuideCheckBox, Me.TopMostCheckBox, Me.CropButton, Me.RangeButton, Me.ZoomInButton, Me.ShrinkButton, Me.VerifyButton, Me.ButtonPanel, Me.RedoButton, Me.ScoreLabel, Me.StartupPathLabel, Me.HighlightLabel, Me.ContentBoundsBox})
+        Me.Controls.AddRange(New Control() {Me.AutoCutoutLabel, Me.GuideLabel, Me.FileNameLabel, Me.MainImageBox, Me.MaskOverlayBox, Me.CroppedImageBox, Me.FinalImageBox, Me.OriginalImageLabel, Me.CutImageLabel, Me.CroppedImageLabel, Me.RangeImageLabel, Me.MainTabs, Me.NextButton, Me.GuideCheckBox, Me.TopMostCheckBox, Me.CropButton, Me.RangeButton, Me.ZoomInButton, Me.ShrinkButton, Me.VerifyButton, Me.ButtonPanel, Me.RedoButton, Me.ScoreLabel, Me.StartupPathLabel, Me.HighlightLabel, Me.ContentBoundsBox})
     End Sub
 
     Private _displayBitmap As New System.Drawing.Bitmap(256, 256)

@@ -12,7 +12,7 @@ Partial Public Class MainForm
     ''' new one.
     ''' </summary>
     Friend WithEvents MainImageBox As System.Windows.Forms.PictureBox
-    Friend WithEvents PreviewImageBox As System.Windows.Forms.PictureBox
+    Friend WithEvents MaskOverlayBox As System.Windows.Forms.PictureBox
     Friend WithEvents OriginalImageLabel As System.Windows.Forms.Label
     Friend WithEvents CutImageLabel As System.Windows.Forms.Label
     Friend WithEvents HelpToolTip As System.Windows.Forms.ToolTip
@@ -31,41 +31,41 @@ Partial Public Class MainForm
     ''' Each thumbnail is its own field, not an item in a collection. A handler shared by several
     ''' thumbnails has to name each field in its Handles clause.
     ''' </summary>
-    Friend WithEvents ThumbnailBox1 As System.Windows.Forms.PictureBox
-    Friend WithEvents ThumbnailBox2 As System.Windows.Forms.PictureBox
-    Friend WithEvents ThumbnailBox3 As System.Windows.Forms.PictureBox
-    Friend WithEvents ThumbnailBox4 As System.Windows.Forms.PictureBox
-    Friend WithEvents ThumbnailBox5 As System.Windows.Forms.PictureBox
-    Friend WithEvents ThumbnailBox6 As System.Windows.Forms.PictureBox
+    Friend WithEvents MaskThumbnail1 As System.Windows.Forms.PictureBox
+    Friend WithEvents MaskThumbnail2 As System.Windows.Forms.PictureBox
+    Friend WithEvents MaskThumbnail3 As System.Windows.Forms.PictureBox
+    Friend WithEvents MaskThumbnail4 As System.Windows.Forms.PictureBox
+    Friend WithEvents MaskThumbnail5 As System.Windows.Forms.PictureBox
+    Friend WithEvents MaskThumbnail6 As System.Windows.Forms.PictureBox
     Friend WithEvents StatusLabel As System.Windows.Forms.Label
     Friend WithEvents CropButton As System.Windows.Forms.Button
-    Friend WithEvents HoverPictureBox As System.Windows.Forms.PictureBox
+    Friend WithEvents CroppedImageBox As System.Windows.Forms.PictureBox
     Friend WithEvents RangeButton As System.Windows.Forms.Button
     Friend WithEvents FullSizeButton As System.Windows.Forms.Button
-    Friend WithEvents ThumbnailBox7 As System.Windows.Forms.PictureBox
+    Friend WithEvents MaskThumbnail7 As System.Windows.Forms.PictureBox
     Friend WithEvents LoadMaskButton As System.Windows.Forms.Button
     Friend WithEvents OpenMaskDialog As System.Windows.Forms.OpenFileDialog
-    Friend WithEvents ThumbnailBox8 As System.Windows.Forms.PictureBox
+    Friend WithEvents MaskThumbnail8 As System.Windows.Forms.PictureBox
     Friend WithEvents ScrollPanel As System.Windows.Forms.Panel
-    Friend WithEvents ThumbnailBox9 As System.Windows.Forms.PictureBox
-    Friend WithEvents ThumbnailBox10 As System.Windows.Forms.PictureBox
-    Friend WithEvents ThumbnailBox11 As System.Windows.Forms.PictureBox
-    Friend WithEvents ThumbnailBox12 As System.Windows.Forms.PictureBox
-    Friend WithEvents ThumbnailBox13 As System.Windows.Forms.PictureBox
-    Friend WithEvents ThumbnailBox14 As System.Windows.Forms.PictureBox
-    Friend WithEvents ThumbnailBox15 As System.Windows.Forms.PictureBox
-    Friend WithEvents ThumbnailBox16 As System.Windows.Forms.PictureBox
-    Friend WithEvents ThumbnailBox17 As System.Windows.Forms.PictureBox
-    Friend WithEvents ThumbnailBox18 As System.Windows.Forms.PictureBox
-    Friend WithEvents ThumbnailBox19 As System.Windows.Forms.PictureBox
-    Friend WithEvents ThumbnailBox20 As System.Windows.Forms.PictureBox
-    Friend WithEvents ThumbnailBox21 As System.Windows.Forms.PictureBox
-    Friend WithEvents ThumbnailBox22 As System.Windows.Forms.PictureBox
-    Friend WithEvents ThumbnailBox23 As System.Windows.Forms.PictureBox
-    Friend WithEvents ThumbnailBox24 As System.Windows.Forms.PictureBox
-    Friend WithEvents ThumbnailBox25 As System.Windows.Forms.PictureBox
+    Friend WithEvents MaskThumbnail14 As System.Windows.Forms.PictureBox
+    Friend WithEvents MaskThumbnail13 As System.Windows.Forms.PictureBox
+    Friend WithEvents MaskThumbnail12 As System.Windows.Forms.PictureBox
+    Friend WithEvents MaskThumbnail11 As System.Windows.Forms.PictureBox
+    Friend WithEvents MaskThumbnail10 As System.Windows.Forms.PictureBox
+    Friend WithEvents MaskThumbnail9 As System.Windows.Forms.PictureBox
+    Friend WithEvents MaskThumbnail25 As System.Windows.Forms.PictureBox
+    Friend WithEvents MaskThumbnail24 As System.Windows.Forms.PictureBox
+    Friend WithEvents MaskThumbnail23 As System.Windows.Forms.PictureBox
+    Friend WithEvents MaskThumbnail22 As System.Windows.Forms.PictureBox
+    Friend WithEvents MaskThumbnail21 As System.Windows.Forms.PictureBox
+    Friend WithEvents MaskThumbnail20 As System.Windows.Forms.PictureBox
+    Friend WithEvents MaskThumbnail19 As System.Windows.Forms.PictureBox
+    Friend WithEvents MaskThumbnail18 As System.Windows.Forms.PictureBox
+    Friend WithEvents MaskThumbnail17 As System.Windows.Forms.PictureBox
+    Friend WithEvents MaskThumbnail16 As System.Windows.Forms.PictureBox
+    Friend WithEvents MaskThumbnail15 As System.Windows.Forms.PictureBox
     Friend WithEvents TextMaskBox As System.Windows.Forms.PictureBox
-    Friend WithEvents ThumbnailBox27 As System.Windows.Forms.PictureBox
+    Friend WithEvents MaskThumbnail26 As System.Windows.Forms.PictureBox
     Friend WithEvents InvertCheckBox As System.Windows.Forms.CheckBox
     Friend WithEvents BaseMaskBox As System.Windows.Forms.PictureBox
     Friend WithEvents MaskTextBox As System.Windows.Forms.TextBox

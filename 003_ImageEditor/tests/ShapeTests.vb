@@ -104,7 +104,7 @@ Public Class ShapeTests
         If RunsElsewhere(AddressOf UserMask) Then Return
         Dim form = Start()
         ' Materials 2, 14 and 46, the custom mask, the text and the first user mask.
-        Dim boxes = {form.ThumbnailBox2, form.ThumbnailBox9, form.MaskThumbnail46, form.BaseMaskBox, form.TextMaskBox, form.PageThumbnail1}
+        Dim boxes = {form.MaskThumbnail2, form.MaskThumbnail14, form.MaskThumbnail46, form.BaseMaskBox, form.TextMaskBox, form.PageThumbnail1}
         For i = 0 To boxes.Length - 1
             Click(boxes(i))
             Assert.True(Shows(Cut(form), boxes(i).Image, Placed), "box " & i)
@@ -116,11 +116,11 @@ Public Class ShapeTests
         If RunsElsewhere(AddressOf UserMask) Then Return
         Dim form = Start()
         Click(form.PageThumbnail1)
-        Drag(form.PreviewImageBox, 128, 128, 100, 107)
+        Drag(form.MaskOverlayBox, 128, 128, 100, 107)
         Assert.Equal({96.0F, 104.0F}, {Settings.MaskCenterX, Settings.MaskCenterY})
-        Drag(form.PreviewImageBox, 208, 104, 160, 136)
+        Drag(form.MaskOverlayBox, 208, 104, 160, 136)
         Assert.Equal({88.0F, 40.0F}, {Settings.MaskRadiusX, Settings.MaskRadiusY})
-        Drag(form.PreviewImageBox, 12, 68, 132, 20)
+        Drag(form.MaskOverlayBox, 12, 68, 132, 20)
         Assert.Equal(90, Settings.MaskAngle)
 
         Dim saved = Path.Combine(Home, "saved.png")
@@ -143,7 +143,7 @@ Public Class ShapeTests
     Public Sub DragModesFollowButtonLocksMenuShiftAndRoughness()
         If RunsElsewhere() Then Return
         Dim form = Start()
-        Dim box = form.PreviewImageBox
+        Dim box = form.MaskOverlayBox
         ' Rough dragging snaps to multiples of 8; without it the point is taken as it is.
         form.RoughDragCheckBox.Checked = False
         Drag(box, 128, 128, 101, 107)
@@ -170,7 +170,7 @@ Public Class ShapeTests
         Click(box, MouseButtons.Right)
         Assert.True(form.MaskContextMenu.Visible)
         ' Dragging on a thumbnail scrolls the shape list.
-        Raise(form.ThumbnailBox20, "MouseMove", New MouseEventArgs(MouseButtons.Left, 0, 5, 0, 0))
+        Raise(form.MaskThumbnail20, "MouseMove", New MouseEventArgs(MouseButtons.Left, 0, 5, 0, 0))
         Assert.Equal(-2, form.ScrollPanel.AutoScrollPosition.Y)
     End Sub
 
@@ -178,7 +178,7 @@ Public Class ShapeTests
     Public Sub TheRangeHandlesAndButtonsChooseWhatIsCut()
         If RunsElsewhere() Then Return
         Dim form = Start()
-        Dim box = form.HoverPictureBox
+        Dim box = form.CroppedImageBox
         ' Bottom-right corner, then left edge (rough: edges snap down to 8 image pixels).
         Drag(box, 250, 240, 200, 180)
         Drag(box, 5, 100, 40, 100)
@@ -203,7 +203,7 @@ Public Class ShapeTests
     Public Sub TheRangeIsClampedToThePhotoAndMinimalCropTrimsToTheShape()
         If RunsElsewhere(AddressOf UserMask) Then Return
         Dim form = Start()
-        Dim box = form.HoverPictureBox
+        Dim box = form.CroppedImageBox
         ' Dragged into the band above the photo, the top edge stops at the photo's first row.
         Drag(box, 128, 5, 128, 0)
         Assert.Equal(0, Range(form).Top)
@@ -228,7 +228,7 @@ Public Class ShapeTests
     Public Sub AStripAtTheEdgeStaysInsideTheNextPhotoWhoseSideIsNoMultipleOf8()
         If RunsElsewhere() Then Return
         Dim form = Start()
-        Dim box = form.HoverPictureBox
+        Dim box = form.CroppedImageBox
         Dim open = Sub(width As Integer, height As Integer)
                        Dim photo = Path.Combine(Home, width & "x" & height & ".png")
                        Using b As New Bitmap(width, height), g = Graphics.FromImage(b)

@@ -27,15 +27,15 @@ Public Class StepGuideTests
         GetType(MainForm).GetMethod("LoadImage", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(form, {Home & "\photo.png"})
         Assert.Equal("切り抜きに使うマスクを選択して下さい", form.GuideLabel.Text)
 
-        Drag(form.ThumbnailBox1, 5, 5, 5, 5)
+        Drag(form.MaskThumbnail1, 5, 5, 5, 5)
         form.NextButton.PerformClick()
         Assert.Equal("画像上の切り抜きマスク位置をドラッグして調整して下さい", form.GuideLabel.Text)
 
-        Drag(form.PreviewImageBox, 128, 128, 140, 136)
+        Drag(form.MaskOverlayBox, 128, 128, 140, 136)
         form.NextButton.PerformClick()
         Assert.Equal("型で切り抜いた画像の使用する範囲をドラッグして選択して下さい", form.GuideLabel.Text)
 
-        Drag(form.HoverPictureBox, 120, 120, 110, 110)
+        Drag(form.CroppedImageBox, 120, 120, 110, 110)
         form.NextButton.PerformClick()
         Assert.StartsWith("切り抜いた画像上に重ねる文字を設定します", form.GuideLabel.Text)
         form.NextButton.PerformClick()

@@ -89,11 +89,11 @@ Public Class TextAndWatermarkTests
         Assert.NotEqual(upright, MiddleRow(form.TextMaskBox))
 
         ' Choosing the text box makes the text the mask of the cut-out.
-        Dim cut = MiddleRow(form.PreviewPicture)
+        Dim cut = MiddleRow(form.FinalImageBox)
         Raise(form.TextMaskBox, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
         Assert.Equal(100, Settings.ShapeIndex)
-        Assert.NotEqual(cut, MiddleRow(form.PreviewPicture))
-        File.WriteAllLines(Path.Combine(Home, "cut.txt"), MiddleRow(form.PreviewPicture).Select(Function(c) CStr(c.ToArgb())))
+        Assert.NotEqual(cut, MiddleRow(form.FinalImageBox))
+        File.WriteAllLines(Path.Combine(Home, "cut.txt"), MiddleRow(form.FinalImageBox).Select(Function(c) CStr(c.ToArgb())))
 
         ' The text and its font are kept in the settings file.
         form.Close()
@@ -110,7 +110,7 @@ Public Class TextAndWatermarkTests
         Dim form = ShowMainForm()
         Assert.Equal(100, Settings.ShapeIndex)
         Assert.Equal("Cut" & vbCrLf & "Out", Settings.Word)
-        Assert.Equal(File.ReadAllLines(Path.Combine(Home, "cut.txt")), MiddleRow(form.PreviewPicture).Select(Function(c) CStr(c.ToArgb())))
+        Assert.Equal(File.ReadAllLines(Path.Combine(Home, "cut.txt")), MiddleRow(form.FinalImageBox).Select(Function(c) CStr(c.ToArgb())))
     End Sub
 
     <Fact>
@@ -161,12 +161,12 @@ Public Class TextAndWatermarkTests
         Assert.True(CountYellow(caption, New Rectangle(Point.Empty, caption.Size)) > 0)
 
         ' Drag the text from its place in the upper left to the lower right.
-        Dim px = Function(v As Single) CInt(v * form.PreviewPicture.Width / 256)
-        Raise(form.PreviewPicture, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, px(Settings.CaptionCenterX), px(Settings.CaptionCenterY), 0))
-        Raise(form.PreviewPicture, "OnMouseMove", New MouseEventArgs(MouseButtons.Left, 0, px(192), px(192), 0))
-        Raise(form.PreviewPicture, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, px(192), px(192), 0))
+        Dim px = Function(v As Single) CInt(v * form.FinalImageBox.Width / 256)
+        Raise(form.FinalImageBox, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, px(Settings.CaptionCenterX), px(Settings.CaptionCenterY), 0))
+        Raise(form.FinalImageBox, "OnMouseMove", New MouseEventArgs(MouseButtons.Left, 0, px(192), px(192), 0))
+        Raise(form.FinalImageBox, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, px(192), px(192), 0))
         Assert.Equal(192, Settings.CaptionCenterX)
-        Dim preview = Shown(form.PreviewPicture)
+        Dim preview = Shown(form.FinalImageBox)
         Dim half = preview.Width \ 2
         Assert.Equal(0, CountYellow(preview, New Rectangle(0, 0, half, half)))
         Assert.True(CountYellow(preview, New Rectangle(half, half, half, half)) > 100)
