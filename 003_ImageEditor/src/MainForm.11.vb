@@ -1,6 +1,4 @@
 Imports System.IO
-Imports ImageEditor.Ui.Views
-Imports AppSupport.Runtime2
 
 Namespace ImageEditor
 Partial Public Class MainForm
