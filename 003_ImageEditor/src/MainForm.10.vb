@@ -491,8 +491,8 @@ Partial Public Class MainForm
         Call UpdatePreview()
         Call ApplyCrop()
         Call RefreshLabels()
-        ' Guide steps after a drag: 10 goes to 11, or 16 when modified; 17 to 18; 19 to 11; 22 to
-        ' 27, or 23 when modified; 24 to 25; 26 stays.
+        ' Guide steps after a drag: 10 goes to 11, or 16 with TouchPanel set; 17 to 18; 19 to 11; 22 to
+        ' 27, or 23 with TouchPanel set; 24 to 25; 26 stays.
         If Settings.InsertCaption = True Then
             If _currentStep = 10 Then
                 If Settings.TouchPanel = False Then

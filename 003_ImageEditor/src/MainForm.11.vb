@@ -69,8 +69,8 @@ Partial Public Class MainForm
     Private Sub OnOpacityScroll(ByVal sender As Object, ByVal e As System.Windows.Forms.ScrollEventArgs) Handles TextOpacityScrollBar.Scroll
         Settings.CaptionAlpha = TextOpacityScrollBar.Value
         Settings.CaptionOutlineAlpha = TextOpacityScrollBar.Value
-        ' CaptionOverlay is a fresh Clone of PreviewImage, so drawing on the thumbnail leaves
-        ' PreviewImage unchanged. The old thumbnail is held by that field alone and is disposed.
+        ' CaptionOverlay is a fresh Clone of CaptionImage, so drawing on the thumbnail leaves
+        ' CaptionImage unchanged. The old thumbnail is held by that field alone and is disposed.
         Dim oldThumbnail As Bitmap = Settings.CaptionOverlay
         Settings.CaptionOverlay = DirectCast(Settings.CaptionImage.Clone, Bitmap)
         oldThumbnail.Dispose()
@@ -273,7 +273,7 @@ Partial Public Class MainForm
         MainImageBox.Image = DirectCast(_sourceImage.Clone, Bitmap)
         PreviewImageBox.Image = DirectCast(_displayBitmap.Clone, Bitmap)
         ' SaveFolderMode 0, 1 and 2 each select a mode radio; any other value leaves the radios as they
-        ' are. SelectedIndex below follows the same pattern.
+        ' are. BlendMode below follows the same pattern.
         If Settings.SaveFolderMode = 0 Then
             SaveToDesktopRadio.Checked = True
         ElseIf Settings.SaveFolderMode = 1 Then

@@ -589,7 +589,7 @@ Partial Public Class MainForm
             'ファイル読み込み 順次読み込み
 Do_1:
             ' Input reads comma-delimited fields. Only paths that exist are kept. The list ends
-            ' with "END", followed by the pending count.
+            ' with "END", followed by BatchOffset.
             Input(fileNumber, entry)
             If System.IO.File.Exists(entry) Then
                 _batchCount = _batchCount + 1
@@ -650,7 +650,7 @@ Do_1:
             line = ""
             Dim reader As System.IO.StreamReader
             ' The list is read as UTF-16 text with one path per line, then an "END" line, then a
-            ' line holding the pending count.
+            ' line holding BatchOffset.
             reader = My.Computer.FileSystem.OpenTextFileReader(BatchListFile, System.Text.Encoding.Unicode)
             'ファイル読み込み 順次読み込み
 Do_1:

@@ -1014,9 +1014,9 @@ Partial Public Class MainForm
 
             If Settings.AllowRotate Then
                 _dragMode = 2
-                ' Stores pointer angle minus current rotation, so the first move leaves Mode
-                ' unchanged and rotation then follows the pointer. Example: Mode 30 and pointer at
-                ' 100 give start 70; moving to 110 gives Mode 40.
+                ' Stores pointer angle minus current rotation, so the first move leaves MaskAngle
+                ' unchanged and rotation then follows the pointer. Example: MaskAngle 30 and pointer at
+                ' 100 give start 70; moving to 110 gives MaskAngle 40.
                 _startAngle = CSng(((ComputeAngle(ix, iy, Settings.MaskCenterX, Settings.MaskCenterY) - Settings.MaskAngle + 720) Mod 360))
             ElseIf Settings.AllowScale Then
                 _dragMode = 1

@@ -180,7 +180,7 @@ Partial Public Class MainForm
 
         If Not IsOverlayVisible Then Exit Sub
 
-        ' When cancelled or pinned, only a caption is shown and the overlay is skipped.
+        ' When ExactFit or TextWatermark is set, only a caption is shown and the overlay is skipped.
         If Settings.ExactFit Or Settings.TextWatermark Then
 
             '18-07-31厳密チェック
@@ -408,8 +408,8 @@ Partial Public Class MainForm
         RadiusY = Settings.MaskRadiusY            'Height
 
         ' Subtracting 2π does not change sine or cosine. The four corners are the centre plus
-        ' (±RadiusX, ±RadiusY), turned by Mode degrees, clockwise on screen because y grows
-        ' downward. Example: Mode 0, centre (128,128) and radius (64,32) give PA (64,96), PB
+        ' (±RadiusX, ±RadiusY), turned by MaskAngle degrees, clockwise on screen because y grows
+        ' downward. Example: MaskAngle 0, centre (128,128) and radius (64,32) give PA (64,96), PB
         ' (192,96), PC (64,160) and PD (192,160).
         Jiten = -Settings.MaskAngle / 360 * PI * 2 - PI * 2
         Kokaji = Jiten + PI / 2

@@ -66,7 +66,7 @@ Partial Public Class MainForm
         RadiusX = Settings.CaptionRadiusX
         RadiusY = Settings.CaptionRadiusY
 
-        ' Subtracting a full turn leaves sine and cosine unchanged. Index is taken in degrees and
+        ' Subtracting a full turn leaves sine and cosine unchanged. CaptionAngle is taken in degrees and
         ' negated.
         Dim baseAngle As Single = -Settings.CaptionAngle / 360 * Math.PI * 2 - Math.PI * 2
         Dim angle90 As Single = baseAngle + Math.PI / 2
@@ -183,7 +183,7 @@ Partial Public Class MainForm
         UpdatePreview()
         ApplyCrop()
         RefreshLabels()
-        ' Step moves 3 to 4 (or to 12 when Settings are modified), 13 to 14 and 15 to 4. Any other
+        ' Step moves 3 to 4 (or to 12 when TouchPanel is set), 13 to 14 and 15 to 4. Any other
         ' step is left as it is.
         If _currentStep = 3 Then
             If Not Settings.TouchPanel Then
@@ -425,7 +425,7 @@ Partial Public Class MainForm
             isWide = True
         End If
 
-        ' A non-empty token switches snapping off in Settings itself, so it stays off for later
+        ' A non-empty _sourcePath switches snapping off in Settings itself, so it stays off for later
         ' calls too.
         If _sourcePath <> "" Then
             Settings.CoarseDrag = False

@@ -256,7 +256,7 @@ Partial Public Class MainForm
             Exit Sub
         End If
 
-        ' Mono's text box breaks lines with LF alone; the line count (Step) counts CR, so LF becomes
+        ' Mono's text box breaks lines with LF alone; the line count (WordLineCount) counts CR, so LF becomes
         ' CRLF (no-op on Windows).
         Settings.Word = Replace(Replace(MaskTextBox.Text, vbCrLf, vbLf), vbLf, vbCrLf)
 

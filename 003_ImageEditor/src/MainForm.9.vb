@@ -369,8 +369,8 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub OnDarkenChanged(sender As System.Object, e As System.EventArgs) Handles DarkenCheckBox.CheckedChanged
-        ' OnBlackWhiteBlendChanged enables this box only while BlackWhiteBlendRadio is checked, so the
-        ' index changes only in that mode: checked gives 1, unchecked gives 3.
+        ' OnBlackWhiteBlendChanged enables this box only while BlackWhiteBlendRadio is checked, so
+        ' BlendMode changes only in that mode: checked gives 1, unchecked gives 3.
         If DarkenCheckBox.Enabled = True Then
             If DarkenCheckBox.Checked = True Then
                 Settings.BlendMode = 1
@@ -394,7 +394,7 @@ Partial Public Class MainForm
 
     Private Sub OnBlackWhiteBlendChanged(sender As System.Object, e As System.EventArgs) Handles BlackWhiteBlendRadio.CheckedChanged
         ' This also runs when the radio is unchecked, so 1 is written then too. Each mode handler
-        ' overwrites SelectedIndex.
+        ' overwrites BlendMode.
         Settings.BlendMode = 1
         If BlackWhiteBlendRadio.Checked = True Then
             If DarkenCheckBox.Checked = True Then
@@ -421,7 +421,7 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub OnMultiplyBlendChanged(sender As System.Object, e As System.EventArgs) Handles MultiplyBlendRadio.CheckedChanged
-        ' The index is written before the checks, so unchecking this radio also stores 2.
+        ' BlendMode is written before the checks, so unchecking this radio also stores 2.
         Settings.BlendMode = 2
         If _isAutoProcessing Then
             Exit Sub
@@ -508,9 +508,9 @@ Partial Public Class MainForm
             ' (mode 2), and anything else places the point (mode 0).
             If Settings.AllowRotate Then
                 _dragMode3 = 2
-                ' The grab offset is stored so the rotation carries on from the current Index
-                ' without a jump. Example: Index 30 grabbed at 100 degrees stores 70, and moving
-                ' to 130 degrees then gives Index 60. Adding 720 keeps the dividend positive,
+                ' The grab offset is stored so the rotation carries on from the current CaptionAngle
+                ' without a jump. Example: CaptionAngle 30 grabbed at 100 degrees stores 70, and moving
+                ' to 130 degrees then gives CaptionAngle 60. Adding 720 keeps the dividend positive,
                 ' since VB's Mod takes the sign of the dividend.
                 _startAngle = (ComputeAngle(mx, my, Settings.CaptionCenterX, Settings.CaptionCenterY) - Settings.CaptionAngle + 720) Mod 360
             ElseIf Settings.AllowScale Then
