@@ -175,8 +175,7 @@ Partial Public Class MainForm
         Dim flont_size As Integer = 30
         Dim mejizai As SizeF
         Do
-            Dim str As String = "Blackletter686 BT"
-            flont = New Font(str, flont_size, (FontStyle.Bold) Or (FontStyle.Italic))
+            flont = New Font("Blackletter686 BT", flont_size, (FontStyle.Bold) Or (FontStyle.Italic))
             mejizai = g.MeasureString(moji, flont)
             ' The size grows until the text reaches 400 in either direction. The final font is the
             ' first one that does not fit, so the picture is at least 400 px on one side.

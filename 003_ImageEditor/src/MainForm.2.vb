@@ -517,8 +517,7 @@ outerM:
         ElseIf Settings.AllowRotate Or Settings.AllowScale Then
             Dim bj As Color = System.Windows.Forms.Control.DefaultBackColor
             If _blinkToggle Then bj = Color.Yellow
-            Dim bm As Date = Now
-            Dim 経過秒数 As Long = Math.Abs(DateDiff(DateInterval.Second, bm, _lastActionTime))
+            Dim 経過秒数 As Long = Math.Abs(DateDiff(DateInterval.Second, Now, _lastActionTime))
             Dim isRepeatStep As Boolean = False
             If _currentStep = 15 Or _currentStep = 13 Or _currentStep = 17 Or _currentStep = 19 Then
                 isRepeatStep = True

@@ -494,10 +494,9 @@ Partial Public Class MainForm
     End Function
     '「背景白」チェックボックスクリック時
     Private Sub OnCheckerboardChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CheckerboardCheckBox.CheckedChanged
-        Dim w As Boolean = CheckerboardCheckBox.Checked
         ' When checked, each box gets its own clone of the grid. When unchecked, all four boxes
         ' share one blank 5x5 bitmap.
-        If w = True Then
+        If CheckerboardCheckBox.Checked = True Then
             MainImageBox.BackgroundImage = CType(_gridBitmap.Clone, Bitmap)
             PreviewImageBox.BackgroundImage = CType(_gridBitmap.Clone, Bitmap)
             HoverPictureBox.BackgroundImage = CType(_gridBitmap.Clone, Bitmap)
