@@ -474,19 +474,19 @@ Partial Public Class MainForm
 
     End Sub
     'ファイル名から正常チェック
-    Public Function IsImageFile(ByVal s) As Boolean
+    Public Function IsImageFile(ByVal fileName) As Boolean
 
         '拡張子が入っているか確認し、なければ取り出し
-        If Mid(s, 1, 1) <> "." Then
-            If Mid(s, 2, 2) = ":\" Then
-                s = Path.GetExtension(s)
+        If Mid(fileName, 1, 1) <> "." Then
+            If Mid(fileName, 2, 2) = ":\" Then
+                fileName = Path.GetExtension(fileName)
             End If
         End If
 
         Dim i As Integer
         ' The loop starts at 1, so _imageExtensions(0) is never matched. The comparison ignores case.
         For i = 1 To _imageExtensions.Length - 1
-            If _imageExtensions(i).ToLower() = s.tolower() Then
+            If _imageExtensions(i).ToLower() = fileName.tolower() Then
                 Return True
             End If
         Next

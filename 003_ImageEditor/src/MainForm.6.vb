@@ -500,7 +500,7 @@ Partial Public Class MainForm
     ''' Finds the first and last non-white rows and columns and stores them in TrimTop, TrimBottom,
     ''' TrimLeft and TrimRight. It also draws them onto the given bitmap in place.
     ''' </summary>
-    Private Sub DetectContentBounds(ByVal Gd_in As System.Drawing.Bitmap)
+    Private Sub DetectContentBounds(ByVal bitmap As System.Drawing.Bitmap)
 
         Dim bottom, right As Integer
         Dim top, left As Integer
@@ -508,9 +508,9 @@ Partial Public Class MainForm
 
         Dim pixel As System.Drawing.Color
 
-        For y = 0 To Gd_in.Height - 1
-            For x = 0 To Gd_in.Width - 1
-                pixel = Gd_in.GetPixel(x, y)
+        For y = 0 To bitmap.Height - 1
+            For x = 0 To bitmap.Width - 1
+                pixel = bitmap.GetPixel(x, y)
                 ' Only the red channel is tested. Any pixel with R below 255 counts as content, so
                 ' a pure red pixel is treated as background.
                 If pixel.R <= 254 Then
@@ -524,9 +524,9 @@ Partial Public Class MainForm
         Next
 
         ' The upward scan stops at top, so bottom is never above top.
-        For y = Gd_in.Height - 1 To top Step -1
-            For x = 0 To Gd_in.Width - 1
-                pixel = Gd_in.GetPixel(x, y)
+        For y = bitmap.Height - 1 To top Step -1
+            For x = 0 To bitmap.Width - 1
+                pixel = bitmap.GetPixel(x, y)
                 If pixel.R <= 254 Then
                     bottom = y
                     y = 0
@@ -536,9 +536,9 @@ Partial Public Class MainForm
         Next
 
         'X方向
-        For x = 0 To Gd_in.Width - 1
-            For y = 0 To Gd_in.Height - 1
-                pixel = Gd_in.GetPixel(x, y)
+        For x = 0 To bitmap.Width - 1
+            For y = 0 To bitmap.Height - 1
+                pixel = bitmap.GetPixel(x, y)
                 If pixel.R <= 254 Then
                     left = x
                     x = 10000
@@ -547,9 +547,9 @@ Partial Public Class MainForm
             Next
         Next
 
-        For x = Gd_in.Width - 1 To 0 Step -1
-            For y = 0 To Gd_in.Height - 1
-                pixel = Gd_in.GetPixel(x, y)
+        For x = bitmap.Width - 1 To 0 Step -1
+            For y = 0 To bitmap.Height - 1
+                pixel = bitmap.GetPixel(x, y)
                 If pixel.R <= 254 Then
                     right = x
                     x = 0
@@ -563,14 +563,14 @@ Partial Public Class MainForm
         If top = bottom Then
 
             top = 0
-            bottom = Gd_in.Height - 1
+            bottom = bitmap.Height - 1
 
         End If
 
         If left = right Then
 
             left = 0
-            right = Gd_in.Width - 1
+            right = bitmap.Width - 1
 
         End If
 
@@ -581,7 +581,7 @@ Partial Public Class MainForm
 
         'グリッド線を入れる
 
-        Dim gr As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(Gd_in)
+        Dim gr As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(bitmap)
         gr.DrawLine(Pens.Blue, 0, top, 300, top)
         gr.DrawLine(Pens.Blue, 0, bottom, 300, bottom)
 

@@ -87,14 +87,14 @@ Partial Public Class MainForm
         Dim x4 As Single = (-(-Math.Cos(baseAngle))) * 1 * (RadiusX) - (-Math.Sin(baseAngle)) * 1 * (RadiusY)
         Dim y4 As Single = (-(-(-Math.Sin(baseAngle)))) * 1 * (RadiusX) - (-Math.Cos(baseAngle)) * 1 * (RadiusY)
 
-        Dim q2 As New System.Drawing.Point((x1) + (originX), (y1) + (originY))
-        Dim q3 As New System.Drawing.Point((x2) + (originX), (y2) + (originY))
-        Dim q1 As New System.Drawing.Point((x3) + (originX), (y3) + (originY))
-        Dim q4 As New System.Drawing.Point((x4) + (originX), (y4) + (originY))
+        Dim topLeft As New System.Drawing.Point((x1) + (originX), (y1) + (originY))
+        Dim topRight As New System.Drawing.Point((x2) + (originX), (y2) + (originY))
+        Dim bottomLeft As New System.Drawing.Point((x3) + (originX), (y3) + (originY))
+        Dim bottomRight As New System.Drawing.Point((x4) + (originX), (y4) + (originY))
 
         ' A three-point DrawImage maps the image's upper-left, upper-right and lower-left corners
         ' to these points, so their order sets rotation and mirroring.
-        Dim points As System.Drawing.Point() = New System.Drawing.Point(2) {q2, q3, q1}
+        Dim points As System.Drawing.Point() = New System.Drawing.Point(2) {topLeft, topRight, bottomLeft}
         _cornerX1 = (x1) + (originX)
         _cornerY1 = (y1) + (originY)
         _cornerX2 = (x2) + (originX)
@@ -295,17 +295,17 @@ Partial Public Class MainForm
         Dim y3 As Single = (-Math.Sin(angle270)) * 1 * (RadiusY) - (-Math.Cos(angle270)) * 1 * (RadiusX)
         Dim x4 As Single = (-(-Math.Cos(baseAngle))) * 1 * (RadiusX) - (-Math.Sin(baseAngle)) * 1 * (RadiusY)
         Dim y4 As Single = (-(-(-Math.Sin(baseAngle)))) * 1 * (RadiusX) - (-Math.Cos(baseAngle)) * 1 * (RadiusY)
-        Dim qm As System.Drawing.Point = New System.Drawing.Point((x4) + (originX), (y4) + (originY))
-        Dim q1 As System.Drawing.Point = New System.Drawing.Point((x1) + (originX), (y1) + (originY))
-        Dim q2 As System.Drawing.Point = New System.Drawing.Point((x2) + (originX), (y2) + (originY))
-        Dim q3 As System.Drawing.Point = New System.Drawing.Point((x3) + (originX), (y3) + (originY))
+        Dim bottomRight As System.Drawing.Point = New System.Drawing.Point((x4) + (originX), (y4) + (originY))
+        Dim topLeft As System.Drawing.Point = New System.Drawing.Point((x1) + (originX), (y1) + (originY))
+        Dim topRight As System.Drawing.Point = New System.Drawing.Point((x2) + (originX), (y2) + (originY))
+        Dim bottomLeft As System.Drawing.Point = New System.Drawing.Point((x3) + (originX), (y3) + (originY))
 
         Dim points As System.Drawing.Point()
-        points = New System.Drawing.Point(2) {q1, q2, q3}
+        points = New System.Drawing.Point(2) {topLeft, topRight, bottomLeft}
         If Settings.FlipHorizontal Then
             ' This order sends the top-right corner to the image's upper-left, mirroring the mask
             ' horizontally.
-            points = New System.Drawing.Point(2) {q2, q1, qm}
+            points = New System.Drawing.Point(2) {topRight, topLeft, bottomRight}
         End If
 
         maskGraphics.DrawImage(MaskImage, points)
