@@ -640,19 +640,10 @@ limitCheck:
         _displayBitmap = New Bitmap(_sourceImage.Width, _sourceImage.Height)
         Dim gr As Graphics = Graphics.FromImage(_displayBitmap)
         Dim ia As New ImageAttributes()
-        Dim nx1 As Single
-        Dim ny1 As Single
-        Dim nx2 As Single
-        Dim ny2 As Single
         Dim nr As Rectangle
         Dim nw As Single = _sourceImage.Width
         Dim nh As Single = _sourceImage.Height
 
-        nr = New Rectangle(0, 0, nw, nh)
-        nx1 = _originX * 0 - RadiusX
-        ny1 = _originY * 0 - RadiusY
-        nx2 = RadiusX * 2
-        ny2 = RadiusY * 2
         nr = New Rectangle(0, 0, nw, nh)
 
         gr.DrawImage(_sourceImage, nr, 0, 0, nw, nh, GraphicsUnit.Pixel, ia)

@@ -324,8 +324,6 @@ Partial Public Class MainForm
         bmg.FillEllipse(Brushes.Black, wcx0, wcy0, bwy - wcx0, wcy - wcy0)
         Dim r As Single
         For r = 0 To 360 Step 0.5
-            Dim r2 As Single = Math.PI / 180
-            Dim r2l As Single = Math.Sqrt((Math.Cos(r2 * r) ^ 2) / 4 + (Math.Sin(r2 * r)) ^ 2) * ccx
             Dim rx As Single = Math.Cos(Math.PI * 2 * r / 360) / 2 * ccx + ccx
             Dim ry As Single = Math.Sin(Math.PI * 2 * r / 360) * 1 * ccx + ccx
             ' With the default step of 1, jf takes 0, 1 and 2. That draws three copies of the

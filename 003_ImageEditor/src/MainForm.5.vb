@@ -798,10 +798,6 @@ Partial Public Class MainForm
         ElseIf Settings.ShapeIndex = 100 Then
 
             MaskImage = CType(TextMaskBox.Image.Clone, Bitmap)
-            Dim ax As Integer
-            Dim ay As Integer
-            ax = BaseMaskBox.Left
-            ay = BaseMaskBox.Top
         Else
             Dim bm As Bitmap
             bm = CType(Image.FromFile(_materialFiles(Settings.ShapeIndex - 1).Replace("\"c, IO.Path.DirectorySeparatorChar)), Bitmap)

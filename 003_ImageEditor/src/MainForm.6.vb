@@ -171,10 +171,7 @@ Partial Public Class MainForm
 
     Private Sub OnPreviewPaint(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles PreviewImageBox.Paint
 
-        Dim ba As Single
-
         ' bb scales the 256-pixel preview to the box width; a 512-wide box gives bb = 2.
-        ba = 256 / PreviewImageBox.Width
         Dim bb As Single
         bb = PreviewImageBox.Width / 256
 

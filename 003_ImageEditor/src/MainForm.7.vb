@@ -525,8 +525,6 @@ Partial Public Class MainForm
             newBoxY = CType(selTop + (_sourceImage.Width - _sourceImage.Height) / 2, Integer)
             newBoxHeight = CType(selBottom + (_sourceImage.Width - _sourceImage.Height) / 2, Integer)
 
-            Dim unscaledBoxY As Integer = newBoxY
-
             newBoxWidth = CInt(newBoxWidth / (_sourceImage.Width / PreviewImageBox.Width / ratio))
             newBoxX = CInt(newBoxX / (_sourceImage.Width / PreviewImageBox.Width / ratio))
             newBoxY = CInt(newBoxY / (_sourceImage.Width / PreviewImageBox.Height / ratio))
