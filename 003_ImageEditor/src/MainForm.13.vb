@@ -20,7 +20,7 @@ Partial Public Class MainForm
         _isRescaling = True
 
         '画面の大きさを決める
-        Me.ClientSize = New Size(1008 * Settings.LayoutScale, 595 * Settings.LayoutScale)
+        Me.ClientSize = New Size(_designClientWidth * Settings.LayoutScale, _designClientHeight * Settings.LayoutScale)
         ' BaseFont takes the family of Control.DefaultFont at a base of 9 points; with both scales
         ' at 1.5 it becomes 20.25 pt. It must be built here, before the labels, buttons and tab
         ' pages below are given it. All of them share this one instance. A font size must be
