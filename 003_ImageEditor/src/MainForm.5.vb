@@ -474,19 +474,19 @@ Partial Public Class MainForm
 
     End Sub
     'ファイル名から正常チェック
-    Public Function IsImageFile(ByVal s) As Boolean
+    Public Function IsImageFile(ByVal fileName) As Boolean
 
         '拡張子が入っているか確認し、なければ取り出し
-        If Mid(s, 1, 1) <> "." Then
-            If Mid(s, 2, 2) = ":\" Then
-                s = Path.GetExtension(s)
+        If Mid(fileName, 1, 1) <> "." Then
+            If Mid(fileName, 2, 2) = ":\" Then
+                fileName = Path.GetExtension(fileName)
             End If
         End If
 
         Dim i As Integer
         ' The loop starts at 1, so _imageExtensions(0) is never matched. The comparison ignores case.
         For i = 1 To _imageExtensions.Length - 1
-            If _imageExtensions(i).ToLower() = s.tolower() Then
+            If _imageExtensions(i).ToLower() = fileName.tolower() Then
                 Return True
             End If
         Next
@@ -494,10 +494,9 @@ Partial Public Class MainForm
     End Function
     '「背景白」チェックボックスクリック時
     Private Sub OnCheckerboardChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CheckerboardCheckBox.CheckedChanged
-        Dim w As Boolean = CheckerboardCheckBox.Checked
         ' When checked, each box gets its own clone of the grid. When unchecked, all four boxes
         ' share one blank 5x5 bitmap.
-        If w = True Then
+        If CheckerboardCheckBox.Checked = True Then
             MainImageBox.BackgroundImage = CType(_gridBitmap.Clone, Bitmap)
             MaskOverlayBox.BackgroundImage = CType(_gridBitmap.Clone, Bitmap)
             CroppedImageBox.BackgroundImage = CType(_gridBitmap.Clone, Bitmap)
@@ -799,10 +798,6 @@ Partial Public Class MainForm
         ElseIf Settings.ShapeIndex = 100 Then
 
             MaskImage = CType(TextMaskBox.Image.Clone, Bitmap)
-            Dim ax As Integer
-            Dim ay As Integer
-            ax = BaseMaskBox.Left
-            ay = BaseMaskBox.Top
         Else
             Dim bm As Bitmap
             bm = CType(Image.FromFile(_materialFiles(Settings.ShapeIndex - 1).Replace("\"c, IO.Path.DirectorySeparatorChar)), Bitmap)
@@ -1014,9 +1009,9 @@ Partial Public Class MainForm
 
             If Settings.AllowRotate Then
                 _dragMode = 2
-                ' Stores pointer angle minus current rotation, so the first move leaves Mode
-                ' unchanged and rotation then follows the pointer. Example: Mode 30 and pointer at
-                ' 100 give start 70; moving to 110 gives Mode 40.
+                ' Stores pointer angle minus current rotation, so the first move leaves MaskAngle
+                ' unchanged and rotation then follows the pointer. Example: MaskAngle 30 and pointer at
+                ' 100 give start 70; moving to 110 gives MaskAngle 40.
                 _startAngle = CSng(((ComputeAngle(ix, iy, Settings.MaskCenterX, Settings.MaskCenterY) - Settings.MaskAngle + 720) Mod 360))
             ElseIf Settings.AllowScale Then
                 _dragMode = 1

@@ -171,16 +171,13 @@ Partial Public Class MainForm
 
     Private Sub OnMaskOverlayPaint(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles MaskOverlayBox.Paint
 
-        Dim ba As Single
-
         ' bb scales the 256-pixel preview to the box width; a 512-wide box gives bb = 2.
-        ba = 256 / MaskOverlayBox.Width
         Dim bb As Single
         bb = MaskOverlayBox.Width / 256
 
         If Not IsOverlayVisible Then Exit Sub
 
-        ' When cancelled or pinned, only a caption is shown and the overlay is skipped.
+        ' When ExactFit or TextWatermark is set, only a caption is shown and the overlay is skipped.
         If Settings.ExactFit Or Settings.TextWatermark Then
 
             '18-07-31厳密チェック
@@ -408,8 +405,8 @@ Partial Public Class MainForm
         RadiusY = Settings.MaskRadiusY            'Height
 
         ' Subtracting 2π does not change sine or cosine. The four corners are the centre plus
-        ' (±RadiusX, ±RadiusY), turned by Mode degrees, clockwise on screen because y grows
-        ' downward. Example: Mode 0, centre (128,128) and radius (64,32) give PA (64,96), PB
+        ' (±RadiusX, ±RadiusY), turned by MaskAngle degrees, clockwise on screen because y grows
+        ' downward. Example: MaskAngle 0, centre (128,128) and radius (64,32) give PA (64,96), PB
         ' (192,96), PC (64,160) and PD (192,160).
         Jiten = -Settings.MaskAngle / 360 * PI * 2 - PI * 2
         Kokaji = Jiten + PI / 2
@@ -500,7 +497,7 @@ Partial Public Class MainForm
     ''' Finds the first and last non-white rows and columns and stores them in TrimTop, TrimBottom,
     ''' TrimLeft and TrimRight. It also draws them onto the given bitmap in place.
     ''' </summary>
-    Private Sub DetectContentBounds(ByVal Gd_in As System.Drawing.Bitmap)
+    Private Sub DetectContentBounds(ByVal bitmap As System.Drawing.Bitmap)
 
         Dim bottom, right As Integer
         Dim top, left As Integer
@@ -508,9 +505,9 @@ Partial Public Class MainForm
 
         Dim pixel As System.Drawing.Color
 
-        For y = 0 To Gd_in.Height - 1
-            For x = 0 To Gd_in.Width - 1
-                pixel = Gd_in.GetPixel(x, y)
+        For y = 0 To bitmap.Height - 1
+            For x = 0 To bitmap.Width - 1
+                pixel = bitmap.GetPixel(x, y)
                 ' Only the red channel is tested. Any pixel with R below 255 counts as content, so
                 ' a pure red pixel is treated as background.
                 If pixel.R <= 254 Then
@@ -524,9 +521,9 @@ Partial Public Class MainForm
         Next
 
         ' The upward scan stops at top, so bottom is never above top.
-        For y = Gd_in.Height - 1 To top Step -1
-            For x = 0 To Gd_in.Width - 1
-                pixel = Gd_in.GetPixel(x, y)
+        For y = bitmap.Height - 1 To top Step -1
+            For x = 0 To bitmap.Width - 1
+                pixel = bitmap.GetPixel(x, y)
                 If pixel.R <= 254 Then
                     bottom = y
                     y = 0
@@ -536,9 +533,9 @@ Partial Public Class MainForm
         Next
 
         'X方向
-        For x = 0 To Gd_in.Width - 1
-            For y = 0 To Gd_in.Height - 1
-                pixel = Gd_in.GetPixel(x, y)
+        For x = 0 To bitmap.Width - 1
+            For y = 0 To bitmap.Height - 1
+                pixel = bitmap.GetPixel(x, y)
                 If pixel.R <= 254 Then
                     left = x
                     x = 10000
@@ -547,9 +544,9 @@ Partial Public Class MainForm
             Next
         Next
 
-        For x = Gd_in.Width - 1 To 0 Step -1
-            For y = 0 To Gd_in.Height - 1
-                pixel = Gd_in.GetPixel(x, y)
+        For x = bitmap.Width - 1 To 0 Step -1
+            For y = 0 To bitmap.Height - 1
+                pixel = bitmap.GetPixel(x, y)
                 If pixel.R <= 254 Then
                     right = x
                     x = 0
@@ -563,14 +560,14 @@ Partial Public Class MainForm
         If top = bottom Then
 
             top = 0
-            bottom = Gd_in.Height - 1
+            bottom = bitmap.Height - 1
 
         End If
 
         If left = right Then
 
             left = 0
-            right = Gd_in.Width - 1
+            right = bitmap.Width - 1
 
         End If
 
@@ -581,7 +578,7 @@ Partial Public Class MainForm
 
         'グリッド線を入れる
 
-        Dim gr As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(Gd_in)
+        Dim gr As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(bitmap)
         gr.DrawLine(Pens.Blue, 0, top, 300, top)
         gr.DrawLine(Pens.Blue, 0, bottom, 300, bottom)
 

@@ -66,7 +66,7 @@ Partial Public Class MainForm
         RadiusX = Settings.CaptionRadiusX
         RadiusY = Settings.CaptionRadiusY
 
-        ' Subtracting a full turn leaves sine and cosine unchanged. Index is taken in degrees and
+        ' Subtracting a full turn leaves sine and cosine unchanged. CaptionAngle is taken in degrees and
         ' negated.
         Dim baseAngle As Single = -Settings.CaptionAngle / 360 * Math.PI * 2 - Math.PI * 2
         Dim angle90 As Single = baseAngle + Math.PI / 2
@@ -87,14 +87,14 @@ Partial Public Class MainForm
         Dim x4 As Single = (-(-Math.Cos(baseAngle))) * 1 * (RadiusX) - (-Math.Sin(baseAngle)) * 1 * (RadiusY)
         Dim y4 As Single = (-(-(-Math.Sin(baseAngle)))) * 1 * (RadiusX) - (-Math.Cos(baseAngle)) * 1 * (RadiusY)
 
-        Dim q2 As New System.Drawing.Point((x1) + (originX), (y1) + (originY))
-        Dim q3 As New System.Drawing.Point((x2) + (originX), (y2) + (originY))
-        Dim q1 As New System.Drawing.Point((x3) + (originX), (y3) + (originY))
-        Dim q4 As New System.Drawing.Point((x4) + (originX), (y4) + (originY))
+        Dim topLeft As New System.Drawing.Point((x1) + (originX), (y1) + (originY))
+        Dim topRight As New System.Drawing.Point((x2) + (originX), (y2) + (originY))
+        Dim bottomLeft As New System.Drawing.Point((x3) + (originX), (y3) + (originY))
+        Dim bottomRight As New System.Drawing.Point((x4) + (originX), (y4) + (originY))
 
         ' A three-point DrawImage maps the image's upper-left, upper-right and lower-left corners
         ' to these points, so their order sets rotation and mirroring.
-        Dim points As System.Drawing.Point() = New System.Drawing.Point(2) {q2, q3, q1}
+        Dim points As System.Drawing.Point() = New System.Drawing.Point(2) {topLeft, topRight, bottomLeft}
         _cornerX1 = (x1) + (originX)
         _cornerY1 = (y1) + (originY)
         _cornerX2 = (x2) + (originX)
@@ -183,7 +183,7 @@ Partial Public Class MainForm
         UpdatePreview()
         ApplyCrop()
         RefreshLabels()
-        ' Step moves 3 to 4 (or to 12 when Settings are modified), 13 to 14 and 15 to 4. Any other
+        ' Step moves 3 to 4 (or to 12 when TouchPanel is set), 13 to 14 and 15 to 4. Any other
         ' step is left as it is.
         If _currentStep = 3 Then
             If Not Settings.TouchPanel Then
@@ -295,17 +295,17 @@ Partial Public Class MainForm
         Dim y3 As Single = (-Math.Sin(angle270)) * 1 * (RadiusY) - (-Math.Cos(angle270)) * 1 * (RadiusX)
         Dim x4 As Single = (-(-Math.Cos(baseAngle))) * 1 * (RadiusX) - (-Math.Sin(baseAngle)) * 1 * (RadiusY)
         Dim y4 As Single = (-(-(-Math.Sin(baseAngle)))) * 1 * (RadiusX) - (-Math.Cos(baseAngle)) * 1 * (RadiusY)
-        Dim qm As System.Drawing.Point = New System.Drawing.Point((x4) + (originX), (y4) + (originY))
-        Dim q1 As System.Drawing.Point = New System.Drawing.Point((x1) + (originX), (y1) + (originY))
-        Dim q2 As System.Drawing.Point = New System.Drawing.Point((x2) + (originX), (y2) + (originY))
-        Dim q3 As System.Drawing.Point = New System.Drawing.Point((x3) + (originX), (y3) + (originY))
+        Dim bottomRight As System.Drawing.Point = New System.Drawing.Point((x4) + (originX), (y4) + (originY))
+        Dim topLeft As System.Drawing.Point = New System.Drawing.Point((x1) + (originX), (y1) + (originY))
+        Dim topRight As System.Drawing.Point = New System.Drawing.Point((x2) + (originX), (y2) + (originY))
+        Dim bottomLeft As System.Drawing.Point = New System.Drawing.Point((x3) + (originX), (y3) + (originY))
 
         Dim points As System.Drawing.Point()
-        points = New System.Drawing.Point(2) {q1, q2, q3}
+        points = New System.Drawing.Point(2) {topLeft, topRight, bottomLeft}
         If Settings.FlipHorizontal Then
             ' This order sends the top-right corner to the image's upper-left, mirroring the mask
             ' horizontally.
-            points = New System.Drawing.Point(2) {q2, q1, qm}
+            points = New System.Drawing.Point(2) {topRight, topLeft, bottomRight}
         End If
 
         maskGraphics.DrawImage(MaskImage, points)
@@ -425,7 +425,7 @@ Partial Public Class MainForm
             isWide = True
         End If
 
-        ' A non-empty token switches snapping off in Settings itself, so it stays off for later
+        ' A non-empty _sourcePath switches snapping off in Settings itself, so it stays off for later
         ' calls too.
         If _sourcePath <> "" Then
             Settings.CoarseDrag = False
@@ -524,8 +524,6 @@ Partial Public Class MainForm
             ' get the clamped ones.
             newBoxY = CType(selTop + (_sourceImage.Width - _sourceImage.Height) / 2, Integer)
             newBoxHeight = CType(selBottom + (_sourceImage.Width - _sourceImage.Height) / 2, Integer)
-
-            Dim unscaledBoxY As Integer = newBoxY
 
             newBoxWidth = CInt(newBoxWidth / (_sourceImage.Width / MaskOverlayBox.Width / ratio))
             newBoxX = CInt(newBoxX / (_sourceImage.Width / MaskOverlayBox.Width / ratio))
