@@ -25,12 +25,12 @@ Partial Public Class MainForm
         ' the user to another tab.
         Dim savedTabIndex As Integer = MainTabs.SelectedIndex
         If _isDisplayOnly = True Then
-            If _confirmOverwrite = False Then
+            If _blinkNextButton = False Then
                 NextButton.BackColor = System.Windows.Forms.Control.DefaultBackColor
                 NextButton.ForeColor = System.Windows.Forms.Control.DefaultForeColor
             End If
         Else
-            _confirmOverwrite = False
+            _blinkNextButton = False
             NextButton.BackColor = System.Windows.Forms.Control.DefaultBackColor
             NextButton.ForeColor = System.Windows.Forms.Control.DefaultForeColor
         End If
@@ -299,9 +299,9 @@ Partial Public Class MainForm
         GuideLabel.Text = message
         If _isDisplayOnly = True Then MainTabs.SelectedIndex = savedTabIndex
         If _isDisplayOnly = True Then
-            ' In display-only mode with _confirmOverwrite set, every highlight drawn above is
+            ' In display-only mode with _blinkNextButton set, every highlight drawn above is
             ' hidden again and only the message is kept.
-            If _confirmOverwrite = True Then
+            If _blinkNextButton = True Then
                 HighlightLabel.Visible = False
                 LoadSaveTabHighlightLabel.Visible = False
                 MaskTabHighlightLabel.Visible = False
@@ -310,7 +310,7 @@ Partial Public Class MainForm
                 NextButton.BackColor = System.Windows.Forms.Control.DefaultBackColor
             End If
         Else
-            _confirmOverwrite = False
+            _blinkNextButton = False
             NextButton.BackColor = System.Windows.Forms.Control.DefaultBackColor
         End If
     End Sub
@@ -323,7 +323,7 @@ Partial Public Class MainForm
         GuideLabel.Visible = Settings.BlinkGuide
         GuideLabel.BringToFront()                          '画像の手前のガイドラベル
         If Settings.BlinkGuide = False Then
-            _confirmOverwrite = False
+            _blinkNextButton = False
             HighlightLabel.Visible = False
             LoadSaveTabHighlightLabel.Visible = False
             MaskTabHighlightLabel.Visible = False
@@ -813,13 +813,13 @@ Partial Public Class MainForm
     Private Sub OnCreateMaskClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CreateMaskButton.Click
         Call SuspendTopMost()
         Dim files As String()
-        files = System.IO.Directory.GetFiles(ImageFolder)  'ImageFolder=マスク画像のあるフォルダ
+        files = System.IO.Directory.GetFiles(MaskImageFolder)  'MaskImageFolder=マスク画像のあるフォルダ
         ' Deletion is offered only when the folder holds seven or more files of any kind.
         If files.Length >= 7 Then
             Dim prompt As String
             prompt = "マスク画像をいくつか削除しますか"
             If Settings.ShowDialogMessage(prompt, MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
-SelectFile:     DeleteMaskDialog.InitialDirectory = ImageFolder
+SelectFile:     DeleteMaskDialog.InitialDirectory = MaskImageFolder
                 If DeleteMaskDialog.ShowDialog() = System.Windows.Forms.DialogResult.Cancel Then GoTo ShowEditor
                 Dim fileName As String
                 fileName = DeleteMaskDialog.FileName

@@ -119,7 +119,7 @@ Partial Public Class MainForm
         gr.Dispose()
         scratch.Dispose()
         ' If no size fits, the starting value of 50 is kept.
-        Settings.HeaderFont = New Font(SaveBesideOriginalRadio.Font.Name, bestSize)
+        Settings.SavePlaceFont = New Font(SaveBesideOriginalRadio.Font.Name, bestSize)
     End Sub
 #End Region
     ''' <summary>
@@ -244,7 +244,7 @@ Partial Public Class MainForm
         _isLoading = True
         Settings.CaptionFillColor = Color.FromArgb(Settings.CaptionFillRed, Settings.CaptionFillGreen, Settings.CaptionFillBlue)
         Settings.CaptionOutlineColor = Color.FromArgb(Settings.CaptionOutlineRed, Settings.CaptionOutlineGreen, Settings.CaptionOutlineBlue)
-        If Not Directory.Exists(ImageFolder) Then Directory.CreateDirectory(ImageFolder)
+        If Not Directory.Exists(MaskImageFolder) Then Directory.CreateDirectory(MaskImageFolder)
         If Not Directory.Exists(_outputFolder) Then Directory.CreateDirectory(_outputFolder)
         Settings.CaptionText = "*メッセージ*"
         My.Forms.CaptionForm.ApplyCaption()
@@ -585,7 +585,7 @@ Partial Public Class MainForm
                 UpdateStepInstructions()
                 HideResultPanels()
                 HighlightLabel.Visible = True
-                _confirmOverwrite = False
+                _blinkNextButton = False
             End If
         Else
             MaskRotateCheckBox.BackColor = Control.DefaultBackColor
@@ -610,7 +610,7 @@ Partial Public Class MainForm
                 _currentStep = 15
                 UpdateStepInstructions()
                 HideResultPanels()
-                _confirmOverwrite = False
+                _blinkNextButton = False
                 HighlightLabel.Visible = True
             End If
         Else
@@ -632,13 +632,13 @@ Partial Public Class MainForm
                 UpdateStepInstructions()
                 HideResultPanels()
                 HighlightLabel.Visible = True
-                _confirmOverwrite = False
+                _blinkNextButton = False
             ElseIf _currentStep = 23 Then
                 _currentStep = 24
                 UpdateStepInstructions()
                 HideResultPanels()
                 HighlightLabel.Visible = True
-                _confirmOverwrite = False
+                _blinkNextButton = False
             End If
         Else
             MaskRotateCheckBox.BackColor = Control.DefaultBackColor
@@ -660,13 +660,13 @@ Partial Public Class MainForm
                 _currentStep = 19
                 UpdateStepInstructions()
                 HideResultPanels()
-                _confirmOverwrite = False
+                _blinkNextButton = False
                 HighlightLabel.Visible = True
             ElseIf _currentStep = 25 Then
                 _currentStep = 26
                 UpdateStepInstructions()
                 HideResultPanels()
-                _confirmOverwrite = False
+                _blinkNextButton = False
                 HighlightLabel.Visible = True
             End If
         Else

@@ -27,9 +27,9 @@ Partial Public Class MainForm
         End If
         ' Shown almost transparent and disabled so the frame size can be measured without the user
         ' seeing or using it.
-        Me.Opacity = 0.01
+        Me._guideTicksLeft = 0.01
         Me.Enabled = False
-        Me.Opacity = 0.01
+        Me._guideTicksLeft = 0.01
         Me.Show()
         Dim borderWidth As Integer = Size.Width - ClientSize.Width
         Dim borderHeight As Integer = Size.Height - ClientSize.Height

@@ -11,10 +11,10 @@ Partial Public Class MainForm
     Friend WithEvents ImageOpacityMinScrollBar As System.Windows.Forms.HScrollBar
     Friend WithEvents LauncherSettingsButton As System.Windows.Forms.Button
     ''' <summary>
-    ''' Hides the form's own Opacity property. Inside this class the bare name Opacity is this
-    ''' integer, so window transparency is set through MyBase.Opacity.
+    ''' AnimationTimer ticks left during which the drag guide shows (drawn, and the overlay alpha
+    ''' changed): mouse enter sets 100, a press 1, and each tick takes 1 off down to 0.
     ''' </summary>
-    Private Shadows Opacity As Integer
+    Private _guideTicksLeft As Integer
 
     Private Sub HandleFormClosed(sender As Object, e As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
         _autoSaveEnabled = False  'アプリケーション終了
@@ -74,7 +74,7 @@ Partial Public Class MainForm
         BuildDateFolder()
         Dim commandLine As String = Command()
         If commandLine = "" = False Then
-            _isLoading2 = False
+            _suspendCrop = False
         End If
         Settings.DetectWebpSupport()
         If Settings.IsWebpSupported = True Then
@@ -101,8 +101,8 @@ Partial Public Class MainForm
         ' component is outside 0..255.
         Settings.CaptionFillColor = Color.FromArgb(Settings.CaptionFillRed, Settings.CaptionFillGreen, Settings.CaptionFillBlue)
         Settings.CaptionOutlineColor = Color.FromArgb(Settings.CaptionOutlineRed, Settings.CaptionOutlineGreen, Settings.CaptionOutlineBlue)
-        If Directory.Exists(ImageFolder) = False Then
-            Directory.CreateDirectory(ImageFolder)
+        If Directory.Exists(MaskImageFolder) = False Then
+            Directory.CreateDirectory(MaskImageFolder)
         End If
         If Directory.Exists(_outputBaseFolder) = False Then
             Directory.CreateDirectory(_outputBaseFolder)
@@ -116,7 +116,7 @@ Partial Public Class MainForm
         ProcessCommandLineImage(sender, e)
 
         If Settings.IsCropping = False Then
-            _isLoading2 = False
+            _suspendCrop = False
         End If
 
         AnimationTimer.Enabled = False
@@ -289,7 +289,7 @@ Partial Public Class MainForm
         LoadSaveFrameLabel.Height = LoadSaveFrameLabel.Height + 4
 
         _currentStep = 1
-        _isLoading2 = False
+        _suspendCrop = False
         If _sourcePath = Settings.BeforeCutPath Then
             LoadImage(Settings.BeforeCutPath)
             UpdateStepInstructions()
@@ -365,10 +365,10 @@ Partial Public Class MainForm
 
     Private Sub HandleTick(sender As Object, e As EventArgs) Handles AnimationTimer.Tick
 
-        ' This is the integer field, not the window transparency. It drops by one per tick and
+        ' _guideTicksLeft drops by one per tick and
         ' stops at 0.
-        If Opacity > 0 Then
-            Opacity = Opacity - 1
+        If _guideTicksLeft > 0 Then
+            _guideTicksLeft = _guideTicksLeft - 1
         End If
         Dim secondsSinceEdit As Long
         If _hasPendingTextChange Then
@@ -414,7 +414,7 @@ Partial Public Class MainForm
             _lastAnimateState = Settings.BlinkGuide
             UpdateStepInstructions()
             If Settings.BlinkGuide = False Then
-                _confirmOverwrite = False
+                _blinkNextButton = False
                 HighlightLabel.Visible = False
                 LoadSaveTabHighlightLabel.Visible = False
                 MaskTabHighlightLabel.Visible = False
@@ -430,7 +430,7 @@ Partial Public Class MainForm
             ' Assigns the negation of the current value, so the blink colour flips on every tick.
             ' At 500 ms each colour shows for half a second.
             _blinkToggle = _blinkToggle = False
-            If _confirmOverwrite Then
+            If _blinkNextButton Then
                 If _isTextDialogOpen Or Settings.BlinkGuide = False Then
                     HighlightLabel.BackColor = System.Windows.Forms.Control.DefaultBackColor
                     NextButton.ForeColor = System.Windows.Forms.Control.DefaultForeColor

@@ -586,10 +586,10 @@ jp1:
 
         dx = 0
         ' A missing or empty folder leaves the placeholders in place.
-        If Not System.IO.Directory.Exists(ImageFolder) Then Exit Sub
+        If Not System.IO.Directory.Exists(MaskImageFolder) Then Exit Sub
 
         Dim files As String()
-        files = System.IO.Directory.GetFiles(ImageFolder)
+        files = System.IO.Directory.GetFiles(MaskImageFolder)
         Array.Sort(files, StringComparer.OrdinalIgnoreCase)
         If files.Length = 0 Then
             Exit Sub
@@ -706,7 +706,7 @@ jp1:
 
         RenderOverlays()
 
-        If Not _isBusy Then PreviewImageBox.Refresh()
+        If Not _skipDisplayUpdates Then PreviewImageBox.Refresh()
 
 
         UpdatePreview()

@@ -275,7 +275,7 @@ Partial Public Class MainForm
         If (edgeChar = Chr(34)) Then
             _sourcePath = Microsoft.VisualBasic.Left(_sourcePath, Len(_sourcePath) - 1)
         End If
-        Me.Opacity = 1
+        Me._guideTicksLeft = 1
 
         ' A folder argument ends the process after the message.
         If IO.Directory.Exists(_sourcePath) Then
@@ -285,7 +285,7 @@ Partial Public Class MainForm
         End If
         If _sourcePath <> Settings.BeforeCutPath Then
             Settings.IsCropping = False
-            _isLoading2 = False
+            _suspendCrop = False
         End If
         'ショートカットならリンク先のファイルを使う
         Dim extension As String
@@ -357,7 +357,7 @@ Partial Public Class MainForm
             End If
 
             If Not Settings.IsCropping Then
-                _isLoading2 = False
+                _suspendCrop = False
                 Settings.MinimalCrop = False
             End If
 
@@ -574,7 +574,7 @@ Partial Public Class MainForm
 
         ' "/I" means the file list comes from BatchListPath.
         If _sourcePath = "/I" Then
-            Me.Opacity = 1
+            Me._guideTicksLeft = 1
             'リストファイルが存在しないとき
             If Not System.IO.File.Exists(BatchListPath) Then
                 _isBatchRun = False

@@ -12,7 +12,7 @@ Partial Public Class MainForm
 
         ' Each image entry of _batchFiles is loaded, optionally shrunk, masked with the current
         ' settings, and saved to _outputPath. Input controls are disabled first.
-        _isBusy = True
+        _skipDisplayUpdates = True
 
         '文字描画中か判定する
         Settings.BlinkGuide = False
@@ -116,11 +116,11 @@ Partial Public Class MainForm
         For i = 1 To _batchCount
 
 
-            ' _isBusy becomes False the first time the window is found not minimized and stays
+            ' _skipDisplayUpdates becomes False the first time the window is found not minimized and stays
             ' False for the rest of the run. Until then, preview resizing here and the refresh in
             ' LoadSelectedMask are skipped.
             If WindowState <> FormWindowState.Minimized Then
-                _isBusy = False
+                _skipDisplayUpdates = False
             End If
 
 
@@ -822,7 +822,7 @@ Partial Public Class MainForm
         IsAlphaMode = False
         _needsRedraw = True
         RenderOverlays()
-        If _isBusy = False Then
+        If _skipDisplayUpdates = False Then
             PreviewImageBox.Refresh()
         End If
         UpdatePreview()
@@ -1043,7 +1043,7 @@ Partial Public Class MainForm
 
             RenderOverlays()
             PreviewImageBox.Refresh()
-            Opacity = 1
+            _guideTicksLeft = 1
             RefreshLabels()
 
         End If

@@ -238,7 +238,7 @@ Partial Public Class MainForm
 
             '背景色の透過度
             OverlayAlpha = 100
-            If Opacity > 0 Then OverlayAlpha = 200
+            If _guideTicksLeft > 0 Then OverlayAlpha = 200
 
             Dim IA2 As ImageAttributes
 
@@ -337,7 +337,7 @@ Partial Public Class MainForm
     End Sub
 
     ''' <summary>
-    ''' Runs on MouseEnter and is ignored while loading. Opacity 100 makes the paint use alpha 200
+    ''' Runs on MouseEnter and is ignored while loading. _guideTicksLeft = 100 makes the paint use alpha 200
     ''' and draw the guide over the mask.
     ''' </summary>
     Private Sub OnMaskOverlayMouseEnter(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PreviewImageBox.MouseEnter
@@ -345,7 +345,7 @@ Partial Public Class MainForm
         If _isLoading Then Exit Sub
         IsOverlayVisible = True
         IsSelecting = False
-        Opacity = 100
+        _guideTicksLeft = 100
         IsAlphaMode = True
         _needsRedraw = False
         Me.RenderOverlays()
@@ -461,7 +461,7 @@ Partial Public Class MainForm
         graphics5 = System.Drawing.Graphics.FromImage(PreviewImage)
 
         ' The white fill covers everything cloned from OverlayImage. PreviewImage ends up holding
-        ' only the mask, plus the guide when _needsRedraw is False and Opacity is above 0.
+        ' only the mask, plus the guide when _needsRedraw is False and _guideTicksLeft is above 0.
         If _needsRedraw Then
             graphics5.FillRectangle(System.Drawing.Brushes.White, 0, 0, PreviewImage.Width, PreviewImage.Height)
             graphics5.DrawImage(MaskImage, DA)
@@ -469,7 +469,7 @@ Partial Public Class MainForm
             graphics5.FillRectangle(System.Drawing.Brushes.White, 0, 0, PreviewImage.Width, PreviewImage.Height)
             graphics5.DrawImage(MaskImage, DA)
 
-            If Opacity > 0 Then
+            If _guideTicksLeft > 0 Then
                 graphics5.DrawImage(GuideImage, DA)
             End If
         End If

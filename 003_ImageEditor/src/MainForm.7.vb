@@ -116,7 +116,7 @@ Partial Public Class MainForm
             canvas.DrawImage(Settings.CaptionOverlay, points)
         Else
             canvas.DrawImage(Settings.CaptionOverlay, points)
-            If Opacity > 1 Then
+            If _guideTicksLeft > 1 Then
                 canvas.DrawImage(GuideImage, points)
             End If
         End If
@@ -216,7 +216,7 @@ Partial Public Class MainForm
     Private Sub UpdatePreview()
 
 
-        If _isLoading2 Then
+        If _suspendCrop Then
             Exit Sub
         End If
 
@@ -323,7 +323,7 @@ Partial Public Class MainForm
         maskGraphics.Dispose()
         maskBitmap.Dispose()
 
-        If Not _isBusy Then
+        If Not _skipDisplayUpdates Then
             HoverPictureBox.Refresh()
             PreviewImageBox.Refresh()
             ResizeImagePreviews()
@@ -343,7 +343,7 @@ Partial Public Class MainForm
     Private Sub ApplyCrop()
 
 
-        If _isLoading2 Then
+        If _suspendCrop Then
             Exit Sub
         End If
 
@@ -390,7 +390,7 @@ Partial Public Class MainForm
         RenderRotation()
         DrawMaskOverlay()
 
-        If Not _isBusy Then
+        If Not _skipDisplayUpdates Then
 
             PreviewPicture.Image = CType(RegionImage.Clone(), System.Drawing.Bitmap)
         End If

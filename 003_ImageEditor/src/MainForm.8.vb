@@ -157,16 +157,16 @@ Partial Public Class MainForm
 
         SuspendTopMost()
 
-        If System.IO.Directory.Exists(ImageFolder) = False Then
-            System.IO.Directory.CreateDirectory(ImageFolder)
+        If System.IO.Directory.Exists(MaskImageFolder) = False Then
+            System.IO.Directory.CreateDirectory(MaskImageFolder)
         End If
 
-        Dim files() = System.IO.Directory.GetFiles(ImageFolder)
+        Dim files() = System.IO.Directory.GetFiles(MaskImageFolder)
         ' Falls back to My Pictures while the image folder is empty.
         If files.Length = 0 Then
             OpenMaskDialog.InitialDirectory = System.Environment.GetFolderPath(Environment.SpecialFolder.MyPictures)
         Else
-            OpenMaskDialog.InitialDirectory = ImageFolder
+            OpenMaskDialog.InitialDirectory = MaskImageFolder
         End If
 
         OpenMaskDialog.Filter = "イメージ|" & ImageFilterPattern & "|JPEG形式|*.jpg;*.jpeg;*.jpe;*.jfif;|PNG形式|*.png;|BMP形式|*.bmp;*.dib;|TIFF形式|*.tiff;*.tif;|GIF形式|*.gif"
@@ -287,7 +287,7 @@ Partial Public Class MainForm
 
         ' Skipped only while initialising and busy, unless ShapeIndex is 100.
         If _isAutoProcessing = True Then
-            If _isBusy = True Then
+            If _skipDisplayUpdates = True Then
                 If Settings.ShapeIndex <> 100 Then Exit Sub
             End If
         End If
@@ -881,31 +881,31 @@ here1:
             ' 7 left, 8 right). Elsewhere a corner is picked (1 top-left, 2 top-right, 3
             ' bottom-left, 4 bottom-right), matching the Select Case below.
             If (dirX = 0) And (dirY = 0) Then
-                _dragMode2 = 0
+                _cropHandle = 0
             ElseIf (distX < 20) Or (distY < 20) Then
                 If distX > distY Then
                     If dirX > 0 Then
-                        _dragMode2 = 8
+                        _cropHandle = 8
                     Else
-                        _dragMode2 = 7
+                        _cropHandle = 7
                     End If
                 Else
                     If dirY > 0 Then
-                        _dragMode2 = 6
+                        _cropHandle = 6
                     Else
-                        _dragMode2 = 5
+                        _cropHandle = 5
                     End If
                 End If
             ElseIf dirX >= 0 Then
                 If dirY >= 0 Then
-                    _dragMode2 = 4
+                    _cropHandle = 4
                 Else
-                    _dragMode2 = 2
+                    _cropHandle = 2
                 End If
             ElseIf dirY >= 0 Then
-                _dragMode2 = 3
+                _cropHandle = 3
             Else
-                _dragMode2 = 1
+                _cropHandle = 1
             End If
 
             HoverPictureBox.Refresh()
@@ -928,7 +928,7 @@ here1:
 
         ' Each edge moves only while about 4 units remain to the opposite edge, so the box cannot
         ' collapse or turn inside out.
-        Select Case _dragMode2
+        Select Case _cropHandle
             Case 0
                 Exit Sub
             Case 1

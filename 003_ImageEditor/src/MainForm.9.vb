@@ -110,12 +110,12 @@ Partial Public Class MainForm
         e.Graphics.DrawRectangle(Pens.White, x1 - 1, y1 - 1, x2 - x1 + 2 - 1, y2 - y1 + 2 - 1)
 
         Dim dx, dy As Integer
-        If _dragMode2 <> 0 Then
+        If _cropHandle <> 0 Then
             Dim cx As Integer = (x2 + x1) / 2
             Dim cy As Integer = (y1 + y2) / 2
             ' These handle numbers match HandlePreviewMouseDown: 1 top-left, 2 top-right, 3
             ' bottom-left, 4 bottom-right, 5 top, 6 bottom, 7 left, 8 right.
-            Select Case _dragMode2
+            Select Case _cropHandle
                 Case 5
                     dx = cx
                     dy = y1
@@ -203,7 +203,7 @@ Partial Public Class MainForm
             _mouseDownY = e.Y
             CropContextMenu.Visible = False
 
-            ' A right press chooses no handle, and _dragMode2 keeps its previous value.
+            ' A right press chooses no handle, and _cropHandle keeps its previous value.
             If e.Button = Windows.Forms.MouseButtons.Right Then
                 _isRightButton = True
                 Exit Sub
@@ -225,33 +225,33 @@ Partial Public Class MainForm
             ' A press on the exact centre picks no handle, and mode 0 also hides the handle dot in
             ' PaintPreview.
             If posi_x1 = 0 And posi_y1 = 0 Then
-                _dragMode2 = 0
+                _cropHandle = 0
             ElseIf posi_x2 < 20 Or posi_y2 < 20 Then
                 If posi_x2 > posi_y2 Then
                     If posi_x1 > 0 Then
-                        _dragMode2 = 8
+                        _cropHandle = 8
                     Else
-                        _dragMode2 = 7
+                        _cropHandle = 7
                     End If
                 Else
                     If posi_y1 > 0 Then
-                        _dragMode2 = 6
+                        _cropHandle = 6
                     Else
-                        _dragMode2 = 5
+                        _cropHandle = 5
                     End If
                 End If
             Else
                 If posi_x1 >= 0 Then
                     If posi_y1 >= 0 Then
-                        _dragMode2 = 4
+                        _cropHandle = 4
                     Else
-                        _dragMode2 = 2
+                        _cropHandle = 2
                     End If
                 Else
                     If posi_y1 >= 0 Then
-                        _dragMode2 = 3
+                        _cropHandle = 3
                     Else
-                        _dragMode2 = 1
+                        _cropHandle = 1
                     End If
                 End If
             End If
@@ -360,8 +360,8 @@ Partial Public Class MainForm
         RenderOverlays()
         UpdatePreview()
         ApplyCrop()
-        ' While _isBusy is set, the second render pass and ResizeImagePreviews are skipped.
-        If _isBusy = False Then
+        ' While _skipDisplayUpdates is set, the second render pass and ResizeImagePreviews are skipped.
+        If _skipDisplayUpdates = False Then
             RenderOverlays()
             UpdatePreview()
             ResizeImagePreviews()
@@ -383,7 +383,7 @@ Partial Public Class MainForm
             RenderOverlays()
             UpdatePreview()
             ApplyCrop()
-            If _isBusy = False Then
+            If _skipDisplayUpdates = False Then
                 RenderOverlays()
                 UpdatePreview()
                 ResizeImagePreviews()
@@ -412,7 +412,7 @@ Partial Public Class MainForm
         RenderOverlays()
         UpdatePreview()
         ApplyCrop()
-        If _isBusy = False Then
+        If _skipDisplayUpdates = False Then
             RenderOverlays()
             UpdatePreview()
             ResizeImagePreviews()
@@ -434,7 +434,7 @@ Partial Public Class MainForm
         RenderOverlays()
         UpdatePreview()
         ApplyCrop()
-        If _isBusy = False Then
+        If _skipDisplayUpdates = False Then
             RenderOverlays()
             UpdatePreview()
             ResizeImagePreviews()
@@ -453,7 +453,7 @@ Partial Public Class MainForm
         RenderOverlays()
         UpdatePreview()
         ApplyCrop()
-        If _isBusy = False Then
+        If _skipDisplayUpdates = False Then
             RenderOverlays()
             UpdatePreview()
             ResizeImagePreviews()
@@ -507,33 +507,33 @@ Partial Public Class MainForm
             ' redrawn and sampled: red 255 means size (mode 1), otherwise blue 255 means rotate
             ' (mode 2), and anything else places the point (mode 0).
             If Settings.AllowRotate Then
-                _dragMode3 = 2
+                _captionDragMode = 2
                 ' The grab offset is stored so the rotation carries on from the current Index
                 ' without a jump. Example: Index 30 grabbed at 100 degrees stores 70, and moving
                 ' to 130 degrees then gives Index 60. Adding 720 keeps the dividend positive,
                 ' since VB's Mod takes the sign of the dividend.
                 _startAngle = (ComputeAngle(mx, my, Settings.CaptionCenterX, Settings.CaptionCenterY) - Settings.CaptionAngle + 720) Mod 360
             ElseIf Settings.AllowScale Then
-                _dragMode3 = 1
+                _captionDragMode = 1
             ElseIf Settings.TouchPanel Then
-                _dragMode3 = 0
+                _captionDragMode = 0
             Else
                 RenderRotation()
                 bm = OverlayImage.GetPixel(mx, my)
                 If bm.R = 255 Then
-                    _dragMode3 = 1
+                    _captionDragMode = 1
                 ElseIf bm.B = 255 Then
-                    _dragMode3 = 2
+                    _captionDragMode = 2
                     _startAngle = (ComputeAngle(mx, my, Settings.CaptionCenterX, Settings.CaptionCenterY) - Settings.CaptionAngle + 720) Mod 360
                 Else
-                    _dragMode3 = 0
+                    _captionDragMode = 0
                 End If
             End If
-            ' Any positive Opacity makes PaintSource draw the preview at alpha 140 of 255.
+            ' Any positive _guideTicksLeft makes PaintSource draw the preview at alpha 140 of 255.
             _needsRedraw = False
             RenderRotation()
             PreviewPicture.Refresh()
-            Opacity = 1
+            _guideTicksLeft = 1
             RefreshLabels()
         End If
 
@@ -554,12 +554,12 @@ Partial Public Class MainForm
             Exit Sub
         ElseIf e.Button = Windows.Forms.MouseButtons.Right Then
             ' Right-dragging always sizes the box unless TouchPanel is set.
-            If Settings.TouchPanel = False Then _dragMode3 = 1
+            If Settings.TouchPanel = False Then _captionDragMode = 1
         End If
         Dim zoomscl As Single = 256 / PreviewPicture.Width
         Dim mousex As Integer = e.X * zoomscl
         Dim mousey As Integer = e.Y * zoomscl
-        If _dragMode3 = 0 Then
+        If _captionDragMode = 0 Then
             Settings.CaptionCenterX = mousex
             Settings.CaptionCenterY = mousey
 
@@ -568,7 +568,7 @@ Partial Public Class MainForm
                 Settings.CaptionCenterX = Int(Settings.CaptionCenterX / 8) * 8
                 Settings.CaptionCenterY = Int(Settings.CaptionCenterY / 8) * 8
             End If
-        ElseIf _dragMode3 = 1 Then
+        ElseIf _captionDragMode = 1 Then
             '範囲指定
             Dim srx, stry As Single
             ' Static locals keep their values across calls and across drags. _resetSizeOnNextDrag
@@ -615,7 +615,7 @@ Partial Public Class MainForm
                 If Settings.CaptionRadiusX < 8 Then Settings.CaptionRadiusX = 8
                 If Settings.CaptionRadiusY < 8 Then Settings.CaptionRadiusY = 8
             End If
-        ElseIf _dragMode3 = 2 Then
+        ElseIf _captionDragMode = 2 Then
             _currentAngle = ComputeAngle(mousex, mousey, Settings.CaptionCenterX, Settings.CaptionCenterY)
             ' This wraps into the range 0 to under 360, the same way as the start angle.
             Settings.CaptionAngle = (_currentAngle - _startAngle + 720) Mod 360
@@ -711,7 +711,7 @@ Partial Public Class MainForm
         ' Matrix44 is the homogeneous element and stays 1.
         If _needsRedraw = False And IsAlphaMode = True Then
             OverlayAlpha = 255
-            If Opacity > 0 Then OverlayAlpha = 140
+            If _guideTicksLeft > 0 Then OverlayAlpha = 140
             Dim cm As New System.Drawing.Imaging.ColorMatrix()
             cm.Matrix00 = 1
             cm.Matrix11 = 1
@@ -756,7 +756,7 @@ Partial Public Class MainForm
         _isPreviewActive = True
         PreviewPicture.Refresh()
         PreviewPicture.Focus()
-        Opacity = 100
+        _guideTicksLeft = 100
         IsAlphaMode = True
         _needsRedraw = False
         RenderRotation()
@@ -776,10 +776,10 @@ Partial Public Class MainForm
     End Sub
 
     ''' <summary>
-    ''' Hides the result labels, resets their colours and sets _confirmOverwrite.
+    ''' Hides the result labels, resets their colours and sets _blinkNextButton.
     ''' </summary>
     Private Sub HideResultPanels()
-        _confirmOverwrite = True
+        _blinkNextButton = True
         HighlightLabel.Visible = False
         LoadSaveTabHighlightLabel.Visible = False
         MaskTabHighlightLabel.Visible = False

@@ -421,7 +421,7 @@ Partial Class MainForm
     Public _abortFlagFile As String = Settings.DragDropFolder & "\強制終了.dat"
     Private _outputFolder As String = Environment.GetFolderPath(Environment.SpecialFolder.MyPictures) & "\切り抜き\素材"
     Private _outputBaseFolder As String = _outputFolder
-    Public ImageFolder As String = Settings.MaskFolder
+    Public MaskImageFolder As String = Settings.MaskFolder
     Private _maskWidth As Integer
     Private _canvasWidth As Integer = 200
     Private _canvasHeight As Integer = 200
@@ -449,7 +449,7 @@ Partial Class MainForm
     Private _isPaintEnabled As Boolean
     Private _thumbnailSize As Integer
     Private _columnCount As Integer
-    Private _dragMode2 As Integer
+    Private _cropHandle As Integer
     Private RangeRight As Integer
     Private RangeLeft As Integer
     Private RangeTop As Integer
@@ -457,7 +457,7 @@ Partial Class MainForm
     Private _baseWidth As Integer
     Private _baseHeight As Integer
     Private _isPreviewActive As Boolean
-    Private _isBusy As Boolean
+    Private _skipDisplayUpdates As Boolean
     Private _currentStep As Integer
     Private _fadeSteps As Integer
     Private _savedFolder As String
@@ -468,7 +468,7 @@ Partial Class MainForm
     Public _importPath As String
     Public _imageExtensions As String() = {"", ".jpg", ".jpeg", ".jpe", ".jfif", ".png", ".bmp", ".dib", ".tiff", ".tif", ".gif"}
     Public ImageFilterPattern As Object = "*.jpg;*.jpeg;*.jpe;*.jfif;*.png;*.bmp;*.dib;*.tiff;*.tif;*.gif;"
-    Private _dragMode3 As Integer
+    Private _captionDragMode As Integer
     Private _exportBitmap As System.Drawing.Bitmap
     Private _isTextDialogOpen As Boolean
     Private _pageFilePaths(6) As String
@@ -503,14 +503,14 @@ Partial Class MainForm
     Private _watermarkAfterOpen As Boolean
     Private _hasSourceImage As Boolean
     Private _cropFolderName As String
-    Private _isLoading2 As Boolean = True
+    Private _suspendCrop As Boolean = True
     Private IsOverlayVisible As Boolean
     Private TrimTop As Integer
     Private TrimBottom As Integer
     Private TrimLeft As Integer
     Private TrimRight As Integer
     Private _isRendering As Boolean
-    Private _confirmOverwrite As Boolean
+    Private _blinkNextButton As Boolean
     Private _savedKeepOnTop As Boolean
     Private _startupDone As Boolean
     Private _isDisplayOnly As Boolean

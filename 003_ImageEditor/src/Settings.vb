@@ -139,7 +139,7 @@ Module Settings
 
     Public TextWatermark As Boolean = False
 
-    Public HeaderFont As Font = New Font(" ", 9)
+    Public SavePlaceFont As Font = New Font(" ", 9)
 
     Public TouchPanel As Boolean = False
 
