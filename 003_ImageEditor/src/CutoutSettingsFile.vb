@@ -37,7 +37,7 @@ Partial Public Class CutoutSettingsFile
     Dim testValue4 As Integer      'テストパラメータ
     Dim testText As String
     Dim testFlag As Boolean
-    Dim imageCount As Integer = 0          '画像数
+    Dim firstWordLineCount As Integer = 0          ' the first copy of WordLineCount in the file
     Dim checkFilePath As String
     Dim checkFileName As String = "切抜チェック.txt"
     '設定ファイル確認結果
@@ -112,8 +112,8 @@ Partial Public Class CutoutSettingsFile
         FileOpen(fileNo, FilePath, OpenMode.Output)
         'セーブファイルヘッダ
         PrintLine(fileNo, headerText)
-        ' WordLineCount is written twice. This first copy is read back only into imageCount. The
-        ' copy before Word sets WordLineCount.
+        ' WordLineCount is written twice. This first copy is read back only into
+        ' firstWordLineCount. The copy before Word sets WordLineCount.
         PrintLine(fileNo, Settings.WordLineCount)      '保存データ数
         'Darw
         PrintLine(fileNo, Settings.SaveToDesktop)
@@ -226,7 +226,7 @@ Partial Public Class CutoutSettingsFile
             'ヘッダ
             Input(fileNo, buffer)
             Input(fileNo, value)
-            imageCount = CInt(value)
+            firstWordLineCount = CInt(value)
             'Darw
             Input(fileNo, flag)
             Settings.SaveToDesktop = flag
@@ -409,8 +409,7 @@ Partial Public Class CutoutSettingsFile
                     count = count + 1
                     ' The first item after the header is the first WordLineCount line.
                     If count = 1 Then
-                        '画像総数
-                        imageCount = Val(buffer)
+                        firstWordLineCount = Val(buffer)
                     End If
                 Loop
                 Input(fileNo, buffer)
@@ -422,7 +421,7 @@ Partial Public Class CutoutSettingsFile
                     '保存数がおかしい
                     checkState = CheckResult.CountMismatch
                 ElseIf storedCount <> count Then
-                    Settings.ShowDialogMessage("保存データの個数が一致しません" & vbCrLf & "xx=" & storedCount & " txg=" & imageCount & " cox=" & count)
+                    Settings.ShowDialogMessage("保存データの個数が一致しません" & vbCrLf & "xx=" & storedCount & " txg=" & firstWordLineCount & " cox=" & count)
                     checkState = CheckResult.CountMismatch
                 Else
                     'バージョン情報処理の成否
