@@ -64,7 +64,7 @@ Partial Public Class PhotoMetadata
         filePath = CStr(My.Forms.MainForm.FindDataFile("計測.jpg", True))
         Settings.MeasureImagePath = filePath
 
-        Dim dirName2 As String
+        Dim header As String
         Dim fileItem As FolderItem
         Dim shellFolder As Folder
         Dim folderPath As String
@@ -81,36 +81,36 @@ Partial Public Class PhotoMetadata
         con = 0
         ' Given the folder's Items instead of a single item, GetDetailsOf returns the header name
         ' of the column, not a value.
-        Dim dirName As String = shellFolder.GetDetailsOf(shellFolder.Items(), 19).ToString
+        Dim firstHeader As String = shellFolder.GetDetailsOf(shellFolder.Items(), 19).ToString
         ' Column 19 is tried first. On a miss, 16 to 30 and then 0 to 600 are scanned, and the
         ' first match wins.
-        If dirName = FnameRating Then
+        If firstHeader = FnameRating Then
             RatingColumnIndex = 19
-        ElseIf dirName = FnameRating7 Then
+        ElseIf firstHeader = FnameRating7 Then
             RatingColumnIndex = 19
-        ElseIf dirName = "評価" Then
+        ElseIf firstHeader = "評価" Then
             RatingColumnIndex = 19
-        ElseIf dirName = "Rating" Then
+        ElseIf firstHeader = "Rating" Then
             RatingColumnIndex = 19
         Else
             con = 0
             ' 標準= 0 - 評価 なし=-1, 星 1=1, 2=2, 3=3, 4=4, 5=5
             For index = 16 To 30
                 ' Rating name
-                dirName2 = shellFolder.GetDetailsOf(shellFolder.Items(), index)
-                If dirName2.ToString = FnameRating Then
+                header = shellFolder.GetDetailsOf(shellFolder.Items(), index)
+                If header.ToString = FnameRating Then
                     RatingColumnIndex = index
                     con = con + 1
                     Exit For
-                ElseIf dirName2.ToString = FnameRating7 Then
+                ElseIf header.ToString = FnameRating7 Then
                     RatingColumnIndex = index
                     con = con + 1
                     Exit For
-                ElseIf dirName2.ToString = "評価" Then
+                ElseIf header.ToString = "評価" Then
                     RatingColumnIndex = index
                     con = con + 1
                     Exit For
-                ElseIf dirName2.ToString = "Rating" Then
+                ElseIf header.ToString = "Rating" Then
                     RatingColumnIndex = index
                     con = con + 1
                     Exit For
@@ -121,20 +121,20 @@ Partial Public Class PhotoMetadata
                 con = 0
                 For index = 0 To 600
                     ' Rating name
-                    dirName2 = shellFolder.GetDetailsOf(shellFolder.Items(), index)
-                    If dirName2.ToString = FnameRating Then
+                    header = shellFolder.GetDetailsOf(shellFolder.Items(), index)
+                    If header.ToString = FnameRating Then
                         RatingColumnIndex = index
                         con = con + 1
                         Exit For
-                    ElseIf dirName2.ToString = FnameRating7 Then
+                    ElseIf header.ToString = FnameRating7 Then
                         RatingColumnIndex = index
                         con = con + 1
                         Exit For
-                    ElseIf dirName2.ToString = "評価" Then
+                    ElseIf header.ToString = "評価" Then
                         RatingColumnIndex = index
                         con = con + 1
                         Exit For
-                    ElseIf dirName2.ToString = "Rating" Then
+                    ElseIf header.ToString = "Rating" Then
                         RatingColumnIndex = index
                         con = con + 1
                         Exit For
@@ -149,34 +149,34 @@ Partial Public Class PhotoMetadata
         End If
 
         ' dimensions
-        dirName = shellFolder.GetDetailsOf(shellFolder.Items(), 31).ToString
+        firstHeader = shellFolder.GetDetailsOf(shellFolder.Items(), 31).ToString
         ' Column 31 first, then 16 to 32, then 0 to 600.
-        If dirName = FnameDimensions Then
+        If firstHeader = FnameDimensions Then
             DimensionsColumnIndex = 31
-        ElseIf dirName = FnameDimensions7 Then
+        ElseIf firstHeader = FnameDimensions7 Then
             DimensionsColumnIndex = 31
-        ElseIf dirName = "大きさ" Then
+        ElseIf firstHeader = "大きさ" Then
             DimensionsColumnIndex = 31
-        ElseIf dirName = "Dimensions" Then
+        ElseIf firstHeader = "Dimensions" Then
             DimensionsColumnIndex = 31
         Else
             con = 0
             For index = 16 To 32
                 ' Dimensions name
-                dirName2 = shellFolder.GetDetailsOf(shellFolder.Items(), index)
-                If dirName2.ToString = FnameDimensions Then
+                header = shellFolder.GetDetailsOf(shellFolder.Items(), index)
+                If header.ToString = FnameDimensions Then
                     DimensionsColumnIndex = index
                     con = con + 1
                     Exit For
-                ElseIf dirName2.ToString = FnameDimensions7 Then
+                ElseIf header.ToString = FnameDimensions7 Then
                     DimensionsColumnIndex = index
                     con = con + 1
                     Exit For
-                ElseIf dirName2.ToString = "大きさ" Then
+                ElseIf header.ToString = "大きさ" Then
                     DimensionsColumnIndex = index
                     con = con + 1
                     Exit For
-                ElseIf dirName2.ToString = "Dimensions" Then
+                ElseIf header.ToString = "Dimensions" Then
                     DimensionsColumnIndex = index
                     con = con + 1
                     Exit For
@@ -186,20 +186,20 @@ Partial Public Class PhotoMetadata
                 con = 0
                 For index = 0 To 600
                     ' Dimensions name
-                    dirName2 = shellFolder.GetDetailsOf(shellFolder.Items(), index)
-                    If dirName2.ToString = FnameDimensions Then
+                    header = shellFolder.GetDetailsOf(shellFolder.Items(), index)
+                    If header.ToString = FnameDimensions Then
                         DimensionsColumnIndex = index
                         con = con + 1
                         Exit For
-                    ElseIf dirName2.ToString = FnameDimensions7 Then
+                    ElseIf header.ToString = FnameDimensions7 Then
                         DimensionsColumnIndex = index
                         con = con + 1
                         Exit For
-                    ElseIf dirName2.ToString = "大きさ" Then
+                    ElseIf header.ToString = "大きさ" Then
                         DimensionsColumnIndex = index
                         con = con + 1
                         Exit For
-                    ElseIf dirName2.ToString = "Dimensions" Then
+                    ElseIf header.ToString = "Dimensions" Then
                         DimensionsColumnIndex = index
                         con = con + 1
                         Exit For
@@ -213,34 +213,34 @@ Partial Public Class PhotoMetadata
 
 
         ' tag
-        dirName = shellFolder.GetDetailsOf(shellFolder.Items(), 18).ToString
+        firstHeader = shellFolder.GetDetailsOf(shellFolder.Items(), 18).ToString
         ' Column 18 first, then 16 to 30, then 0 to 600.
-        If dirName = FnameTags Then
+        If firstHeader = FnameTags Then
             TagsColumnIndex = 18
-        ElseIf dirName = FnameTags7 Then
+        ElseIf firstHeader = FnameTags7 Then
             TagsColumnIndex = 18
-        ElseIf dirName = "タグ" Then
+        ElseIf firstHeader = "タグ" Then
             TagsColumnIndex = 18
-        ElseIf dirName = "Tags" Then
+        ElseIf firstHeader = "Tags" Then
             TagsColumnIndex = 18
         Else
             con = 0
             For index = 16 To 30
                 ' Tags name
-                dirName2 = shellFolder.GetDetailsOf(shellFolder.Items(), index)
-                If dirName2.ToString = FnameTags Then
+                header = shellFolder.GetDetailsOf(shellFolder.Items(), index)
+                If header.ToString = FnameTags Then
                     TagsColumnIndex = index
                     con = con + 1
                     Exit For
-                ElseIf dirName2.ToString = FnameTags7 Then
+                ElseIf header.ToString = FnameTags7 Then
                     TagsColumnIndex = index
                     con = con + 1
                     Exit For
-                ElseIf dirName2.ToString = "タグ" Then
+                ElseIf header.ToString = "タグ" Then
                     TagsColumnIndex = index
                     con = con + 1
                     Exit For
-                ElseIf dirName2.ToString = "Tags" Then
+                ElseIf header.ToString = "Tags" Then
                     TagsColumnIndex = index
                     con = con + 1
                     Exit For
@@ -250,20 +250,20 @@ Partial Public Class PhotoMetadata
                 con = 0
                 For index = 0 To 600
                     ' Tags name
-                    dirName2 = shellFolder.GetDetailsOf(shellFolder.Items(), index)
-                    If dirName2.ToString = FnameTags Then
+                    header = shellFolder.GetDetailsOf(shellFolder.Items(), index)
+                    If header.ToString = FnameTags Then
                         TagsColumnIndex = index
                         con = con + 1
                         Exit For
-                    ElseIf dirName2.ToString = FnameTags7 Then
+                    ElseIf header.ToString = FnameTags7 Then
                         TagsColumnIndex = index
                         con = con + 1
                         Exit For
-                    ElseIf dirName2.ToString = "タグ" Then
+                    ElseIf header.ToString = "タグ" Then
                         TagsColumnIndex = index
                         con = con + 1
                         Exit For
-                    ElseIf dirName2.ToString = "Tags" Then
+                    ElseIf header.ToString = "Tags" Then
                         TagsColumnIndex = index
                         con = con + 1
                         Exit For
@@ -276,35 +276,35 @@ Partial Public Class PhotoMetadata
         End If
 
         ' Orientation
-        dirName = shellFolder.GetDetailsOf(shellFolder.Items(), 241).ToString
+        firstHeader = shellFolder.GetDetailsOf(shellFolder.Items(), 241).ToString
         ' Column 241 first, then 238 to 250, then 0 to 600.
-        If dirName = FnameOrientation Then
+        If firstHeader = FnameOrientation Then
             OrientationColumnIndex = 241
-        ElseIf dirName = FnameOrientation7 Then
+        ElseIf firstHeader = FnameOrientation7 Then
             OrientationColumnIndex = 241
-        ElseIf dirName = "向き" Then
+        ElseIf firstHeader = "向き" Then
             OrientationColumnIndex = 241
-        ElseIf dirName = "Orientation" Then
+        ElseIf firstHeader = "Orientation" Then
             OrientationColumnIndex = 241
             ' プロパティ分類名が日本語の場合、強制的に分類名を解明する
         Else
             con = 0
             For index = 238 To 250
                 ' Orientation Wild card
-                dirName2 = shellFolder.GetDetailsOf(shellFolder.Items(), index)
-                If dirName2.ToString = FnameOrientation Then
+                header = shellFolder.GetDetailsOf(shellFolder.Items(), index)
+                If header.ToString = FnameOrientation Then
                     OrientationColumnIndex = index
                     con = con + 1
                     Exit For
-                ElseIf dirName2.ToString = FnameOrientation7 Then
+                ElseIf header.ToString = FnameOrientation7 Then
                     OrientationColumnIndex = index
                     con = con + 1
                     Exit For
-                ElseIf dirName2.ToString = "向き" Then
+                ElseIf header.ToString = "向き" Then
                     OrientationColumnIndex = index
                     con = con + 1
                     Exit For
-                ElseIf dirName2.ToString = "Orientation" Then
+                ElseIf header.ToString = "Orientation" Then
                     OrientationColumnIndex = index
                     con = con + 1
                     Exit For
@@ -315,20 +315,20 @@ Partial Public Class PhotoMetadata
                 ' Orientation Wild card
                 For index = 0 To 600
                     ' Orientation name
-                    dirName2 = shellFolder.GetDetailsOf(shellFolder.Items(), index)
-                    If dirName2.ToString = FnameOrientation Then
+                    header = shellFolder.GetDetailsOf(shellFolder.Items(), index)
+                    If header.ToString = FnameOrientation Then
                         OrientationColumnIndex = index
                         con = con + 1
                         Exit For
-                    ElseIf dirName2.ToString = FnameOrientation7 Then
+                    ElseIf header.ToString = FnameOrientation7 Then
                         OrientationColumnIndex = index
                         con = con + 1
                         Exit For
-                    ElseIf dirName2.ToString = "向き" Then
+                    ElseIf header.ToString = "向き" Then
                         OrientationColumnIndex = index
                         con = con + 1
                         Exit For
-                    ElseIf dirName2.ToString = "Orientation" Then
+                    ElseIf header.ToString = "Orientation" Then
                         OrientationColumnIndex = index
                         con = con + 1
                         Exit For
@@ -358,7 +358,7 @@ Partial Public Class PhotoMetadata
 
         Dim folderPath As String
         Dim fileName As String
-        Dim dirName As String
+        Dim detail As String
 
         Dim fileItem As FolderItem
         Dim shellFolder As Folder
@@ -370,8 +370,8 @@ Partial Public Class PhotoMetadata
 
         'アイテムのプロパティを取得する
         ' oriantation
-        dirName = shellFolder.GetDetailsOf(fileItem, OrientationColumnIndex).ToString
-        If dirName = "標準" Then
+        detail = shellFolder.GetDetailsOf(fileItem, OrientationColumnIndex).ToString
+        If detail = "標準" Then
             OrientationValue = CStr(0)
         Else
             Dim bol As Boolean = False
@@ -379,8 +379,8 @@ Partial Public Class PhotoMetadata
             ' Setting index to 1000 ends the loop at the first non-digit after a digit, so only
             ' the first run counts. For example, "Rotate 90, 1" gives 90, and text with no digits
             ' gives Val("") = 0.
-            For index = 1 To Len(dirName)
-                Dim strA As String = Mid(dirName, index, 1)
+            For index = 1 To Len(detail)
+                Dim strA As String = Mid(detail, index, 1)
                 If "0" <= strA And strA <= "9" Then
                     strB = strB + strA
                     bol = True
@@ -401,8 +401,8 @@ Partial Public Class PhotoMetadata
     Public Function ReadFileInfo(ByVal filePath As String) As Integer
 
         Dim index As Integer
-        Dim dirName As String
-        Dim dirName2 As String
+        Dim detail As String
+        Dim tagsDetail As String
         Dim ltrMark As String = Nothing
 
         Dim folderPath As String
@@ -441,18 +441,18 @@ Partial Public Class PhotoMetadata
             ltrMark = ChrW(&H200E)
             ' The detail text may start with U+200E, the left-to-right mark. It is dropped, and
             ' then only the first character is kept, so for example "3..." reads as 3.
-            dirName = shellFolder.GetDetailsOf(fileItem, RatingColumnIndex).ToString
-            If Mid(dirName, 1, 1) = ltrMark Then
-                dirName = Mid(dirName, 2, 1)
+            detail = shellFolder.GetDetailsOf(fileItem, RatingColumnIndex).ToString
+            If Mid(detail, 1, 1) = ltrMark Then
+                detail = Mid(detail, 2, 1)
             End If
-            dirName = Mid(dirName, 1, 1)
+            detail = Mid(detail, 1, 1)
             ' Text starting with 評 counts as 0, and any other non-digit fails the conversion below
             ' and also counts as 0.
-            If dirName = "評" Then
+            If detail = "評" Then
                 Rating = 0
             Else
                 Try
-                    Rating = CType(dirName, Integer)
+                    Rating = CType(detail, Integer)
                 Catch ex As Exception
                     Rating = 0
                 End Try
@@ -462,9 +462,9 @@ Partial Public Class PhotoMetadata
         ' Tag読込 ''
         If TagsColumnIndex > 0 Then
             ' The text is stored as the shell returns it, with no splitting or trimming.
-            dirName2 = shellFolder.GetDetailsOf(fileItem, TagsColumnIndex).ToString
+            tagsDetail = shellFolder.GetDetailsOf(fileItem, TagsColumnIndex).ToString
             Try
-                Tags = dirName2
+                Tags = tagsDetail
             Catch ex As Exception
                 Tags = ""
             End Try
@@ -473,9 +473,9 @@ Partial Public Class PhotoMetadata
         'アイテムのプロパティを取得する
         ' dimensions
         If DimensionsColumnIndex > 0 Then
-            dirName = shellFolder.GetDetailsOf(fileItem, DimensionsColumnIndex).ToString
-            If Mid(dirName, 1, 1) = ltrMark Then
-                dirName = Mid(dirName, 2)
+            detail = shellFolder.GetDetailsOf(fileItem, DimensionsColumnIndex).ToString
+            If Mid(detail, 1, 1) = ltrMark Then
+                detail = Mid(detail, 2)
             End If
 
             ' Width is the first number: parsing stops at the first non-digit after a non-zero
@@ -483,8 +483,8 @@ Partial Public Class PhotoMetadata
             ' gives 4000 and 3000.
             Dim index2 As Integer = 1
             Dim wid_buf As Integer = 0
-            For index = 1 To Len(dirName)
-                Dim strA As String = Mid(dirName, index, 1)
+            For index = 1 To Len(detail)
+                Dim strA As String = Mid(detail, index, 1)
                 If (strA < "0" Or "9" < strA) And Not wid_buf = 0 Then
                     index2 = index
                     index = 100000
@@ -497,8 +497,8 @@ Partial Public Class PhotoMetadata
             Dim hei_buf As Integer = 0
             ' Every later digit joins the height, so digits after the second number would be
             ' appended to it.
-            For index = index2 To Len(dirName)
-                Dim strA As String = Mid(dirName, index, 1)
+            For index = index2 To Len(detail)
+                Dim strA As String = Mid(detail, index, 1)
                 If strA < "0" Or "9" < strA Then
                 Else
                     hei_buf = CInt(hei_buf * 10 + Val(strA))
