@@ -584,10 +584,10 @@ jp1:
 
         dx = 0
         ' A missing or empty folder leaves the placeholders in place.
-        If Not System.IO.Directory.Exists(ImageFolder) Then Exit Sub
+        If Not System.IO.Directory.Exists(MaskImageFolder) Then Exit Sub
 
         Dim files As String()
-        files = System.IO.Directory.GetFiles(ImageFolder)
+        files = System.IO.Directory.GetFiles(MaskImageFolder)
         Array.Sort(files, StringComparer.OrdinalIgnoreCase)
         If files.Length = 0 Then
             Exit Sub
@@ -704,7 +704,7 @@ jp1:
 
         RenderOverlays()
 
-        If Not _isBusy Then MaskOverlayBox.Refresh()
+        If Not _skipDisplayUpdates Then MaskOverlayBox.Refresh()
 
 
         UpdatePreview()
