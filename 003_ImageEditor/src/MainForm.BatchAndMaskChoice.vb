@@ -467,7 +467,7 @@ Partial Public Class MainForm
 
             ' Step 2 marks a loaded image; LoadSelectedMask moves it to 3 on the next mask pick.
             _currentStep = 2
-            HideResultPanels()
+            HideGuideHighlights()
 
 
         End If
@@ -827,7 +827,7 @@ Partial Public Class MainForm
         ' The first mask pick after an image load advances step 2 to 3.
         If _currentStep = 2 Then
             _currentStep = 3
-            HideResultPanels()
+            HideGuideHighlights()
         End If
 
     End Sub

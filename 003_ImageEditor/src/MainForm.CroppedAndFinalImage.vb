@@ -298,7 +298,7 @@ Partial Public Class MainForm
                 End If
             End If
         End If
-        HideResultPanels()
+        HideGuideHighlights()
     End Sub
 
     Private Sub OnRoughDragChanged(sender As System.Object, e As System.EventArgs) Handles RoughDragCheckBox.CheckedChanged
@@ -776,9 +776,9 @@ Partial Public Class MainForm
     End Sub
 
     ''' <summary>
-    ''' Hides the result labels, resets their colours and sets _blinkNextButton.
+    ''' Hides the guide's highlight labels, resets the guide colours and sets _blinkNextButton.
     ''' </summary>
-    Private Sub HideResultPanels()
+    Private Sub HideGuideHighlights()
         _blinkNextButton = True
         HighlightLabel.Visible = False
         LoadSaveTabHighlightLabel.Visible = False

@@ -713,7 +713,7 @@ jp1:
         ' Selecting a page while on step 2 advances the flow to step 3.
         If _currentStep = 2 Then
             _currentStep = 3
-            HideResultPanels()
+            HideGuideHighlights()
         End If
 jp1:
 

@@ -124,7 +124,7 @@ Partial Public Class MainForm
         RefreshLabels()
         _currentStep = 2
         If Settings.TextWatermark And _currentStep = 21 Then _currentStep = 20
-        HideResultPanels()
+        HideGuideHighlights()
         UpdateStepInstructions()
     End Sub
 #End Region

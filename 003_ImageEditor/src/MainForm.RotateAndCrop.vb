@@ -196,7 +196,7 @@ Partial Public Class MainForm
         ElseIf _currentStep = 15 Then
             _currentStep = 4
         End If
-        HideResultPanels()
+        HideGuideHighlights()
         RenderOverlays()
         MaskOverlayBox.Refresh()
 

@@ -517,7 +517,7 @@ Partial Public Class MainForm
         Else
             _currentStep = 5
         End If
-        Call HideResultPanels()
+        Call HideGuideHighlights()
         Call RenderRotation()
         FinalImageBox.Refresh()
     End Sub
@@ -564,7 +564,7 @@ Partial Public Class MainForm
         Else
             _currentStep = 5
         End If
-        Call HideResultPanels()
+        Call HideGuideHighlights()
     End Sub
     Public Sub SuspendTopMost()
         ' The pinned state is copied before the early exits, so RestoreTopMost copies back the
@@ -687,7 +687,7 @@ Partial Public Class MainForm
                 Exit Sub
             End If
             _currentStep = 9
-            Call HideResultPanels()
+            Call HideGuideHighlights()
             Call UpdateStepInstructions()
         End If
     End Sub

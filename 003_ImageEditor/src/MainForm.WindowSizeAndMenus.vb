@@ -84,7 +84,7 @@ Partial Public Class MainForm
         ' hidden.
         If _currentStep = 11 Or _currentStep = 27 Then
             _currentStep = 5
-            HideResultPanels()
+            HideGuideHighlights()
         End If
         If Not Settings.InsertCaption Then InsertTextCheckBox.Checked = True
     End Sub
@@ -210,7 +210,7 @@ Partial Public Class MainForm
         MainTabs.SelectedTab = LoadSaveTab
         FinalImageBox.Refresh()
         _currentStep = 21
-        HideResultPanels()
+        HideGuideHighlights()
         UpdateStepInstructions()
         HighlightLabel.Visible = False
         If Not _hasSourceImage Then
@@ -581,7 +581,7 @@ Partial Public Class MainForm
             If _currentStep = 12 Then
                 _currentStep = 13
                 UpdateStepInstructions()
-                HideResultPanels()
+                HideGuideHighlights()
                 HighlightLabel.Visible = True
                 _blinkNextButton = False
             End If
@@ -607,7 +607,7 @@ Partial Public Class MainForm
             If _currentStep = 14 Then
                 _currentStep = 15
                 UpdateStepInstructions()
-                HideResultPanels()
+                HideGuideHighlights()
                 _blinkNextButton = False
                 HighlightLabel.Visible = True
             End If
@@ -628,13 +628,13 @@ Partial Public Class MainForm
             If _currentStep = 16 Then
                 _currentStep = 17
                 UpdateStepInstructions()
-                HideResultPanels()
+                HideGuideHighlights()
                 HighlightLabel.Visible = True
                 _blinkNextButton = False
             ElseIf _currentStep = 23 Then
                 _currentStep = 24
                 UpdateStepInstructions()
-                HideResultPanels()
+                HideGuideHighlights()
                 HighlightLabel.Visible = True
                 _blinkNextButton = False
             End If
@@ -657,13 +657,13 @@ Partial Public Class MainForm
             If _currentStep = 18 Then
                 _currentStep = 19
                 UpdateStepInstructions()
-                HideResultPanels()
+                HideGuideHighlights()
                 _blinkNextButton = False
                 HighlightLabel.Visible = True
             ElseIf _currentStep = 25 Then
                 _currentStep = 26
                 UpdateStepInstructions()
-                HideResultPanels()
+                HideGuideHighlights()
                 _blinkNextButton = False
                 HighlightLabel.Visible = True
             End If
