@@ -68,8 +68,14 @@ Public Class ViewerTests
         AddHandler Application.ThreadException, Sub(s, e) thrown = e.Exception
         form.Close()
         Assert.Null(thrown)
-        ' HandleFormClosed reveals the file (stubs/shell/explorer) and starts the viewer on it.
-        Dim viewer = Process.GetProcesses().FirstOrDefault(Function(p) ViewerCommandLine(p) <> "")
+        ' HandleFormClosed reveals the file (stubs/shell/explorer) and starts the viewer on it. A
+        ' process just started may not show its own command line yet: look again for a while.
+        Dim viewer As Process = Nothing
+        For tries = 1 To 50
+            viewer = Process.GetProcesses().FirstOrDefault(Function(p) ViewerCommandLine(p) <> "")
+            If viewer IsNot Nothing Then Exit For
+            Threading.Thread.Sleep(100)
+        Next
         Assert.NotNull(viewer)
         viewer.Kill()
     End Sub
