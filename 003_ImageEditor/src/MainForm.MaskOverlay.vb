@@ -39,77 +39,77 @@ Partial Public Class MainForm
         'フォントサイズ
         'ラベル幅内に表示されている文字列の長さに応じてフォントサイズを設定する
 
-        Dim bitmap1 As New System.Drawing.Bitmap(10, 10)
+        Dim measureBitmap As New System.Drawing.Bitmap(10, 10)
         ' The 10 by 10 bitmap only supplies a Graphics for MeasureString.
-        Dim graphics1 As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(bitmap1)
+        Dim measureGraphics As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(measureBitmap)
 
         'フォントを大きくしていって、表示している文字列が
         '１ドットでもラベルからはみ出すようなら、
         'すこし小さくする
 
-        Dim rStatusSize As Single
-        Dim font_1, Fonthenkan As System.Drawing.Font
-        Dim radio_ As Single
+        Dim startFontSize As Single
+        Dim previousFont, trialFont As System.Drawing.Font
+        Dim trialSize As Single
 
         CutImageLabel.Font = BaseFont  'ラベルコントロールにFrmのLABELに設定されているフォントに設定
         CutImageLabel.Refresh()
 
 
-        Dim sizeF1 As System.Drawing.SizeF
-        Dim Label3Lmar3 As Single
-        Dim Label1_2_width As Single
-        Dim StatusStr3_width As Single
-        Dim Label3Lmar2 As Single
+        Dim cutTextSize As System.Drawing.SizeF
+        Dim measuredWidth As Single
+        Dim boxWidth As Single
+        Dim textWidth As Single
+        Dim labelWidth As Single
 
-        sizeF1 = graphics1.MeasureString(CutImageLabel.Text + "", BaseFont)
-        font_1 = BaseFont
-        rStatusSize = 9
+        cutTextSize = measureGraphics.MeasureString(CutImageLabel.Text + "", BaseFont)
+        previousFont = BaseFont
+        startFontSize = 9
         ' The Width * 0 term drops out, leaving the measured text width.
-        Label3Lmar3 = CutImageLabel.Width * 0 + sizeF1.Width * 1
-        Label1_2_width = MaskOverlayBox.Width
-        Label3Lmar2 = CutImageLabel.Width
-        StatusStr3_width = sizeF1.Width
+        measuredWidth = CutImageLabel.Width * 0 + cutTextSize.Width * 1
+        boxWidth = MaskOverlayBox.Width
+        labelWidth = CutImageLabel.Width
+        textWidth = cutTextSize.Width
 
 
         ' Text too wide for the box shrinks from size 9 toward 1 in steps of 0.1; otherwise it
         ' grows toward 30. Sizes are multiplied by LayoutScale and FontScale, whose product must be
         ' positive or the Font constructor throws.
-        If Label3Lmar3 + 0 >= Label1_2_width Then
-            For radio_ = rStatusSize To 1 Step -0.1
-                Fonthenkan = New System.Drawing.Font(BaseFont.Name, radio_ * Settings.LayoutScale * Settings.FontScale)
-                sizeF1 = graphics1.MeasureString(CutImageLabel.Text + "", Fonthenkan)
-                Label3Lmar3 = sizeF1.Width
-                CutImageLabel.Font = Fonthenkan
-                Label3Lmar2 = CutImageLabel.Width
-                StatusStr3_width = sizeF1.Width
+        If measuredWidth + 0 >= boxWidth Then
+            For trialSize = startFontSize To 1 Step -0.1
+                trialFont = New System.Drawing.Font(BaseFont.Name, trialSize * Settings.LayoutScale * Settings.FontScale)
+                cutTextSize = measureGraphics.MeasureString(CutImageLabel.Text + "", trialFont)
+                measuredWidth = cutTextSize.Width
+                CutImageLabel.Font = trialFont
+                labelWidth = CutImageLabel.Width
+                textWidth = cutTextSize.Width
                 ' This tests the label's Width after the font change, not the measured text.
-                ' Setting radio_ to 0 ends the loop at the first size whose label fits.
-                If Label3Lmar2 + 0 > Label1_2_width Then
+                ' Setting trialSize to 0 ends the loop at the first size whose label fits.
+                If labelWidth + 0 > boxWidth Then
                 Else
-                    Me.NoOpHandler("-", BaseFont, Fonthenkan, radio_, Label3Lmar3, Label3Lmar2, StatusStr3_width, Label1_2_width)
-                    radio_ = 0
+                    Me.NoOpHandler("-", BaseFont, trialFont, trialSize, measuredWidth, labelWidth, textWidth, boxWidth)
+                    trialSize = 0
                 End If
-                If font_1 IsNot BaseFont And font_1 IsNot CutImageLabel.Font Then font_1.Dispose()
-                font_1 = Fonthenkan
+                If previousFont IsNot BaseFont And previousFont IsNot CutImageLabel.Font Then previousFont.Dispose()
+                previousFont = trialFont
             Next
         Else
-            For radio_ = rStatusSize To 30 Step 0.1
-                Fonthenkan = New System.Drawing.Font(BaseFont.Name, radio_ * Settings.LayoutScale * Settings.FontScale)
-                sizeF1 = graphics1.MeasureString(CutImageLabel.Text + "", Fonthenkan)
-                Label3Lmar3 = sizeF1.Width
-                CutImageLabel.Font = Fonthenkan
-                Label3Lmar2 = CutImageLabel.Width
-                StatusStr3_width = sizeF1.Width
-                ' At the first size whose label is too wide, the previous font in font_1 is
+            For trialSize = startFontSize To 30 Step 0.1
+                trialFont = New System.Drawing.Font(BaseFont.Name, trialSize * Settings.LayoutScale * Settings.FontScale)
+                cutTextSize = measureGraphics.MeasureString(CutImageLabel.Text + "", trialFont)
+                measuredWidth = cutTextSize.Width
+                CutImageLabel.Font = trialFont
+                labelWidth = CutImageLabel.Width
+                textWidth = cutTextSize.Width
+                ' At the first size whose label is too wide, the previous font in previousFont is
                 ' restored, and 10000 ends the loop.
-                If Label3Lmar2 + 0 > Label1_2_width Then
-                    Me.NoOpHandler("xxt +", BaseFont, Fonthenkan, radio_, Label3Lmar3, Label3Lmar2, StatusStr3_width, Label1_2_width)
-                    radio_ = 10000   'ループ抜け
-                    CutImageLabel.Font = font_1
+                If labelWidth + 0 > boxWidth Then
+                    Me.NoOpHandler("xxt +", BaseFont, trialFont, trialSize, measuredWidth, labelWidth, textWidth, boxWidth)
+                    trialSize = 10000   'ループ抜け
+                    CutImageLabel.Font = previousFont
                 Else
                 End If
-                If font_1 IsNot BaseFont And font_1 IsNot CutImageLabel.Font Then font_1.Dispose()
-                font_1 = Fonthenkan
+                If previousFont IsNot BaseFont And previousFont IsNot CutImageLabel.Font Then previousFont.Dispose()
+                previousFont = trialFont
             Next
         End If
 
@@ -123,57 +123,57 @@ Partial Public Class MainForm
             .Font = BaseFont
             .Refresh()
 
-            Dim sizeF2 As System.Drawing.SizeF
-            Dim Label4Lmar3 As Single
-            Dim Label4_width As Integer
-            Dim StatusStr4_width As Single
-            Dim Label4Lmar2 As Single
+            Dim rangeTextSize As System.Drawing.SizeF
+            Dim rangeMeasuredWidth As Single
+            Dim rangeBoxWidth As Integer
+            Dim rangeTextWidth As Single
+            Dim rangeLabelWidth As Single
 
-            sizeF2 = graphics1.MeasureString(.Text + "", BaseFont)
-            Label4Lmar3 = .Width * 0 + sizeF2.Width * 1
-            Label4_width = MaskOverlayBox.Width
-            Label4Lmar2 = .Width
-            StatusStr4_width = sizeF2.Width
+            rangeTextSize = measureGraphics.MeasureString(.Text + "", BaseFont)
+            rangeMeasuredWidth = .Width * 0 + rangeTextSize.Width * 1
+            rangeBoxWidth = MaskOverlayBox.Width
+            rangeLabelWidth = .Width
+            rangeTextWidth = rangeTextSize.Width
 
             ' This only shrinks, in steps of 0.3, until both the label and the text fit with one
             ' pixel to spare. If nothing fits, the last size tried, about 1.2 times the scales,
             ' stays.
-            If Label4Lmar3 + 1 > Label4_width Then
-                Dim radio2 As Single = rStatusSize
-                Dim Fonthenkan2 As System.Drawing.Font
-                While radio2 >= 1
-                    Fonthenkan2 = New System.Drawing.Font(BaseFont.Name, radio2 * Settings.LayoutScale * Settings.FontScale)
-                    sizeF2 = graphics1.MeasureString(.Text + "", Fonthenkan2)
+            If rangeMeasuredWidth + 1 > rangeBoxWidth Then
+                Dim rangeTrialSize As Single = startFontSize
+                Dim rangeTrialFont As System.Drawing.Font
+                While rangeTrialSize >= 1
+                    rangeTrialFont = New System.Drawing.Font(BaseFont.Name, rangeTrialSize * Settings.LayoutScale * Settings.FontScale)
+                    rangeTextSize = measureGraphics.MeasureString(.Text + "", rangeTrialFont)
 
-                    Label4Lmar3 = sizeF2.Width
-                    .Font = Fonthenkan2
+                    rangeMeasuredWidth = rangeTextSize.Width
+                    .Font = rangeTrialFont
                     .Refresh()
-                    Label4Lmar2 = .Width
-                    StatusStr4_width = sizeF2.Width
-                    If Label4Lmar2 + 1 > Label4_width Then
+                    rangeLabelWidth = .Width
+                    rangeTextWidth = rangeTextSize.Width
+                    If rangeLabelWidth + 1 > rangeBoxWidth Then
                     Else
-                        If StatusStr4_width + 1 > Label4_width Then
-                            radio2 = radio2 + -0.3F
+                        If rangeTextWidth + 1 > rangeBoxWidth Then
+                            rangeTrialSize = rangeTrialSize + -0.3F
                             Continue While
                         End If
                         Exit While
                     End If
 
-                    radio2 = radio2 + -0.3F
+                    rangeTrialSize = rangeTrialSize + -0.3F
                 End While
             End If
             .Refresh()
         End With
-        graphics1.Dispose()
-        bitmap1.Dispose()
+        measureGraphics.Dispose()
+        measureBitmap.Dispose()
 
     End Sub
 
     Private Sub OnMaskOverlayPaint(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles MaskOverlayBox.Paint
 
-        ' bb scales the 256-pixel preview to the box width; a 512-wide box gives bb = 2.
-        Dim bb As Single
-        bb = MaskOverlayBox.Width / 256
+        ' previewScale scales the 256-pixel preview to the box width; a 512-wide box gives previewScale = 2.
+        Dim previewScale As Single
+        previewScale = MaskOverlayBox.Width / 256
 
         If Not IsOverlayVisible Then Exit Sub
 
@@ -181,51 +181,51 @@ Partial Public Class MainForm
         If Settings.ExactFit Or Settings.TextWatermark Then
 
             '18-07-31厳密チェック
-            Dim vaFontSize As Single = 16
-            Dim vaFont As New Font(Control.DefaultFont.Name, vaFontSize, FontStyle.Bold)
-            Dim vaS As String
-            vaS = "□ 完全一致"
-            If Settings.TextWatermark Then vaS = "□ 文字透かし"
-            Dim vaTextSize As SizeF = e.Graphics.MeasureString(vaS, vaFont)
+            Dim bannerFontSize As Single = 16
+            Dim bannerFont As New Font(Control.DefaultFont.Name, bannerFontSize, FontStyle.Bold)
+            Dim bannerText As String
+            bannerText = "□ 完全一致"
+            If Settings.TextWatermark Then bannerText = "□ 文字透かし"
+            Dim bannerSize As SizeF = e.Graphics.MeasureString(bannerText, bannerFont)
             ' Scales the font so the caption spans 80% of the box. Example: 16 pt measuring 200 px
             ' in a 300 px box gives 16 / 200 * 0.8 * 300 = 19.2 pt.
-            vaFontSize = (vaFontSize / vaTextSize.Width) * 0.8 * MaskOverlayBox.Width
+            bannerFontSize = (bannerFontSize / bannerSize.Width) * 0.8 * MaskOverlayBox.Width
 
 
             '大きな文字
-            vaFont.Dispose()
-            vaFont = New Font(Control.DefaultFont.Name, vaFontSize, FontStyle.Bold)
-            vaTextSize = e.Graphics.MeasureString(vaS, vaFont)
-            Dim vaX As Integer = (MaskOverlayBox.Width - vaTextSize.Width) / 2
-            Dim vaY As Integer = (MaskOverlayBox.Height - vaTextSize.Height) / 2
-            Dim vaBrush1 As Brush = Brushes.Yellow
-            Dim vaBrush2 As Brush = Brushes.Red
+            bannerFont.Dispose()
+            bannerFont = New Font(Control.DefaultFont.Name, bannerFontSize, FontStyle.Bold)
+            bannerSize = e.Graphics.MeasureString(bannerText, bannerFont)
+            Dim textX As Integer = (MaskOverlayBox.Width - bannerSize.Width) / 2
+            Dim textY As Integer = (MaskOverlayBox.Height - bannerSize.Height) / 2
+            Dim outlineBrush As Brush = Brushes.Yellow
+            Dim fillBrush As Brush = Brushes.Red
             If Settings.TextWatermark Then
-                vaBrush2 = Brushes.DarkBlue
+                fillBrush = Brushes.DarkBlue
             End If
             ' Yellow copies offset by ±1 and ±2 pixels form an outline. The coloured text is drawn
             ' last so it sits on top.
-            e.Graphics.DrawString(vaS, vaFont, vaBrush1, vaX - 1, vaY - 0)
-            e.Graphics.DrawString(vaS, vaFont, vaBrush1, vaX + 1, vaY - 0)
-            e.Graphics.DrawString(vaS, vaFont, vaBrush1, vaX - 0, vaY - 1)
-            e.Graphics.DrawString(vaS, vaFont, vaBrush1, vaX - 0, vaY + 1)
-            e.Graphics.DrawString(vaS, vaFont, vaBrush1, vaX - 2, vaY - 0)
-            e.Graphics.DrawString(vaS, vaFont, vaBrush1, vaX + 2, vaY - 0)
-            e.Graphics.DrawString(vaS, vaFont, vaBrush1, vaX - 0, vaY - 2)
-            e.Graphics.DrawString(vaS, vaFont, vaBrush1, vaX - 0, vaY + 2)
-            e.Graphics.DrawString(vaS, vaFont, vaBrush2, vaX, vaY)
+            e.Graphics.DrawString(bannerText, bannerFont, outlineBrush, textX - 1, textY - 0)
+            e.Graphics.DrawString(bannerText, bannerFont, outlineBrush, textX + 1, textY - 0)
+            e.Graphics.DrawString(bannerText, bannerFont, outlineBrush, textX - 0, textY - 1)
+            e.Graphics.DrawString(bannerText, bannerFont, outlineBrush, textX - 0, textY + 1)
+            e.Graphics.DrawString(bannerText, bannerFont, outlineBrush, textX - 2, textY - 0)
+            e.Graphics.DrawString(bannerText, bannerFont, outlineBrush, textX + 2, textY - 0)
+            e.Graphics.DrawString(bannerText, bannerFont, outlineBrush, textX - 0, textY - 2)
+            e.Graphics.DrawString(bannerText, bannerFont, outlineBrush, textX - 0, textY + 2)
+            e.Graphics.DrawString(bannerText, bannerFont, fillBrush, textX, textY)
 
             '小さなチェック
-            vaFont.Dispose()
-            vaFont = New Font(Control.DefaultFont.Name, vaFontSize)
-            vaBrush1 = Brushes.Red
-            vaS = "✔"
-            e.Graphics.DrawString(vaS, vaFont, vaBrush1, vaX - 1, vaY - 0)
-            e.Graphics.DrawString(vaS, vaFont, vaBrush1, vaX + 1, vaY - 0)
-            e.Graphics.DrawString(vaS, vaFont, vaBrush1, vaX - 0, vaY - 1)
-            e.Graphics.DrawString(vaS, vaFont, vaBrush1, vaX - 0, vaY + 1)
-            e.Graphics.DrawString(vaS, vaFont, System.Drawing.Brushes.White, vaX, vaY)
-            vaFont.Dispose()
+            bannerFont.Dispose()
+            bannerFont = New Font(Control.DefaultFont.Name, bannerFontSize)
+            outlineBrush = Brushes.Red
+            bannerText = "✔"
+            e.Graphics.DrawString(bannerText, bannerFont, outlineBrush, textX - 1, textY - 0)
+            e.Graphics.DrawString(bannerText, bannerFont, outlineBrush, textX + 1, textY - 0)
+            e.Graphics.DrawString(bannerText, bannerFont, outlineBrush, textX - 0, textY - 1)
+            e.Graphics.DrawString(bannerText, bannerFont, outlineBrush, textX - 0, textY + 1)
+            e.Graphics.DrawString(bannerText, bannerFont, System.Drawing.Brushes.White, textX, textY)
+            bannerFont.Dispose()
 
             Return
         End If
@@ -237,7 +237,7 @@ Partial Public Class MainForm
             OverlayAlpha = 100
             If _guideTicksLeft > 0 Then OverlayAlpha = 200
 
-            Dim IA2 As ImageAttributes
+            Dim alphaAttributes As ImageAttributes
 
             Dim CM As ColorMatrix
             CM = New ColorMatrix
@@ -251,11 +251,11 @@ Partial Public Class MainForm
             CM.Matrix33 = OverlayAlpha / 255
 
             'ImageAttributesオブジェクトにColorMatrixを設定
-            IA2 = New ImageAttributes
-            IA2.SetColorMatrix(CM)
+            alphaAttributes = New ImageAttributes
+            alphaAttributes.SetColorMatrix(CM)
 
 
-            Dim RectDestination2, RectOrigin2 As System.Drawing.Rectangle
+            Dim destRect, sourceRect As System.Drawing.Rectangle
             Dim nLeft, nTop, l, t As Single
             Dim DestWidth, DestHeight As Single
 
@@ -264,18 +264,18 @@ Partial Public Class MainForm
 
             Dim RectView As System.Drawing.Rectangle
 
-            Dim OriginX As Single
-            Dim OriginY As Single
+            Dim sourceImageWidth As Single
+            Dim sourceImageHeight As Single
 
             Dim ExtentX As Single
             Dim ExtentY As Single
 
             '元画像のサイズ
-            OriginX = _sourceImage.Width
-            OriginY = _sourceImage.Height
+            sourceImageWidth = _sourceImage.Width
+            sourceImageHeight = _sourceImage.Height
 
             '描画先のサイズ
-            RectView = New System.Drawing.Rectangle(0, 0, OriginX, OriginY)
+            RectView = New System.Drawing.Rectangle(0, 0, sourceImageWidth, sourceImageHeight)
 
             '左上隅はマウスを押した場所
             nLeft = _originX * 0 - RadiusX
@@ -285,10 +285,10 @@ Partial Public Class MainForm
             DestWidth = RadiusX * 2
             DestHeight = RadiusY * 2
 
-            RectDestination2 = New System.Drawing.Rectangle(nLeft, nTop, DestWidth, DestHeight)
+            destRect = New System.Drawing.Rectangle(nLeft, nTop, DestWidth, DestHeight)
 
 
-            RectView = New System.Drawing.Rectangle(0, 0, OriginX, OriginY)
+            RectView = New System.Drawing.Rectangle(0, 0, sourceImageWidth, sourceImageHeight)
 
             ExtentX = PreviewImage.Width
             ExtentY = PreviewImage.Height
@@ -298,7 +298,7 @@ Partial Public Class MainForm
 
 
             '描画位置の座標を取得
-            RectOrigin2 = New System.Drawing.Rectangle(l, t, ExtentX, ExtentY)
+            sourceRect = New System.Drawing.Rectangle(l, t, ExtentX, ExtentY)
 
             SourceWidth = _sourceImage.Width
             SourceHeight = _sourceImage.Height
@@ -306,18 +306,18 @@ Partial Public Class MainForm
             SourceWidth = PreviewImage.Width
             SourceHeight = PreviewImage.Height
 
-            DestWidth = PreviewImage.Width * bb
-            DestHeight = PreviewImage.Height * bb
+            DestWidth = PreviewImage.Width * previewScale
+            DestHeight = PreviewImage.Height * previewScale
 
 
-            RectDestination2 = New System.Drawing.Rectangle(0, 0, DestWidth, DestHeight)
+            destRect = New System.Drawing.Rectangle(0, 0, DestWidth, DestHeight)
 
-            ' Draws the whole preview at the top-left, scaled by bb. A 256 by 256 preview in a
+            ' Draws the whole preview at the top-left, scaled by previewScale. A 256 by 256 preview in a
             ' 400-wide box becomes 400 by 400.
-            e.Graphics.DrawImage(PreviewImage, RectDestination2, 0, 0, SourceWidth, SourceHeight, GraphicsUnit.Pixel, IA2)
-            IA2.Dispose()
+            e.Graphics.DrawImage(PreviewImage, destRect, 0, 0, SourceWidth, SourceHeight, GraphicsUnit.Pixel, alphaAttributes)
+            alphaAttributes.Dispose()
 
-            RectDestination2 = New System.Drawing.Rectangle(0, 0, DestWidth, DestHeight)
+            destRect = New System.Drawing.Rectangle(0, 0, DestWidth, DestHeight)
         End If
     End Sub
     ''' <summary>
@@ -359,8 +359,8 @@ Partial Public Class MainForm
         Dim B As Single
         Dim A As Single
 
-        Dim bitmap5 As System.Drawing.Bitmap
-        Dim graphics5 As System.Drawing.Graphics
+        Dim boundsBitmap As System.Drawing.Bitmap
+        Dim g As System.Drawing.Graphics
 
         Dim Jiten As Single
         Dim Shiten As Single
@@ -369,9 +369,9 @@ Partial Public Class MainForm
 
         Dim SA, SB, SKA, SYA, SJA, SKB, SYB, SJB As Single
         Dim PA, PB, PC, PD As System.Drawing.Point
-        Dim DA As System.Drawing.Point()
+        Dim destPoints As System.Drawing.Point()
 
-        graphics5 = System.Drawing.Graphics.FromImage(GuideImage)
+        g = System.Drawing.Graphics.FromImage(GuideImage)
 
         A = GuideImage.Width / 2 '内側の大きい円
         B = GuideImage.Width / 2 '内側の小さい円
@@ -379,25 +379,25 @@ Partial Public Class MainForm
         '1内側の太い青色の枠
         Dim ringPen As New System.Drawing.Pen(System.Drawing.Color.Blue, 2)
         For i As Integer = A To Sqrt(2) * A
-            graphics5.DrawEllipse(ringPen, A - i, B - i, i + i, i + i)
+            g.DrawEllipse(ringPen, A - i, B - i, i + i, i + i)
         Next
         ringPen.Dispose()
 
         '2内側に赤色の枠
         Using redPen As New System.Drawing.Pen(System.Drawing.Color.Red, 6)
-            graphics5.DrawEllipse(redPen, 4, 4, A * 2 - 8, B * 2 - 8)
+            g.DrawEllipse(redPen, 4, 4, A * 2 - 8, B * 2 - 8)
         End Using
 
         '3内側にもう一回り小さい赤色の枠を描く
         Using redPen As New System.Drawing.Pen(System.Drawing.Color.Red, 12)
-            graphics5.DrawEllipse(redPen, 10, 10, A * 2 - 8 - 12, B * 2 - 8 - 12)
+            g.DrawEllipse(redPen, 10, 10, A * 2 - 8 - 12, B * 2 - 8 - 12)
         End Using
-        graphics5.Dispose()
+        g.Dispose()
 
         '※各変数を初期化            
         If OverlayImage IsNot Nothing Then OverlayImage.Dispose()
         OverlayImage = New System.Drawing.Bitmap(256, 256)
-        graphics5 = System.Drawing.Graphics.FromImage(OverlayImage)
+        g = System.Drawing.Graphics.FromImage(OverlayImage)
 
         _originX = Settings.MaskCenterX                'X
         _originY = Settings.MaskCenterY                'Y
@@ -437,54 +437,54 @@ Partial Public Class MainForm
         PD = New System.Drawing.Point(SA + A, SB + B)
 
         '軸に１８０度足す
-        DA = New System.Drawing.Point() {PA, PB, PC}
+        destPoints = New System.Drawing.Point() {PA, PB, PC}
         ' DrawImage maps the three points to the upper-left, upper-right and lower-left corners.
         ' The order {PB, PA, PD} mirrors the image left to right inside the same rotated
         ' rectangle.
         If Settings.FlipHorizontal Then
-            DA = New System.Drawing.Point() {PB, PA, PD}
+            destPoints = New System.Drawing.Point() {PB, PA, PD}
         End If
 
-        graphics5.DrawString(CStr(Settings.MaskAngle) + " " + CStr(Settings.MaskRadiusX) + " " + CStr(Settings.MaskRadiusY), Control.DefaultFont, Brushes.Black, 0, 0)
+        g.DrawString(CStr(Settings.MaskAngle) + " " + CStr(Settings.MaskRadiusX) + " " + CStr(Settings.MaskRadiusY), Control.DefaultFont, Brushes.Black, 0, 0)
 
-        graphics5.DrawImage(GuideImage, DA)
+        g.DrawImage(GuideImage, destPoints)
 
         'テクスチャ合成
         If PreviewImage IsNot Nothing Then PreviewImage.Dispose()
         PreviewImage = OverlayImage.Clone
 
         'テクスチャの描画先を設定
-        graphics5.Dispose()
-        graphics5 = System.Drawing.Graphics.FromImage(PreviewImage)
+        g.Dispose()
+        g = System.Drawing.Graphics.FromImage(PreviewImage)
 
         ' The white fill covers everything cloned from OverlayImage. PreviewImage ends up holding
         ' only the mask, plus the guide when _needsRedraw is False and _guideTicksLeft is above 0.
         If _needsRedraw Then
-            graphics5.FillRectangle(System.Drawing.Brushes.White, 0, 0, PreviewImage.Width, PreviewImage.Height)
-            graphics5.DrawImage(MaskImage, DA)
+            g.FillRectangle(System.Drawing.Brushes.White, 0, 0, PreviewImage.Width, PreviewImage.Height)
+            g.DrawImage(MaskImage, destPoints)
         Else
-            graphics5.FillRectangle(System.Drawing.Brushes.White, 0, 0, PreviewImage.Width, PreviewImage.Height)
-            graphics5.DrawImage(MaskImage, DA)
+            g.FillRectangle(System.Drawing.Brushes.White, 0, 0, PreviewImage.Width, PreviewImage.Height)
+            g.DrawImage(MaskImage, destPoints)
 
             If _guideTicksLeft > 0 Then
-                graphics5.DrawImage(GuideImage, DA)
+                g.DrawImage(GuideImage, destPoints)
             End If
         End If
-        graphics5.Dispose()
+        g.Dispose()
 
         ' The bitmap is filled white first so DetectContentBounds sees only the mask as content.
         ' The clone shown in ContentBoundsBox already carries the bound lines.
         If Settings.MinimalCrop Then
-            bitmap5 = New System.Drawing.Bitmap(256, 256)
+            boundsBitmap = New System.Drawing.Bitmap(256, 256)
 
-            graphics5 = System.Drawing.Graphics.FromImage(bitmap5)
-            graphics5.FillRectangle(System.Drawing.Brushes.White, 0, 0, 300, 300)
-            graphics5.DrawImage(MaskImage, DA)
-            Call DetectContentBounds(bitmap5)
-            graphics5.Dispose()
+            g = System.Drawing.Graphics.FromImage(boundsBitmap)
+            g.FillRectangle(System.Drawing.Brushes.White, 0, 0, 300, 300)
+            g.DrawImage(MaskImage, destPoints)
+            Call DetectContentBounds(boundsBitmap)
+            g.Dispose()
             If ContentBoundsBox.Image IsNot Nothing Then ContentBoundsBox.Image.Dispose()
-            ContentBoundsBox.Image = bitmap5.Clone
-            bitmap5.Dispose()
+            ContentBoundsBox.Image = boundsBitmap.Clone
+            boundsBitmap.Dispose()
             ContentBoundsBox.Refresh()
         End If
 
