@@ -13,10 +13,10 @@ Partial Public Class MainForm
         Dim col As System.Drawing.Color
         Dim w As Integer = RegionImage.Width - 1
         Dim h As Integer = RegionImage.Height - 1
-        ' Only a band of xs + 1 rows or columns is searched at each edge. Example: width 1000
-        ' gives w = 999, and xs = 999 / 256 = 3.9 rounds to 4, so rows 0..4 are checked.
-        Dim xs As Integer = w / 256
-        If xs <= 1 Then xs = 1
+        ' Only a band of bandDepth + 1 rows or columns is searched at each edge. Example: width 1000
+        ' gives w = 999, and bandDepth = 999 / 256 = 3.9 rounds to 4, so rows 0..4 are checked.
+        Dim bandDepth As Integer = w / 256
+        If bandDepth <= 1 Then bandDepth = 1
         Dim i As Integer
         Dim j As Integer
         Dim k As Integer
@@ -31,9 +31,9 @@ Partial Public Class MainForm
         y2 = h
         x1 = 0
         x2 = w
-        ' If the whole band is transparent, y1 is left at xs, so the top trim never exceeds xs
+        ' If the whole band is transparent, y1 is left at bandDepth, so the top trim never exceeds bandDepth
         ' rows. The other three edges behave the same way.
-        For j = 0 To xs
+        For j = 0 To bandDepth
             y1 = j
             For i = 0 To w
                 col = RegionImage.GetPixel(i, j)
@@ -46,7 +46,7 @@ Partial Public Class MainForm
                 End If
             Next
         Next
-        For j = h To h - xs Step -1
+        For j = h To h - bandDepth Step -1
             y2 = j
             For i = 0 To w
                 col = RegionImage.GetPixel(i, j)
@@ -58,7 +58,7 @@ Partial Public Class MainForm
             Next
         Next
 
-        For k = 0 To xs
+        For k = 0 To bandDepth
             x1 = k
             For l = 0 To h
                 col = RegionImage.GetPixel(k, l)
@@ -69,7 +69,7 @@ Partial Public Class MainForm
                 End If
             Next
         Next
-        For k = w To w - xs Step -1
+        For k = w To w - bandDepth Step -1
             x2 = k
             For l = 0 To h
                 col = RegionImage.GetPixel(k, l)
@@ -267,12 +267,12 @@ Partial Public Class MainForm
 
     Private Sub RenderTextPreview()
 
-        Dim tempbmp As Bitmap
+        Dim textBitmap As Bitmap
         Dim lineBreaks As Integer
         Dim textFont As System.Drawing.Font
         Dim longestLine As Integer
-        Dim p_temp As Integer
-        Dim tempgfx As System.Drawing.Graphics
+        Dim sizeDivisor As Integer
+        Dim g As System.Drawing.Graphics
         Dim temp2 As Integer
         Dim temp3 As Integer
         Dim measuredWidth As Integer
@@ -321,10 +321,10 @@ Partial Public Class MainForm
         pointSize = 1024
         textFont = New Font(Settings.WordFontName, pointSize)
 
-        p_temp = longestLine + lineBreaks + 1
+        sizeDivisor = longestLine + lineBreaks + 1
         ' The font size is 1024 divided by (longest line + line count) once that sum exceeds 6,
         ' and never below 12. Example: a single 10-character line gives 1024 / 11 = 93.
-        If p_temp > 6 Then pointSize = pointSize / p_temp
+        If sizeDivisor > 6 Then pointSize = pointSize / sizeDivisor
         If pointSize < 12 Then pointSize = 12
 
         ' ApplyFontStyle only replaces the font it is given, so the first one is done with here.
@@ -337,20 +337,20 @@ Partial Public Class MainForm
         ' The Integer arguments pass through ByRef Object, so the Single measurements come back
         ' rounded to whole pixels.
         Call MeasureTextSize(measuredWidth, measuredHeight)
-        tempbmp = New Bitmap(measuredWidth + 2, measuredHeight + 1)
-        tempgfx = Graphics.FromImage(tempbmp)
+        textBitmap = New Bitmap(measuredWidth + 2, measuredHeight + 1)
+        g = Graphics.FromImage(textBitmap)
 
-        tempgfx.FillRectangle(Brushes.White, 0, 0, tempbmp.Width, tempbmp.Height)
-        tempgfx.DrawString(wordText, textFont, System.Drawing.Brushes.Black, 0, 0)
-        tempgfx.Dispose()
+        g.FillRectangle(Brushes.White, 0, 0, textBitmap.Width, textBitmap.Height)
+        g.DrawString(wordText, textFont, System.Drawing.Brushes.Black, 0, 0)
+        g.Dispose()
         textFont.Dispose()
-        ' A clone goes to TextMaskBox, so disposing tempbmp leaves the preview intact. The
+        ' A clone goes to TextMaskBox, so disposing textBitmap leaves the preview intact. The
         ' image it replaces is read nowhere else (LoadSelectedMask clones it), so it is disposed.
         Dim oldThumbnail As Image = TextMaskBox.Image
-        TextMaskBox.Image = CType(tempbmp.Clone, Image)
+        TextMaskBox.Image = CType(textBitmap.Clone, Image)
         If oldThumbnail IsNot Nothing Then oldThumbnail.Dispose()
 
-        tempbmp.Dispose()
+        textBitmap.Dispose()
 
         If Settings.ShapeIndex = 100 Then LoadSelectedMask()
 
@@ -374,12 +374,12 @@ Partial Public Class MainForm
     ''' </summary>
     Private Sub MeasureTextSize(ByRef textWidth As Object, ByRef textHeight As Object)
 
-        Dim tempbmp As Bitmap
+        Dim measureBitmap As Bitmap
         Dim temp As Integer
         Dim textFont As System.Drawing.Font
         Dim longestLine As Integer
-        Dim p_temp As Integer
-        Dim tempgfx As System.Drawing.Graphics
+        Dim sizeDivisor As Integer
+        Dim g As System.Drawing.Graphics
         Dim lineLength As Integer
         Dim wordText As String
         Dim i As Integer
@@ -409,9 +409,9 @@ Partial Public Class MainForm
             End If
         Next
 
-        p_temp = longestLine + temp + 1
+        sizeDivisor = longestLine + temp + 1
         temp = 1024
-        If p_temp > 6 Then temp = CType(temp / p_temp, Integer)
+        If sizeDivisor > 6 Then temp = CType(temp / sizeDivisor, Integer)
         If temp < 12 Then temp = 12
 
         textFont = New Font(Settings.WordFontName, temp)
@@ -422,14 +422,14 @@ Partial Public Class MainForm
 
         ' The bitmap only supplies a Graphics for MeasureString; its size does not limit the
         ' result.
-        tempbmp = New Bitmap(300, 300)
-        tempgfx = Graphics.FromImage(tempbmp)
+        measureBitmap = New Bitmap(300, 300)
+        g = Graphics.FromImage(measureBitmap)
 
-        siz = tempgfx.MeasureString(Settings.Word, textFont)
+        siz = g.MeasureString(Settings.Word, textFont)
         textWidth = siz.Width
         textHeight = siz.Height
-        tempgfx.Dispose()
-        tempbmp.Dispose()
+        g.Dispose()
+        measureBitmap.Dispose()
         textFont.Dispose()
 
     End Sub
@@ -447,36 +447,36 @@ Partial Public Class MainForm
         Dim lineLength As Integer
         Dim longestLine As Integer
         Dim textFont As System.Drawing.Font
-        Dim p_temp As Integer
+        Dim sizeDivisor As Integer
         Dim pointSize As Integer
         Dim tempbmp As Bitmap
-        Dim tempgfx As System.Drawing.Graphics
-        Dim temp_a As String
-        Dim tempbmp2 As Bitmap
-        Dim tempgfx2 As System.Drawing.Graphics
-        Dim tempbmp3 As Bitmap
-        Dim tempc As Color
+        Dim layoutGraphics As System.Drawing.Graphics
+        Dim markerText As String
+        Dim cellBitmap As Bitmap
+        Dim cellGraphics As System.Drawing.Graphics
+        Dim layoutBitmap As Bitmap
+        Dim probeColor As Color
         Dim tempe As Integer
         Dim tempf As Integer
-        Dim temp_b As String
-        Dim tempg As Integer
-        Dim temph As Integer
-        Dim tempj As Integer
-        Dim tempk As Integer
-        Dim templ As Integer
-        Dim tempm As Integer
-        Dim tempr() As Integer
+        Dim currentChar As String
+        Dim sawRed As Integer
+        Dim redStart As Integer
+        Dim limeStartX As Integer
+        Dim redResumeX As Integer
+        Dim redStartY As Integer
+        Dim redResumeY As Integer
+        Dim lineEnds() As Integer
         Dim tempt() As Integer
         Dim isMarkedLine() As Object
         Dim cellWidth As Integer
         Dim cellLeft As Integer
         Dim lineHeight As Integer
         Dim cellTop As Integer
-        Dim temp_h As Integer
-        Dim temp_g As Integer
-        Dim temp_e As Integer
-        Dim temp_d As Integer
-        Dim temp_c As Integer
+        Dim bitmapHeight As Integer
+        Dim bitmapWidth As Integer
+        Dim x As Integer
+        Dim y As Integer
+        Dim markedRunStart As Integer
 
         wordText = Settings.Word
         If wordText = "" Then wordText = " "
@@ -501,76 +501,76 @@ Partial Public Class MainForm
         Next
 
         Settings.WordLineCount = lineBreaks + 1
-        p_temp = longestLine + lineBreaks + 1
+        sizeDivisor = longestLine + lineBreaks + 1
         pointSize = 256
-        If p_temp > 6 Then pointSize = CType(pointSize / p_temp, Integer)
+        If sizeDivisor > 6 Then pointSize = CType(pointSize / sizeDivisor, Integer)
         If pointSize < 12 Then pointSize = 12
         textFont = New Font(Settings.WordFontName, pointSize)
         textFont.Dispose()
         Call ApplyFontStyle(pointSize, textFont)
 
-        temp_g = pointSize * longestLine * 1.7 + 1
-        temp_h = pointSize * (lineBreaks + 1) * 2 * 0.7
+        bitmapWidth = pointSize * longestLine * 1.7 + 1
+        bitmapHeight = pointSize * (lineBreaks + 1) * 2 * 0.7
 
-        temp_a = ""
+        markerText = ""
 
-        tempbmp = New Bitmap(temp_g, temp_h)
-        tempbmp2 = New Bitmap(pointSize * 3, pointSize * 3)
-        tempgfx2 = Graphics.FromImage(tempbmp2)
+        tempbmp = New Bitmap(bitmapWidth, bitmapHeight)
+        cellBitmap = New Bitmap(pointSize * 3, pointSize * 3)
+        cellGraphics = Graphics.FromImage(cellBitmap)
         ' Red fills both cells of both rows. Lime then repaints only the left column, so the scans
         ' can tell the first cell from the second by colour.
-        tempgfx2.DrawString("■■" & vbNewLine & "■■", textFont, Brushes.Red, 0, 0)
-        tempgfx2.DrawString("■  " & vbNewLine & "■  ", textFont, Brushes.Lime, 0, 0)
-        tempgfx2.Dispose()
+        cellGraphics.DrawString("■■" & vbNewLine & "■■", textFont, Brushes.Red, 0, 0)
+        cellGraphics.DrawString("■  " & vbNewLine & "■  ", textFont, Brushes.Lime, 0, 0)
+        cellGraphics.Dispose()
 
-        temph = 0
+        redStart = 0
         ' Walks the diagonal to the first red pixel. Its index is used as the row for the row scan
         ' and as the column for the column scan.
         For tempf = 0 To (pointSize * 3) - 1
-            tempc = tempbmp2.GetPixel(tempf, tempf)
-            If tempc.R > 100 Then
-                temph = tempf
+            probeColor = cellBitmap.GetPixel(tempf, tempf)
+            If probeColor.R > 100 Then
+                redStart = tempf
                 tempf = pointSize * 3
             End If
         Next
-        ' In the row scan, tempj is where lime starts. tempk goes to -1 once lime ends, then takes
+        ' In the row scan, limeStartX is where lime starts. redResumeX goes to -1 once lime ends, then takes
         ' the column where red resumes. The column scan does the same with red only.
         For tempf = 0 To (pointSize * 3) - 1
-            tempc = tempbmp2.GetPixel(tempf, temph)
-            If tempj > 0 And tempk = 0 Then
-                If tempc.G = 0 Then
-                    tempk = -1
+            probeColor = cellBitmap.GetPixel(tempf, redStart)
+            If limeStartX > 0 And redResumeX = 0 Then
+                If probeColor.G = 0 Then
+                    redResumeX = -1
                 End If
             End If
 
-            If tempj > 0 And tempk = -1 Then
-                If tempc.R > 100 Then
-                    tempk = tempf
+            If limeStartX > 0 And redResumeX = -1 Then
+                If probeColor.R > 100 Then
+                    redResumeX = tempf
                 End If
             End If
 
-            If tempj = 0 Then
-                If tempc.G > 100 Then
-                    tempj = tempf
+            If limeStartX = 0 Then
+                If probeColor.G > 100 Then
+                    limeStartX = tempf
                 End If
             End If
 
-            tempc = tempbmp2.GetPixel(temph, tempf)
-            If templ > 0 And tempm = 0 Then
-                If tempc.R = 0 Then
-                    tempm = -1
+            probeColor = cellBitmap.GetPixel(redStart, tempf)
+            If redStartY > 0 And redResumeY = 0 Then
+                If probeColor.R = 0 Then
+                    redResumeY = -1
                 End If
             End If
 
-            If templ > 0 And tempm = -1 Then
-                If tempc.R > 100 Then
-                    tempm = tempf
+            If redStartY > 0 And redResumeY = -1 Then
+                If probeColor.R > 100 Then
+                    redResumeY = tempf
                 End If
             End If
 
-            If templ = 0 Then
-                If tempc.R > 100 Then
-                    templ = tempf
+            If redStartY = 0 Then
+                If probeColor.R > 100 Then
+                    redStartY = tempf
                 End If
             End If
         Next
@@ -578,36 +578,36 @@ Partial Public Class MainForm
         ' cellWidth is the horizontal cell pitch and lineHeight the line pitch. cellLeft and cellTop
         ' are the left and top offsets of the first cell. Example: lime starting at column 3 and
         ' red resuming at 35 gives cellWidth = 32.
-        cellWidth = tempk - tempj
-        cellLeft = tempj
+        cellWidth = redResumeX - limeStartX
+        cellLeft = limeStartX
 
-        lineHeight = tempm - templ
-        cellTop = templ
+        lineHeight = redResumeY - redStartY
+        cellTop = redStartY
 
-        temp_g = pointSize * (longestLine + 1) * 2.5
-        temp_h = pointSize * (lineBreaks + 1) * 2.5
-        tempbmp3 = New Bitmap(temp_g, temp_h)
-        tempgfx = Graphics.FromImage(tempbmp3)
+        bitmapWidth = pointSize * (longestLine + 1) * 2.5
+        bitmapHeight = pointSize * (lineBreaks + 1) * 2.5
+        layoutBitmap = New Bitmap(bitmapWidth, bitmapHeight)
+        layoutGraphics = Graphics.FromImage(layoutBitmap)
 
-        temp_b = ""
+        currentChar = ""
         ' Each CR gets a marker cell plus another CR, and two marker lines are appended, so the
         ' red layer always reaches past the last text line.
         For tempe = 1 To Len(wordText)
-            temp_b = Mid(wordText, tempe, 1)
-            If temp_b = vbCr Then
-                temp_a = temp_a & temp_b & "■" & vbCr
+            currentChar = Mid(wordText, tempe, 1)
+            If currentChar = vbCr Then
+                markerText = markerText & currentChar & "■" & vbCr
             Else
-                temp_a = temp_a & temp_b
+                markerText = markerText & currentChar
             End If
         Next
-        temp_a = temp_a & "■" & vbNewLine & "■"
+        markerText = markerText & "■" & vbNewLine & "■"
 
         ' Red markers are drawn first, then the text in blue on top. The probes below read only
         ' the red channel, so blue glyph pixels count as not red.
-        tempgfx.DrawString(temp_a, textFont, Brushes.Red, 0, 0)
-        tempgfx.DrawString(wordText, textFont, Brushes.Blue, 0, 0)
+        layoutGraphics.DrawString(markerText, textFont, Brushes.Red, 0, 0)
+        layoutGraphics.DrawString(wordText, textFont, Brushes.Blue, 0, 0)
 
-        ReDim tempr(lineBreaks + 1 + 1)
+        ReDim lineEnds(lineBreaks + 1 + 1)
         ReDim tempt(lineBreaks + 1 + 1)
         ReDim isMarkedLine(lineBreaks + 1)
 
@@ -615,24 +615,24 @@ Partial Public Class MainForm
         ' bitmap must contain every sample point, or GetPixel throws ArgumentOutOfRangeException.
         For tempe = 0 To lineBreaks + 1
             tempf = cellTop * 0 + tempe * lineHeight + lineHeight / 2
-            tempc = tempbmp3.GetPixel(cellWidth / 2, tempf)
+            probeColor = layoutBitmap.GetPixel(cellWidth / 2, tempf)
 
-            If tempc.R > 100.0 Then
+            If probeColor.R > 100.0 Then
                 isMarkedLine(tempe) = True
             Else
                 isMarkedLine(tempe) = False
             End If
         Next
-        temp_c = lineBreaks + 1
+        markedRunStart = lineBreaks + 1
 
-        ' temp_c becomes the first index of the run of True entries that ends at the last line. If
-        ' the last line is not red, it stays lineBreaks + 1. Example: F, F, T, T gives temp_c = 2,
+        ' markedRunStart becomes the first index of the run of True entries that ends at the last line. If
+        ' the last line is not red, it stays lineBreaks + 1. Example: F, F, T, T gives markedRunStart = 2,
         ' so textHeight = cellTop + 2 * lineHeight.
         For tempe = lineBreaks + 1 To 1 Step -1
             If isMarkedLine(tempe) = True Then
                 For tempf = tempe To 0 Step -1
                     If isMarkedLine(tempf) = True Then
-                        temp_c = tempf
+                        markedRunStart = tempf
                     Else
                         tempf = 0
                     End If
@@ -641,60 +641,60 @@ Partial Public Class MainForm
                 tempe = 0
             End If
         Next
-        textHeight = cellTop + lineHeight * temp_c
+        textHeight = cellTop + lineHeight * markedRunStart
 
         Dim markPen As New Pen(System.Drawing.Color.Black, 24)
-        tempgfx.DrawLine(markPen, 0, textHeight, cellWidth + cellLeft, textHeight)
+        layoutGraphics.DrawLine(markPen, 0, textHeight, cellWidth + cellLeft, textHeight)
         markPen.Dispose()
         For tempe = 0 To lineBreaks + 1
-            tempg = 0
+            sawRed = 0
             ' Scans each line leftwards from longestLine * cellWidth + pointSize for the first pixel
             ' with no red after one with red above 150. GoTo leaves the scan at the first hit. The
             ' largest hit over all lines becomes textWidth.
             For tempf = longestLine * cellWidth + 1 * pointSize To 0 Step -1
-                temp_e = tempf
-                temp_d = cellTop + 3 + tempe * lineHeight + lineHeight / 2 * 0
-                tempc = tempbmp3.GetPixel(temp_e, temp_d)
-                If tempc.R > 150 And tempg = 0 Then
-                    tempg = 1
+                x = tempf
+                y = cellTop + 3 + tempe * lineHeight + lineHeight / 2 * 0
+                probeColor = layoutBitmap.GetPixel(x, y)
+                If probeColor.R > 150 And sawRed = 0 Then
+                    sawRed = 1
                 End If
 
-                If tempc.R = 0 And tempg = 1 Then
-                    tempr(tempe) = temp_e
+                If probeColor.R = 0 And sawRed = 1 Then
+                    lineEnds(tempe) = x
                     tempf = longestLine + 2
-                    tempgfx.FillRectangle(Brushes.Lime, temp_e, temp_d, pointSize, pointSize)
+                    layoutGraphics.FillRectangle(Brushes.Lime, x, y, pointSize, pointSize)
                     GoTo here1
                 End If
             Next
-            tempgfx.FillRectangle(Brushes.Gray, tempr(tempe), temp_d, pointSize, pointSize)
+            layoutGraphics.FillRectangle(Brushes.Gray, lineEnds(tempe), y, pointSize, pointSize)
 here1:
         Next
 
-        temp_e = 0
-        temp_d = 0
+        x = 0
+        y = 0
 
         For tempe = 0 To lineBreaks + 1
-            If temp_e < tempr(tempe) Then
-                temp_e = tempr(tempe)
-                temp_d = cellTop + 3 + tempe * lineHeight + lineHeight / 2 * 0
+            If x < lineEnds(tempe) Then
+                x = lineEnds(tempe)
+                y = cellTop + 3 + tempe * lineHeight + lineHeight / 2 * 0
             End If
         Next
-        textWidth = temp_e
+        textWidth = x
 
-        tempgfx.DrawString("#", textFont, Brushes.Black, temp_e, temp_d)
+        layoutGraphics.DrawString("#", textFont, Brushes.Black, x, y)
 
         Dim shade As New SolidBrush(System.Drawing.Color.FromArgb(100, 255, 0, 0))
-        tempgfx.FillRectangle(shade, 0, 0, textWidth, textHeight)
+        layoutGraphics.FillRectangle(shade, 0, 0, textWidth, textHeight)
         shade.Dispose()
-        tempgfx.Dispose()
+        layoutGraphics.Dispose()
         textFont.Dispose()
 
         tempbmp.Dispose()
-        tempbmp = CType(tempbmp3.Clone, Bitmap)
+        tempbmp = CType(layoutBitmap.Clone, Bitmap)
 
-        tempbmp2.Dispose()
+        cellBitmap.Dispose()
 
-        tempbmp3.Dispose()
+        layoutBitmap.Dispose()
         tempbmp.Dispose()
 
     End Sub
