@@ -385,18 +385,18 @@ Partial Public Class MainForm
         End If
 
         'touch制御
-        Static _modeApplied As Boolean = True
+        Static _modePending As Boolean = True
         ' Static, so the input mode is applied on the first tick where _inputMode is TOUCH or
         ' MOUSE and is then left alone. Any other value keeps it retrying every tick.
-        If _modeApplied = True Then
+        If _modePending = True Then
             If _inputMode = "TOUCH" Then
                 Settings.TouchPanel = True
                 TouchPanelCheckBox.Checked = True
-                _modeApplied = False
+                _modePending = False
             ElseIf _inputMode = "MOUSE" Then
                 Settings.TouchPanel = False
                 TouchPanelCheckBox.Checked = False
-                _modeApplied = False
+                _modePending = False
             End If
         End If
 
@@ -423,7 +423,7 @@ Partial Public Class MainForm
                 GoTo outerM
             End If
         End If
-        Dim going As Boolean = False
+        Dim checkBoxBlinking As Boolean = False
         Static _blinkToggle As Boolean
         If Settings.BlinkGuide = False Then
         Else
@@ -450,9 +450,9 @@ Partial Public Class MainForm
                 Else
                     ' These guided steps blink one specific checkbox. target is late-bound, so
                     ' backcolor is resolved at run time on whichever control was picked. Setting
-                    ' going skips the resize and move highlighting after outerM.
+                    ' checkBoxBlinking skips the resize and move highlighting after outerM.
                     If _currentStep = 12 Or _currentStep = 14 Or _currentStep = 16 Or _currentStep = 18 Or _currentStep = 23 Or _currentStep = 25 Then
-                        going = True
+                        checkBoxBlinking = True
                         Dim target As Object
                         If _currentStep = 12 Then
                             target = MaskRotateCheckBox
@@ -513,7 +513,7 @@ Partial Public Class MainForm
             End If
         End If
 outerM:
-        If going Then
+        If checkBoxBlinking Then
         ElseIf Settings.AllowRotate Or Settings.AllowScale Then
             Dim bj As Color = System.Windows.Forms.Control.DefaultBackColor
             If _blinkToggle Then bj = Color.Yellow
@@ -661,8 +661,8 @@ limitCheck:
         gr.FillRectangle(Brushes.Black, 0, 0, 1000, 1000)
 
         Dim i, j, px, py, bmpHeight, bmpWidth, d, dx1, dy1, dx2, dy2, dx3, dy3 As Integer
-        Dim ci As Integer = CInt(_displayBitmap.Width / 2)
-        Dim cj As Integer = CInt(_displayBitmap.Height / 2)
+        Dim centerX As Integer = CInt(_displayBitmap.Width / 2)
+        Dim centerY As Integer = CInt(_displayBitmap.Height / 2)
 
         d = 70
         Dim r As Integer = 35
@@ -701,22 +701,22 @@ limitCheck:
                             dd = 255 - dd
                             ' Each of the three offsets writes only one channel and keeps the
                             ' other two, so overlapping red, green and blue discs mix per channel.
-                            px = dx1 + ci + x - d + i
-                            py = dy1 + cj + y - d + j
+                            px = dx1 + centerX + x - d + i
+                            py = dy1 + centerY + y - d + j
                             If px >= 0 And px < bmpWidth And py >= 0 And py < bmpHeight Then
                                 c = _displayBitmap.GetPixel(px, py)
                                 c = Color.FromArgb(CInt(dd), c.G, c.B)
                                 _displayBitmap.SetPixel(px, py, c)
                             End If
-                            px = dx2 + ci + x - d + i
-                            py = dy2 + cj + y - d + j
+                            px = dx2 + centerX + x - d + i
+                            py = dy2 + centerY + y - d + j
                             If px >= 0 And px < bmpWidth And py >= 0 And py < bmpHeight Then
                                 c = _displayBitmap.GetPixel(px, py)
                                 c = Color.FromArgb(c.R, CInt(dd), c.B)
                                 _displayBitmap.SetPixel(px, py, c)
                             End If
-                            px = dx3 + ci + x - d + i
-                            py = dy3 + cj + y - d + j
+                            px = dx3 + centerX + x - d + i
+                            py = dy3 + centerY + y - d + j
                             If px >= 0 And px < bmpWidth And py >= 0 And py < bmpHeight Then
                                 c = _displayBitmap.GetPixel(px, py)
                                 c = Color.FromArgb(c.R, c.G, CInt(dd))
