@@ -1,7 +1,7 @@
 Imports ImageEditor
 Imports Xunit
 
-' Job 23 of JOBS.md: fatal paths end through ExitTimer; a message box left open too long closes
+' Fatal paths end through ExitTimer; a message box left open too long closes
 ' the window (Settings.HideIfInactive).
 Public Class ClosingTests
 

@@ -2,7 +2,7 @@ Imports System.Reflection
 Imports ImageEditor
 Imports Xunit
 
-' Opening, dropping and saving an image in the running main window (jobs 1-3, 13 and 14).
+' Opening, dropping and saving an image in the running main window.
 Public Class LoadSaveTests
 
     Friend Shared Function Picture(ByVal name As String, ByVal width As Integer, ByVal height As Integer) As String
@@ -245,7 +245,7 @@ Public Class LoadSaveTests
         Assert.Equal("old", File.ReadAllText(old))
     End Sub
 
-    ' Job 15: with the source folder as the save place, the open-folder button shows the folder
+    ' With the source folder as the save place, the open-folder button shows the folder
     ' with the source file selected (stubs/shell/explorer stands in for Explorer).
     <Fact>
     Public Sub TheOpenFolderButtonShowsTheSourceFileSelected()

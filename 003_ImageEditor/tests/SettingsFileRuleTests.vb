@@ -1,7 +1,7 @@
 Imports ImageEditor
 Imports Xunit
 
-' The settings file rules the jobs rest on, beside SettingsFileTests: a damaged file is replaced by
+' The settings file's rules, beside SettingsFileTests: a damaged file is replaced by
 ' the defaults without a message.
 Public Class SettingsFileRuleTests
 

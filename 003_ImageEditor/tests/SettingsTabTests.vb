@@ -1,7 +1,7 @@
 Imports ImageEditor
 Imports Xunit
 
-' Job 19 of JOBS.md: the settings tab (SettingsTab).
+' The settings tab (SettingsTab).
 Public Class SettingsTabTests
 
     <Fact>

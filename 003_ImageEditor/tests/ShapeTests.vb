@@ -3,7 +3,7 @@ Imports ImageEditor
 Imports Xunit
 
 ''' <summary>
-''' Jobs 6-9, 21 and 22: choosing, placing and cutting with the mask shape, on a 400x300 photo in
+''' Choosing, placing and cutting with the mask shape, on a 400x300 photo in
 ''' four colours (red, lime / blue, yellow) and a user mask whose left half is black and right half
 ''' gray 128. The shape sits by default at (128,128) with radii (120,90) in the 256-unit mask box,
 ''' which on this photo is the rectangle (12.5, 9.4)-(387.5, 290.6).
@@ -32,7 +32,7 @@ Public Class ShapeTests
             g.FillRectangle(Brushes.Blue, 0, 150, 200, 150)
             b.Save(photo, Imaging.ImageFormat.Png)
         End Using
-        ' Job 1 (another issue) opens it through a dialog; the Windows form of the path is used here.
+        ' The load button opens it through a dialog; the Windows form of the path is used here.
         GetType(MainForm).GetMethod("LoadImage", F).Invoke(form, {photo.Replace("/"c, "\"c)})
         ' Other tests move the shared display's pointer, which the touch probe may take for a touch
         ' panel (then every drag moves). The probe's finding is applied once: give it "mouse", and

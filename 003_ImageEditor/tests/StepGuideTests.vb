@@ -2,7 +2,7 @@ Imports System.Reflection
 Imports ImageEditor
 Imports Xunit
 
-' Job 18 of JOBS.md: the step guide (GuideCheckBox) and Next/Finish (NextButton).
+' The step guide (GuideCheckBox) and Next/Finish (NextButton).
 Public Class StepGuideTests
 
     <Fact>
@@ -16,7 +16,7 @@ Public Class StepGuideTests
         Dim form = ShowMainForm()
         Assert.True(form.GuideCheckBox.Checked)
         Assert.Equal("加工する画像を読み込みます", form.GuideLabel.Text)
-        ' Off, so closing does not reach the reveal that Mono cannot do (job 17).
+        ' Off, so closing does not reach the reveal that Mono cannot do.
         form.ShowOnExitCheckBox.Checked = False
 
         ' A picture opened as Windows names it; OnOpenClick hands LoadImage the dialog's path.

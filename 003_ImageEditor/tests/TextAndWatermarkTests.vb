@@ -3,7 +3,7 @@ Imports ImageEditor
 Imports Xunit
 
 ''' <summary>
-''' Jobs 10-12: text as the shape, text inserted on the cut-out, the watermark; and the rules they
+''' Text as the shape, text inserted on the cut-out, the watermark; and the rules they
 ''' rest on (characters that do not survive the round trip are refused; the caption and its font
 ''' survive a restart).
 ''' </summary>

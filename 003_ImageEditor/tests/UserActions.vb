@@ -1,7 +1,7 @@
 Imports System.Reflection
 
 ''' <summary>
-''' What the tests of jobs 16-23 do as the user: press the mouse on a control and type a file name
+''' What the tests do as the user: press the mouse on a control and type a file name
 ''' in Mono's file dialog.
 ''' </summary>
 Public Module UserActions

@@ -1,7 +1,7 @@
 Imports ImageEditor
 Imports Xunit
 
-' Jobs 16, 17 and 20 of JOBS.md: the companion viewer (半透明Viewer; stubs/Viewer stands in for it).
+' The companion viewer (半透明Viewer; stubs/Viewer stands in for it).
 Public Class ViewerTests
 
     ' The command line of the process when it is the viewer started by this test's program, else "".
@@ -14,7 +14,7 @@ Public Class ViewerTests
         Return If(line.Contains("半透明Viewer2.exe") AndAlso line.Contains(Home), line, "")
     End Function
 
-    ' Opens a photo through the load button's file dialog (job 1) and returns its path.
+    ' Opens a photo through the load button's file dialog and returns its path.
     Private Shared Function OpenPhoto(ByVal form As MainForm) As String
         Dim photo = LoadSaveTests.Picture("photo.png", 40, 30)
         Using typing = TypeInFileDialog(form.OpenImageDialog, photo)
@@ -107,7 +107,7 @@ Public Class ViewerTests
         form.Close()
     End Sub
 
-    ' Job 1 reaches the viewer search: installed without the viewer beside it, the program opens an
+    ' Opening an image reaches the viewer search: installed without the viewer beside it, the program opens an
     ' image and chooses no viewer.
     <Fact>
     Public Sub WithNoViewerBesideTheProgramAnImageOpensAndNoViewerIsChosen()
