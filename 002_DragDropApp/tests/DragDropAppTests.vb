@@ -194,8 +194,23 @@ Public Class DragDropAppTests
         Dim flags = BindingFlags.Instance Or BindingFlags.NonPublic
         GetType(DragDropApp.MainForm).GetField("StoreFolder", flags).SetValue(form, app)
         GetType(DragDropApp.MainForm).GetField("mySettei", flags).SetValue(form, "rec.sh")
-        Dim cancelled = Threading.Tasks.Task.Run(Function() XDoTool("search --sync --onlyvisible --name ^Open$ windowfocus --sync") AndAlso XDoTool("key Escape"))
+        ' Escape is pressed until the dialog has gone (a key may come before the dialog takes keys);
+        ' one still open after that is closed on its own thread, so the test fails and does not wait
+        ' for ever.
+        Dim closed As New Threading.ManualResetEventSlim()
+        Dim cancelled = Threading.Tasks.Task.Run(Function()
+                                                     If Not XDoTool("search --sync --onlyvisible --name ^Open$ windowfocus --sync") Then Return False
+                                                     For i = 1 To 3
+                                                         XDoTool("key Escape")
+                                                         If closed.Wait(1000) Then Return True
+                                                     Next
+                                                     For Each dialog In Application.OpenForms.Cast(Of Form)().ToArray()
+                                                         dialog.BeginInvoke(New MethodInvoker(AddressOf dialog.Close))
+                                                     Next
+                                                     Return False
+                                                 End Function)
         GetType(DragDropApp.MainForm).GetMethod("ExeLoadButton_Click", flags).Invoke(form, New Object() {form, EventArgs.Empty})
+        closed.Set()
         Assert.True(cancelled.Result)
         GetType(DragDropApp.MainForm).GetMethod("ExeRunButton_Click", flags).Invoke(form, New Object() {form, EventArgs.Empty})
         form.Dispose()
