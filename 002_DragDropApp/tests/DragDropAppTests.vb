@@ -116,10 +116,18 @@ Public Class DragDropAppTests
     ' the list of matching names).
     Private Shared Function Choose(name As String) As Boolean
         If Not (XDoTool("search --sync --onlyvisible --name ^Open$ windowfocus --sync") AndAlso XDoTool("key ctrl+a BackSpace") AndAlso XDoTool("type --delay 20 " & name)) Then Return False
+        Return PressUntil("Return", Function()
+                                        Threading.Thread.Sleep(1000)
+                                        Return Not XDoTool("search --onlyvisible --name ^Open$")
+                                    End Function)
+    End Function
+
+    ' Presses the key up to three times, until gone (which waits a little) tells that the dialog
+    ' has gone, and tells whether it went.
+    Private Shared Function PressUntil(key As String, gone As Func(Of Boolean)) As Boolean
         For i = 1 To 3
-            XDoTool("key Return")
-            Threading.Thread.Sleep(1000)
-            If Not XDoTool("search --onlyvisible --name ^Open$") Then Return True
+            XDoTool("key " & key)
+            If gone() Then Return True
         Next
         Return False
     End Function
@@ -200,10 +208,7 @@ Public Class DragDropAppTests
         Dim closed As New Threading.ManualResetEventSlim()
         Dim cancelled = Threading.Tasks.Task.Run(Function()
                                                      If Not XDoTool("search --sync --onlyvisible --name ^Open$ windowfocus --sync") Then Return False
-                                                     For i = 1 To 3
-                                                         XDoTool("key Escape")
-                                                         If closed.Wait(1000) Then Return True
-                                                     Next
+                                                     If PressUntil("Escape", Function() closed.Wait(1000)) Then Return True
                                                      For Each dialog In Application.OpenForms.Cast(Of Form)().ToArray()
                                                          dialog.BeginInvoke(New MethodInvoker(AddressOf dialog.Close))
                                                      Next
